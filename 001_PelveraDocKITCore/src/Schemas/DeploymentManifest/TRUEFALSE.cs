@@ -1,0 +1,22 @@
+namespace Pelvera.DocKIT.Core.Schemas.DeploymentManifest {
+    using System.Xml.Serialization;
+
+    /// <remarks/>
+    [System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "4.0.30319.33440")]
+    [System.SerializableAttribute()]
+    [System.Xml.Serialization.XmlTypeAttribute(Namespace="urn:deployment-manifest-schema")]
+    public enum TRUEFALSE {
+        
+        /// <remarks/>
+        TRUE,
+        
+        /// <remarks/>
+        FALSE,
+        
+        /// <remarks/>
+        @true,
+        
+        /// <remarks/>
+        @false,
+    }
+}

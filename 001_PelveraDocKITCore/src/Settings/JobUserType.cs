@@ -1,0 +1,11 @@
+namespace Pelvera.DocKIT.Core.Settings
+{
+    /// <summary>
+    /// Whether a job runs for the current user or for several users.
+    /// </summary>
+    public enum JobUserType
+    {
+        CurrentUser,
+        MultipleUsers
+    }
+}

@@ -1,0 +1,11 @@
+namespace Pelvera.DocKIT.Core.Settings
+{
+    /// <summary>
+    /// Whether traversal descends into subsites or stays at the top level.
+    /// </summary>
+    public enum SiteTraversalOption
+    {
+        AllSitesAndSubSites,
+        TopLevelContentOnly
+    }
+}

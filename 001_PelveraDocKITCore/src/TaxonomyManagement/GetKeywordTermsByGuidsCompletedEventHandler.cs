@@ -1,0 +1,9 @@
+namespace Pelvera.DocKIT.Core.TaxonomyManagement {
+    using System.Web.Services;
+    using System.Web.Services.Protocols;
+    
+    
+    /// <remarks/>
+    [System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.7.2053.0")]
+    public delegate void GetKeywordTermsByGuidsCompletedEventHandler(object sender, GetKeywordTermsByGuidsCompletedEventArgs e);
+}

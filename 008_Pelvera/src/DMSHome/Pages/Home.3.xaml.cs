@@ -1,0 +1,744 @@
+using System;
+using System.Collections.Generic;
+using System.ComponentModel;
+using System.Diagnostics;
+using System.IO;
+using System.Linq;
+using System.Threading.Tasks;
+using System.Windows;
+using System.Windows.Controls;
+using System.Windows.Controls.Primitives;
+using System.Windows.Data;
+using System.Windows.Input;
+using System.Windows.Interop;
+using System.Windows.Markup;
+using System.Windows.Navigation;
+using System.Xml;
+using System.Xml.Linq;
+using DocKIT.Viewer.Alerts;
+using DockitMigrator.View.DMSHome;
+using DMSHome.Pages;
+using MainApp;
+using Pelvera.DMS;
+using Pelvera.DocKIT.Core.Logging;
+using Pelvera.Dockit.Importing.Model;
+using Pelvera.Windows.Application;
+using Pelvera.Windows.Application.Logging;
+using Pelvera.Windows.Application.Schedule;
+using Pelvera.Windows.Application.Usage;
+using Pelvera.XPlica;
+using Pelvera.XPlica.Exporting.Model;
+namespace DMSHome.Pages
+{
+	public partial class Home : Page, IActions, ITaskActivityController, ITaskHistory, ITask, ITemplateManager, INotifyPropertyChanged, IComponentConnector, IStyleConnector
+	{
+		/// <summary>
+		/// Unlocks the run history of a task unless the scheduler reports it as running. A task
+		/// that is not scheduled is always unlocked, since only the scheduler can report it as
+		/// running here.
+		/// </summary>
+		private void SubscribeTaskHistoryEvent(string taskName, string taskType)
+		{
+			try
+			{
+				if (ScheduleTaskSettings.IsTaskExists(taskName, true))
+				{
+					if (!ScheduleTaskSettings.IsTaskRunning(taskName))
+					{
+						// The history object is disposed straight after unlocking, so it holds
+						// nothing open once this method returns.
+						using (Pelvera.XPlica.TaskHistoryBase taskHistoryBase = new Pelvera.XPlica.TaskHistoryBase(taskName, taskType))
+						{
+							taskHistoryBase.UnlockTaskHistory();
+						}
+					}
+				}
+				else
+				{
+					using (Pelvera.XPlica.TaskHistoryBase taskHistoryBase2 = new Pelvera.XPlica.TaskHistoryBase(taskName, taskType))
+					{
+						taskHistoryBase2.UnlockTaskHistory();
+					}
+				}
+			}
+			catch (Exception ex)
+			{
+				ErrorLog.ActiveErrorLogWriter.WriteToLog("DMSHome", "SubscribeTaskHistoryEvent", ex.Message, null, null, null, null, null, null);
+			}
+		}
+
+		
+		/// <summary>
+		/// Returns true while any process with the viewer's name exists, whichever task it belongs
+		/// to.
+		/// </summary>
+		private bool IsTaskRunningInList()
+		{
+			bool result = false;
+			Process[] array = null;
+			try
+			{
+				array = Process.GetProcessesByName("DocKITViewer");
+				if (array != null && array.Length >= 1)
+				{
+					result = true;
+				}
+			}
+			catch (InvalidOperationException)
+			{
+				result = true;
+			}
+			catch (Exception ex)
+			{
+				ErrorLog.ActiveErrorLogWriter.WriteToLog("DMSHome", "IsTaskRunningInList", ex.Message, null, null, null, null, null, null);
+			}
+			finally
+			{
+				array = null;
+			}
+			return result;
+		}
+
+		
+		/// <summary>
+		/// A name is added once. The process is mapped only when the name is new, so a second call
+		/// with the same name leaves the process map unchanged.
+		/// </summary>
+		private void AddTaskToRunningList(string taskName, Process process)
+		{
+			try
+			{
+				if (!this.axl.Contains(taskName))
+				{
+					this.axl.Add(taskName);
+					if (!this.axm.ContainsKey(process))
+					{
+						this.axm.Add(process, taskName);
+					}
+				}
+				this.axl.TrimToSize();
+			}
+			catch (Exception ex)
+			{
+				ErrorLog.ActiveErrorLogWriter.WriteToLog("DMSHome", "AddTaskToRunningList", ex.Message, null, null, null, null, null, null);
+			}
+		}
+
+		
+		public void RemoveTaskFromRunningList(string taskName)
+		{
+			if (this.axl.Contains(taskName))
+			{
+				this.axl.Remove(taskName);
+			}
+			this.axl.TrimToSize();
+		}
+
+		
+		/// <summary>
+		/// An empty name is never running. A null name is not equal to the empty string, so it goes
+		/// on to the lookups.
+		/// </summary>
+		private bool CheckTaskRunningFlag(string taskName)
+		{
+			if (taskName != string.Empty)
+			{
+				// Scheduled tasks take their state from the scheduler. Tasks that are not
+				// scheduled fall back to the in-process list of running names.
+				if (ScheduleTaskSettings.IsTaskExists(taskName, true))
+				{
+					LogService.ActiveLogWriter.WriteError(default(Guid), "Home", "CheckTaskRunningFlag", new string[]
+					{
+						"IsTaskRunning : " + ScheduleTaskSettings.IsTaskRunning(taskName).ToString()
+					});
+					return ScheduleTaskSettings.IsTaskRunning(taskName);
+				}
+				return this.axl.Contains(taskName);
+			}
+			return false;
+		}
+
+		private void lstbtn_Click(object sender, RoutedEventArgs e)
+		{
+			this.axs.Visibility = Visibility.Collapsed;
+			this.xJtR7Z.Visibility = Visibility.Collapsed;
+			this.axr.Visibility = Visibility.Visible;
+			// Throws if nothing is selected, because the cast result is used without a check.
+			this.rXikx.Text = LogMessages.General_Message_Runs + (this.ayr.SelectedItem as JobListItem).JobName + LogMessages.Dockit_Migrator_Home;
+			this.rXikx.Tag = this.mddMJZ;
+			this.axq.Height = new GridLength(50.0);
+			// Earlier frames are cleared first, so only one run list is hosted at a time.
+			this.wSjHWZ.Children.Clear();
+			Frame frame = new Frame();
+			frame.NavigationUIVisibility = NavigationUIVisibility.Hidden;
+			frame.Margin = new Thickness(0.0, 0.0, 0.0, 10.0);
+			JobInstancesPage content = new JobInstancesPage(this, this.mddMJZ);
+			frame.Navigate(content);
+			this.wSjHWZ.Children.Add(frame);
+		}
+
+		private void leftToolBarHeader_MouseLeave(object sender, EventArgs e)
+		{
+		}
+
+		private void stackPanel2_MouseLeave(object sender, EventArgs e)
+		{
+			// The panel collapses only when the pointer has not moved onto vxuib. Otherwise moving
+			// between the two panels would close it.
+			if (!this.vxuib.IsMouseOver)
+			{
+				this.axu.Width = new GridLength(0.0);
+				this.hgZt4Z.Visibility = Visibility.Collapsed;
+				this.vxuib.Visibility = Visibility.Collapsed;
+			}
+		}
+
+		/// <summary>
+		/// Adds up the Report attributes over every run folder of the task. For example, two runs
+		/// with SourceWeb 3 and 5 give "8 Webs". A task with no history folder gives "0 Webs, 0
+		/// Lists, 0 Items".
+		/// </summary>
+		private string taskSize(string taskName)
+		{
+			string path = Path.Combine(TaskManager.TaskHistoryFolderPath, taskName);
+			double num = 0.0;
+			double num2 = 0.0;
+			double num3 = 0.0;
+			if (Directory.Exists(path))
+			{
+				string[] directories = Directory.GetDirectories(path);
+				for (int i = 0; i < directories.Length; i++)
+				{
+					string path2 = directories[i];
+					// TransferData is joined to the run folder by plain concatenation, not
+					// Path.Combine, so it must carry its own separator.
+					if (File.Exists(Path.Combine(path2 + ExportItem.TransferData, StatisticsInformation.StatisticsFileName)))
+					{
+						XmlReaderSettings xmlReaderSettings = new XmlReaderSettings();
+						XmlReader xmlReader = null;
+						xmlReaderSettings.IgnoreComments = true;
+						xmlReader = XmlReader.Create(Path.Combine(path2 + ExportItem.TransferData, StatisticsInformation.StatisticsFileName), xmlReaderSettings);
+						xmlReader.MoveToElement();
+						while (xmlReader.Read())
+						{
+							if (xmlReader.NodeType == XmlNodeType.Element && string.Equals(xmlReader.Name, "Report", StringComparison.InvariantCultureIgnoreCase))
+							{
+								// GetAttribute returns null for a missing attribute and
+								// double.Parse then throws. Nothing in this method catches it.
+								num += double.Parse(xmlReader.GetAttribute("SourceWeb"));
+								num2 += double.Parse(xmlReader.GetAttribute("SourceLists"));
+								num3 += double.Parse(xmlReader.GetAttribute("SourceItems"));
+							}
+						}
+					}
+				}
+			}
+			return string.Format("{0} Webs, {1} Lists, {2} Items", num, num2, num3);
+		}
+
+		private void LoadHistoryMoreInfo()
+		{
+			try
+			{
+				// The selection is read here on the UI thread, because the background task must
+				// not read it from the control.
+				JobListItem item = this.ayr.SelectedItem as JobListItem;
+				Task.Factory.StartNew(delegate()
+				{
+					this.ShowHistoryMoreInfo(item);
+				});
+			}
+			catch (Exception ex)
+			{
+				ErrorLog.ActiveErrorLogWriter.WriteToLog("DMSHome", "LoadHistoryMoreInfo", ex.Message, null, null, null, null, null, null);
+			}
+		}
+
+		/// <summary>
+		/// Returns four display strings of three numbers each. Only the first three sums are
+		/// written back to objspStats. If the file is missing, objspStats is left as it was and
+		/// four "N/A" strings come back.
+		/// </summary>
+		private string[] LoadDockITBackupStatitics(string subFolderName, ref SPStatisticsInformation objspStats)
+		{
+			string path = TaskManager.TaskHistoryFolderPath + "\\" + subFolderName + "\\" + SPStatisticsInformation.StatisticsFileName;
+			double num = 0.0;
+			double num2 = 0.0;
+			double num3 = 0.0;
+			double num4 = 0.0;
+			double num5 = 0.0;
+			double num6 = 0.0;
+			double num7 = 0.0;
+			double num8 = 0.0;
+			double num9 = 0.0;
+			double num10 = 0.0;
+			double num11 = 0.0;
+			double num12 = 0.0;
+			if (File.Exists(path))
+			{
+				foreach (XElement xelement in (from xElem in XElement.Load(path).Elements()
+				select xElem))
+				{
+					// An empty attribute counts as 0. A missing attribute makes Attribute() return
+					// null, and reading .Value then throws. This method does not catch that.
+					num += (string.IsNullOrEmpty(xelement.Attribute("WebsCPSCallsCount").Value) ? 0.0 : double.Parse(xelement.Attribute("WebsCPSCallsCount").Value));
+					num2 += (string.IsNullOrEmpty(xelement.Attribute("WebsCSOMCallsCount").Value) ? 0.0 : double.Parse(xelement.Attribute("WebsCSOMCallsCount").Value));
+					num3 += (string.IsNullOrEmpty(xelement.Attribute("WebsChanelCallCount").Value) ? 0.0 : double.Parse(xelement.Attribute("WebsChanelCallCount").Value));
+					num4 += (string.IsNullOrEmpty(xelement.Attribute("ListsCPSCallsCount").Value) ? 0.0 : double.Parse(xelement.Attribute("ListsCPSCallsCount").Value));
+					num5 += (string.IsNullOrEmpty(xelement.Attribute("ListsCSOMCallsCount").Value) ? 0.0 : double.Parse(xelement.Attribute("ListsCSOMCallsCount").Value));
+					num6 += (string.IsNullOrEmpty(xelement.Attribute("ListsChanelCallCount").Value) ? 0.0 : double.Parse(xelement.Attribute("ListsChanelCallCount").Value));
+					num7 += (string.IsNullOrEmpty(xelement.Attribute("ItemsCPSCallsCount").Value) ? 0.0 : double.Parse(xelement.Attribute("ItemsCPSCallsCount").Value));
+					num8 += (string.IsNullOrEmpty(xelement.Attribute("ItemsCSOMCallsCount").Value) ? 0.0 : double.Parse(xelement.Attribute("ItemsCSOMCallsCount").Value));
+					num9 += (string.IsNullOrEmpty(xelement.Attribute("ItemsChanelCallCount").Value) ? 0.0 : double.Parse(xelement.Attribute("ItemsChanelCallCount").Value));
+					num10 += (string.IsNullOrEmpty(xelement.Attribute("WebsSize").Value) ? 0.0 : double.Parse(xelement.Attribute("WebsSize").Value));
+					num11 += (string.IsNullOrEmpty(xelement.Attribute("ListsSize").Value) ? 0.0 : double.Parse(xelement.Attribute("ListsSize").Value));
+					num12 += (string.IsNullOrEmpty(xelement.Attribute("AttachmentsSize").Value) ? 0.0 : double.Parse(xelement.Attribute("AttachmentsSize").Value));
+				}
+				objspStats.SourceWebs = num;
+				objspStats.SourceLists = num2;
+				objspStats.SourceItems = num3;
+				return new string[]
+				{
+					num.ToString(Home.df) + "Webs [" + num2.ToString(Home.df) + "Lists] [" + num3.ToString(Home.df) + "Items]",
+					num4.ToString(Home.df) + "Webs [" + num5.ToString(Home.df) + "Lists] [" + num6.ToString(Home.df) + "Items]",
+					num7.ToString(Home.df) + "Webs [" + num8.ToString(Home.df) + "Lists] [" + num9.ToString(Home.df) + "Items]",
+					num10.ToString(Home.df) + "Webs [" + num11.ToString(Home.df) + "Lists] [" + num12.ToString(Home.df) + "Items]"
+				};
+			}
+			return new string[]
+			{
+				"N/A",
+				"N/A",
+				"N/A",
+				"N/A"
+			};
+		}
+
+		/// <summary>
+		/// objStats is replaced first, so the caller gets a fresh object even when the file is
+		/// missing or unreadable.
+		/// </summary>
+		private string[] LoadDocKITMigratorStatitics(string subFolderName, ref StatisticsInformation objStats)
+		{
+			objStats = new StatisticsInformation();
+			try
+			{
+				string path = Path.Combine(TaskManager.TaskHistoryFolderPath, subFolderName) + "\\" + StatisticsInformation.StatisticsFileName;
+				if (File.Exists(path))
+				{
+					// Attachment rows and rows with an empty Type are left out of every total. A
+					// row without a Type attribute throws here and is logged by the outer catch.
+					IEnumerable<XElement> enumerable = from xElem in XElement.Load(path).Elements()
+					where !string.IsNullOrEmpty(xElem.Attribute("Type").Value) && xElem.Attribute("Type").Value != ExportFieldType.Attachment.ToString()
+					select xElem;
+					int num = 0;
+					int num2 = 0;
+					double num3 = 0.0;
+					int num5 = 0;
+					int num6 = 0;
+					int num7 = 0;
+					int num8 = 0;
+					int num9 = 0;
+					int num10 = 0;
+					int num11 = 0;
+					int num12 = 0;
+					double num13 = 0.0;
+					double num14 = 0.0;
+					double num15 = 0.0;
+					string text = string.Empty;
+					string text2 = string.Empty;
+					string text3 = string.Empty;
+					string text4 = string.Empty;
+					// No file, or no matching rows, gives four "N/A" entries. Callers must handle
+					// arrays of 4, 5 or 8 strings.
+					if (enumerable != null && enumerable.Count<XElement>() > 0)
+					{
+						foreach (XElement xelement in enumerable.ToList<XElement>())
+						{
+							int num16 = 0;
+							int num17 = 0;
+							double num18 = 0.0;
+							int num19 = 0;
+							int num20 = 0;
+							int num21 = 0;
+							int num22 = 0;
+							int num23 = 0;
+							int num24 = 0;
+							int num25 = 0;
+							int num26 = 0;
+							double num27 = 0.0;
+							double num28 = 0.0;
+							double num29 = 0.0;
+							// Each row is parsed in full before any of it is added to the totals.
+							// A row that fails to parse is logged and adds nothing, and the other
+							// rows still count.
+							try
+							{
+								string value = xelement.Attribute(ExportFieldType.Name.ToString()).Value;
+								num16 = int.Parse(xelement.Attribute("CPSCount").Value);
+								num17 = int.Parse(xelement.Attribute("WMCount").Value);
+								num18 = double.Parse(xelement.Attribute("UploadSize").Value);
+								if (!num18.Equals(0.0))
+								{
+									ProductStatisticsManager.ConvertSize((num18 * 1024.0).ToString());
+								}
+								num19 = (string.IsNullOrEmpty(xelement.Attribute("PSCPSCount").Value) ? 0 : Convert.ToInt32(xelement.Attribute("PSCPSCount").Value));
+								num20 = (string.IsNullOrEmpty(xelement.Attribute("PSWMCount").Value) ? 0 : Convert.ToInt32(xelement.Attribute("PSWMCount").Value));
+								num21 = int.Parse(xelement.Attribute("LVCPSCount").Value);
+								num23 = int.Parse(xelement.Attribute("LVWMCount").Value);
+								num27 = double.Parse(xelement.Attribute("SizeAttachments").Value);
+								num28 = double.Parse(xelement.Attribute("VersionAttachments").Value);
+								num29 = double.Parse(xelement.Attribute("SizeWithVersions").Value);
+								num22 = int.Parse(xelement.Attribute("CSOMCount").Value);
+								num24 = int.Parse(xelement.Attribute("PSCSOMCount").Value);
+								num25 = int.Parse(xelement.Attribute("LVName").Value);
+								num26 = int.Parse(xelement.Attribute("LVCSOMCount").Value);
+								if (!num27.Equals(0.0))
+								{
+									ProductStatisticsManager.ConvertSize((num27 * 1024.0).ToString());
+								}
+								if (!num28.Equals(0.0))
+								{
+									ProductStatisticsManager.ConvertSize((num28 * 1024.0).ToString());
+								}
+								if (!num29.Equals(0.0))
+								{
+									ProductStatisticsManager.ConvertSize((num29 * 1024.0).ToString());
+								}
+								// The row values go into the totals only after every parse in the
+								// row has succeeded.
+								num += num16;
+								num2 += num17;
+								num3 += num18;
+								num5 += num19;
+								num6 += num20;
+								num7 += num23;
+								num8 += num24;
+								num9 += num21;
+								num10 += num22;
+								num13 += num27;
+								num14 += num28;
+								num15 += num29;
+								num11 += num25;
+								num12 += num26;
+							}
+							catch (Exception ex)
+							{
+								ErrorLog.ActiveErrorLogWriter.WriteToLog("DMSHome", "LoadDocKITMigratorStatitics", ex.Message, null, null, null, null, null, null);
+							}
+						}
+						// Sizes are multiplied by 1024 before ConvertSize, for example 2.5 becomes
+						// "2560". A total of exactly 0 is shown as "N/A".
+						text = (num3.Equals(0.0) ? "N/A" : ProductStatisticsManager.ConvertSize((num3 * 1024.0).ToString()));
+						text2 = (num13.Equals(0.0) ? "N/A" : ProductStatisticsManager.ConvertSize((num13 * 1024.0).ToString()));
+						text4 = (num14.Equals(0.0) ? "N/A" : ProductStatisticsManager.ConvertSize((num14 * 1024.0).ToString()));
+						text3 = (num15.Equals(0.0) ? "N/A" : ProductStatisticsManager.ConvertSize((num15 * 1024.0).ToString()));
+						// When num11 or num12 is non-zero, five strings come back with the flag
+						// set to true. Otherwise eight strings come back, the last four being
+						// sizes.
+						if (num11 > 0 || num12 > 0)
+						{
+							objStats = new StatisticsInformation(num5, num6, num7, num8, num9, num10, true, num11, num12, num13, num3, num2, num);
+							return new string[]
+							{
+								num2.ToString(Home.df) + "Webs [" + num.ToString(Home.df) + "Items]",
+								num5.ToString(Home.df) + "Webs [" + num6.ToString(Home.df) + "Items]",
+								num7.ToString(Home.df) + "Webs [" + num8.ToString(Home.df) + "Items]",
+								num9.ToString(Home.df) + "Webs [" + num10.ToString(Home.df) + "Items]",
+								num11 + "Webs [" + num12 + "Sites] [N/A Lists] [N/A Items]"
+							};
+						}
+						objStats = new StatisticsInformation(num5, num6, num7, num8, num9, num10, false, num11, num12, num13, num3, num2, num);
+						return new string[]
+						{
+							num2.ToString(Home.df) + "Webs [" + num.ToString(Home.df) + "Items]",
+							num5.ToString(Home.df) + "Webs [" + num6.ToString(Home.df) + "Items]",
+							num7.ToString(Home.df) + "Webs [" + num8.ToString(Home.df) + "Items]",
+							num9.ToString(Home.df) + "Webs [" + num10.ToString(Home.df) + "Items]",
+							text,
+							text2,
+							text4,
+							text3
+						};
+					}
+				}
+			}
+			catch (Exception ex2)
+			{
+				ErrorLog.ActiveErrorLogWriter.WriteToLog("DMSHome", "LoadDocKITMigratorStatitics", ex2.Message, null, null, null, null, null, null);
+			}
+			return new string[]
+			{
+				"N/A",
+				"N/A",
+				"N/A",
+				"N/A"
+			};
+		}
+
+		private void lvTasks_SelectionChanged(object sender, SelectionChangedEventArgs e)
+		{
+			if (this.ayr.ItemsSource != null)
+			{
+				this.LoadHistoryMoreInfo();
+			}
+			// The jobListItem variable is null when nothing is selected. The checks below test the
+			// selection before they use it.
+			JobListItem jobListItem = this.ayr.SelectedItem as JobListItem;
+			if (this.ayr != null)
+			{
+				// All job buttons are enabled only while a job list exists and an item is
+				// selected.
+				this.fQY2p.IsEnabled = (this.JobListItemCollection != null && this.ayr.SelectedItem != null);
+				this.ayc.IsEnabled = (this.JobListItemCollection != null && this.ayr.SelectedItem != null);
+				this.ayb.IsEnabled = (this.JobListItemCollection != null && this.ayr.SelectedItem != null);
+				this.aya.IsEnabled = (this.JobListItemCollection != null && this.ayr.SelectedItem != null);
+				this.ayd.IsEnabled = (this.JobListItemCollection != null && this.ayr.SelectedItem != null);
+				this.ayf.IsEnabled = (this.JobListItemCollection != null && this.ayr.SelectedItem != null);
+				this.ya6IOZ.IsEnabled = (this.JobListItemCollection != null && this.ayr.SelectedItem != null);
+				this.U2Xy9.IsEnabled = (this.JobListItemCollection != null && this.ayr.SelectedItem != null);
+				this.ayg.IsEnabled = (this.JobListItemCollection != null && this.ayr.SelectedItem != null);
+			}
+			// Download migration and package runs hide ayf and aye. Everything else, including no
+			// selection, shows them.
+			if (this.ayr != null && this.ayr.SelectedItem != null && (jobListItem.JobType.StartsWith(JobNames.Dockit_DownloadMigrationRun) || jobListItem.JobType.StartsWith(JobNames.Dockit_DownloadPackageRun)))
+			{
+				this.ayf.Visibility = Visibility.Collapsed;
+				this.aye.Visibility = Visibility.Collapsed;
+			}
+			else
+			{
+				this.ayf.Visibility = Visibility.Visible;
+				this.aye.Visibility = Visibility.Visible;
+			}
+			if (jobListItem != null)
+			{
+				// Only upload-import job types show this group. Any other type, or no selection,
+				// collapses it.
+				if (jobListItem.JobType.StartsWith(JobNames.Dockit_UploadImport) || jobListItem.JobType.StartsWith(JobNames.Dockit_LiveUploadImport))
+				{
+					this.ayb.Visibility = Visibility.Visible;
+					this.DmTerZ.Visibility = Visibility.Visible;
+					this.aya.Visibility = Visibility.Visible;
+					this.axz.Visibility = Visibility.Visible;
+					return;
+				}
+			}
+			this.ayb.Visibility = Visibility.Collapsed;
+			this.DmTerZ.Visibility = Visibility.Collapsed;
+			this.aya.Visibility = Visibility.Collapsed;
+			this.axz.Visibility = Visibility.Collapsed;
+		}
+
+		private void btnDockIT_Click(object sender, RoutedEventArgs e)
+		{
+		}
+
+		private void OpenNewPage(object sender, RoutedEventArgs e)
+		{
+			this.UpdateJob(null);
+		}
+
+		private void OpenPage(object sender, RoutedEventArgs e)
+		{
+			if (this.axv.SelectedIndex == 0)
+			{
+				JobListItem selectedItem = this.ayr.SelectedItem as JobListItem;
+				// A second start is ignored while the previous start task is still running.
+				if (this.axn != null && this.axn.Status == TaskStatus.Running)
+				{
+					return;
+				}
+				this.axn = Task.Factory.StartNew(delegate()
+				{
+					this.Start(selectedItem);
+				});
+				return;
+			}
+			else if (this.axv.SelectedIndex == 1)
+			{
+				if (this.ZwS6gZ != null && this.ZwS6gZ.Status == TaskStatus.Running)
+				{
+					return;
+				}
+				this.ZwS6gZ = Task.Factory.StartNew(delegate()
+				{
+					this.bgwJobInstance_DoWork();
+				});
+				// The continuation runs off the UI thread, so all control updates go through
+				// Dispatcher.Invoke.
+				this.ZwS6gZ.ContinueWith(delegate(Task T)
+				{
+					this.Dispatcher.Invoke(new Action(delegate
+					{
+						this.ayu.Visibility = Visibility.Visible;
+						this.ayu.Text = this.JobInstanceItemCollection.Count.ToString() + LogMessages.General_Name__Instance_s_Statistics_Section_Count;
+						this.aoq0lZ.Visibility = Visibility.Collapsed;
+						this.CLalPZ.Visibility = Visibility.Visible;
+						if (this.azb != null)
+						{
+							// Index 1 groups runs by task name and index 0 groups them by date.
+							// Both sort by task name within the groups.
+							if (this.ayv.SelectedIndex == 1)
+							{
+								CollectionView collectionView = (CollectionView)CollectionViewSource.GetDefaultView(this.azb.ItemsSource);
+								collectionView.GroupDescriptions.Clear();
+								collectionView.GroupDescriptions.Add(new PropertyGroupDescription("TaskName", new RelativeJobNameConverter()));
+								collectionView.SortDescriptions.Clear();
+								collectionView.SortDescriptions.Add(new SortDescription("TaskName", ListSortDirection.Ascending));
+								return;
+							}
+							if (this.ayv.SelectedIndex == 0)
+							{
+								CollectionView collectionView2 = (CollectionView)CollectionViewSource.GetDefaultView(this.azb.ItemsSource);
+								collectionView2.GroupDescriptions.Clear();
+								collectionView2.GroupDescriptions.Add(new PropertyGroupDescription("JobDate", new RelativeDateValueConverter()));
+								collectionView2.SortDescriptions.Clear();
+								collectionView2.SortDescriptions.Add(new SortDescription("TaskName", ListSortDirection.Ascending));
+							}
+						}
+					}));
+				});
+			}
+		}
+
+		/// <summary>
+		/// With no job given, the current selection is used. If nothing is selected, the null
+		/// access below is caught and logged by the outer catch.
+		/// </summary>
+		private void UpdateJob(JobListItem job = null)
+		{
+			try
+			{
+				JobListItem jobListItem = job;
+				if (jobListItem == null)
+				{
+					jobListItem = (this.ayr.SelectedItem as JobListItem);
+				}
+				if (jobListItem.JobType.StartsWith(JobNames.Dockit_UploadImport) || jobListItem.JobType.StartsWith(JobNames.DockIt_UploadImportMigSync))
+				{
+					DockitMigrator.View.DMSHome.ValidateDialog validateDialog = new DockitMigrator.View.DMSHome.ValidateDialog(new Pelvera.Dockit.Importing.Model.TaskSettings(jobListItem.JobName, jobListItem.JobType), null, this);
+					Window window = Window.GetWindow(this);
+					// Setting the owner handle keeps the dialog modal over this page's window.
+					new WindowInteropHelper(validateDialog).Owner = new WindowInteropHelper(window).Handle;
+					validateDialog.ShowDialog();
+				}
+				else if (jobListItem.JobType.StartsWith(JobNames.Dockit_Export) || jobListItem.JobType.StartsWith(JobNames.Dockit_DownloadExport) || jobListItem.JobType.StartsWith(JobNames.Dockit_DownloadMigration) || jobListItem.JobType.StartsWith(JobNames.Dockit_DownloadPackage))
+				{
+					try
+					{
+						Pelvera.XPlica.Exporting.Model.TaskSettings taskSettings = Pelvera.XPlica.Exporting.Model.TaskSettings.CreateInstance(jobListItem.JobName, jobListItem.JobType);
+						// An export job with no content rows is not opened. The user is told to
+						// choose at least one field.
+						if (taskSettings.ExportItems.ContentTable == null || taskSettings.ExportItems.ContentTable.Rows.Count <= 0)
+						{
+							LogService.ActiveLogWriter.WriteError(default(Guid), "DMSHome", "UpdateJob", new string[]
+							{
+								LogMessages.Empty_Export_Fields_Settings,
+								LogMessages.Dockit_Migrator
+							});
+							MessageBox.Show("No export fields " + Environment.NewLine + " Please select atleast one export field " + Environment.NewLine + "to update the job", "Dockit Migrator", MessageBoxButton.OK, MessageBoxImage.Asterisk);
+						}
+						else
+						{
+							Window currentMainWindow = Application.Current.MainWindow;
+							MainApp.MainWindow mainWindow = new MainApp.MainWindow();
+							mainWindow.ExportItems = taskSettings.ExportItems.ContentTable;
+							mainWindow.SourceAuthenticationMode = taskSettings.SourceSite.AuthenticationMode.ToString();
+							mainWindow.TargetAuthenticationMode = taskSettings.DestinationSite.AuthenticationMode.ToString();
+							mainWindow.SourceUserName = taskSettings.SourceSite.UserContextName;
+							mainWindow.TargetUserName = taskSettings.DestinationSite.UserContextName;
+							mainWindow.SourceUrl = taskSettings.SourceSite.URL;
+							mainWindow.TargetUrl = taskSettings.DestinationSite.URL;
+							mainWindow.TaskName = jobListItem.JobName;
+							mainWindow.SettingsFolderPath = Path.Combine(TaskManager.CommonUserDataPath, "Tasks");
+							mainWindow.RunFromProduct = true;
+							mainWindow.TaskType = jobListItem.JobType;
+							mainWindow.FolderPath = Path.Combine(taskSettings.TaskSettingsPath, jobListItem.JobName);
+							mainWindow.Owner = currentMainWindow;
+							mainWindow.ShowDialog();
+							// The saved window is put back as the application main window after
+							// the dialog closes, so later code keeps the original main window.
+							Application.Current.MainWindow = currentMainWindow;
+						}
+					}
+					catch (Exception ex)
+					{
+						LogService.ActiveLogWriter.WriteError(default(Guid), "DMSHome", "UpdateJob", new string[]
+						{
+							LogMessages.Empty_Export_Fields_Settings,
+							ex.Message
+						});
+					}
+				}
+			}
+			catch (Exception ex2)
+			{
+				ErrorLog.ActiveErrorLogWriter.WriteToLog("DMSHome", "UpdateJob", ex2.Message, null, null, null, null, null, null);
+			}
+		}
+
+		private void lblBuynow_MouseEnter(object sender, MouseEventArgs e)
+		{
+			this.Cursor = Cursors.Hand;
+		}
+
+		private void lblBuynow_MouseLeave(object sender, MouseEventArgs e)
+		{
+			this.Cursor = Cursors.Arrow;
+		}
+
+		private void cmbTaskView_SelectionChanged(object sender, SelectionChangedEventArgs e)
+		{
+			if (this.ayr != null)
+			{
+				if ((sender as ComboBox).SelectedIndex == 0)
+				{
+					CollectionView collectionView = (CollectionView)CollectionViewSource.GetDefaultView(this.ayr.ItemsSource);
+					collectionView.GroupDescriptions.Clear();
+					collectionView.GroupDescriptions.Add(new PropertyGroupDescription("TaskName", new RelativeNameConverter()));
+					collectionView.SortDescriptions.Clear();
+					collectionView.SortDescriptions.Add(new SortDescription("TaskName", ListSortDirection.Ascending));
+					return;
+				}
+				if ((sender as ComboBox).SelectedIndex == 1)
+				{
+					CollectionView collectionView2 = (CollectionView)CollectionViewSource.GetDefaultView(this.ayr.ItemsSource);
+					collectionView2.GroupDescriptions.Clear();
+					collectionView2.GroupDescriptions.Add(new PropertyGroupDescription("RunDate", new RelativeDateValueConverter()));
+					collectionView2.SortDescriptions.Clear();
+					// Date grouping clears the sort, so groups follow the order of the source
+					// collection.
+					return;
+				}
+				if ((sender as ComboBox).SelectedIndex == 2)
+				{
+					CollectionView collectionView3 = (CollectionView)CollectionViewSource.GetDefaultView(this.ayr.ItemsSource);
+					collectionView3.GroupDescriptions.Clear();
+					collectionView3.GroupDescriptions.Add(new PropertyGroupDescription("JobType", new RelativeCategoryConverter()));
+					collectionView3.SortDescriptions.Clear();
+					collectionView3.SortDescriptions.Add(new SortDescription("JobType", ListSortDirection.Ascending));
+					return;
+				}
+				if ((sender as ComboBox).SelectedIndex == 3)
+				{
+					CollectionView collectionView4 = (CollectionView)CollectionViewSource.GetDefaultView(this.ayr.ItemsSource);
+					collectionView4.GroupDescriptions.Clear();
+					collectionView4.GroupDescriptions.Add(new PropertyGroupDescription("Status"));
+					collectionView4.SortDescriptions.Clear();
+					collectionView4.SortDescriptions.Add(new SortDescription("Status", ListSortDirection.Ascending));
+					return;
+				}
+				if ((sender as ComboBox).SelectedIndex == 4)
+				{
+					CollectionView collectionView5 = (CollectionView)CollectionViewSource.GetDefaultView(this.ayr.ItemsSource);
+					collectionView5.GroupDescriptions.Clear();
+					collectionView5.GroupDescriptions.Add(new PropertyGroupDescription("IsInProcess"));
+					collectionView5.SortDescriptions.Clear();
+					// Descending order puts in-process jobs (true) first.
+					collectionView5.SortDescriptions.Add(new SortDescription("IsInProcess", ListSortDirection.Descending));
+				}
+			}
+		}
+	}
+}

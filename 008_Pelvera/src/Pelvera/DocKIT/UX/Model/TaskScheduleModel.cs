@@ -1,0 +1,11 @@
+using Pelvera.DocKIT.UX.ViewModel;
+
+namespace Pelvera.DocKIT.UX.Model
+{
+    /// <summary>
+    /// Has no members of its own. It carries only what ViewModelBase provides.
+    /// </summary>
+    public class TaskScheduleModel:ViewModelBase
+    {
+    }
+}

@@ -1,0 +1,17 @@
+using System.Collections.Generic;
+using Dockit.Common.Enum;
+using Pelvera.DocKIT.UX.Model;
+using Pelvera.DocKIT.UX.Utilities;
+using Office = Microsoft.SharePoint.Client;
+
+namespace Pelvera.DocKIT.UX.ViewModel
+{
+    /// <summary>AuditLogType</summary>
+    public enum AuditLogType
+    {
+        /// <summary>Site</summary>
+        Site,
+        /// <summary>List</summary>
+        List
+    }
+}

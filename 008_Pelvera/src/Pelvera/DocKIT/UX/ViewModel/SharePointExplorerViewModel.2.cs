@@ -1,0 +1,78 @@
+using System.Collections.Generic;
+using Pelvera.DocKIT.UX.Model;
+using Microsoft.SharePoint.Client;
+using Pelvera.SharePoint.Controllers;
+using Pelvera.SharePoint.Utilitys;
+using System.IO;
+using Pelvera.SharePoint.Remoting;
+using System.Windows;
+using Pelvera.DocKIT.UX.View;
+using System.Windows.Markup;
+using Pelvera.DocKIT.UX.Utilities;
+using Dockit.Migration.UlsLogging;
+using Pelvera.SharePoint.Utilitys.Office365;
+using Pelvera.DocKIT.UX.ViewModel;
+using Pelvera.Dockit.UlsLogging;
+using System.Windows.Media.Animation;
+using Pelvera.SharePoint.Utilitys.OneDrive;
+using Office = Microsoft.SharePoint.Client;
+
+namespace Pelvera.DocKIT.UX.ViewModel
+{
+    #region SharePointExplorerCategory
+    public enum SharePointExplorerCategory
+    {
+        Office365,
+        OnPremises
+    }
+    #endregion
+
+    #region SharePointItemCategory
+    /// <summary>
+    /// Site is 0 and User 7. This enum is separate from SharePointItemSubCategory, whose Other is
+    /// 2.
+    /// </summary>
+    public enum SharePointItemCategory
+    {
+        Site,
+        SubSite,
+        Folder,
+        File,
+        Items,
+        List,
+        Other,
+        User
+    }
+    #endregion
+    #region SharePointItemSubCategory
+    public enum SharePointItemSubCategory
+    {
+        Site,
+        SubSite,
+        Other
+    }
+    #endregion
+
+    #region SPOItemClassification
+    /// <summary>
+    /// Root is 0, Site 1 and Library 2.
+    /// </summary>
+    public enum SPOItemClassification
+    {
+        Root,
+        Site,
+        Library
+    }
+    #endregion
+    #region SharePointItemStage
+    /// <summary>
+    /// Normal is 0 and is the default value.
+    /// </summary>
+    public enum SharePointItemStage
+    {
+        Normal,
+        Provisioning
+    }
+    #endregion
+
+}

@@ -1,0 +1,90 @@
+#region Namespaces
+
+using Microsoft.SharePoint.Client;
+using System.Collections.Generic;
+using Pelvera.DocKIT.Core;
+using Pelvera.DocKIT.Core.Logging;
+using Pelvera.DocKIT.UX.View;
+using Pelvera.DocKIT.Utilities;
+using System.Windows;
+
+#endregion
+
+namespace Pelvera.DocKIT.UX.ViewModel
+{
+    /// <summary>
+    /// ViewModel for SharePointExplorer
+    /// </summary>
+    public class SharePointExplorerViewModel : ViewModelBase
+    {
+        /// <summary>
+        /// The loading message starts empty, so the breadcrumb shows no loading text until one is
+        /// set.
+        /// </summary>
+        private string _loadingMsg = string.Empty;
+        private SharePointExplorerListViewModel _listViewModel = null;
+
+        /// <summary>
+        /// Viewmodel instance of SharePoint List
+        /// </summary>
+        public SharePointExplorerListViewModel ListViewModel
+        {
+            get
+            {
+                return _listViewModel;
+            }
+            set
+            {
+                _listViewModel = value;
+                // Raising the notice lets views bound to the list view model pick up a replaced
+                // instance.
+                OnPropertyChanged(CodeComments.ListViewModel);
+            }
+        }
+
+        /// <summary>
+        /// Container of the SharePoint context
+        /// </summary> 
+        public SPContextContainer _spContextContainer;
+
+        /// <summary>
+        /// Replacing the breadcrumb view model raises a change notice so bound breadcrumb controls
+        /// rebind to the new instance.
+        /// </summary>
+        SharePointBreadCrumbControlViewModel _breadCrumbViewModel = null;
+
+        /// <summary>
+        ///  ViewModel instance of SharePoint BreadCrumb
+        /// </summary>
+        public SharePointBreadCrumbControlViewModel BreadCrumbViewModel
+        {
+            get
+            {
+                return _breadCrumbViewModel;
+            }
+            set
+            {
+                _breadCrumbViewModel = value;
+                OnPropertyChanged(CodeComments.BreadCrumbViewModel);
+            }
+        }
+
+        /// <summary>
+        /// Displays Loading in the Sharepoint Breadcrumb.
+        /// </summary>
+        public string LoadingMsg
+        {
+            get
+            {
+                return _loadingMsg;
+            }
+            set
+            {
+                _loadingMsg = value;
+                // The list view model clears this to empty on a failed folder check and sets it to
+                // the fetching text on success.
+                OnPropertyChanged(CodeComments.LoadingMsg);
+            }
+        }
+    }
+}

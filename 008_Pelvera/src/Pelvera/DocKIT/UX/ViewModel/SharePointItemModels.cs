@@ -1,0 +1,830 @@
+#region Namespaces
+
+using Microsoft.SharePoint.Client;
+using Newtonsoft.Json;
+using System;
+using System.Collections.ObjectModel;
+using System.DirectoryServices;
+using System.IO;
+using System.Linq;
+using Pelvera.DocKIT.Core.Logging;
+using Pelvera.DocKIT.Core.Settings;
+using Pelvera.DocKIT.UX.View;
+using Pelvera.DocKIT.UX.Model;
+using Pelvera.DocKIT.Utilities;
+using Pelvera.DocKIT.Core;
+using System.Threading.Tasks;
+using System.Windows;
+using System.Windows.Media.Imaging;
+using Pelvera.SharePoint.Remoting;
+using OneDriveService = Pelvera.DocKIT.Core.OneDriveService;
+using OneDriveUserAccess = Pelvera.DocKIT.UX.Model.OneDriveUserAccess;
+using System.Security;
+
+#endregion
+
+namespace Pelvera.DocKIT.UX.ViewModel
+{
+    /// <summary>
+    /// ViewModel for SP Explorer Lists
+    /// </summary>
+    public partial class SharePointExplorerListViewModel : ViewModelBase
+    {
+        #region Loading function
+
+
+        /// <summary>
+        /// Loads the time zone mappings once into the shared MainViewModel collection, so later
+        /// calls reuse what is already there.
+        /// </summary>
+        public async Task SetTimeZoneSettings()
+        {
+            try
+            {
+                // Skipping the load when the collection already has entries keeps repeated screen
+                // loads from re-reading the settings and replacing a collection the UI may be
+                // bound to.
+                if (MainViewModel.WebTimeZoneItems.Count == 0)
+                {
+                    var settings = await TimeZoneMappingSettings.LoadAsync();
+                    // A null result leaves the collection empty, so the next call tries the load
+                    // again.
+                    if (settings != null)
+                        MainViewModel.WebTimeZoneItems = new ObservableCollection<TimeZoneMapping>(settings.TimeZoneMappings);
+                }
+            }
+            catch (Exception ex)
+            {
+                // Failures are only logged; the caller always sees a completed task and an
+                // unchanged collection.
+                LogService.ActiveLogWriter.WriteError(Guid.Empty, CodeComments.GetMethodName(), CodeComments.LoadTimeZoneSettings, ex.Message);
+            }
+        }
+
+
+        /// <summary>
+        /// set one drive user on the user credentail updates
+        /// </summary>
+        /// <returns></returns>
+        public async Task SetOneDriveUser()
+        {
+            try
+            {
+                // Only selective migration jobs keep a per-project user detail file, so every
+                // other job type leaves the user list untouched.
+                if (_settings != null && _settings.MigrationJobType == JobType.Migration && _settings.MigrationJobUserType == JobUserType.Selective)
+                {
+                    // The file is read from the project's own folder under the projects path,
+                    // named by the job's settings name.
+                    OneDriveUserSettings userSettings = await OneDriveUserSettings.LoadAsync(Path.Combine(Product.ProjectsFolderPath, _settings.Name, ProjectSettings.ONEDRIVE_USER_DETAIL_FILE_NAME));
+                    // With no saved user details there is nothing to add and no item counts to
+                    // recalculate.
+                    if (userSettings == null)
+                        return;
+                    foreach (OneDriveUserDetail user in userSettings.UserDetails)
+                    {
+                        // Each saved user detail is copied into a screen model; the saved
+                        // LoginName becomes UserAccountName.
+                        OneDriveUsersModel oneDriveUser = new OneDriveUsersModel();
+                        oneDriveUser.UserID = user.UserID;
+                        oneDriveUser.UserName = user.UserName;
+                        oneDriveUser.UserAccountName = user.LoginName;
+                        oneDriveUser.PersonalUrl = user.PersonalUrl;
+                        oneDriveUser.IsGranted = user.IsGranted;
+
+                        // Users are added one at a time and awaited in order, so the list keeps
+                        // the order of the saved file.
+                        await AddOneDriveUser(oneDriveUser);
+                    }
+                    // Item counts are worked out once, after all users are added, rather than once
+                    // per user.
+                    await CalculateItemsForOneDriveUsers();
+                }
+            }
+            catch (Exception ex)
+            {
+                // An exception stops the loop, so users added before the failure stay in the list
+                // and the counts are not recalculated.
+                LogService.ActiveLogWriter.WriteError(Guid.NewGuid(), CodeComments.GetMethodName(), CodeComments.SetOneDriveUser, ex.Message);
+            }
+        }
+
+
+        /// <summary>
+        /// get the success response message
+        /// </summary>
+        /// <param name="item"></param>
+        /// <returns></returns>
+        public async Task<bool> GetSuccessResponseMessage(SharePointItemModel item)
+        {
+            // Returns true only when the folder status check answers 200; any other code or an
+            // exception gives false, so the caller does not load children.
+            try
+            {
+                // The last breadcrumb entry is the parent of the chosen item; with an empty
+                // breadcrumb the current web's URL is used instead.
+                string parentUrl = BreadCrumbViewModel.SharePointBreadCrumbItems.Select(p => p.BreadCrumbNavigationUrl).LastOrDefault();
+                if (string.IsNullOrWhiteSpace(parentUrl))
+                    parentUrl = _currentOnlineContext.Web.Url;
+
+                // The category is sent as its enum name, for example a value of the Folder member
+                // goes as the text "Folder".
+                int statusCode = await SetContainsOnlyFoldersProperty(item.ServerRelativeUrl, parentUrl, item.ItemCategory.ToString());
+                if (statusCode == 200)
+                {
+                    // The loading message changes to the fetching text only on success; a non-200
+                    // answer leaves the message as it was.
+                    _sharePointExplorerViewModel.LoadingMsg = CodeComments.FetchingData;
+                    //return true to proceed with loading children 
+                    return true;
+                }
+            }
+            catch (Exception ex)
+            {
+                LogService.ActiveLogWriter.WriteError(Guid.Empty, CodeComments.GetMethodName(), CodeComments.GetSuccessResponseMessage, ex.Message);
+                // Clearing the message on failure keeps the breadcrumb from showing a loading text
+                // that will never finish.
+                _sharePointExplorerViewModel.LoadingMsg = string.Empty;
+            }
+
+            return false;
+        }
+
+
+
+        /// <summary>
+        /// Load site and web details on selection change
+        /// </summary>
+        /// <returns></returns>
+        public async Task SPExplorerSelectionChanged()
+        {
+            // Flags a selection change only if the breadcrumb did not change length while the
+            // dispatcher work was queued.
+            try
+            {
+                // The count is captured before yielding so it can be compared with the count once
+                // queued UI work has run.
+                int count = BreadCrumbViewModel.SharePointBreadCrumbItems.Count;
+
+                // Allow the breadcrumb UI to update
+                await System.Windows.Application.Current.Dispatcher.BeginInvoke(new Action(() =>
+                {
+                    // If a breadcrumb entry was added or removed in the meantime, for example 3
+                    // entries before and 4 after, a newer navigation is in progress and the flag
+                    // is left alone.
+                    if (count == BreadCrumbViewModel.SharePointBreadCrumbItems.Count)
+                        BreadCrumbViewModel._listViewModel.IsSPExplorerSelectionChanged = true;
+                }));
+            }
+            catch (Exception ex)
+            {
+                LogService.ActiveLogWriter.WriteError(Guid.NewGuid(), CodeComments.GetMethodName(), CodeComments.SPExplorerSelectionChanged, ex.Message);
+            }
+
+        }
+
+        /// <summary>
+        /// Generate model before loading children asynchronously
+        /// </summary>
+        /// <returns></returns>
+        public async Task AddModelAsync()
+        {
+            // Awaiting an empty dispatcher action lets work already queued on the UI thread, such
+            // as the loading and breadcrumb updates, run before children are generated.
+            try
+            {
+                //Allows the Load and breadcrumb UI to load before generating children item
+                await System.Windows.Application.Current.Dispatcher.BeginInvoke(new Action(() => { }));
+            }
+            catch (Exception ex)
+            {
+                LogService.ActiveLogWriter.WriteError(Guid.Empty, CodeComments.GetMethodName(), CodeComments.AddModelAsync, ex.Message);
+            }
+        }
+
+        /// <summary>
+        /// Load current web details
+        /// </summary>
+        /// <returns></returns>
+        public async Task LoadRelatedItems()
+        {
+            try
+            {
+                // Nothing is loaded when no SharePoint context has been set up yet.
+                SPClaimsContext spContext = _sharePointExplorerViewModel._spContextContainer._spContext;
+                if (spContext != null)
+                {
+                    // The web context is loaded before the document registration, which uses the
+                    // same web's URL.
+                    await LoadContext(spContext.Web, true);
+                    await RegisterMyDocument(spContext.Web.Url, true);
+                }
+            }
+            catch (Exception ex)
+            {
+                // Errors from either step are only logged, so a failed context load also skips the
+                // document registration.
+                LogService.ActiveLogWriter.WriteError(Guid.Empty, CodeComments.GetMethodName(), CodeComments.LoadRelatedItems, ex.Message);
+            }
+        }
+
+        #endregion
+    }
+
+    /// <summary>
+    /// Model for a SharePoint item shown in the explorer
+    /// </summary>
+    public class SharePointItemModel : ViewModelBase
+    {
+        /// <summary>
+        /// Backing fields for the bound properties; each setter raises a change notice so the
+        /// explorer view refreshes.
+        /// </summary>
+        private Guid _uniqID;
+        private string _listGuid = string.Empty;
+        private string _displayName = string.Empty;
+        private string _internalName = string.Empty;
+        private string _serverRelativeUrl = string.Empty;
+        private string _targetUrl = string.Empty;
+        private string _sourceUrl = string.Empty;
+        private string _siteUrl = string.Empty;
+        private BitmapSource _icon;
+        private string _lastItemModifiedDate;
+        private SharePointItemCategory _itemCategory;
+        private string _userID;
+        private string _loginName;
+        private string _userName;
+        private string _email;
+        private string _personalUrl;
+        private bool _isOneDriveAvailable;
+        /// <summary>
+        /// Items start with the default validation message and as valid until a check says
+        /// otherwise.
+        /// </summary>
+        private string _validationMsg = CodeComments.DefaultValidationMsg;
+        private OneDriveUserAccess _userAccess;
+        private string _errorMsg = string.Empty;
+        private string _totalItems = string.Empty;
+        private bool _isItemsAvailable;
+        private SharePointItemStage _itemStage;
+        private bool _isValid = true;
+        private string _newFolderPath = string.Empty;
+        private Guid _targetItemGUID = Guid.Empty;
+        private bool _canAnimate;
+        private string _description = string.Empty;
+        private string _itemCount = string.Empty;
+        /// <summary>
+        /// Sub category defaults to Other until the item is classified.
+        /// </summary>
+        private SharePointItemSubCategory _itemSubCategory = SharePointItemSubCategory.Other;
+        private string _webTemplate = string.Empty;
+        private string _baseTemplate = string.Empty;
+        private ProgressState _containsProgressState;
+        private ProgressState _addItemProgressState;
+
+        /// <summary>
+        /// unique id of the item
+        /// </summary>
+        public Guid UniqID
+        {
+            get
+            {
+                return _uniqID;
+            }
+            set
+            {
+                _uniqID = value;
+                // The notice is raised on every set, even when the value is unchanged.
+                OnPropertyChanged(CodeComments.UniqID);
+            }
+        }
+
+        /// <summary>
+        /// list guid
+        /// </summary>
+        public string ListGuid
+        {
+            get
+            {
+                return _listGuid;
+            }
+            set
+            {
+                _listGuid = value;
+                OnPropertyChanged(CodeComments.ListGuid);
+            }
+        }
+
+        /// <summary>
+        /// display name
+        /// </summary>
+        public string DisplayName
+        {
+            get
+            {
+                return _displayName;
+            }
+            set
+            {
+                _displayName = value;
+                OnPropertyChanged(CodeComments.DisplayName);
+            }
+        }
+
+        /// <summary>
+        /// internal name
+        /// </summary>
+        public string InternalName
+        {
+            get
+            {
+                return _internalName;
+            }
+            set
+            {
+                _internalName = value;
+                OnPropertyChanged(CodeComments.InternalName);
+            }
+        }
+
+        /// <summary>
+        /// server relative url
+        /// </summary>
+        public string ServerRelativeUrl
+        {
+            get
+            {
+                return _serverRelativeUrl;
+            }
+            set
+            {
+                _serverRelativeUrl = value;
+                OnPropertyChanged(CodeComments.ServerRelativeUrl);
+            }
+        }
+
+        /// <summary>
+        /// target url
+        /// </summary>
+        public string TargetUrl
+        {
+            get
+            {
+                return _targetUrl;
+            }
+            set
+            {
+                _targetUrl = value;
+                OnPropertyChanged(CodeComments.TargetUrl);
+            }
+        }
+
+        /// <summary>
+        /// source url
+        /// </summary>
+        public string SourceUrl
+        {
+            get
+            {
+                return _sourceUrl;
+            }
+            set
+            {
+                _sourceUrl = value;
+                OnPropertyChanged(CodeComments.SourceUrl);
+            }
+        }
+
+        /// <summary>
+        /// site url
+        /// </summary>
+        public string SiteUrl
+        {
+            get
+            {
+                return _siteUrl;
+            }
+            set
+            {
+                _siteUrl = value;
+                OnPropertyChanged(CodeComments.SiteUrl);
+            }
+        }
+
+        /// <summary>
+        /// icon of the item
+        /// </summary>
+        public BitmapSource Icon
+        {
+            get
+            {
+                return _icon;
+            }
+            set
+            {
+                _icon = value;
+                OnPropertyChanged(CodeComments.Icon);
+            }
+        }
+
+        /// <summary>
+        /// last item modified date
+        /// </summary>
+        public string LastItemModifiedDate
+        {
+            get
+            {
+                return _lastItemModifiedDate;
+            }
+            set
+            {
+                _lastItemModifiedDate = value;
+                OnPropertyChanged(CodeComments.LastItemModifiedDate);
+            }
+        }
+
+        /// <summary>
+        /// category of the item
+        /// </summary>
+        public SharePointItemCategory ItemCategory
+        {
+            get
+            {
+                return _itemCategory;
+            }
+            set
+            {
+                _itemCategory = value;
+                OnPropertyChanged(CodeComments.ItemCategory);
+            }
+        }
+
+        /// <summary>
+        /// user id
+        /// </summary>
+        public string UserID
+        {
+            get
+            {
+                return _userID;
+            }
+            set
+            {
+                _userID = value;
+                OnPropertyChanged(CodeComments.UserID);
+            }
+        }
+
+        /// <summary>
+        /// login name
+        /// </summary>
+        public string LoginName
+        {
+            get
+            {
+                return _loginName;
+            }
+            set
+            {
+                _loginName = value;
+                OnPropertyChanged(CodeComments.LoginName);
+            }
+        }
+
+        /// <summary>
+        /// user name
+        /// </summary>
+        public string UserName
+        {
+            get
+            {
+                return _userName;
+            }
+            set
+            {
+                _userName = value;
+                OnPropertyChanged(CodeComments.UserName);
+            }
+        }
+
+        /// <summary>
+        /// email
+        /// </summary>
+        public string Email
+        {
+            get
+            {
+                return _email;
+            }
+            set
+            {
+                _email = value;
+                OnPropertyChanged(CodeComments.Email);
+            }
+        }
+
+        /// <summary>
+        /// personal url
+        /// </summary>
+        public string PersonalUrl
+        {
+            get
+            {
+                return _personalUrl;
+            }
+            set
+            {
+                _personalUrl = value;
+                OnPropertyChanged(CodeComments.PersonalUrl);
+            }
+        }
+
+        /// <summary>
+        /// whether one drive is available
+        /// </summary>
+        public bool IsOneDriveAvailable
+        {
+            get
+            {
+                return _isOneDriveAvailable;
+            }
+            set
+            {
+                _isOneDriveAvailable = value;
+                OnPropertyChanged(CodeComments.IsOneDriveAvailable);
+            }
+        }
+
+        /// <summary>
+        /// validation message
+        /// </summary>
+        public string ValidationMsg
+        {
+            get
+            {
+                return _validationMsg;
+            }
+            set
+            {
+                _validationMsg = value;
+                OnPropertyChanged(CodeComments.ValidationMsg);
+            }
+        }
+
+        /// <summary>
+        /// user access
+        /// </summary>
+        public OneDriveUserAccess UserAccess
+        {
+            get
+            {
+                return _userAccess;
+            }
+            set
+            {
+                _userAccess = value;
+                OnPropertyChanged(CodeComments.UserAccess);
+            }
+        }
+
+        /// <summary>
+        /// error message
+        /// </summary>
+        public string ErrorMsg
+        {
+            get
+            {
+                return _errorMsg;
+            }
+            set
+            {
+                _errorMsg = value;
+                OnPropertyChanged(CodeComments.ErrorMsg);
+            }
+        }
+
+        /// <summary>
+        /// total items
+        /// </summary>
+        public string TotalItems
+        {
+            get
+            {
+                return _totalItems;
+            }
+            set
+            {
+                _totalItems = value;
+                OnPropertyChanged(CodeComments.TotalItems);
+            }
+        }
+
+        /// <summary>
+        /// whether items are available
+        /// </summary>
+        public bool IsItemsAvailable
+        {
+            get
+            {
+                return _isItemsAvailable;
+            }
+            set
+            {
+                _isItemsAvailable = value;
+                OnPropertyChanged(CodeComments.IsItemsAvailable);
+            }
+        }
+
+        /// <summary>
+        /// stage of the item
+        /// </summary>
+        public SharePointItemStage ItemStage
+        {
+            get
+            {
+                return _itemStage;
+            }
+            set
+            {
+                _itemStage = value;
+                OnPropertyChanged(CodeComments.ItemStage);
+            }
+        }
+
+        /// <summary>
+        /// whether the item is valid
+        /// </summary>
+        public bool IsValid
+        {
+            get
+            {
+                return _isValid;
+            }
+            set
+            {
+                _isValid = value;
+                OnPropertyChanged(CodeComments.IsValid);
+            }
+        }
+
+        /// <summary>
+        /// new folder path
+        /// </summary>
+        public string NewFolderPath
+        {
+            get
+            {
+                return _newFolderPath;
+            }
+            set
+            {
+                _newFolderPath = value;
+                OnPropertyChanged(CodeComments.NewFolderPath);
+            }
+        }
+
+        /// <summary>
+        /// target item guid
+        /// </summary>
+        public Guid TargetItemGUID
+        {
+            get
+            {
+                return _targetItemGUID;
+            }
+            set
+            {
+                _targetItemGUID = value;
+                OnPropertyChanged(CodeComments.TargetItemGUID);
+            }
+        }
+
+        /// <summary>
+        /// whether the item can animate
+        /// </summary>
+        public bool CanAnimate
+        {
+            get
+            {
+                return _canAnimate;
+            }
+            set
+            {
+                _canAnimate = value;
+                OnPropertyChanged(CodeComments.CanAnimate);
+            }
+        }
+
+        /// <summary>
+        /// description
+        /// </summary>
+        public string Description
+        {
+            get
+            {
+                return _description;
+            }
+            set
+            {
+                _description = value;
+                OnPropertyChanged(CodeComments.Description);
+            }
+        }
+
+        /// <summary>
+        /// item count
+        /// </summary>
+        public string ItemCount
+        {
+            get
+            {
+                return _itemCount;
+            }
+            set
+            {
+                _itemCount = value;
+                OnPropertyChanged(CodeComments.ItemCount);
+            }
+        }
+
+        /// <summary>
+        /// sub category of the item
+        /// </summary>
+        public SharePointItemSubCategory ItemSubCategory
+        {
+            get
+            {
+                return _itemSubCategory;
+            }
+            set
+            {
+                _itemSubCategory = value;
+                OnPropertyChanged(CodeComments.ItemSubCategory);
+            }
+        }
+
+        /// <summary>
+        /// web template
+        /// </summary>
+        public string WebTemplate
+        {
+            get
+            {
+                return _webTemplate;
+            }
+            set
+            {
+                _webTemplate = value;
+                OnPropertyChanged(CodeComments.WebTemplate);
+            }
+        }
+
+        /// <summary>
+        /// base template
+        /// </summary>
+        public string BaseTemplate
+        {
+            get
+            {
+                return _baseTemplate;
+            }
+            set
+            {
+                _baseTemplate = value;
+                OnPropertyChanged(CodeComments.BaseTemplate);
+            }
+        }
+
+        /// <summary>
+        /// progress state of the contains check
+        /// </summary>
+        public ProgressState ContainsProgressState
+        {
+            get
+            {
+                return _containsProgressState;
+            }
+            set
+            {
+                _containsProgressState = value;
+                OnPropertyChanged(CodeComments.ContainsProgressState);
+            }
+        }
+
+        /// <summary>
+        /// progress state of adding the item
+        /// </summary>
+        public ProgressState AddItemProgressState
+        {
+            get
+            {
+                return _addItemProgressState;
+            }
+            set
+            {
+                _addItemProgressState = value;
+                OnPropertyChanged(CodeComments.AddItemProgressState);
+            }
+        }
+    }
+}

@@ -1,0 +1,87 @@
+#region Using Directives
+
+using System;
+using System.Windows.Forms;
+using Pelvera.DMS.Admin;
+using Pelvera.DMS.InspectMetadata.Resources;
+using Pelvera.Licensing;
+using Pelvera.Windows.Application.Data;
+using Pelvera.Windows.Application.Licensing;
+using Pelvera.Windows.Application.Logging.ErrorLog;
+using Pelvera.DMS.BulkImport;
+using System.Runtime.InteropServices;
+
+#endregion
+
+namespace Pelvera.DMS
+{
+    /// <summary>
+    /// Helpers that marshal grid changes onto the UI thread and suspend repainting during bulk
+    /// updates.
+    /// </summary>
+    public static class GridView
+    {
+        [DllImport("user32.dll")]
+        public static extern bool LockWindowUpdate(IntPtr hWndLock);
+
+        public delegate int AddGridViewRowCallBack(DataGridViewRow row);
+
+        public delegate void ClearGridViewCallBack();
+        
+        public delegate void ResizeGridViewCallBack(DataGridView contentGridView);
+
+        
+        public static void AddRow(DataGridView contentGridView, object[] values)
+        {
+            DataGridViewRow row = new DataGridViewRow();
+            row.CreateCells(contentGridView, values);
+            // Invoke runs Rows.Add on the grid's owner thread, so this can be called from a worker
+            // thread.
+            contentGridView.Invoke(
+                    new AddGridViewRowCallBack(contentGridView.Rows.Add), new object[] { row }
+                    );
+        }
+
+        public static void AddRow(DataGridView contentGridView, DataGridViewRow row)
+        {
+            contentGridView.Invoke(
+                    new AddGridViewRowCallBack(contentGridView.Rows.Add), new object[] { row }
+                    );
+        }
+        public static void ClearRows(DataGridView contentGridView)
+        {
+            contentGridView.Invoke(new ClearGridViewCallBack(contentGridView.Rows.Clear));
+        }
+
+        public static void ResizeGridView(DataGridView contentGridView)
+        {
+            // Widths are only changed when the first column is narrower than 100. Then every
+            // column gets 100.
+            if (contentGridView.Columns.Count > 0 && contentGridView.Columns[0].Width < 100)
+            {
+                foreach (DataGridViewColumn column in contentGridView.Columns)
+                {
+                    column.Width = 100;
+                }
+            }
+        }
+
+        public static void BeginUpdate(DataGridView contentGridView)
+        {
+            // Only one window can be locked at a time. EndUpdate must follow, to unlock with
+            // IntPtr.Zero.
+            LockWindowUpdate(contentGridView.Handle);
+            contentGridView.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill;
+        }
+
+        public static void EndUpdate(DataGridView contentGridView)
+        {
+            contentGridView.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.None;
+
+            // The resize goes through Invoke, so it runs on the UI thread even when EndUpdate is
+            // called from another thread.
+            contentGridView.Invoke(new ResizeGridViewCallBack(ResizeGridView), contentGridView);
+            LockWindowUpdate(IntPtr.Zero);
+        }
+    }
+}

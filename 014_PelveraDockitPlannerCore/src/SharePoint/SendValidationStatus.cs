@@ -1,0 +1,33 @@
+using System;
+using System.Collections.Generic;
+using Core.SharePoint;
+using Pelvera.Dockit.Planner.Core.Logging;
+using System.Threading.Tasks;
+
+
+namespace Pelvera.Dockit.Planner.Core.SharePoint
+{
+    /// <summary>
+    /// Abstract class solely responsible for sending validation results to client
+    /// </summary>
+    public abstract class SendValidationStatus
+    {
+
+        #region #SendValidationStatus
+        /// <summary>
+        /// Responsible for seding validation results
+        /// </summary>
+        public static async void SendValidationAsync(SharePointSourceHandler sourceHandler, List<ValidationReport> report, Func<SharePointStatisticsReport,Task> status)
+        {
+            // The report list replaces the statistics report's result list before the callback
+            // sends it.
+            sourceHandler._statisticsReport.PreValidationResults = report;
+            // async void: callers cannot await this, and an exception from the callback is not
+            // returned to them.
+            await status(sourceHandler._statisticsReport);
+        }
+        #endregion
+
+
+    }
+}

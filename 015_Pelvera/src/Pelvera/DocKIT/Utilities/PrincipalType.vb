@@ -1,0 +1,7 @@
+Namespace Pelvera.DocKIT.Utilities
+    Public Enum PrincipalType
+        User
+        SharePointGroup
+        SecurityGroup
+    End Enum
+End Namespace

@@ -1,0 +1,14 @@
+Namespace Pelvera.DocKIT.Utilities.RequestManagement
+#Region "Namespaces"
+#End Region
+
+    ''' <summary>
+    ''' ADUser is 0, which is also the value of an unset field. AD groups and SharePoint groups are
+    ''' separate kinds.
+    ''' </summary>
+    Public Enum SPPrincipalType
+        ADUser
+        ADGroup
+        SharePointGroup
+    End Enum
+End Namespace
