@@ -1,6 +1,6 @@
 using Microsoft.AspNet.SignalR;
 using Microsoft.AspNet.SignalR.Hubs;
-using Pelvera.Dockit.Planner.Core.Logging;
+using Pelvera.DocKIT.Core.Logging;
 using System.Threading.Tasks;
 using Pelvera.Dockit.Planner.Core.SharePoint;
 using System;

@@ -3,7 +3,7 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Threading.Tasks;
-using Pelvera.Dockit.Planner.Core.Logging;
+using Pelvera.DocKIT.Core.Logging;
 using Pelvera.Dockit.Planner.Core.SharePoint;
 
 namespace Pelvera.Dockit.Planner.Core.Orchestration

@@ -2,7 +2,7 @@ using Microsoft.AspNet.SignalR;
 using Microsoft.AspNet.SignalR.Hubs;
 using System;
 using System.Collections.Concurrent;
-using Pelvera.Dockit.Planner.Core.Logging;
+using Pelvera.DocKIT.Core.Logging;
 using Pelvera.Dockit.Planner.Core.SharePoint;
 
 namespace Pelvera.Dockit.Planner.Core.Orchestration

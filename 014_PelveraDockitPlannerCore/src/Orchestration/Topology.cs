@@ -3,7 +3,7 @@ using System;
 using System.IO;
 using System.Security.Principal;
 using System.Threading.Tasks;
-using Pelvera.Dockit.Planner.Core.Logging;
+using Pelvera.DocKIT.Core.Logging;
 
 namespace Pelvera.Dockit.Planner.Core.Orchestration
 {

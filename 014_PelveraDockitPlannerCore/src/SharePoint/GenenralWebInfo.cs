@@ -2,7 +2,7 @@ using System;
 using System.Threading.Tasks;
 using Core.SharePoint;
 using Core.SharePoint.ClientServices;
-using Pelvera.Dockit.Planner.Core.Logging;
+using Pelvera.DocKIT.Core.Logging;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint
 {

@@ -5,7 +5,7 @@ using System.Reflection;
 using System.Threading;
 using System.Threading.Tasks;
 using Pelvera.Dockit.Planner.Core.ListManagement;
-using Pelvera.Dockit.Planner.Core.Logging;
+using Pelvera.DocKIT.Core.Logging;
 using Pelvera.Dockit.Planner.Core.WebManagement;
 using static Pelvera.Dockit.Planner.Core.SharePoint.SPConstants;
 

@@ -7,7 +7,7 @@ using System.Data.Common;
 using System.Xml.Linq;
 using System.ServiceModel;
 using Microsoft.IdentityModel.Protocols.WSTrust;
-using Pelvera.Dockit.Planner.Core.Logging;
+using Pelvera.DocKIT.Core.Logging;
 using Pelvera.Dockit.Planner.Core.ConnectionManager;
 using Pelvera.Dockit.Planner.Core.MessageManager;
 

@@ -8,7 +8,7 @@ using Core.SharePoint;
 using Microsoft.Online.SharePoint.TenantAdministration;
 using Microsoft.SharePoint.Client;
 using Pelvera.Dockit.Planner.Core.ListManagement;
-using Pelvera.Dockit.Planner.Core.Logging;
+using Pelvera.DocKIT.Core.Logging;
 using Pelvera.Dockit.Planner.Core.SiteDataManagement;
 using Pelvera.Dockit.Planner.Core.Utilities;
 

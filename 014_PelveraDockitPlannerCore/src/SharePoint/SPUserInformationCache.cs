@@ -5,7 +5,7 @@ using System.Linq;
 using System.Threading.Tasks;
 using System.Xml;
 using System.Xml.XPath;
-using Pelvera.Dockit.Planner.Core.Logging;
+using Pelvera.DocKIT.Core.Logging;
 using Pelvera.Dockit.Planner.Core.UserGroupManagement;
 using Pelvera.Dockit.Planner.Core.Utilities;
 using Microsoft.SharePoint.Client;

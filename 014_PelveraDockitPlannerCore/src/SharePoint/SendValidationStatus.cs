@@ -1,7 +1,7 @@
 using System;
 using System.Collections.Generic;
 using Core.SharePoint;
-using Pelvera.Dockit.Planner.Core.Logging;
+using Pelvera.DocKIT.Core.Logging;
 using System.Threading.Tasks;
 
 

@@ -1,5 +1,5 @@
 using Core.SharePoint;
-using Pelvera.Dockit.Planner.Core.Logging;
+using Pelvera.DocKIT.Core.Logging;
 using System;
 using System.Collections.Generic;
 using System.Threading.Tasks;

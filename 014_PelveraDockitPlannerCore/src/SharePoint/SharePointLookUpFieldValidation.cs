@@ -1,5 +1,5 @@
 using Core.SharePoint;
-using Pelvera.Dockit.Planner.Core.Logging;
+using Pelvera.DocKIT.Core.Logging;
 using Pelvera.Dockit.Planner.Core.Settings;
 using Pelvera.SharePoint.Remoting.Connector;
 using System;

@@ -8,7 +8,7 @@ using System.Threading.Tasks;
 using System.Xml.XPath;
 using Core.SharePoint;
 using Newtonsoft.Json;
-using Pelvera.Dockit.Planner.Core.Logging;
+using Pelvera.DocKIT.Core.Logging;
 using Pelvera.Dockit.Planner.Core.Settings;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint

@@ -4,7 +4,7 @@ using System.Data.SQLite;
 using System.Threading;
 using System.Threading.Tasks;
 using Core.SharePoint;
-using Pelvera.Dockit.Planner.Core.Logging;
+using Pelvera.DocKIT.Core.Logging;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint
 {

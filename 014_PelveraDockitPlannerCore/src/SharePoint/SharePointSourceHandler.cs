@@ -15,7 +15,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
     using System.Threading.Tasks;
     using Pelvera.Dockit.Planner.Core.SharePoint;
     using Pelvera.Dockit.Planner.Core.Utilities;
-    using Pelvera.Dockit.Planner.Core.Logging;
+    using Pelvera.DocKIT.Core.Logging;
     using System.Data.SQLite;
     using System.Xml.XPath;
     using System.Threading.Tasks.Dataflow;

@@ -1,6 +1,6 @@
 using System;
 using System.Threading.Tasks;
-using Pelvera.Dockit.Planner.Core.Logging;
+using Pelvera.DocKIT.Core.Logging;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint
 {

@@ -6,7 +6,7 @@ using System.Xml;
 using Core.SharePoint;
 using Core.SharePoint.ClientServices;
 using Pelvera.Dockit.Planner.Core.Utilities;
-using Pelvera.Dockit.Planner.Core.Logging;
+using Pelvera.DocKIT.Core.Logging;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint
 {

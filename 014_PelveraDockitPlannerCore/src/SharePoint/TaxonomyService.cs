@@ -3,7 +3,7 @@ using System.IO;
 using System.Linq;
 using System.Xml.XPath;
 using Pelvera.Dockit.Planner.Core.Utilities;
-using Pelvera.Dockit.Planner.Core.Logging;
+using Pelvera.DocKIT.Core.Logging;
 using Microsoft.SharePoint.Client;
 using Microsoft.SharePoint.Client.Taxonomy;
 using Pelvera.Dockit.Planner.Core.TaxonomyManagement;

@@ -4,7 +4,7 @@ using System.Linq;
 using System.Threading.Tasks;
 using Core.SharePoint;
 using Core.SharePoint.ClientServices;
-using Pelvera.Dockit.Planner.Core.Logging;
+using Pelvera.DocKIT.Core.Logging;
 using System.Threading;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint

@@ -9,7 +9,7 @@ namespace Pelvera.Dockit.Planner.Core.Utilities
     using System.Threading.Tasks;
     using System.Threading.Tasks.Dataflow;
 
-    using Pelvera.Dockit.Planner.Core.Logging;
+    using Pelvera.DocKIT.Core.Logging;
 
     /// <summary>
     /// Queues write commands into batches of up to 50 and commits each batch in one transaction on

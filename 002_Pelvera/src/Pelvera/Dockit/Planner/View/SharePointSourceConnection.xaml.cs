@@ -10,7 +10,7 @@ using Pelvera.Dockit.Planner.Core.SharePoint;
 using System.Collections.ObjectModel;
 using Pelvera.Dockit.Planner.Core.Utilities;
 using System.Windows.Controls;
-using Pelvera.Dockit.Planner.Core.Logging;
+using Pelvera.DocKIT.Core.Logging;
 
 namespace Pelvera.Dockit.Planner.View
 {

@@ -9,7 +9,7 @@ using System.Windows;
 using System.Windows.Controls;
 using Core.SharePoint;
 using Pelvera.Dockit.Planner.Core;
-using Pelvera.Dockit.Planner.Core.Logging;
+using Pelvera.DocKIT.Core.Logging;
 using Pelvera.Dockit.Planner.Core.SharePoint;
 using Pelvera.Dockit.Planner.Core.Utilities;
 using Pelvera.Dockit.Planner.ViewModel;

@@ -9,7 +9,7 @@ using System.Windows.Data;
 using System.Windows.Controls;
 using System.Windows.Input;
 using Pelvera.Dockit.Planner.Core.Common;
-using Pelvera.Dockit.Planner.Core.Logging;
+using Pelvera.DocKIT.Core.Logging;
 using Pelvera.Dockit.Planner.Core.Settings;
 using Pelvera.Dockit.Planner.Core.SQLite;
 using Pelvera.Dockit.Planner.View;

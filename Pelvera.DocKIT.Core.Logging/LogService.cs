@@ -3,7 +3,7 @@ using System.IO;
 using System.Text;
 using System.Collections.Generic;
 
-namespace Pelvera.Dockit.Planner.Core.Logging
+namespace Pelvera.DocKIT.Core.Logging
 {
     public sealed partial class LogService
     {
