@@ -18,7 +18,7 @@ using QuanoVex;
 using Pelvera.DocKIT.Core.Utilities;
 using System.Net.Http;
 using Pelvera.DocKIT.Utilities;
-using Product = Pelvera.DocKIT.Core.Settings.Product;
+using Product = Pelvera.DocKIT.Core.Product;
 using Owin;
 using Microsoft.AspNet.SignalR;
 using System.Reflection;

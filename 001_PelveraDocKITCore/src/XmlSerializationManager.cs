@@ -139,7 +139,7 @@ namespace Pelvera.DocKIT.Core
                         writer.Flush();
                         writer.Close();
                     }
-                    secureContent = Utilities.Text.Cryptographer.AesEncrypt(Encoding.UTF8.GetString(objMemoryStream.ToArray()), Resources.Pelvera.DocKIT.Core.LogData.s_3219, "SALT_PLACEHOLDER", 2, Resources.Pelvera.DocKIT.Core.LogData.s_3220, 256);
+                    secureContent = Utilities.Cryptographer.AesEncrypt(Encoding.UTF8.GetString(objMemoryStream.ToArray()), Resources.Pelvera.DocKIT.Core.LogData.s_3219, "SALT_PLACEHOLDER", 2, Resources.Pelvera.DocKIT.Core.LogData.s_3220, 256);
                 }
 
                 if (secureContent != null)
@@ -175,7 +175,7 @@ namespace Pelvera.DocKIT.Core
                     using (FileStream fileStream = new FileStream(absoluteFilePath, FileMode.Open, FileAccess.Read))
                     using (StreamReader reader = new StreamReader(fileStream))
                     {
-                        deserializeContent = Utilities.Text.Cryptographer.AesDecrypt(reader.ReadToEnd(), Resources.Pelvera.DocKIT.Core.LogData.s_3219, "SALT_PLACEHOLDER", 2, Resources.Pelvera.DocKIT.Core.LogData.s_3220, 256);
+                        deserializeContent = Utilities.Cryptographer.AesDecrypt(reader.ReadToEnd(), Resources.Pelvera.DocKIT.Core.LogData.s_3219, "SALT_PLACEHOLDER", 2, Resources.Pelvera.DocKIT.Core.LogData.s_3220, 256);
                         reader.Close();
                     }
 

@@ -1101,7 +1101,7 @@ namespace Pelvera.DocKIT.Core.Azure
             }
             // Returns the serializer's task without awaiting it, so serialization errors show up
             // only when the caller awaits the result.
-            return XmlSerializationManager<CMPackageCloudUploadStatisticsReport>.SerializeAsync<CMPackageCloudUploadStatisticsReport>(this, file);           
+            return XmlSerializationManager<CMPackageCloudUploadStatisticsReport>.SerializeAsync(this, file);           
         }
 
         /// <param name="length"></param>

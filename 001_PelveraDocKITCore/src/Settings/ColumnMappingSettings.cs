@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Threading.Tasks;
 using System.Xml.Serialization;
-using Pelvera.Dockit.Utilities.Core;
 
 namespace Pelvera.DocKIT.Core.Settings
 {

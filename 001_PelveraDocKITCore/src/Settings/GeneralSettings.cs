@@ -4,8 +4,6 @@ using System.IO;
 using System.Threading.Tasks;
 using System.Xml;
 using System.Xml.Serialization;
-using Pelvera.Dockit.Utilities.Core;
-using Pelvera.DocKIT.Utility.Logging;
 
 namespace Pelvera.DocKIT.Core.Settings
 {

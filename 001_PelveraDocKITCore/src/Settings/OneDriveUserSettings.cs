@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.Xml.Serialization;
-using Pelvera.Dockit.Utilities.Core;
 using System.Threading.Tasks;
 
 namespace Pelvera.DocKIT.Core.Settings

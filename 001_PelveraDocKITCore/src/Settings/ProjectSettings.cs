@@ -26,6 +26,7 @@ namespace Pelvera.DocKIT.Core.Settings
         public readonly static string SITE_AND_LIST_TEMPLATE_NAME = "SiteandListTemplate.pset";
         public readonly static string COLUMN_MAPPING_FILE_NAME = "ColumnMapping.pset";
         public readonly static string SCHEDULE_DETAIL_FILE_NAME = "JobSchedulerDetail.pset";
+        public readonly static string SCHEDULE_RUNNER_FILE_NAME = "Pelvera.DocKIT.Core.exe";
         public readonly static string RECENT_SITE_URL = "RecentSites.pset";
         /// <summary>
         /// Lock file names are private, so only the lock methods and path properties below touch

@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Threading.Tasks;
 using System.Xml.Serialization;
-using Pelvera.Dockit.Utilities.Core;
 using System.IO;
 
 namespace Pelvera.DocKIT.Core.Settings

@@ -4,7 +4,6 @@ using System.IO;
 using System.Linq;
 using System.Threading.Tasks;
 using System.Xml.Serialization;
-using Pelvera.Dockit.Utilities.Core;
 
 namespace Pelvera.DocKIT.Core.Settings
 {

@@ -2,7 +2,6 @@ using System;
 using System.Threading.Tasks;
 using System.Data;
 using Pelvera.DocKIT.Core.Utilities;
-using Pelvera.DocKIT.UX.View.Resources;
 using Pelvera.DocKIT.Core.Logging;
 using System.IO;
 using Pelvera.DocKIT.Core.Azure;

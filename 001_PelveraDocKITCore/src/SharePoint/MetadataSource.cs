@@ -1,9 +1,6 @@
 using System.Collections.Concurrent;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.Utilities;
-using Pelvera.DocKIT.UX.View.Resources;
-using Pelvera.DocKIT.Core.SharePoint.Client;
-using CredentialManagement;
 using Pelvera.DocKIT.Core.Azure;
 
 

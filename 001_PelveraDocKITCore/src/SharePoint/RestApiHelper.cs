@@ -10,7 +10,6 @@ using System.Xml.XPath;
 using Newtonsoft.Json;
 using System.Xml;
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.DocKIT.Core.ListFolder.Model;
 using Pelvera.DocKIT.Core.Utilities;
 
 namespace Pelvera.DocKIT.Core.SharePoint

@@ -10,7 +10,6 @@ using System.Xml;
 using System.Xml.XPath;
 
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.DocKIT.Core.Graph;
 using Pelvera.DocKIT.Core.Utilities;
 
 namespace Pelvera.DocKIT.Core.SharePoint

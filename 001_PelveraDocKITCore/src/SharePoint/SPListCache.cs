@@ -3,9 +3,7 @@ using System.Collections.Generic;
 using System.Xml;
 using System.Xml.XPath;
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.DocKIT.Core.QueryToolkit;
 using Pelvera.DocKIT.Core.Settings;
-using Pelvera.DocKIT.Core.SharePoint.Taxonomy;
 using Pelvera.DocKIT.Core.Utilities;
 using System.Net.Http;
 using System.Text;
@@ -18,7 +16,6 @@ using System.Threading;
 using System.IO;
 using System.Net.Http.Headers;
 using Pelvera.DocKIT;
-using Pelvera.DocKIT.Engine.UnifiedLogger;
 
 namespace Pelvera.DocKIT.Core.SharePoint
 {

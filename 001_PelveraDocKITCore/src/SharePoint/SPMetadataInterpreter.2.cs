@@ -6,7 +6,6 @@ using System.Threading.Tasks;
 
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.Settings;
-using Pelvera.DocKIT.Core.Action;
 using Pelvera.DocKIT.Core.Schemas.DeploymentManifest;
 
 using SharePointClient = Microsoft.SharePoint.Client;

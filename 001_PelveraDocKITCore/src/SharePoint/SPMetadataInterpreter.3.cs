@@ -5,7 +5,6 @@ using System.Threading.Tasks;
 using System.Xml.XPath;
 using Pelvera.DocKIT.Core.Azure;
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.DocKIT.Core.SharePoint.Interoperability;
 using Pelvera.DocKIT.Core.Schemas.DeploymentManifest;
 using Pelvera.DocKIT.Core.Utilities;
 using Pelvera.DocKIT.Utilities;

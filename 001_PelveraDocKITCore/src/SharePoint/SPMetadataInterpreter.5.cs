@@ -11,10 +11,7 @@ using Microsoft.SharePoint.Client;
 using Microsoft.SharePoint.Client.Taxonomy;
 using User = Microsoft.SharePoint.Client.User;
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.DocKIT.Core.Mapping;
-using Pelvera.DocKIT.Core.Publishing;
 using Pelvera.DocKIT.Core.Schemas.DeploymentManifest;
-using Pelvera.DocKIT.Core.Security;
 using SP = Microsoft.SharePoint.Client;
 
 namespace Pelvera.DocKIT.Core.SharePoint

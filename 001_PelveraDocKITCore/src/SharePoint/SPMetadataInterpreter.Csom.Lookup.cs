@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Text;
 using System.Threading.Tasks;
 using Microsoft.SharePoint.Client;
-using Pelvera.DocKIT.Core.SharePoint.UserProfile;
 using Pelvera.DocKIT.Core.Utilities;
 using Microsoft.BusinessData.MetadataModel.Collections;
 using Microsoft.BusinessData.Runtime;

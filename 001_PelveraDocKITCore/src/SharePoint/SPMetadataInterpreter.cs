@@ -9,11 +9,9 @@ using System.Text;
 using System.Threading.Tasks;
 using System.Xml;
 using Pelvera.DocKIT.Core.Azure;
-using Pelvera.DocKIT.Core.Cache;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.Schemas.DeploymentManifest;
 using Pelvera.DocKIT.Core.Settings;
-using Pelvera.DocKIT.Core.Utils;
 using Pelvera.DocKIT.UX.View;
 using Pelvera.DocKIT.Utilities;
 

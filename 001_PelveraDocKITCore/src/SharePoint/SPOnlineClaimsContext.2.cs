@@ -21,7 +21,6 @@ using System.Windows.Controls;
 using System.Xml.Linq;
 using System.Xml.XPath;
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.DocKIT.Core.SharePoint.Managed.Extensions;
 using Pelvera.DocKIT.Core.Utilities;
 using Pelvera.DocKIT.Utilities.RequestManagement;
 using Pelvera.DocKIT.Utilities.SoapServiceHandlers;

@@ -8,7 +8,6 @@ using System.Xml.XPath;
 using Microsoft.SharePoint.Client;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.Utilities;
-using Pelvera.DocKIT.Utilities.NetworkShare.Network;
 using Pelvera.DocKIT.Utilities.SoapServiceHandlers;
 using Pelvera.DocKIT.Core.SharePoint;
 

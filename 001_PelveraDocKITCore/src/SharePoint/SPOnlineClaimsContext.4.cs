@@ -10,14 +10,8 @@ using System.Security.Cryptography.X509Certificates;
 using System.Threading.Tasks;
 using System.Web;
 using System.Xml.XPath;
-using Pelvera.DocKIT.Core.AOP;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.Utilities; 
-using Pelvera.DocKIT.DataAccess.DocDataSet;
-using Pelvera.DocKIT.DataAccess.DocDataSetTableAdapters;
-using Pelvera.DocKIT.EntityModel.CustomExceptions;
-using Pelvera.DocKIT.EntityModel.Entity;
-using Pelvera.DocKIT.EntityModel.SqliteCustomFunctions;
 using Pelvera.DocKIT.Utilities.SoapServiceHandlers; 
 #endregion
 

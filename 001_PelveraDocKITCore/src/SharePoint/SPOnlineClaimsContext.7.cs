@@ -3,7 +3,6 @@ using System.Net;
 using System.Net.Http;
 using System.Threading.Tasks;
 using System.Xml.XPath;
-using Pelvera.DocKIT.Core.Utils;
 using Pelvera.DocKIT.UX.View;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Utilities.SoapServiceHandlers;

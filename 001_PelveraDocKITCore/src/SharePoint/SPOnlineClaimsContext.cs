@@ -19,7 +19,6 @@ using Pelvera.DocKIT.UX.View;
 using Pelvera.DocKIT.Utilities;
 using Pelvera.DocKIT.Utilities.RequestManagement;
 using Pelvera.DocKIT.Utilities.SoapServiceHandlers;
-using QuanoVex.Util;
 
 namespace Pelvera.DocKIT.Core.SharePoint
 {

@@ -7,13 +7,10 @@ using System.Threading.Tasks;
 using System.Xml.XPath;
 using Newtonsoft.Json.Linq;
 using Pelvera.DocKIT.Core.Azure;
-using Pelvera.DocKIT.Core.Common;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.Utilities;
-using Pelvera.DocKIT.UX.ViewModels;
 using Pelvera.DocKIT.UX;
 using Pelvera.DocKIT.Utilities;
-using Pelvera.DocKIT.UX.Messaging.Args;
 using Pelvera.DocKIT.UX.View;
 
 namespace Pelvera.DocKIT.Core.SharePoint

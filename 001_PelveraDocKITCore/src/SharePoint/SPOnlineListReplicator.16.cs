@@ -1,7 +1,6 @@
 using System.Text.RegularExpressions;
 using Microsoft.WindowsAzure.Storage;
 using Pelvera.DocKIT.Utilities;
-using CredentialManagement;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.Azure;
 using System.Collections.Generic;
@@ -12,7 +11,6 @@ using System.Xml.XPath;
 using Pelvera.DocKIT.Core.Utilities;
 using Pelvera.DocKIT.Core.SharePoint;
 using System.Net.Http;
-using Pelvera.DocKIT.Core.SharePoint.Online;
 using System.Threading.Tasks;
 using Newtonsoft.Json;
 

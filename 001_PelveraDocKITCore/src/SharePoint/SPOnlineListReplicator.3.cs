@@ -6,15 +6,10 @@ using System.Threading.Tasks;
 using System.Xml;
 using System.Xml.Linq;
 using Pelvera.DocKIT.Core.Azure;
-using Pelvera.DocKIT.Core.FileSystemView;
-using Pelvera.DocKIT.Core.FileSystemView.CloudManager;
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.DocKIT.Core.Providers;
 using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.Utilities;
 using Pelvera.DocKIT.UX.View;
-using Pelvera.MDA.Platform;
-using Pelvera.MDA.UX;
 
 namespace Pelvera.DocKIT.Core.SharePoint
 {

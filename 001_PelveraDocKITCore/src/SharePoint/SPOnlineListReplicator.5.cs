@@ -1,7 +1,6 @@
 using System;
 using System.Linq;
 using System.Threading.Tasks;
-using Pelvera.DocKIT.Core.Common;
 using Pelvera.DocKIT.Core.Logging;
 using Microsoft.SharePoint.Client;
 

@@ -10,7 +10,6 @@ using System.Net.Http;
 using System.Threading.Tasks;
 using System.Xml.XPath;
 using Pelvera.DocKIT.Core.Azure;
-using Pelvera.DocKIT.Core.FileSystemHelper;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.Core.Utilities;

@@ -2,23 +2,15 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 
-using Pelvera.DocKIT.Core.Configuration;
-using Pelvera.DocKIT.Offsiding;
 using Pelvera.DocKIT.Utilities;
-using Pelvera.DocKIT.Utilities.Infrastructures;
 using Pelvera.DocKIT.UX.View;
 
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.DocKIT.Utilities.SharePoint;
 using System.Web;
-using Pelvera.DocKIT.Core.CISCO;
-using Pelvera.DocKIT.Core.AmazonS3;
 
 using Pelvera.DocKIT.Utilities.XPlicaListManagement12;
 using Newtonsoft.Json.Linq;
-using Pelvera.DocKIT.Utilities.XPlicaUserProfileManagement15;
 using Newtonsoft.Json;
-using Pelvera.DocKIT.Utilities.Helpers;
 
 
 using System.IO;

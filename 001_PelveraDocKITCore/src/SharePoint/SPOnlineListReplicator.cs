@@ -15,7 +15,6 @@ using Pelvera.DocKIT.Core.Logging;
 using System.Net.Http;
 using Newtonsoft.Json;
 using System.Web;
-using Pelvera.DocKIT.Core.Extensions;
 using Microsoft.SharePoint.Client.Taxonomy;
 using Pelvera.DocKIT.Core.Azure;
 

@@ -10,8 +10,6 @@ using Pelvera.DMS;
 using System.Diagnostics;
 using System.Runtime.InteropServices;
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.DocKIT.Core.Workers;
-using Pelvera.DocKIT.Core.TaskManager;
 using Microsoft.SharePoint.Client.Taxonomy;
 using System.Runtime.CompilerServices;
 using Pelvera.DocKIT.Core.Utilities;

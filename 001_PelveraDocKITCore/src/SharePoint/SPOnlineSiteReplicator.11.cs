@@ -9,7 +9,6 @@ using Pelvera.DocKIT.Core;
 using System.Xml.Xsl;
 using System.Xml.XPath;
 using Pelvera.DocKIT.Core.Utilities;
-using Pelvera.DocKIT.Core.SharePoint.ListItems;
 using Microsoft.SharePoint.Client.Taxonomy;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.Azure;

@@ -9,7 +9,6 @@ using Pelvera.DocKIT.UX.View;
 using Pelvera.DocKIT.Core.Logging;
 using Newtonsoft.Json;
 using System.Net.Http.Headers;
-using Pelvera.DocKIT.Core.Model;
 using Microsoft.SharePoint.Client.Publishing;
 using System.Net.Http;
 using Pelvera.DocKIT.Core.Utilities;

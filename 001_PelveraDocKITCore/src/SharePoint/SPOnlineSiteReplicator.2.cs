@@ -8,8 +8,6 @@ using Pelvera.DocKIT.Core.Azure;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.Utilities;
 using Pelvera.DocKIT.Utilities;
-using Pelvera.DocKIT.UX.Helpers;
-using Pelvera.DocKIT.UX.Service;
 using Pelvera.DocKIT.UX.View;
 using Newtonsoft.Json;
 

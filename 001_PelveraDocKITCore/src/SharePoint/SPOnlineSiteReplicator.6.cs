@@ -8,18 +8,14 @@ using System.IO;
 using System.Threading.Tasks;
 using Pelvera.DocKIT.Core.Azure;
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.DocKIT.Core.SharePoint.Azure;
 using Pelvera.DocKIT.Utilities;
 using Pelvera.DocKIT.UX.View;
 using Microsoft.WindowsAzure.Storage.Table;
 using System.Security;
 using System.Net.Http;
 using System.Threading;
-using Pelvera.DocKIT.Core.SharePoint.Workflow;
-using Pelvera.DocKIT.Deployment;
 
 using System.Data;
-using Pelvera.DocKIT.IAMUtility;
 using Task = System.Threading.Tasks.Task;
 
 namespace Pelvera.DocKIT.Core.SharePoint

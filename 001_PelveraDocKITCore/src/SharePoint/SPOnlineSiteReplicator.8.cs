@@ -8,7 +8,6 @@ using System.Linq;
 using System.Net.Http;
 using System.Threading.Tasks;
 using Pelvera.DocKIT.Core.Azure;
-using Pelvera.DocKIT.Core.Locking;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.UX.View;
 using Pelvera.DocKIT.Utilities;

@@ -21,8 +21,6 @@ using Pelvera.DocKIT.Utilities.SoapServiceHandlers;
 using System.Runtime.Remoting;
 using Pelvera.DocKIT.Utilities.RequestManagement;
 using System.Runtime.CompilerServices;
-using Pelvera.DocKIT.Core.Notification;
-using Pelvera.DocKIT.Core.Exceptions;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.Azure;
 using System.Security;

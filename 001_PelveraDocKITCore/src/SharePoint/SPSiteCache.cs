@@ -5,7 +5,6 @@ using System.Threading.Tasks;
 using System.Xml.XPath;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.Utilities;
-using Pelvera.DocKIT.UX.DMSBackOffice;
 
 namespace Pelvera.DocKIT.Core.SharePoint
 {

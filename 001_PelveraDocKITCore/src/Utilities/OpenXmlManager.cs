@@ -101,7 +101,7 @@ namespace Pelvera.DocKIT.Core.Utilities
                                     var row = (Row)reader.LoadCurrentElement();
                                     // Row 1 is always taken as the header row, whatever the window
                                     // is.
-                                    if (row.RowIndex.ToUInt32() == 1)
+                                    if (row.RowIndex.Value == 1)
                                     {
                                         int cellcount = 1;
                                         var cells = row.Descendants<Cell>();
@@ -264,7 +264,7 @@ namespace Pelvera.DocKIT.Core.Utilities
                                 if (reader.ElementType == typeof(Row))
                                 {
                                     var row = (Row)reader.LoadCurrentElement();
-                                    if (row.RowIndex.ToUInt32() == 1)
+                                    if (row.RowIndex.Value == 1)
                                     {
                                         int cellcount = 1;
                                         var cells = row.Descendants<Cell>();
@@ -410,7 +410,7 @@ namespace Pelvera.DocKIT.Core.Utilities
                 {
                     bool isDateTime = false;
                     // The style index is a position in the stylesheet's CellFormats list.
-                    int styleIndex = (int)cell.StyleIndex.ToUInt32();
+                    int styleIndex = (int)cell.StyleIndex.Value;
                     var cellFormat = document.WorkbookPart.WorkbookStylesPart.Stylesheet.CellFormats.ElementAt(styleIndex) as CellFormat;
 
                     // Without a number format the raw text is returned as is, with a warning
