@@ -101,9 +101,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         string errValue = string.Empty;
 
                         if (!IsPagination)
-                            dtcontent = OpenXmlManager.GetExtractedMetadataTable(path, SheetName, out errValue);
+                            dtcontent = OpenXmlManager.GetExtractedMetadataTable(path, SheetName, ref errValue);
                         else
-                            dtcontent = OpenXmlManager.GetExtractedMetadataTable(path, SheetName, RowIndex, NoOfRowsCount, out errValue);
+                            dtcontent = OpenXmlManager.GetExtractedMetadataTable(path, SheetName, RowIndex, NoOfRowsCount, ref errValue);
 
                         // A non-empty error text counts as failure even when a table was returned.
                         if (dtcontent == null || !string.IsNullOrEmpty(errValue))
@@ -191,9 +191,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         string errValue = string.Empty;
 
                         if (!IsPagination)
-                            dtcontent = OpenXmlManager.GetExtractedMetadataTable(path, SheetName, out errValue);
+                            dtcontent = OpenXmlManager.GetExtractedMetadataTable(path, SheetName, ref errValue);
                         else
-                            dtcontent = OpenXmlManager.GetExtractedMetadataTable(path, SheetName, RowIndex, NoOfRowsCount, out errValue);
+                            dtcontent = OpenXmlManager.GetExtractedMetadataTable(path, SheetName, RowIndex, NoOfRowsCount, ref errValue);
 
                         if (dtcontent == null || !string.IsNullOrEmpty(errValue))
                         {
@@ -280,7 +280,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                         // If this throws, the error is logged and TotalRowsCount keeps its
                         // previous value.
-                        TotalRowsCount = OpenXmlManager.GetRowCount(path, SheetName, out errValue);
+                        TotalRowsCount = OpenXmlManager.GetRowCount(path, SheetName, ref errValue);
                     }
                     catch (Exception exc)
                     {
@@ -306,7 +306,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     {
                         string errValue = string.Empty;
 
-                        TotalRowsCount = OpenXmlManager.GetRowCount(path, SheetName, out errValue);
+                        TotalRowsCount = OpenXmlManager.GetRowCount(path, SheetName, ref errValue);
                     }
                     catch (Exception exc)
                     {

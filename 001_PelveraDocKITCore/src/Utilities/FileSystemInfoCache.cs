@@ -13,6 +13,7 @@ namespace Pelvera.DocKIT.Core.Utilities
         {
             FullName = path;
             Attributes = attributes;
+            Exists = true;
             if (Directory.Exists(path))
             {
                 var info = new DirectoryInfo(path);
@@ -28,7 +29,13 @@ namespace Pelvera.DocKIT.Core.Utilities
                 CreationTime = info.CreationTime;
                 LastWriteTime = info.LastWriteTime;
             }
+            else
+            {
+                Exists = false;
+            }
         }
+
+        public bool Exists { get; }
 
         public string FullName { get; }
 

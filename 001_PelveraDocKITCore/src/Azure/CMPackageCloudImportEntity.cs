@@ -1,0 +1,21 @@
+using Pelvera.DocKIT.Core.Settings;
+
+namespace Pelvera.DocKIT.Core.Azure
+{
+    /// <summary>One entry of a batch file: a source to migrate and where it goes.</summary>
+    public class CMPackageCloudImportEntity
+    {
+        public string SourcePath { get; set; }
+
+        public string TargetPath { get; set; }
+
+        public string SourceItemType { get; set; }
+
+        public SiteMigrationOptions SiteOptions { get; set; } = new SiteMigrationOptions();
+    }
+
+    /// <summary>The metadata row a metadata file gives for the item being read.</summary>
+    public class CMPackageCloudImportMetaDataEntity
+    {
+    }
+}
