@@ -25,7 +25,7 @@ namespace Pelvera.DocKIT.Core
         internal const string Document_XPath_StorageMaximumlevelAttribute = "Document xpath storage maximumlevel attribute";
         internal const string Document_XPath_UrlAttribute = "Document xpath url attribute";
         internal const string Document_XPath_UsedspaceAttribute = "Document xpath usedspace attribute";
-        internal const string EXCEL_FILE_EXTENSION = "Excel file extension";
+        internal const string EXCEL_FILE_EXTENSION = ".xlsx";
         internal const string EnableGroupPrefix = "Enable group prefix";
         internal static class EntityStatus
         {

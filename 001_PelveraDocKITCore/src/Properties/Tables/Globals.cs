@@ -72,9 +72,9 @@ namespace Pelvera.DocKIT.Core
         internal const string DockitXml = "Dockit xml";
         internal static class String
         {
-            internal const string ChecksumByteFormat = "Checksum byte format";
-            internal const string InvalidCharacterMessage = "Invalid character message";
-            internal const string InvalidCharacters = "Invalid characters";
+            internal const string ChecksumByteFormat = "x2";
+            internal const string InvalidCharacterMessage = "The name '{0}' contains one of the characters \\ / : * ? \" < > |.";
+            internal const string InvalidCharacters = "\\/:*?\"<>|";
         }
     }
 }

@@ -193,8 +193,8 @@ namespace Pelvera.DocKIT.Core
         internal static class ResourceManager
         {
             internal const string FILE_InvalidFormatError = "File invalid format error";
-            internal const string INVALID_SHEET = "Invalid sheet";
-            internal const string SHEET_NOT_AVAILABLE = "Sheet not available";
+            internal const string INVALID_SHEET = "The sheet {0} is not valid.";
+            internal const string SHEET_NOT_AVAILABLE = "The sheet {0} is not available.";
         }
         internal const string RetryingFieldCreationWithSchmaXml = "Retrying field creation with schma xml";
         internal const string SPMConvertNoValidTermFound = "Spmconvert no valid term found";

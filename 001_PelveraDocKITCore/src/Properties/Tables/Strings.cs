@@ -38,10 +38,10 @@ namespace Pelvera.DocKIT.Core
         internal const string CreateItemFolderProcess = "Create item folder process";
         internal const string DebugInformation = "Debug information";
         internal const string DigestValueText = "Digest value text";
-        internal const string ErrorMsgInitialColumnHeader = "Error msg initial column header";
+        internal const string ErrorMsgInitialColumnHeader = "The first line of {0} must name the columns.";
         internal const string ErrorMsgInvalidSheetData = "Error msg invalid sheet data";
         internal const string ErrorMsgInvalidSheetDataColHeader = "Error msg invalid sheet data col header";
-        internal const string ErrorMsgSheetNotFound = "Error msg sheet not found";
+        internal const string ErrorMsgSheetNotFound = "The sheet {0} is not in {1}.";
         internal const string EvalLimitReachedMessage = "Eval limit reached message";
         internal const string ExecuteProcess = "Execute process";
         internal const string FailedToRevokeUserAccess = "Failed to revoke user access";
@@ -61,7 +61,7 @@ namespace Pelvera.DocKIT.Core
         internal const string JsonMediaType = "Json media type";
         internal const string ListIdColumn = "List id column";
         internal const string MetadataFile = "Metadata file";
-        internal const string MetadataFileFilterCondition = "Metadata file filter condition";
+        internal const string MetadataFileFilterCondition = "[File Path] = {0}";
         internal const string NamedFolderCreateText = "Named folder create text";
         internal const string NoIdAssignedText = "No id assigned text";
         internal const string OdataUrlText = "Odata url text";
@@ -91,8 +91,8 @@ namespace Pelvera.DocKIT.Core
         internal const string StatisticsReportBroadcasterActivated = "Statistics report broadcaster activated";
         internal const string StatisticsReporterMissing = "Statistics reporter missing";
         internal const string StorageClientSubmissionMessage = "Storage client submission message";
-        internal const string Str413 = "Str413";
-        internal const string Str414 = "Str414";
+        internal const string Str413 = "The name contains a character that SharePoint does not allow: ~ \" # % & * : < > ? / \\ { | }";
+        internal const string Str414 = "~\"#%&*:<>?/\\{|}";
         internal const string Structure = "Structure";
         internal const string SystemFileSkipped = "System file skipped";
         internal const string SystemFolderSkipped = "System folder skipped";

@@ -1,0 +1,41 @@
+using System.IO;
+using System.Threading.Tasks;
+using Pelvera.DocKIT.Core.Settings;
+using Xunit;
+
+namespace Pelvera.DocKIT.Core.Tests
+{
+    [Collection("Core")]
+    public class SettingsTests
+    {
+        [Fact]
+        public async Task ProjectIsSavedLoadedLockedAndReleased()
+        {
+            var project = new ProjectSettings { Name = "Alpha", SourceUrl = @"C:\Shares\Alpha" };
+            await project.SaveAsync();
+            Assert.True(File.Exists(Path.Combine(Product.ProjectsFolderPath, "Alpha", ProjectSettings.PROJECT_FILE_NAME)));
+
+            var loaded = await ProjectSettings.LoadProjectAsync("Alpha");
+            Assert.Equal("Alpha", loaded.Name);
+            Assert.Equal(@"C:\Shares\Alpha", loaded.SourceUrl);
+
+            var lockFile = Path.Combine(loaded.ProjectFolder, "Project.prfl");
+            var other = await ProjectSettings.LoadProjectAsync("Alpha");
+            Assert.True(loaded.Lock());
+            Assert.False(other.Lock());
+            loaded.Release();
+            Assert.False(File.Exists(lockFile));
+            Assert.True(other.Lock());
+            other.Release();
+        }
+
+        [Fact]
+        public void ProjectWithAnInvalidNameIsNotSaved()
+        {
+            var project = new ProjectSettings { Name = "Al:pha" };
+            // SaveAsync refuses the name before it starts any task.
+            var error = Record.Exception(() => { project.SaveAsync(); });
+            Assert.IsType<System.ApplicationException>(error);
+        }
+    }
+}
