@@ -106,10 +106,10 @@ namespace Pelvera.Windows.Application.Logging
             {
                 get
                 {
-                    string name = _logFileType == LogFileType.DailyBasis
-                        ? LOG_FILE_NAME + DateTime.Today.ToString("yyyyMMdd") + ".log"
-                        : LOG_FILE_NAME + ".log";
-                    return Path.Combine(_errorLogPath, name);
+                    // One file for the product, or with a daily log one file a day.
+                    string name = ProductName + LOG_FILE_NAME;
+                    if (_logFileType == LogFileType.DailyBasis) { name += DateTime.Today.ToString("_yyyyMMdd"); }
+                    return Path.Combine(_errorLogPath, name + ".log");
                 }
             }
 

@@ -88,7 +88,7 @@ namespace Pelvera.Windows.Application.Usage
 
         public static void UpdateDataToExclude(string dataToExclude)
         {
-            Statistics.DataToExclude = double.Parse(dataToExclude, CultureInfo.InvariantCulture);
+            Statistics.DataToExclude = double.Parse(dataToExclude);
         }
 
         public static void UpdateEvalStartDate()
@@ -99,15 +99,14 @@ namespace Pelvera.Windows.Application.Usage
         /// <summary>Shows a count of bytes in the largest unit it fills, e.g. 1536 as "1.50 KB".</summary>
         public static string ConvertSize(string bytes)
         {
-            double size = double.Parse(bytes, CultureInfo.InvariantCulture);
+            double size = double.Parse(bytes);
             int unit = 0;
             while (size >= 1024 && unit < SizeUnits.Length - 1)
             {
                 size /= 1024;
                 unit++;
             }
-            return unit == 0 ? size.ToString("0", CultureInfo.InvariantCulture) + " " + SizeUnits[0]
-                             : size.ToString("0.00", CultureInfo.InvariantCulture) + " " + SizeUnits[unit];
+            return size.ToString(unit == 0 ? "0" : "0.00") + " " + SizeUnits[unit];
         }
 
         static UsageStatistics Statistics
