@@ -235,7 +235,7 @@ namespace Pelvera.DocKIT.Core.Azure
                     CloudBlobClient cloudBlobClient = cloudStorageAccount.CreateCloudBlobClient();
                     // Offline cleanup and admin OneDrive jobs keep a single log folder under the
                     // base folder. Other job types keep one log folder per subfolder.
-                    if ((projectSetting.MigrationJobType == JobType.OfflineCleanUp) || projectSetting.MigrationJobType == JobType.OneDrive && projectSetting.MigrationJobUserType == OneDriveJobUserType.Admin)
+                    if ((projectSetting.MigrationJobType == JobType.OfflineCleanUp) || projectSetting.MigrationJobType == JobType.OneDrive && projectSetting.MigrationJobUserType == JobUserType.MultipleUsers)
                     {
                         if (Directory.Exists(str4))
                         {

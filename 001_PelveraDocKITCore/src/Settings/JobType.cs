@@ -8,6 +8,8 @@ namespace Pelvera.DocKIT.Core.Settings
         Office365,
         OneDrive,
         PersonalSite,
-        SPOnPremises
+        SPOnPremises,
+        OfflineCleanUp,
+        SP2013OnPrem = SPOnPremises
     }
 }

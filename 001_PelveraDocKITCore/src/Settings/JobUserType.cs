@@ -6,6 +6,7 @@ namespace Pelvera.DocKIT.Core.Settings
     public enum JobUserType
     {
         CurrentUser,
-        MultipleUsers
+        MultipleUsers,
+        SingleUser = CurrentUser
     }
 }

@@ -289,10 +289,6 @@ namespace Pelvera.DocKIT.Core
         internal const string VIOLET = "Violet";
         internal const string VIOLET1 = "Violet1";
         internal const string ValidationMessageAttribute = "Validation message attribute";
-        internal static class View
-        {
-            internal static string GetString() => string.Empty;
-        }
         internal static class Views
         {
             internal static class DMSSettings
