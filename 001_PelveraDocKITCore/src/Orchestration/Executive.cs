@@ -36,7 +36,7 @@ namespace Pelvera.DocKIT.Core.Orchestration
 		{
 			this.hubUrl = hubUrl;
 			this.jobId = jobId;
-			hubName = "Hub";
+			hubName = "DocKITExpressHub";
 			delayTask = Task.Delay(10);
 			this.Name = Product.ProjectName;
 			Dictionary<string, string> dictionary = new Dictionary<string, string>();
@@ -105,7 +105,7 @@ namespace Pelvera.DocKIT.Core.Orchestration
 		}
 		public static Task CommenceAsync()
 		{
-			Pelvera.DocKIT.Core.Orchestration.Executive.CurrentExecutive = new Pelvera.DocKIT.Core.Orchestration.Executive(Topology.HubUrl + "CorrelationHub", Product.JobId);
+			Pelvera.DocKIT.Core.Orchestration.Executive.CurrentExecutive = new Pelvera.DocKIT.Core.Orchestration.Executive(Topology.HubUrl, Product.JobId);
 			return Pelvera.DocKIT.Core.Orchestration.Executive.CurrentExecutive.StartConnection();
 		}
 		public void Associate(ICancellable process)
@@ -129,7 +129,7 @@ namespace Pelvera.DocKIT.Core.Orchestration
 			{
 				if (!string.IsNullOrWhiteSpace(this.ConnectionId) && this.connection.State == ConnectionState.Connected)
 				{
-					await this.hubProxy.Invoke("SendStatisticsReport", new object[] { report });
+					await this.hubProxy.Invoke("ReportStatistics", new object[] { report });
 				}
 			}
 			catch
@@ -142,7 +142,7 @@ namespace Pelvera.DocKIT.Core.Orchestration
 			{
 				if (!string.IsNullOrWhiteSpace(this.ConnectionId) && this.connection.State == ConnectionState.Connected)
 				{
-					await this.hubProxy.Invoke("SendProgressReport", new object[] { report });
+					await this.hubProxy.Invoke("ReportProgress", new object[] { report });
 				}
 			}
 			catch
