@@ -20,6 +20,8 @@ namespace Pelvera.DocKIT.Core
         public const string FullName = "DocKIT Core";
         public const string ApplicationName = "Pelvera.DocKIT.Core";
         public const string CopyRight = "Copyright (c) Pelvera";
+        public const string Id = "Pelvera.DocKIT";
+        public const string FileSystemMigration_ColumnMappingSettings = "ColumnMapping.pset";
 
         private static string _commonApplicationDataFolderPath;
         private static string _timeStamp;
@@ -69,6 +71,12 @@ namespace Pelvera.DocKIT.Core
         public static string LogFolderPath
         {
             get { return Path.Combine(CommonUserDataFolderPath, "Logs"); }
+        }
+
+        /// <summary>Where the icons of the target's list templates are kept.</summary>
+        public static string TargetIconFolderPath
+        {
+            get { return Path.Combine(SettingsFolderPath, "Icons"); }
         }
 
         /// <summary>The name of this run's history folder, fixed at its first read.</summary>
@@ -129,6 +137,11 @@ namespace Pelvera.DocKIT.Core
         public static string ValidUntilDisplayName { get; set; }
         public static int LicenseCount { get; set; }
         public static double LicensedUnitsInGB { get; set; }
+
+        public static long LicensedUnitsInBytes
+        {
+            get { return (long)(LicensedUnitsInGB * 1024 * 1024 * 1024); }
+        }
         public static bool UnlimitedUnitsPurchased { get; set; }
         #endregion
 
