@@ -13,9 +13,9 @@ namespace Pelvera.DocKIT.Core
         internal const string Activity_SettingsUserDataFolderPathChanged = "Activity settings user data folder path changed";
         internal const string Activity_SynchronizeProductStatistics = "Activity synchronize product statistics";
         internal const string Button_Confirm = "Button confirm";
-        internal const string Char_Asterisk = "Char asterisk";
-        internal const string DockITEvalDayOnMessage = "Dock iteval day on message";
-        internal const string DockITEvalMessageText = "Dock iteval message text";
+        internal const string Char_Asterisk = "*";
+        internal const string DockITEvalDayOnMessage = "Day {0} of {1} of the evaluation.";
+        internal const string DockITEvalMessageText = "This is a {0}-day evaluation of {1}.";
         internal const string Error_DockitAboutDialog = "Error dockit about dialog";
         internal const string Error_FailedToLoadProductConfiguration = "Error failed to load product configuration";
         internal const string Error_FailedToLoadProductSettings = "Error failed to load product settings";
@@ -23,9 +23,9 @@ namespace Pelvera.DocKIT.Core
         internal const string Error_FailedToRefreshWithNewLogWriterPath = "Error failed to refresh with new log writer path";
         internal const string Error_FailedToSetNew_dockitUSerDataFolderPath = "Error failed to set new dockit user data folder path";
         internal const string Exception_CouldntInitializeTheLicensingManager = "Exception couldnt initialize the licensing manager";
-        internal const string FileName_ApplicationSettings = "File name application settings";
-        internal const string FileName_LogWithExtension = "File name log with extension";
-        internal const string FolderName_Settings = "Folder name settings";
+        internal const string FileName_ApplicationSettings = "ProductConfiguration.xml";
+        internal const string FileName_LogWithExtension = "{0}.log";
+        internal const string FolderName_Settings = "DocKIT";
         internal const string Link_ProductWebPage = "Link product web page";
         internal const string Message_WouldYouLikeToAlsoPerformTheTaskCopyAppSettingsToNewSettingFolder = "Message would you like to also perform the task copy app settings to new setting folder";
         internal const string Process_ContextMenuShoppingCart = "Process context menu shopping cart";
