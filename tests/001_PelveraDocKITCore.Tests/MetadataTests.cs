@@ -56,6 +56,13 @@ namespace Pelvera.DocKIT.Core.Tests
         }
 
         [Fact]
+        public async Task ExcelMetadataWithoutTheNamedSheetIsRefused()
+        {
+            var file = new MetadataFile(WriteWorkbook(), "Other");
+            Assert.False(await file.MountAsync());
+        }
+
+        [Fact]
         public async Task CsvMetadataKeepsQuotedValuesAndSkipsBrokenLines()
         {
             string path = Path.Combine(folders.Root, "Metadata.csv");

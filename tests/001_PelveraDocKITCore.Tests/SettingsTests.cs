@@ -27,6 +27,14 @@ namespace Pelvera.DocKIT.Core.Tests
             Assert.False(File.Exists(lockFile));
             Assert.True(other.Lock());
             other.Release();
+
+            // The run keeps a copy of the project's settings files in its history.
+            File.WriteAllText(loaded.BatchFile, "SourcePath,TargetPath");
+            string copy = Path.Combine(Product.HistoriesFolderPath, "Alpha", "Copy");
+            await loaded.CopyToAsync(copy);
+            Assert.True(File.Exists(Path.Combine(copy, ProjectSettings.PROJECT_FILE_NAME)));
+            Assert.True(File.Exists(Path.Combine(copy, ProjectSettings.BATCH_FILE_NAME)));
+            Assert.False(File.Exists(Path.Combine(copy, ProjectSettings.USER_MAPPING_FILE_NAME)));
         }
 
         [Fact]
