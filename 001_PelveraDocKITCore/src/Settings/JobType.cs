@@ -10,6 +10,8 @@ namespace Pelvera.DocKIT.Core.Settings
         PersonalSite,
         SPOnPremises,
         OfflineCleanUp,
+        // Another name of the on-premises source; files keep the first name.
+        [System.Xml.Serialization.XmlIgnore]
         SP2013OnPrem = SPOnPremises
     }
 }

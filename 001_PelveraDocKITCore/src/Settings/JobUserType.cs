@@ -7,6 +7,8 @@ namespace Pelvera.DocKIT.Core.Settings
     {
         CurrentUser,
         MultipleUsers,
+        // Another name of the current user; files keep the first name.
+        [System.Xml.Serialization.XmlIgnore]
         SingleUser = CurrentUser
     }
 }
