@@ -1,7 +1,7 @@
 using System;
 using System.Collections.Generic;
 
-using Pelvera.DocKIT.Core.Azure.CMPackageCloudStorageClient;
+using static Pelvera.DocKIT.Core.Azure.CMPackageCloudStorageClient;
 using Pelvera.DocKIT.Core.Schemas.DeploymentManifest;
 
 namespace Pelvera.DocKIT.Core.SharePoint
@@ -87,7 +87,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 		/// at their defaults (0, Guid.Empty, null, null), so version handlers must read Version
 		/// instead.
 		/// </summary>
-		protected SPItemMountRequestMessage(Utilities.SPListItemVersionInfo version, string name,  SPListCache targetList, SPGenericObject containerFolderEncloser, List<DictionaryEntry> properties, List<SPField> fields) : base(targetList.ParentWeb)
+		protected SPItemMountRequestMessage(DocKIT.Utilities.SPListItemVersionInfo version, string name,  SPListCache targetList, SPGenericObject containerFolderEncloser, List<DictionaryEntry> properties, List<SPField> fields) : base(targetList.ParentWeb)
 		{
 			Version = version;
 			Name = name;
@@ -105,7 +105,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 		protected internal Dictionary<string, string> Attachments { get; private set; }
 
 		protected internal SourceItemInfo SourceListItem { get; private set; }
-		protected internal Utilities.SPListItemVersionInfo Version { get; private set; }
+		protected internal DocKIT.Utilities.SPListItemVersionInfo Version { get; private set; }
 
 		protected internal SPListCache TargetList { get; private set; }
 
@@ -141,7 +141,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
         /// Response is the result of mounting the file this version belongs to, which means that
         /// file must be mounted before its versions.
         /// </summary>
-        public SPFileVersionRequestMessage(Utilities.SPListItemVersionInfo version, SPFileMountResponseMessage response, string name, string blobName, SPListCache targetList, SPGenericObject containerFolderEncloser, List<DictionaryEntry> properties, List<SPField> fields) : base(version, name, targetList, containerFolderEncloser, properties, fields)
+        public SPFileVersionRequestMessage(DocKIT.Utilities.SPListItemVersionInfo version, SPFileMountResponseMessage response, string name, string blobName, SPListCache targetList, SPGenericObject containerFolderEncloser, List<DictionaryEntry> properties, List<SPField> fields) : base(version, name, targetList, containerFolderEncloser, properties, fields)
         {
             BlobName = blobName;
             Response = response;

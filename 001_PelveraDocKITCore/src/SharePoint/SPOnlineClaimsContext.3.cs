@@ -8,6 +8,7 @@ using System.Xml.XPath;
 using Microsoft.SharePoint.Client;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.Utilities;
+using static Pelvera.DocKIT.Utilities.NetworkShare.Network;
 using Pelvera.DocKIT.Utilities.SoapServiceHandlers;
 using Pelvera.DocKIT.Core.SharePoint;
 

@@ -100,6 +100,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
             }
         }
 
+        // A repeat of GetContextInformationAsync in SPOnlineClaimsContext.cs, left out of the build: its endpoint comes from the hidden string table.
+#if SPONLINECLAIMSCONTEXT_REPEATS
         /// <summary>
         /// Posts an empty body to the context info endpoint. Returns null on a non-success status
         /// or an exception; both are logged, not thrown.
@@ -127,6 +129,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             }
             return null;
         }
+#endif
 
         #region public members
         /// <summary>

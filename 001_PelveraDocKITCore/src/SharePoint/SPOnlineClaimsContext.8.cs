@@ -2,7 +2,6 @@ using Microsoft.SharePoint.Client;
 using System;
 using System.Net.Http;
 using System.Threading.Tasks;
-using Pelvera.DocKIT.UX.Model;
 using System.Xml.XPath;
 using System.IO;
 using Newtonsoft.Json.Linq;

@@ -8,7 +8,7 @@ using System.Threading.Tasks;
 using System.Xml.XPath;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Utilities;
-using Pelvera.DocKIT.Core.Azure.CMPackageCloudStorageClient;
+using static Pelvera.DocKIT.Core.Azure.CMPackageCloudStorageClient;
 using Pelvera.DocKIT.Core.Azure;
 using Pelvera.DocKIT.UX.View;
 
