@@ -89,13 +89,11 @@ namespace Pelvera.DocKIT.Core.SharePoint
             return personalSiteInformation == null ? string.Empty : personalSiteInformation.Url;
         }
 
-        // A repeat of the fuller GetPersonalSiteInformation in SPOnlineClaimsContext.cs, left out of the build.
-#if SPONLINECLAIMSCONTEXT_REPEATS
         /// <summary>
         /// Returns null when the request fails or the response holds no properties entry. Errors
         /// are logged and not rethrown.
         /// </summary>
-        private async Task<SPOnlineClaimsContext.PersonalSiteInformation> GetPersonalSiteInformation(
+        public async Task<SPOnlineClaimsContext.PersonalSiteInformation> GetPersonalSiteInformation(
           string accountName)
         {
             PersonalSiteInformation siteInformation = null;
@@ -116,7 +114,6 @@ namespace Pelvera.DocKIT.Core.SharePoint
             }
             return siteInformation;
         }
-#endif
 
         /// <summary>
         /// Pages through the site user list in batches of 50, ordered by Title, and hands each user

@@ -213,7 +213,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
         {
             HttpResponseMessage returnMessage = await PostAsync("_api/contextinfo", new StringContent(""));
             HttpContent response = returnMessage.Content;
-            return new ContextInformation(response);
+            return new ContextInformation(new XPathDocument(await response.ReadAsStreamAsync()));
         }
 
         /// <summary>
@@ -627,6 +627,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
             return personalSiteWrapper;
         }
 
+        // A repeat of GetPersonalSiteInformation in SPOnlineClaimsContext.6.cs, left out of the build: it reads the answer in a form PersonalSiteInformation does not take.
+#if SPONLINECLAIMSCONTEXT_REPEATS
         public async Task<PersonalSiteInformation> GetPersonalSiteInformation(string accountName)
         {
             // The account name is URL-encoded before it is put into the query string.
@@ -653,6 +655,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 return result;
             }
         }
+#endif
 
         /// <summary>
         /// Queues creation of the personal site and does not wait for the site to exist. Returns

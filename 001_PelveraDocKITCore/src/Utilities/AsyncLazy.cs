@@ -10,6 +10,14 @@ namespace Pelvera.DocKIT.Core.Utilities
     /// </summary>
     public sealed class AsyncLazy<T> : Lazy<Task<T>>
     {
+        public AsyncLazy(Func<Task<T>> taskFactory) : base(() => Task.Run(taskFactory))
+        {
+        }
+
+        public AsyncLazy(Func<Task<T>> taskFactory, System.Threading.LazyThreadSafetyMode mode) : base(() => Task.Run(taskFactory), mode)
+        {
+        }
+
         public TaskAwaiter<T> GetAwaiter() { return Value.GetAwaiter(); }
     }
 }

@@ -25,7 +25,7 @@ namespace Pelvera.DocKIT.Core.Utilities
         /// Turns a null navigator into an ArgumentNullException that carries the given name as the
         /// parameter name; otherwise returns the same navigator so the call can be chained.
         /// </summary>
-        public static XPathNavigator EnsureAvailability(this XPathNavigator navigator, String name)
+        public static XPathNavigator EnsureAvailability(this XPathNavigator navigator, String name = null)
         {
             if (navigator == null)
             {

@@ -1,5 +1,5 @@
 // The program's own string table, which the sources read but do not hold, written from its callers.
-namespace Pelvera.DocKIT.Core
+namespace Pelvera.DocKIT.Core.SharePoint
 {
     internal static partial class SPResources
     {
@@ -15,6 +15,7 @@ namespace Pelvera.DocKIT.Core
         internal const string CreateFolderEventIDText = "Create folder event idtext";
         internal const string CreateFolderURL = "Create folder url";
         internal const string Created = "Created";
+        internal const string CreatedFolderURL = "Created folder url";
         internal const string CurrentListByIDUrl = "Current list by idurl";
         internal const string CurrentListUrl = "Current list url";
         internal const string CurrentWebUrl = "Current web url";
@@ -24,6 +25,7 @@ namespace Pelvera.DocKIT.Core
         internal const string EntryXPath = "Entry xpath";
         internal const string ErrorInCustomRoleDefinition = "Error in custom role definition";
         internal const string ErrorInRoleDefinition = "Error in role definition";
+        internal const string ErrorOccuredWhileCreatingRootFolder = "Error occured while creating root folder";
         internal const string ExceptionEventIDText = "Exception event idtext";
         internal const string FetchApprovalDirective = "Fetch approval directive";
         internal const string FetchModerationDirectiveComment = "Fetch moderation directive comment";
@@ -38,6 +40,7 @@ namespace Pelvera.DocKIT.Core
         internal const string FolderRequestFetchCAMLByItemId = "Folder request fetch camlby item id";
         internal const string FolderUniqueIdAlias = "Folder unique id alias";
         internal const string FolderValuesFormat = "Folder values format";
+        internal const string FullListItemUrlFormat = "Full list item url format";
         internal const string IntEntryIdAlias = "Int entry id alias";
         internal const string IntEntryIdXPath = "Int entry id xpath";
         internal const string ItemNeutralizationEventIDText = "Item neutralization event idtext";
