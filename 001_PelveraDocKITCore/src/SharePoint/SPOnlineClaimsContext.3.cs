@@ -16,7 +16,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 {
     public partial class SPOnlineClaimsContext : HttpClient, ISoapWebRequestConfigurator
     {
-        private sealed partial class g5Xgy
+        private sealed partial class SPPrincipalManager
         {
             /// <summary>
             /// Exposes the owning context that supplies documents and client contexts for this

@@ -52,7 +52,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 await _site.GetSiteQuota().ConfigureAwait(false);
             }
 
-            _termStoreCache = new TermStoreCache(this);
+            _termStoreCache = new SPPrincipalManager(this);
             // The principals cache is taken from the term store only when mounting succeeds. On
             // failure it is logged and _allPrincipalsCache keeps its previous value.
             if (await _termStoreCache.MountAsync())

@@ -275,7 +275,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
         /// </summary>
         public async Task<List<SPPrincipalCache>> GetAllUserGroupsAsync()
         {
-            var principalManager = new PrincipalManager(this);
+            var principalManager = new SPPrincipalManager(this);
             await principalManager.MountAsync();
             return principalManager._allPrincipalsCache.Values.ToList();
         }

@@ -46,7 +46,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
         private SPSiteCache _site;
 
-        private GroupCacheContainer _userInfoListContainer;
+        private SPPrincipalManager _userInfoListContainer => _termStoreCache;
 
         public SPAuthenticationMode _authenticationMode = SPAuthenticationMode.ClaimsBased;
 
