@@ -38,7 +38,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             DefaultNamespaces = new XmlNamespaceManager(new NameTable());
             DefaultNamespaces.AddNamespace(Constants.XtremePrefix, Constants.XtremeNS);
             DefaultNamespaces.AddNamespace(Constants.WelcomePrefix, Constants.WelcomeNS);
-            DefaultNamespaces.AddNamespace(Schemas.DocKITNamespacePrefix, Schemas.DocKITNamespace);
+            DefaultNamespaces.AddNamespace(Constants.DocKITNamespacePrefix, Constants.DocKITNamespace);
         }
 
         public SPContentTypeCache(SPListCache parentList, XPathNavigator navigator)

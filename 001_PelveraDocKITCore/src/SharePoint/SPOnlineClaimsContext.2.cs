@@ -451,7 +451,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
         #region FormDigestValueCache
 
-        public sealed class FormDigestCache
+        public sealed partial class FormDigestCache
         {
             #region Instance construction
 
@@ -486,7 +486,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
         #region GSpoUserInfo
 
-        public sealed class SpoUserInformation
+        public sealed partial class SpoUserInformation
         {
             #region Instance construction
 
@@ -513,7 +513,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
             public string UserName { get; private set; }
 
-            public string AccountName { get; private set; }
+            public string AccountName { get; set; }
 
             public string SipAddress { get; private set; }
 
@@ -526,7 +526,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
         #region PersonalSiteInformation
 
-        public sealed class PersonalSiteInformation
+        public sealed partial class PersonalSiteInformation
         {
             #region Constants
 

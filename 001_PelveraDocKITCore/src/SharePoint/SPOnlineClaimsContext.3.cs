@@ -254,7 +254,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             }
         }
 
-        public sealed class SPPrincipalCache
+        public sealed partial class SPPrincipalCache
         {
             public int ID { get; private set; }
 
@@ -264,7 +264,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
             public string LoginName { get; private set; }
 
-            public string Email { get; private set; }
+            public string Email { get; set; }
 
             public string TrimmedLoginName { get; private set; }
 

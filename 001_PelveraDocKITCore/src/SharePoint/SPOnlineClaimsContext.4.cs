@@ -204,7 +204,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             // Version is read from siteInformation both for the client context and for the
             // property.
             context.IntializeCleintContext(siteInformation.Version, context);
-            context.Version = siteInformation.Version;
+            context._onlineVersion = siteInformation.Version;
            
             if (_cookieNames != null && _cookieNames.Count > 0)
             {

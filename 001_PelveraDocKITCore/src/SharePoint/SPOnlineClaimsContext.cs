@@ -853,7 +853,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         while (enumerator.MoveNext())
                         {
                             User user = enumerator.Current;
-                            SPPrincipalCache pc = new SPPrincipalCache(user.Id, user.LoginName, user.Title, (Pelvera.Common.SP.PrincipalType)user.PrincipalType)
+                            SPPrincipalCache pc = new SPPrincipalCache(user.Id, user.LoginName, user.Title, (SPPrincipalType)user.PrincipalType)
                             {
                                 Email = user.Email
                             };
@@ -878,7 +878,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         while (enumerator2.MoveNext())
                         {
                             Group group = enumerator2.Current;
-                            SPPrincipalCache pc2 = new SPPrincipalCache(group.Id, group.LoginName, group.Title, (Pelvera.Common.SP.PrincipalType)group.PrincipalType);
+                            SPPrincipalCache pc2 = new SPPrincipalCache(group.Id, group.LoginName, group.Title, (SPPrincipalType)group.PrincipalType);
                             if (_allPrincipalsCache.TryAdd(pc2.Id, pc2))
                             {
                                 webSitePrincipals.Add(pc2);
@@ -971,7 +971,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
         {
             if (_web == null)
             {
-                _web = new SPWebCache(url);
+                _web = new SPWebCache(this, new Uri(url));
                 _web.ClientContext = CreateClientContext(url);
                 Microsoft.SharePoint.Client.Web web = _web.ClientContext.Web;
                 _web.ClientContext.Load(web);
@@ -984,7 +984,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
         {
             if (_web == null)
             {
-                _web = new SPWebCache(url);
+                _web = new SPWebCache(this, new Uri(url));
                 _web.ClientContext = CreateClientContext(url);
                 Microsoft.SharePoint.Client.Web web = _web.ClientContext.Web;
                 _web.ClientContext.Load(web);

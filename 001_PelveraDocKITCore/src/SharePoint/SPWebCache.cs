@@ -9,7 +9,7 @@ using Pelvera.DocKIT.Core.Logging;
 
 namespace Pelvera.DocKIT.Core.SharePoint
 {
-    public class SPWebCache
+    public partial class SPWebCache
     {
         private readonly AsyncLazy<List<SPRoleCache>> roleDefCache;
         private readonly AsyncLazy<string> timeZoneDescription;

@@ -1,3 +1,6 @@
+using System;
+using Newtonsoft.Json;
+
 namespace Pelvera.DocKIT.Core.Utilities
 {
     public static class StringExtension
@@ -14,6 +17,18 @@ namespace Pelvera.DocKIT.Core.Utilities
         public static string DoubleQuoted(this string text)
         {
             return string.Format("\"{0}\"", text.Replace("\"", "\"\""));
+        }
+
+        /// <summary>The url with path appended, joined by one slash.</summary>
+        public static string AppendPath(string url, string path)
+        {
+            return url.TrimEnd('/') + "/" + path.TrimStart('/');
+        }
+
+        /// <summary>The JSON text read as an object of the type given.</summary>
+        public static object JsonDeserialize(this string json, Type type)
+        {
+            return JsonConvert.DeserializeObject(json, type);
         }
     }
 }

@@ -17,6 +17,8 @@ namespace Pelvera.DocKIT.Core
         internal const string C_O_365_APPLICATION_NAME = "C o 365 application name";
         internal const string CreateXPath = "Create xpath";
         internal const string DELETED = "Deleted";
+        internal const string DocKITNamespace = "http://schemas.pelvera.com/dockit365/";
+        internal const string DocKITNamespacePrefix = "dk";
         internal const string DocumentTemplatesXPath = "Document templates xpath";
         internal const string Document_XPath_IdAttribute = "Document xpath id attribute";
         internal const string Document_XPath_SPSiteQuotaFeatureElement = "Document xpath spsite quota feature element";
