@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Concurrent;
 using System.Collections.Generic;
+using System.Net;
 using System.Threading.Tasks;
 using Pelvera.DocKIT.Core.Logging;
 
@@ -48,6 +49,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
         }
 
         private Task EnsureSPOnlineClaimsContext() => CompleteInitialization();
+
+        /// <summary>The server-relative url of the web at url, read without signing in again.</summary>
+        private static Task<string> GetUnauthUrlAsync(string url, CookieContainer container) => GetWebRelativeUrl(url, container);
 
         private void TraceWebAddressHasChanged()
         {

@@ -1,7 +1,7 @@
 using Microsoft.SharePoint.Client;
 using Microsoft.SharePoint.Client.Taxonomy;
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.DocKIT.Core.TaxonomyManagement;
+using Pelvera.DocKIT.Utilities.TaxonomyManagement;
 using Pelvera.DocKIT.Core.Utilities;
 using System;
 using System.Globalization;
@@ -363,7 +363,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     string apiUrl = parentWeb.Url.TrimEnd(new char[] { '/' });
                     int retryCount = 0;
                     string resultCode = null;
-                    using (Taxonomywebservice taxonomyProxyService = new Taxonomywebservice())
+                    using (TaxonomyWebService taxonomyProxyService = new TaxonomyWebService())
                     {
                         taxonomyProxyService.Url = string.Format(ActivityMap.TaxonomyProxyUrl, apiUrl);
                         this.cachedTerms = taxonomyProxyService.GetTermSets(termStoreName, termSetGuid, retryCount, callGetTermSets, sharePointUrl, out resultCode);
@@ -489,7 +489,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
         /// <returns>Returns the term.</returns>
         private Term GetTermByDirectCall(string trimedTerm, string termNode, TermSearchFilter filter, string termSetId)
         {
-            using (Taxonomywebservice taxonomyProxyService = new Taxonomywebservice())
+            using (TaxonomyWebService taxonomyProxyService = new TaxonomyWebService())
             {
                 string apiUrl = parentWeb.Url.TrimEnd(new char[] { '/' });
                 taxonomyProxyService.Url = string.Format(ActivityMap.TaxonomyProxyUrl, apiUrl);
