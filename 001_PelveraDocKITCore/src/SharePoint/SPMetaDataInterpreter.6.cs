@@ -10,7 +10,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 {
     public sealed partial class SPMetadataInterpreter
     {
-        private sealed partial class SPMetadataLiteral : SPMetadataSubInterpreter
+        private sealed partial class SPMetadataLiteral : InterpreterBase
         {
             /// <summary>
             /// The switch is case-sensitive, so "true", "yes" or any other value yields an empty
@@ -329,7 +329,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
         /// <summary>
         /// This combines an original result and a supportive result into one multi-value result.
         /// </summary>
-        private sealed class SPMetadataMergeInterpreter : SPMetadataSubInterpreter
+        private sealed class SPMetadataMergeInterpreter : InterpreterBase
         {
             private SPMetadataResult originalResult;
             private SPMetadataResult supportiveResult;

@@ -19,7 +19,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
     public sealed partial class SPMetadataInterpreter
     {
 
-        abstract partial class ChoiceInterpretTaskBase : InterpretTaskBase
+        abstract partial class ChoiceInterpretTaskBase : InterpreterBase
         {
             protected bool TryGetRelativeLanguageChoice(string raw, out string parsed)
             {
@@ -227,7 +227,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
         }
 
-        sealed class UserInterpreter : InterpretTaskBase
+        sealed class UserInterpreter : InterpreterBase
         {
             public UserInterpreter(SPFieldCache field, SPMetadataInterpreter interpreter)
                 : base(field, interpreter)
@@ -304,7 +304,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             }
         }
 
-        sealed class MultiUserInterpreter : InterpretTaskBase
+        sealed class MultiUserInterpreter : InterpreterBase
         {
             public MultiUserInterpreter(SPFieldCache field, SPMetadataInterpreter interpreter)
                 : base(field, interpreter)
@@ -391,7 +391,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
         /// Base for PictureInterpreter and HTMLInterpreter, which reuse the scheme and Uri check
         /// and change only how an accepted value is formatted.
         /// </summary>
-        class HyperLinkInterpreter : InterpretTaskBase
+        class HyperLinkInterpreter : InterpreterBase
         {
             public HyperLinkInterpreter(SPFieldCache field, SPMetadataInterpreter interpreter)
                 : base(field, interpreter)
@@ -550,7 +550,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
         }
 
-        partial class LookupInterpreter : InterpretTaskBase
+        partial class LookupInterpreter : InterpreterBase
         {
             public LookupInterpreter(SPFieldCache field, SPMetadataInterpreter interpreter)
                 : base(field, interpreter)

@@ -13,7 +13,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 {
     public sealed partial class SPMetadataInterpreter
     {
-        private partial class nv : T0ISr
+        private partial class nv : InterpreterBase
         {
             /// <summary>
             /// Two requests are made: one for the title and ID, one for the server-relative URL. If
@@ -165,7 +165,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 				base.Result.Fields [0].Value = "{" + text + "}";
 			}
 		}
-		private partial class evT78Z : T0ISr
+		private partial class evT78Z : InterpreterBase
 		{
 			public evT78Z (SPFieldCache field, SPMetadataInterpreter interpreter) : base (field, interpreter)
 			{

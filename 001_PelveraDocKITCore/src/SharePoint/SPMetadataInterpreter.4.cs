@@ -18,7 +18,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 {
     public sealed partial class SPMetadataInterpreter
     {
-        private sealed partial class SPContentTypeRenderer : ISPMetadataInterpreteHelper
+        private sealed partial class SPContentTypeRenderer : InterpreterBase
         {
             #region Renderer Implementation
             /// <summary>
@@ -84,7 +84,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
         /// SPExternalDataRenderer resolves a Business Data Connectivity identifier into the external item,
         /// its display value and the values of the related secondary fields.
         /// </summary>
-        private sealed class SPExternalDataRenderer : ISPMetadataInterpreteHelper
+        private sealed class SPExternalDataRenderer : InterpreterBase
         {
             #region Class Implementation
             public SPExternalDataRenderer(SPFieldCache field, SPMetadataInterpreter interpreter)
@@ -255,7 +255,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
         /// A SharePoint field Renderer, once initialized, has the ability to translate the non-human readable text in the field into
         /// the human readable text, i.e. the term label and the label|GUID pipe-separated string which can be used to write the value.
         /// </summary>
-        private abstract class SPMetadataRenderer : ISPMetadataInterpreteHelper
+        private abstract class SPMetadataRenderer : InterpreterBase
         {
             #region Class Implementation
             protected internal readonly TaxonomyService taxonomyService;

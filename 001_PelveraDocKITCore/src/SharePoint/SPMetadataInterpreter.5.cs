@@ -81,7 +81,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
         #region Generic Types
 
-        private sealed class NoteMetadataInterpretor : SPMetadataInterpretor
+        private sealed class NoteMetadataInterpretor : InterpreterBase
         {
             public NoteMetadataInterpretor(SPFieldCache f, SPMetadataInterpreter i)
                 : base(f, i)
@@ -134,7 +134,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
         #region Special Purpose Types
 
-        private sealed class DocumentSetMetadataInterpretor : SPMetadataInterpretor
+        private sealed class DocumentSetMetadataInterpretor : InterpreterBase
         {
             public DocumentSetMetadataInterpretor(SPFieldCache field, SPMetadataInterpreter interpreter)
                 : base(field, interpreter)
@@ -266,7 +266,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             }
         }
 
-        private sealed class UserMetadataInterpretor : SPMetadataInterpretor
+        private sealed class UserMetadataInterpretor : InterpreterBase
         {
             public UserMetadataInterpretor(SPFieldCache f, SPMetadataInterpreter i)
                 : base(f, i)
@@ -306,7 +306,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 #pragma warning restore RCS1046 // Asynchronous method name should end with 'Async'.
         }
 
-        private sealed class UserMultiMetadataInterpretor : SPMetadataInterpretor
+        private sealed class UserMultiMetadataInterpretor : InterpreterBase
         {
             public UserMultiMetadataInterpretor(SPFieldCache f, SPMetadataInterpreter i)
                 : base(f, i)
@@ -380,7 +380,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 #pragma warning restore RCS1046 // Asynchronous method name should end with 'Async'.
         }
 
-        private sealed class ApproveRejectCommentSetter : SPMetadataInterpretor
+        private sealed class ApproveRejectCommentSetter : InterpreterBase
         {
             public ApproveRejectCommentSetter(SPFieldCache f, SPMetadataInterpreter i)
                 : base(f, i)
@@ -446,7 +446,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
         #region Unsupported and Constants Types
 
-        private sealed partial class PlaceholderMetadataInterpretor : SPMetadataInterpretor
+        private sealed partial class PlaceholderMetadataInterpretor : InterpreterBase
         {
             public PlaceholderMetadataInterpretor(SPFieldCache f, SPMetadataInterpreter i)
                 : base(f, i)
@@ -459,7 +459,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
         #region Array Item Parser
 
-        private sealed class DateMetadataInterpretor : SPMetadataInterpretor
+        private sealed class DateMetadataInterpretor : InterpreterBase
         {
             public DateMetadataInterpretor(SPFieldCache f, SPMetadataInterpreter i)
                 : base(f, i)

@@ -9,7 +9,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 {
     public sealed partial class SPMetadataInterpreter
     {
-        private sealed partial class BusinessDataFieldInterpreter : FieldInterpreterBase
+        private sealed partial class BusinessDataFieldInterpreter : InterpreterBase
         {
             /// <summary>
             /// Interprets a business-data (BCS) field: resolves the raw value to an external entity

@@ -152,7 +152,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
     public sealed partial class SPMetadataInterpreter
     {
-        private abstract class InterpreterBase
+        private abstract partial class InterpreterBase
         {
             //  Interpret the value
             protected abstract Task InterpretAsync();

@@ -504,11 +504,11 @@ namespace Pelvera.DocKIT.Core.SharePoint
             public Guid TargetLookupFieldId { get; private set; }
         }
 
-        private abstract partial class FieldInterpreter
+        private abstract partial class fieldTypeKindInterpreter
         {
             protected abstract Task InterpretAsync();
 
-            protected FieldInterpreter(ISPFieldInfo field)
+            protected fieldTypeKindInterpreter(ISPFieldInfo field)
             {
                 Field = field;
                 // Result stays null until a derived InterpretAsync sets it.
