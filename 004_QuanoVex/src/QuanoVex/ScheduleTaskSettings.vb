@@ -618,7 +618,7 @@ Public Class ScheduleTaskSettings
         ' the Configure methods catch their own exceptions, so only connection and registration
         ' errors reach this Catch.
         Try
-            Dim typeTaskSchedulerType As Type = Type.GetTypeFromCLSID(New Guid("0F87369F-A4E5-4CFC-BD3E-73E6154572DD"))
+            Dim typeTaskSchedulerType As Type = GetTypeFromCLSID(New Guid("0F87369F-A4E5-4CFC-BD3E-73E6154572DD"))
             Dim taskService As TaskScheduler.ITaskService = CType(Activator.CreateInstance(typeTaskSchedulerType), TaskScheduler.TaskScheduler)
             ' Connect is called with no arguments, so it uses the local machine and the caller's
             ' credentials. Every public method creates and connects its own service, and none is
@@ -662,7 +662,7 @@ Public Class ScheduleTaskSettings
         Dim objTaskService As TaskScheduler.ITaskService
         Dim objTaskFolder As TaskScheduler.ITaskFolder
         Try
-            Dim typeTaskSchdulerType As Type = Type.GetTypeFromCLSID(New Guid("0F87369F-A4E5-4CFC-BD3E-73E6154572DD"))
+            Dim typeTaskSchdulerType As Type = GetTypeFromCLSID(New Guid("0F87369F-A4E5-4CFC-BD3E-73E6154572DD"))
             objTaskService = CType(Activator.CreateInstance(typeTaskSchdulerType), TaskScheduler.TaskScheduler)
             If objTaskService.Connected = False Then objTaskService.Connect()
             objTaskFolder = objTaskService.GetFolder("\")
@@ -686,7 +686,7 @@ Public Class ScheduleTaskSettings
         Dim objTaskService As TaskScheduler.ITaskService
         Dim objTaskFolder As TaskScheduler.ITaskFolder
         Try
-            Dim typeTaskSchdulerType As Type = Type.GetTypeFromCLSID(New Guid("0F87369F-A4E5-4CFC-BD3E-73E6154572DD"))
+            Dim typeTaskSchdulerType As Type = GetTypeFromCLSID(New Guid("0F87369F-A4E5-4CFC-BD3E-73E6154572DD"))
             objTaskService = CType(Activator.CreateInstance(typeTaskSchdulerType), TaskScheduler.TaskScheduler)
             If objTaskService.Connected = False Then objTaskService.Connect()
             objTaskFolder = objTaskService.GetFolder("\")
@@ -712,7 +712,7 @@ Public Class ScheduleTaskSettings
         Dim objTaskService As TaskScheduler.ITaskService
         Dim objTaskFolder As TaskScheduler.ITaskFolder
         Try
-            Dim typeTaskSchdulerType As Type = Type.GetTypeFromCLSID(New Guid("0F87369F-A4E5-4CFC-BD3E-73E6154572DD"))
+            Dim typeTaskSchdulerType As Type = GetTypeFromCLSID(New Guid("0F87369F-A4E5-4CFC-BD3E-73E6154572DD"))
             objTaskService = CType(Activator.CreateInstance(typeTaskSchdulerType), TaskScheduler.TaskScheduler)
             If objTaskService.Connected = False Then objTaskService.Connect()
             objTaskFolder = objTaskService.GetFolder("\")
@@ -731,7 +731,7 @@ Public Class ScheduleTaskSettings
         Dim objTaskService As TaskScheduler.ITaskService
         Dim objTaskFolder As TaskScheduler.ITaskFolder
         Try
-            Dim typeTaskSchedulerType As Type = Type.GetTypeFromCLSID(New Guid("0F87369F-A4E5-4CFC-BD3E-73E6154572DD"))
+            Dim typeTaskSchedulerType As Type = GetTypeFromCLSID(New Guid("0F87369F-A4E5-4CFC-BD3E-73E6154572DD"))
             objTaskService = CType(Activator.CreateInstance(typeTaskSchedulerType), TaskScheduler.TaskScheduler)
             If objTaskService.Connected = False Then objTaskService.Connect()
             objTaskFolder = objTaskService.GetFolder("\")

@@ -287,7 +287,7 @@ Partial Public Class ScheduleTaskSettings
 		Dim objTaskService As TaskScheduler.ITaskService
 		Dim objTaskFolder As TaskScheduler.ITaskFolder
 		Try
-			Dim typeTaskSchdulerType As Type = Type.GetTypeFromCLSID(New Guid("0F87369F-A4E5-4CFC-BD3E-73E6154572DD"))
+			Dim typeTaskSchdulerType As Type = GetTypeFromCLSID(New Guid("0F87369F-A4E5-4CFC-BD3E-73E6154572DD"))
 			objTaskService = CType(Activator.CreateInstance(typeTaskSchdulerType), TaskScheduler.TaskScheduler)
 			If objTaskService.Connected = False Then objTaskService.Connect()
 			objTaskFolder = objTaskService.GetFolder("\")
