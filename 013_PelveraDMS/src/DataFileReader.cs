@@ -7,7 +7,7 @@ using System.Data.OleDb;
 using System.Security.Cryptography;
 using Pelvera.DMS.Admin;
 using Pelvera.Windows.Application;
-using Pelvera.Windows.Application.Logging.ErrorLog;
+using static Pelvera.Windows.Application.Logging.ErrorLog;
 using Pelvera.Windows.Application.Data;
 
 namespace Pelvera.DMS

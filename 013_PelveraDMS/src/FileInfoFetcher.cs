@@ -8,9 +8,7 @@ using System.Linq;
 using System.Text;
 using System.Web;
 using Microsoft.Win32;
-using Pelvera.DMS.InspectMetadata;
-using Pelvera.Windows.Application.Data;
-using Pelvera.Windows.Application.Logging.ErrorLog;
+using static Pelvera.Windows.Application.Logging.ErrorLog;
 
 #endregion
 

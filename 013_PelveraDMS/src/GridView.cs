@@ -2,13 +2,6 @@
 
 using System;
 using System.Windows.Forms;
-using Pelvera.DMS.Admin;
-using Pelvera.DMS.InspectMetadata.Resources;
-using Pelvera.Licensing;
-using Pelvera.Windows.Application.Data;
-using Pelvera.Windows.Application.Licensing;
-using Pelvera.Windows.Application.Logging.ErrorLog;
-using Pelvera.DMS.BulkImport;
 using System.Runtime.InteropServices;
 
 #endregion

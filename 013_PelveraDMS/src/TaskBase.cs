@@ -3,11 +3,10 @@ using System.Data;
 using System.IO;
 using System.Xml;
 using System.Xml.Serialization;
-using Pelvera.Windows.Application.Logging.ErrorLog;
+using static Pelvera.Windows.Application.Logging.ErrorLog;
 using Pelvera.Windows.Application.Usage;
 using QuanoVex;
 using System.Windows.Forms;
-using CredentialManagement;
 
 namespace Pelvera.DMS
 {

@@ -4,7 +4,6 @@ using System.Data;
 using System.Xml;
 using Pelvera.Windows.Application.Logging;
 using System.Xml.Serialization;
-using Pelvera.Utilities;
 
 namespace Pelvera.DMS.Controls
 {

@@ -1,0 +1,97 @@
+namespace Pelvera.DMS
+{
+    /// <summary>
+    /// Names, file extensions and messages of the task, history and mapping files. Column and
+    /// element names are also the names written in the XML files.
+    /// </summary>
+    public static class Constants
+    {
+        public const string LogFileName = "Pelvera.DMS";
+        public const string ModuleName = "Pelvera.DMS";
+        public const string UnKnowString = "Unknown";
+        public const int INT_0 = 0;
+        public const int INT_2 = 2;
+
+        // Task definition file and its tables.
+        public const string TaskDefinition = "TaskDefinition";
+        public const string TaskDetails = "TaskDetails";
+        public const string Name = "Name";
+        public const string Type = "Type";
+        public const string SourceTaskName = "SourceTaskName";
+        public const string DefaultSourceTaskName = "";
+        public const string CreatedThroughReimportFeature = "CreatedThroughReimportFeature";
+        public const string CategoryName = "CategoryName";
+        public const string Description = "Description";
+        public const string ValidationLastRun = "ValidationLastRun";
+        public const string IsRunRequired = "IsRunRequired";
+        public const string SourceTotalSize = "SourceTotalSize";
+        public const string IsSchedule = "IsSchedule";
+        public const string ScheduleTaskDescription = "Scheduled task";
+        public const string TASKNAME_XML = "Task.xml";
+        public const string DEFINITION_FILE_EXTENSION = ".xml";
+        public const string PERMISSION_FILE_EXTENSION = ".permissions.xml";
+        public const string SCHEDULETASK_FILE_EXTENSION = ".schedule.xml";
+        public const string CSV_FILE_EXTENSION = ".csv";
+        public const string Reimport_CSV_FILE_EXTENSION = ".reimport.csv";
+        public const string RerunError_CSV_FILE_EXTENSION = ".rerunerrors.csv";
+        public const string Reimport_Activity_EXTENSION = ".reimport.activity.xml";
+        public const string Reimport_ErrorActivity_EXTENSION = ".reimport.erroractivity.xml";
+        public const string Processeditems_FILE_EXTENSION = ".processeditems.xml";
+
+        // Task history file and its table.
+        public const string HistoryDetails = "HistoryDetails";
+        public const string HISTORY_XML = "History.xml";
+        public const string HISTORY_FILE_EXTENSION = ".history.xml";
+        public const string StartDateTime = "StartDateTime";
+        public const string EndDateTime = "EndDateTime";
+        public const string Status = "Status";
+        public const string HistoryPath = "HistoryPath";
+        public const string IsMigrationType = "IsMigrationType";
+        public const string IsReimportType = "IsReimportType";
+        public const string ReimportTaskId = "ReimportTaskId";
+
+        // Mapping templates.
+        public const string MappingsFolder = "Mappings";
+        public const string MappingSettingsExtension = ".mapping.xml";
+        public const string FunctionsExtension = ".functions.xml";
+        public const string vNone = "None";
+        public const string vMetadataFilecolumn = "Metadata file column";
+        public const string vFileProperties = "File properties";
+        public const string vFunction = "Function";
+        public const string vConstantValue = "Constant value";
+
+        // Character mapping grid.
+        public const string ID = "SNo";
+        public const string FIND_VAL = "Find";
+        public const string REPLACE_VAL = "Replace";
+        public const string PLUS = "+";
+        public const string ASTERISK = "*";
+        public const string ESCAPE = "\\";
+        public const string ENTER_FIND_VAL = "Enter the characters to find.";
+        public const string VALUE_ALREADY_FOUND = "These characters are already mapped.";
+
+        // Messages.
+        public const string SCHEDULE_TASK_ERROR = "The task could not be scheduled: ";
+        public const string SaveFileError = "Saving the task file failed";
+        public const string SaveHistoryError = "Saving the task history failed";
+        public const string SerializationError = "Serialization";
+        public const string SerializeFileError = "Reading the task file failed";
+        public const string DeleteFileError = "Deleting the task file failed";
+        public const string GetCreationTimeError = "Reading the creation time failed";
+        public const string GetLastWriteTimeError = "Reading the last write time failed";
+        public const string GetTotalDataTransferrError = "Reading the data transferred failed";
+        public const string GetTotalItemsProcessedError = "Reading the items processed failed";
+        public const string GetTotalFilesProcessedError = "Reading the files processed failed";
+        public const string GetTotalFoldersProcessedError = "Reading the folders processed failed";
+        public const string GetProductTotalDataTransferrError = "Reading the product's data transferred failed";
+        public const string GetProductTotalItemsProcessedError = "Reading the product's items processed failed";
+        public const string GetProductTotalFilesProcessedError = "Reading the product's files processed failed";
+        public const string GetProductTotalFoldersProcessedError = "Reading the product's folders processed failed";
+        public const string LoggingError = "Error";
+        public const string LoggingWarning = "Warning";
+        public const string LoggingTemplateCreationFail = "Creating the mapping template failed";
+        public const string LoggingColumnMappingCreationFail = "Creating the column mapping failed";
+        public const string LoggingErrorParsingMappingSettings = "Reading the mapping settings failed";
+        public const string LoggingFailureToParseEnum = "Reading an option value failed";
+    }
+}
