@@ -5,7 +5,6 @@ using System.Xml;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.Data;
-using Pelvera.Windows.Application.Utility;
 
 namespace Pelvera.DMS
 {

@@ -8,7 +8,7 @@ using System.Linq;
 using System.Text;
 using System.Web;
 using Microsoft.Win32;
-using static Pelvera.Windows.Application.Logging.ErrorLog;
+using ErrorLogWriter = Pelvera.Windows.Application.Logging.ErrorLog;
 
 #endregion
 

@@ -28,11 +28,22 @@ namespace Pelvera.DMS.Controls
         [XmlIgnore]
         public string MappingSettingsFile
         {
-            get
-            {
-                Directory.CreateDirectory(GetMappingSettingsFolder(TemplateName, IsO365Template));
-                return GetMappingSettingsFile(TemplateName, IsO365Template);
-            }
+            get { return InFolder(GetMappingSettingsFile(TemplateName, IsO365Template)); }
+        }
+
+        [XmlIgnore]
+        public string UsersMappingSettingsFile => InFolder(GetUsersMappingSettingsFile(TemplateName, IsO365Template));
+
+        [XmlIgnore]
+        public string DomainMappingSettingsFile => InFolder(GetDomainMappingSettingsFile(TemplateName, IsO365Template));
+
+        [XmlIgnore]
+        public string PermissionsMappingSettingsFile => InFolder(GetPermissionsMappingSettingsFile(TemplateName, IsO365Template));
+
+        static string InFolder(string file)
+        {
+            Directory.CreateDirectory(Path.GetDirectoryName(file));
+            return file;
         }
 
         public static string GetMappingSettingsFolder(string templateName, bool isO365Template)
