@@ -1,0 +1,40 @@
+using System.Linq;
+using Xunit;
+
+namespace Pelvera.DMS.Tests
+{
+    public class CharacterMappingTests : DataFolderTest
+    {
+        // J013-3: a naming rule profile is saved in the configuration folder and loads back.
+        [Fact]
+        public void SavedProfileLoadsBack()
+        {
+            var mapping = new CharacterMapping(false);
+            mapping.Add("Safe names");
+            mapping.Add("Safe names", "#", "_");
+            mapping.Add("Safe names", "%", "pct");
+            mapping.Save(false);
+
+            var read = new CharacterMapping(false);
+            Assert.Contains("Safe names", read.Profiles());
+            var rows = read.Mappings("Safe names");
+            Assert.Equal(new[] { "#", "%" }, rows.Select(r => (string)r["Chars"]).OrderBy(c => c));
+            Assert.Equal("pct", rows.Single(r => (string)r["Chars"] == "%")["Replace"]);
+            Assert.False(new CharacterMapping(true).Exists("Safe names"));
+        }
+
+        // A deleted profile is gone after the next save.
+        [Fact]
+        public void DeletedProfileIsNotSaved()
+        {
+            var mapping = new CharacterMapping(false);
+            mapping.Add("Old");
+            mapping.Add("Old", "&", "and");
+            mapping.Save(false);
+            Assert.True(mapping.Delete("Old"));
+            mapping.Save(false);
+
+            Assert.False(new CharacterMapping(false).Exists("Old"));
+        }
+    }
+}
