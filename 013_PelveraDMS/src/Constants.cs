@@ -54,7 +54,7 @@ namespace Pelvera.DMS
         public const string MappingsFolder = "Mappings";
         public const string MappingSettingsExtension = ".mapping.xml";
         public const string FunctionsExtension = ".functions.xml";
-        public const string vNone = "None";
+        public const string vNone = "(None)";
         public const string vMetadataFilecolumn = "Metadata file column";
         public const string vFileProperties = "File properties";
         public const string vFunction = "Function";
