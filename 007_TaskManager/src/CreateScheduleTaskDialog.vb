@@ -1,4 +1,4 @@
-Imports Pelvera.Dockit.UIManagement.Dialogs
+Imports TaskManager.Dialogs
 Imports Pelvera.Windows.Application
 Imports System.IO
 Imports System.Xml.Serialization
@@ -212,7 +212,7 @@ Public Class CreateScheduleTaskDialog
                         ' A disabled schedule is shown as Once, and this writes that type back
                         ' into the loaded trigger.
                         If _scheduleSettings.EnableSchedule = False Then
-                            scheduleTaskTrigger.ScheduleRunType = ScheduleTaskRunType.ScheduleTaskRunTypeOnce
+                            scheduleTaskTrigger.ScheduleRunType = ScheduleTaskRunType.RunOnce
                         End If
 
                         txtRunAs.Text = _scheduleSettings.UserName
@@ -223,7 +223,7 @@ Public Class CreateScheduleTaskDialog
                         ' index, and later ones use one less, since one Monthly entry covers both
                         ' monthly kinds. The enum order and the designer's item order must stay in
                         ' step.
-                        If (scheduleTaskTrigger.ScheduleRunType > ScheduleTaskRunType.ScheduleTaskRunTypeMonthlyByDate) Then
+                        If (scheduleTaskTrigger.ScheduleRunType > ScheduleTaskRunType.RunMonthly) Then
                             ' Setting SelectedIndex raises SelectedIndexChanged, which shows the
                             ' matching group and redraws the description.
                             cmbScheduledTask.SelectedIndex = CInt(scheduleTaskTrigger.ScheduleRunType) - 1
@@ -237,10 +237,10 @@ Public Class CreateScheduleTaskDialog
                         dtpStartTime.Value = CDate(StartTime)
 
                         Select Case scheduleTaskTrigger.ScheduleRunType
-                            Case ScheduleTaskRunType.ScheduleTaskRunTypeDaily
+                            Case ScheduleTaskRunType.RunDaily
                                 nudDay.Value = CDec(scheduleTaskTrigger.DaysInterval)
 
-                            Case ScheduleTaskRunType.ScheduleTaskRunTypeWeekly
+                            Case ScheduleTaskRunType.RunWeekly
                                 'Set intervals
                                 nudWeek.Value = CDec(scheduleTaskTrigger.WeeksInterval)
                                 'Set Weekdays
@@ -257,12 +257,12 @@ Public Class CreateScheduleTaskDialog
                                 chkSat.Checked = selectedWeekdays.IndexOf(chkSat.Text.ToUpper()) > -1
                                 chkSun.Checked = selectedWeekdays.IndexOf(chkSun.Text.ToUpper()) > -1
 
-                            Case ScheduleTaskRunType.ScheduleTaskRunTypeMonthlyByDate
+                            Case ScheduleTaskRunType.RunMonthly
                                 optDay.Checked = True
                                 InvalidateScheduleTaskMonthly()
                                 nudMonthDay.Value = CDec(scheduleTaskTrigger.DaysOfMonth)
 
-                            Case ScheduleTaskRunType.ScheduleTaskRunTypeMonthlyByDay
+                            Case ScheduleTaskRunType.RunMonthlyDayOfWeek
                                 optWeekPart.Checked = True
                                 InvalidateScheduleTaskMonthly()
 
@@ -271,10 +271,10 @@ Public Class CreateScheduleTaskDialog
                                 cmbWeekPart.SelectedValue = weekPart
                                 cmbDayOfWeek.SelectedValue = weekDay
 
-                            Case ScheduleTaskRunType.ScheduleTaskRunTypeOnce
+                            Case ScheduleTaskRunType.RunOnce
                                 dtpOnce.Value = CDate(StartTime)
 
-                            Case ScheduleTaskRunType.ScheduleTaskRunTypeIndefinite
+                            Case ScheduleTaskRunType.RunOnIdle
                                 ' nudIdle accepts 0 to 999. A stored value outside that range
                                 ' throws and is logged by the Catch below.
                                 nudIdle.Value = CDec(_scheduleSettings.IdleInterval)
@@ -596,11 +596,11 @@ Public Class CreateScheduleTaskDialog
         Select Case cmbScheduledTask.Text
 
             Case DialogResources.ScheduleTaskRunTypeDaily
-                scheduleTaskTrigger.ScheduleRunType = ScheduleTaskRunType.ScheduleTaskRunTypeDaily
+                scheduleTaskTrigger.ScheduleRunType = ScheduleTaskRunType.RunDaily
                 scheduleTaskTrigger.DaysInterval = CInt(Val(nudDay.Value))
 
             Case DialogResources.ScheduleTaskRunTypeWeekly
-                scheduleTaskTrigger.ScheduleRunType = ScheduleTaskRunType.ScheduleTaskRunTypeWeekly
+                scheduleTaskTrigger.ScheduleRunType = ScheduleTaskRunType.RunWeekly
 
                 scheduleTaskTrigger.WeeksInterval = Convert.ToInt32(nudWeek.Value)
 
@@ -621,26 +621,26 @@ Public Class CreateScheduleTaskDialog
 
             Case DialogResources.ScheduleTaskRunTypeMonthly
                 If optDay.Checked Then
-                    scheduleTaskTrigger.ScheduleRunType = ScheduleTaskRunType.ScheduleTaskRunTypeMonthlyByDate
+                    scheduleTaskTrigger.ScheduleRunType = ScheduleTaskRunType.RunMonthly
                     scheduleTaskTrigger.DaysOfMonth = CStr(Val(nudMonthDay.Value))
                 Else
-                    scheduleTaskTrigger.ScheduleRunType = ScheduleTaskRunType.ScheduleTaskRunTypeMonthlyByDay
+                    scheduleTaskTrigger.ScheduleRunType = ScheduleTaskRunType.RunMonthlyDayOfWeek
                     scheduleTaskTrigger.SelectedWeekParts = cmbWeekPart.Text
                     scheduleTaskTrigger.SelectedWeekDays = cmbDayOfWeek.Text
                 End If
 
             Case DialogResources.ScheduleTaskRunTypeOnce
-                scheduleTaskTrigger.ScheduleRunType = ScheduleTaskRunType.ScheduleTaskRunTypeOnce
+                scheduleTaskTrigger.ScheduleRunType = ScheduleTaskRunType.RunOnce
                 scheduleTaskTrigger.StartDateTime = dtpOnce.Value
 
             Case DialogResources.ScheduleTaskRunTypeIdle
-                scheduleTaskTrigger.ScheduleRunType = ScheduleTaskRunType.ScheduleTaskRunTypeIdle
+                scheduleTaskTrigger.ScheduleRunType = ScheduleTaskRunType.RunAtStartup
 
             Case DialogResources.ScheduleTaskRunTypeLogon
-                scheduleTaskTrigger.ScheduleRunType = ScheduleTaskRunType.ScheduleTaskRunTypeLogon
+                scheduleTaskTrigger.ScheduleRunType = ScheduleTaskRunType.RunAtLogon
 
             Case DialogResources.ScheduleTaskRunTypeIdleTime
-                scheduleTaskTrigger.ScheduleRunType = ScheduleTaskRunType.ScheduleTaskRunTypeIndefinite
+                scheduleTaskTrigger.ScheduleRunType = ScheduleTaskRunType.RunOnIdle
                 ' Stored as text, and InitializeScheduleSettings converts it back with CDec.
                 _scheduleSettings.IdleInterval = CStr(nudIdle.Value)
 

@@ -45,7 +45,7 @@ Public Class CharacterMappingDialog
     Private Sub DeleteProfile_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeleteProfile_Button.Click
         ' The usage check runs before the confirmation, so a profile still in use is never
         ' deleted.
-        If New Pelvera.Dockit.UIManagement.TaskManager().IsNamingRuleBeginUsed(ProfilesListBox.SelectedItem) Then
+        If New Global.TaskManager.TaskManager().IsNamingRuleBeginUsed(ProfilesListBox.SelectedItem) Then
             MessageBox.Show(("Naming rule - """ & ProfilesListBox.SelectedItem & """ is used by one or more repositories and exports." & vbCrLf & "Please remove it's usage and try again."), "Delete Naming Rule", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         ElseIf MsgBox("Are you sure that you want to delete the profile - """ & ProfilesListBox.SelectedItem & """?", MsgBoxStyle.YesNo + MsgBoxStyle.Information, "Delete Naming Rule") = MsgBoxResult.Yes Then
             ' Keep the index before removal so the neighbouring item can be selected afterwards.

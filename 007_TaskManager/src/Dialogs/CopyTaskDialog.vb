@@ -119,7 +119,7 @@ Public Class CopyTaskDialog
                     Dim ITaskManager As Pelvera.XPlica.ITaskManager = New Pelvera.XPlica.UIManagement.TaskManager
                     ITaskManager.CopyTask(Me.SourceName, Me.DestinationName, Me.UserName, Me.Password)
                 Else
-                    Dim ITaskManager As Pelvera.DMS.ITaskManager = New Pelvera.Dockit.UIManagement.TaskManager
+                    Dim ITaskManager As Pelvera.DMS.ITaskManager = New Global.TaskManager.TaskManager
                     ITaskManager.CopyTask(Me.SourceName, Me.DestinationName, Me.UserName, Me.Password)
                 End If
 
