@@ -7,6 +7,48 @@ Namespace My
         Friend Shared Function ani() As String
             Return String.Empty
         End Function
+        Friend Shared Function aom() As String
+            Return String.Empty
+        End Function
+        Friend Shared Function aon() As String
+            Return String.Empty
+        End Function
+        Friend Shared Function aou() As String
+            Return String.Empty
+        End Function
+        Friend Shared Function apq() As String
+            Return String.Empty
+        End Function
+        Friend Shared Function apr() As String
+            Return String.Empty
+        End Function
+        Friend Shared Function aps() As String
+            Return String.Empty
+        End Function
+        Friend Shared Function apt() As String
+            Return String.Empty
+        End Function
+        Friend Shared Function apu() As String
+            Return String.Empty
+        End Function
+        Friend Shared Function apv() As String
+            Return String.Empty
+        End Function
+        Friend Shared Function apw() As String
+            Return String.Empty
+        End Function
+        Friend Shared Function apx() As String
+            Return String.Empty
+        End Function
+        Friend Shared Function apy() As String
+            Return String.Empty
+        End Function
+        Friend Shared Function apz() As String
+            Return String.Empty
+        End Function
+        Friend Shared Function aqa() As String
+            Return String.Empty
+        End Function
         Friend Shared Function aur() As String
             Return String.Empty
         End Function
@@ -112,7 +154,13 @@ Namespace My
         Friend Shared Function bmb() As String
             Return String.Empty
         End Function
+        Friend Shared Function bqv() As String
+            Return String.Empty
+        End Function
         Friend Shared Function qc() As String
+            Return String.Empty
+        End Function
+        Friend Shared Function vi() As String
             Return String.Empty
         End Function
         Friend Shared Function xp() As String
@@ -125,6 +173,9 @@ Namespace My
             Return String.Empty
         End Function
         Friend Shared Function zh() As String
+            Return String.Empty
+        End Function
+        Friend Shared Function zr() As String
             Return String.Empty
         End Function
     End Class
