@@ -689,10 +689,8 @@ Public Class CreateScheduleTaskDialog
                 ' Checked after validation because the password dialog inside ValidateSchedule may
                 ' have just supplied the password.
                 If Not String.IsNullOrWhiteSpace(_scheduleSettings.Password) Then
-                    SaveScheduleSettings()
-                    ' Runs after SaveScheduleSettings, so the runner arguments built there use the
-                    ' name the settings already held.
                     _scheduleSettings.ScheduleTaskName = Me._taskName
+                    SaveScheduleSettings()
 
                     Dim erroMessage As Object = String.Empty
                     If _scheduleSettings.EnableSchedule Then

@@ -1,0 +1,33 @@
+Imports Pelvera.Windows.Application.Logging
+
+' The data folder and the scheduler's folder are shared by the whole program, so the tests run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Points the program's data folder and the task scheduler's folder at fresh folders; dialogs
+''' run under Xvfb.
+''' </summary>
+Public MustInherit Class DialogTest
+    Implements IDisposable
+
+    Protected ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "tm-" & Guid.NewGuid().ToString("N"))
+
+    Protected Sub New()
+        Pelvera.XPlica.ConfigurationManager.ProductConfig.CommonUserDataPath = Path.Combine(Folder, "data")
+        Environment.SetEnvironmentVariable("TASK_SCHEDULER_FOLDER", Path.Combine(Folder, "scheduler"))
+        ErrorLog.CreateErrorLogWriter().ErrorLogPath = Folder
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Directory.Exists(Folder) Then Directory.Delete(Folder, True)
+    End Sub
+
+    ''' <summary>Runs a dialog's own event handler, as its button would.</summary>
+    Protected Shared Sub Click(dialog As Form, handler As String)
+        dialog.GetType().GetMethod(handler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(dialog, {dialog, EventArgs.Empty})
+    End Sub
+
+    Protected Shared Function Field(Of T)(dialog As Form, name As String) As T
+        Return CType(dialog.GetType().GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(dialog), T)
+    End Function
+End Class
