@@ -140,7 +140,7 @@ Public Class TaskManager
                 For Each taskDirectory As String In Directory.GetDirectories(Pelvera.DMS.TaskManager.TasksFolderPath)
                     ' The task name is the last path segment; for example "...\Tasks\Weekly" gives
                     ' "Weekly".
-                    taskName = taskDirectory.Substring(taskDirectory.LastIndexOf("\") + 1)
+                    taskName = Path.GetFileName(taskDirectory)
                     result = False
                     Try
                         'Creatinf instance of corresponding task type
@@ -198,7 +198,7 @@ Public Class TaskManager
         Try
             If Directory.Exists(Pelvera.DMS.TaskManager.TasksFolderPath) Then
                 For Each taskDirectory As String In Directory.GetDirectories(Pelvera.DMS.TaskManager.TasksFolderPath)
-                    taskName = taskDirectory.Substring(taskDirectory.LastIndexOf("\") + 1)
+                    taskName = Path.GetFileName(taskDirectory)
                     ' Reset for each task so the type of the previous task is not passed into the
                     ' next load.
                     taskType = String.Empty
@@ -276,7 +276,7 @@ Public Class TaskManager
         Try
             If Directory.Exists(Pelvera.DMS.TaskManager.TasksFolderPath) Then
                 For Each taskDirectory As String In Directory.GetDirectories(Pelvera.DMS.TaskManager.TasksFolderPath)
-                    taskName = taskDirectory.Substring(taskDirectory.LastIndexOf("\") + 1)
+                    taskName = Path.GetFileName(taskDirectory)
                     ' Reset for each task so the type of the previous task is not passed into the
                     ' next load.
                     taskType = String.Empty
@@ -377,7 +377,7 @@ Public Class TaskManager
         Try
             If Directory.Exists(Pelvera.DMS.TaskManager.TasksFolderPath) Then
                 For Each taskDirectory As String In Directory.GetDirectories(Pelvera.DMS.TaskManager.TasksFolderPath)
-                    taskName = taskDirectory.Substring(taskDirectory.LastIndexOf("\") + 1)
+                    taskName = Path.GetFileName(taskDirectory)
                     Try
                         taskBaseEtc = New Pelvera.Dockit.Importing.Model.TaskSettings(taskName, taskType)
                         taskType = taskBaseEtc.TaskType

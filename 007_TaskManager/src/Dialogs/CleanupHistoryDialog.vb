@@ -183,15 +183,15 @@ Public Class CleanupHistoryDialog
 
             'check that where tasks folder exists
             If Directory.Exists(Pelvera.DMS.TaskManager.TasksFolderPath) Then
-                ' GetDirectories returns full paths, so the task name is the text after the last
-                ' backslash; for example "...\Tasks\Backup" gives "Backup".
+                ' GetDirectories returns full paths; the task name is the last part, for example
+                ' "...\Tasks\Backup" gives "Backup".
                 Dim taskFoldersCollection As String() = Directory.GetDirectories(Pelvera.DMS.TaskManager.TasksFolderPath)
                 'iterate through every task history folder under tasks
                 'folder and delete folder based on cleanup option
                 For Each TaskFolder In taskFoldersCollection
                     Try
                         'Get the task name based on Folder name 
-                        taskName = TaskFolder.Substring(TaskFolder.LastIndexOf("\"c) + 1)
+                        taskName = Path.GetFileName(TaskFolder)
                         ' Progress restarts at 0 for each task folder.
                         OnProcessStatusUpdate(AppMessage.PERFORMING_CLEANUP_OF_TASK_HISTORY_FOR & taskName & "... ", 0)
 
