@@ -9,6 +9,7 @@ using System.Text;
 using System.Web;
 using Microsoft.Win32;
 using ErrorLogWriter = Pelvera.Windows.Application.Logging.ErrorLog;
+using Pelvera.DocKIT.Core.Utilities;
 
 #endregion
 
@@ -90,7 +91,7 @@ namespace Pelvera.DMS
         #region General Functions
         public static List<string> GetSheetNames(string FilePath)
         {
-            return OpenXmlManager.Getsheets(FilePath);
+            return OpenXmlManager.GetSheets(FilePath);
         }
 
         /// <summary>

@@ -1,3 +1,5 @@
+using Pelvera.DocKIT.Core;
+
 namespace Pelvera.DMS.Controls {
     /// <summary>
     /// Reads and writes the XML type named MappingSettings in this namespace. MappingColumns is

@@ -4,6 +4,7 @@ using System.Data;
 using System.Xml;
 using Pelvera.Windows.Application.Logging;
 using System.Xml.Serialization;
+using Pelvera.DocKIT.Core;
 
 namespace Pelvera.DMS.Controls
 {

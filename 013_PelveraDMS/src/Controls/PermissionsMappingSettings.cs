@@ -6,6 +6,7 @@ using System.Xml.Serialization;
 using System.IO;
 using System.Xml;
 using Pelvera.Windows.Application.Logging;
+using Pelvera.DocKIT.Core;
 
 namespace Pelvera.DMS.Controls
 {
