@@ -24,8 +24,29 @@ namespace Pelvera.DMS
         void OpenActivityLogFolder();
     }
 
+    /// <summary>A task as the activity viewer names it.</summary>
+    public interface ITask
+    {
+        string TaskName { get; }
+        string TaskType { get; }
+        bool IsManagementTaskType { get; }
+    }
+
+    /// <summary>One run of a task in its history.</summary>
+    public interface ITaskHistory
+    {
+        string StartTime { get; }
+        string EndTime { get; }
+        string ElapsedTime { get; }
+        string Remarks { get; }
+        string DomainUserName { get; }
+        string ActivityLogPath { get; }
+        bool Unread { get; set; }
+        bool Unlock { get; set; }
+    }
+
     /// <summary>Moves the activity viewer from one task run to the next.</summary>
-    public interface ITaskActivityController
+    public interface ITaskActivityController : ITask
     {
         bool CanMoveNext();
         bool CanMovePrevious();
