@@ -1,0 +1,153 @@
+Option Strict On
+Option Explicit On
+
+Namespace My
+
+    ' The application settings of this library: the default addresses of the SharePoint web
+    ' services. Each proxy is pointed at the site it talks to before it is called.
+    <Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute(),  _
+     Global.System.CodeDom.Compiler.GeneratedCodeAttribute("Microsoft.VisualStudio.Editors.SettingsDesigner.SettingsSingleFileGenerator", "11.0.0.0"),  _
+     Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
+    Partial Friend NotInheritable Class MySettings
+        Inherits Global.System.Configuration.ApplicationSettingsBase
+
+        Private Shared defaultInstance As MySettings = CType(Global.System.Configuration.ApplicationSettingsBase.Synchronized(New MySettings()), MySettings)
+
+        Public Shared ReadOnly Property [Default]() As MySettings
+            Get
+                Return defaultInstance
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.WebServiceUrl),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://localhost/_vti_bin/Forms.asmx")>  _
+        Public ReadOnly Property Pelvera_Dockit_Utilities_FormsManagement_Forms() As String
+            Get
+                Return CType(Me("Pelvera_Dockit_Utilities_FormsManagement_Forms"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.WebServiceUrl),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://localhost/_vti_bin/Lists.asmx")>  _
+        Public ReadOnly Property Pelvera_Dockit_Utilities_ListManagement_Lists() As String
+            Get
+                Return CType(Me("Pelvera_Dockit_Utilities_ListManagement_Lists"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.WebServiceUrl),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://localhost/_vti_bin/People.asmx")>  _
+        Public ReadOnly Property Pelvera_Dockit_Utilities_PeopleManagement_People() As String
+            Get
+                Return CType(Me("Pelvera_Dockit_Utilities_PeopleManagement_People"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.WebServiceUrl),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://localhost/_vti_bin/Permissions.asmx")>  _
+        Public ReadOnly Property Pelvera_Dockit_Utilities_PermissionManagement_Permissions() As String
+            Get
+                Return CType(Me("Pelvera_Dockit_Utilities_PermissionManagement_Permissions"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.WebServiceUrl),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://localhost/_vti_bin/SiteData.asmx")>  _
+        Public ReadOnly Property Pelvera_Dockit_Utilities_SiteDataManagement_SiteData() As String
+            Get
+                Return CType(Me("Pelvera_Dockit_Utilities_SiteDataManagement_SiteData"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.WebServiceUrl),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://localhost/_vti_bin/Sites.asmx")>  _
+        Public ReadOnly Property Pelvera_Dockit_Utilities_SiteManagement_Sites() As String
+            Get
+                Return CType(Me("Pelvera_Dockit_Utilities_SiteManagement_Sites"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.WebServiceUrl),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://localhost/_vti_bin/TaxonomyClientService.asmx")>  _
+        Public ReadOnly Property Pelvera_Dockit_Utilities_TaxonomyManagement_Taxonomy_x0020_web_x0020_service() As String
+            Get
+                Return CType(Me("Pelvera_Dockit_Utilities_TaxonomyManagement_Taxonomy_x0020_web_x0020_service"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.WebServiceUrl),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://localhost/_vti_bin/Versions.asmx")>  _
+        Public ReadOnly Property Pelvera_Dockit_Utilities_VersionManagement_Versions() As String
+            Get
+                Return CType(Me("Pelvera_Dockit_Utilities_VersionManagement_Versions"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.WebServiceUrl),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://localhost/_vti_bin/Webs.asmx")>  _
+        Public ReadOnly Property Pelvera_Dockit_Utilities_WebManagement_Webs() As String
+            Get
+                Return CType(Me("Pelvera_Dockit_Utilities_WebManagement_Webs"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.WebServiceUrl),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://localhost/_vti_bin/XPlicaListManagement.asmx")>  _
+        Public ReadOnly Property Pelvera_Dockit_Utilities_XPlicaListManagement12_SPMetadataUpdaterService() As String
+            Get
+                Return CType(Me("Pelvera_Dockit_Utilities_XPlicaListManagement12_SPMetadataUpdaterService"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.WebServiceUrl),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://localhost/_vti_bin/Views.asmx")>  _
+        Public ReadOnly Property Pelvera_Dockit_Utilities_ViewManagement_Views() As String
+            Get
+                Return CType(Me("Pelvera_Dockit_Utilities_ViewManagement_Views"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.WebServiceUrl),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://localhost/_vti_bin/UserGroup.asmx")>  _
+        Public ReadOnly Property Pelvera_Dockit_Utilities_UserGroupManagement_UserGroup() As String
+            Get
+                Return CType(Me("Pelvera_Dockit_Utilities_UserGroupManagement_UserGroup"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.WebServiceUrl),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://localhost/_vti_bin/WebPartPages.asmx")>  _
+        Public ReadOnly Property Pelvera_Dockit_Utilities_WebPartsManagement_WebPartPagesWebService() As String
+            Get
+                Return CType(Me("Pelvera_Dockit_Utilities_WebPartsManagement_WebPartPagesWebService"), String)
+            End Get
+        End Property
+
+    End Class
+
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute(),  _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+     Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute()>  _
+    Friend Module MySettingsProperty
+
+        <Global.System.ComponentModel.Design.HelpKeywordAttribute("My.Settings")>  _
+        Friend ReadOnly Property Settings() As Global.My.MySettings
+            Get
+                Return Global.My.MySettings.Default
+            End Get
+        End Property
+    End Module
+End Namespace
