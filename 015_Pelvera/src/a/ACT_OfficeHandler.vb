@@ -11,7 +11,7 @@ Namespace a
     ''' so a value missing from the new file keeps the value from the previous file.
     ''' </summary>
     Friend Class ac
-        Implements aa
+        Implements IFSDocument
 
         Private _summaryProperties As OpenXmlSummaryProperties = New OpenXmlSummaryProperties()
         Private _advancedProperties As OpenXmlAdvancedProperties = New OpenXmlAdvancedProperties()
@@ -24,7 +24,7 @@ Namespace a
         ''' Only drops the reader. The property objects keep what was read, and nothing is written
         ''' back to the file, whatever SaveBeforeClose says.
         ''' </summary>
-        Public Sub Close(ByVal SaveBeforeClose As Boolean) Implements aa.Close
+        Public Sub Close(ByVal SaveBeforeClose As Boolean) Implements IFSDocument.Close
             _propertyReader = Nothing
         End Sub
 
@@ -33,7 +33,7 @@ Namespace a
         ''' its value, so this reflects only what ReadProperties found. It is never reset to False
         ''' between opens.
         ''' </summary>
-        Public Property IsOleFile As String Implements aa.IsOleFile
+        Public Property IsOleFile As String Implements IFSDocument.IsOleFile
             Get
                 Return _isOleFile
             End Get
@@ -41,7 +41,7 @@ Namespace a
             End Set
         End Property
 
-        Public Sub Open(ByVal sFileName As String, ByVal _ReadOnly As Boolean) Implements aa.Open
+        Public Sub Open(ByVal sFileName As String, ByVal _ReadOnly As Boolean) Implements IFSDocument.Open
             ' This must be set before the reader is created, because OpenXmlPropertyReader copies
             ' the name from this field at that moment.
             _fileName = sFileName
@@ -57,7 +57,7 @@ Namespace a
             End Try
         End Sub
 
-        Public Property AdvancedProperties As IFSAdvancedProperties Implements aa.AdvancedProperties
+        Public Property AdvancedProperties As IFSAdvancedProperties Implements IFSDocument.AdvancedProperties
             Get
                 Return _advancedProperties
             End Get
@@ -65,7 +65,7 @@ Namespace a
             End Set
         End Property
 
-        Public Property CustomProperties As IFSCustomProperties Implements aa.CustomProperties
+        Public Property CustomProperties As IFSCustomProperties Implements IFSDocument.CustomProperties
             Get
                 Return _customProperties
             End Get
@@ -73,7 +73,7 @@ Namespace a
             End Set
         End Property
 
-        Public Property SummaryProperties As IFSSummaryProperties Implements aa.SummaryProperties
+        Public Property SummaryProperties As IFSSummaryProperties Implements IFSDocument.SummaryProperties
             Get
                 Return _summaryProperties
             End Get

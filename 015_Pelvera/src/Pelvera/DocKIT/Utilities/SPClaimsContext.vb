@@ -54,7 +54,7 @@ Namespace Pelvera.DocKIT.Utilities
         Private _isLoggedIn As Boolean = False
         Private _refreshTimer As System.Timers.Timer
         Private _isOnline As Boolean = False
-        Private _authenticationMode As RequestManagement.AuthenticationMode = RequestManagement.AuthenticationMode.None
+        Private _authenticationMode As SPAuthenticationMode = SPAuthenticationMode.None
         Private _rpcHeaderEnabled As Boolean = False
         Private _hasWebService As Boolean
         Private ReadOnly _handler As HttpClientHandler

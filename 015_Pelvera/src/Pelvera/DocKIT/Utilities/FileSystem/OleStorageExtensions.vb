@@ -73,7 +73,7 @@ Friend Interface IPropertyStorage
     Function [Enum](<Out(), MarshalAs(UnmanagedType.Interface)> ByRef ppenum As IEnumStatPropertyStorage) As Integer
 
     <PreserveSig()>
-    Function SetTimes(<[In]()> pctime As FILETIME, <[In]()> patime As FILETIME, <[In]()> pmtime As FILETIME) As Integer
+    Function SetTimes(<[In]()> pctime As ComTypes.FILETIME, <[In]()> patime As ComTypes.FILETIME, <[In]()> pmtime As ComTypes.FILETIME) As Integer
 
     <PreserveSig()>
     Function SetClass(<[In]()> clsid As Guid) As Integer

@@ -16,9 +16,9 @@ Public Class FSFile
 
     Private pProperties As IDictionary(Of String, Object)
 
-    Private oMetaDataExtractor As a.x = New a.x
+    Private oMetaDataExtractor As CFileProperties = New CFileProperties
     Private sFilePath As String = String.Empty
-    Private oCustomPropertiesReader As a.s = New a.s
+    Private oCustomPropertiesReader As a.UserDefinedProperties = New a.UserDefinedProperties
 
 #End Region
 
