@@ -475,7 +475,7 @@ Namespace Pelvera.DocKIT.Utilities
                 ' For 2007 and earlier the template is scraped from a page. If the first address
                 ' fails, the fallback response is read without a status check. An error body then
                 ' simply fails the regex, leaving webTemplateFound False.
-                If Context.VersionFamily <= VersionFamily.SharePoint2007 Then
+                If Context.VersionFamily <= SPVersionFamily.SharePoint2007 Then
                     'REST Call for retrieving template name
                     Try
                         ' The URL format is filled with this web's full URL.
@@ -503,7 +503,7 @@ Namespace Pelvera.DocKIT.Utilities
                     ' Reached whenever the scrape gave nothing. Versions above 2010 use CSOM.
                     ' Everything else goes to the web resolver, including 2007 when scraping
                     ' failed.
-                    If Context.VersionFamily > VersionFamily.SharePoint2010 Then
+                    If Context.VersionFamily > SPVersionFamily.SharePoint2010 Then
                         Try
                             ' Using disposes the client context even when ExecuteQuery throws.
                             Using clientContext As ClientContext = Context.CreateClientContextAsync(Url)
