@@ -136,6 +136,15 @@ Namespace My
             End Get
         End Property
 
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.WebServiceUrl),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://localhost/_vti_bin/Authentication.asmx")>  _
+        Public ReadOnly Property Pelvera_Dockit_Utilities_AuthenticationManagement_Authentication() As String
+            Get
+                Return CType(Me("Pelvera_Dockit_Utilities_AuthenticationManagement_Authentication"), String)
+            End Get
+        End Property
+
     End Class
 
     <Global.Microsoft.VisualBasic.HideModuleNameAttribute(),  _

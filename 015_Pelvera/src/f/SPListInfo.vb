@@ -159,24 +159,24 @@ Namespace f
             End Sub
 
             Public Function GetItemByIdAsync(ByVal itemId As String) As Task(Of SPListItemInfo) Implements ISPListInfo.GetItemByIdAsync
-                Dim sPLisManagerAsync As c.an = New c.an(Me.Context)
-                Return sPLisManagerAsync.abn(Me, itemId)
+                Dim sPLisManagerAsync As c.SoapListService = New c.SoapListService(Me.Context)
+                Return sPLisManagerAsync.GetListItem(Me, itemId)
             End Function
 
             Public Function GetItemByUrlAsync(ByVal itemUrl As String) As Task(Of SPListItemInfo) Implements ISPListInfo.GetItemByUrlAsync
-                Dim sPLisManagerAsync As c.an = New c.an(Me.Context)
-                Return sPLisManagerAsync.abo(Me, itemUrl)
+                Dim sPLisManagerAsync As c.SoapListService = New c.SoapListService(Me.Context)
+                Return sPLisManagerAsync.GetListItemByUniqueValue(Me, itemUrl)
             End Function
 
             Public Function GetListWorkflowsUsingAgentAsync() As Task(Of WorkflowDetailEncloser) Implements ISPListInfo.GetListWorkflowsUsingAgentAsync
-                Dim sPWebManagerAsync As c.al = New c.al(Me.Context)
-                Return sPWebManagerAsync.abc(Me)
+                Dim sPWebManagerAsync As c.XPlicaServiceHandler = New c.XPlicaServiceHandler(Me.Context)
+                Return sPWebManagerAsync.GetListWorkflows(Me)
             End Function
 
 
             Public Function GetItemPropertiesAsync(ByVal itemId As String, ByVal fields As IEnumerable(Of ISPFieldInfo)) As Task(Of Dictionary(Of String, String)) Implements ISPListInfo.GetItemPropertiesAsync
-                Dim sPLisManagerAsync As c.an = New c.an(Me.Context)
-                Return sPLisManagerAsync.abp(Me, fields, itemId)
+                Dim sPLisManagerAsync As c.SoapListService = New c.SoapListService(Me.Context)
+                Return sPLisManagerAsync.GetListItemFieldValues(Me, fields, itemId)
             End Function
 
             Public Function GetListViewWebParts(ByVal url As String) As XmlNode Implements ISPListInfo.GetListViewWebParts
@@ -199,8 +199,8 @@ Namespace f
                 Return webPartProperties
             End Function
             Public Function GetVersionPropertiesAsync(ByVal itemId As String, ByVal fieldName As Tuple(Of String, String), ByVal fieldType As String) As Task(Of List(Of SPVersionProperty)) Implements ISPListInfo.GetVersionPropertiesAsync
-                Dim sPLisManagerAsync As c.an = New c.an(Me.Context)
-                Return sPLisManagerAsync.abs(Me, itemId, fieldName, fieldType)
+                Dim sPLisManagerAsync As c.SoapListService = New c.SoapListService(Me.Context)
+                Return sPLisManagerAsync.GetVersionPropertyHistory(Me, itemId, fieldName, fieldType)
             End Function
             Public Function GetPropertiesFromFieldsAsync(ByVal listNode As XmlElement) As Boolean
 
@@ -443,8 +443,8 @@ Namespace f
             End Function
 
             Public Function GetAlerts(ByVal ItemId As String, ByVal cancelToken As System.Threading.CancellationToken) As XPlicaListManagement12.AlertDetail() Implements ISPListInfo.GetAlerts
-                Dim SpListManagertAsync As c.an = New c.an(Me.Context)
-                Return SpListManagertAsync.abj(Me.ParentWeb)
+                Dim SpListManagertAsync As c.SoapListService = New c.SoapListService(Me.Context)
+                Return SpListManagertAsync.GetAlerts(Me.ParentWeb)
             End Function
 
             Public Sub EnableRating(ByVal id As Guid, ByVal ratingOption As String)
@@ -872,22 +872,22 @@ Namespace f
             End Property
 
             Public Async Function EnumerateItemsAsync(ByVal folderRelativeUrl As String, ByVal traversor As Func(Of SPListItemInfo, Task), ByVal cancelToken As System.Threading.CancellationToken) As Task Implements ISPListInfo.EnumerateItemsAsync
-                Dim spList As c.an = New c.an(Me.Context)
+                Dim spList As c.SoapListService = New c.SoapListService(Me.Context)
                 Dim itemCollectionPosition = New SPItemTraversalResult()
                 Do
                     ' Paging starts from an empty position and continues while the server returns
                     ' a non-blank one. Cancellation is left to the paging call.
-                    itemCollectionPosition = Await spList.tc1sm(Me, folderRelativeUrl, itemCollectionPosition.ItemCollectionPosition, traversor, cancelToken)
+                    itemCollectionPosition = Await spList.TraverseListItemsByQuery(Me, folderRelativeUrl, itemCollectionPosition.ItemCollectionPosition, traversor, cancelToken)
                 Loop While Not String.IsNullOrWhiteSpace(itemCollectionPosition.ItemCollectionPosition)
             End Function
 
             Public Async Function TraverseItemsSequentiallyAsync(ByVal traversor As Func(Of SPListItemInfo, Task), ByVal cancelToken As System.Threading.CancellationToken) As Task Implements ISPListInfo.TraverseItemsSequentiallyAsync
-                Dim spList As c.an = New c.an(Me.Context)
+                Dim spList As c.SoapListService = New c.SoapListService(Me.Context)
                 Dim itemCollectionPosition = New SPItemTraversalResult()
                 Do
                     ' The loop also stops when cancellation is requested. It completes normally,
                     ' without an OperationCanceledException.
-                    itemCollectionPosition = Await spList.abm(Me, itemCollectionPosition.ItemCollectionPosition, traversor, cancelToken)
+                    itemCollectionPosition = Await spList.TraverseListItems(Me, itemCollectionPosition.ItemCollectionPosition, traversor, cancelToken)
                 Loop While Not String.IsNullOrWhiteSpace(itemCollectionPosition.ItemCollectionPosition) AndAlso Not cancelToken.IsCancellationRequested
             End Function
 
@@ -898,8 +898,8 @@ Namespace f
                 ' Only the 2007 family is handled. Other families complete without invoking the
                 ' traversor.
                 If Me._context.VersionFamily = SPVersionFamily.SharePoint2007 Then
-                    Dim sPWebManagerAsync As c.al = New c.al(Me._context)
-                    Dim result As c.al.bi = Await sPWebManagerAsync.aaz(Me, itemUrl)
+                    Dim sPWebManagerAsync As c.XPlicaServiceHandler = New c.XPlicaServiceHandler(Me._context)
+                    Dim result As c.XPlicaServiceHandler.SPItemSecurity = Await sPWebManagerAsync.GetAssociatedPermissionForItem(Me, itemUrl)
                     If (result IsNot Nothing) Then
                         ' Assignments are reported only for items with unique permissions.
                         ' Inherited items yield nothing.
@@ -922,8 +922,8 @@ Namespace f
                 ' Only the 2007 family is handled. For others the task completes with no
                 ' callbacks.
                 If Me._context.VersionFamily = SPVersionFamily.SharePoint2007 Then
-                    Dim spWebManager As c.al = New c.al(Me._context)
-                    Dim result() As XPlicaListManagement12.RoleAssignment = Await spWebManager.abb(Me)
+                    Dim spWebManager As c.XPlicaServiceHandler = New c.XPlicaServiceHandler(Me._context)
+                    Dim result() As XPlicaListManagement12.RoleAssignment = Await spWebManager.GetAssociatedPermissionForList(Me)
                     If (result IsNot Nothing) Then
                         For Each XPlicaListManagement12RoleAssignment As XPlicaListManagement12.RoleAssignment In result
                             Await traversor.Invoke(XPlicaListManagement12RoleAssignment)
@@ -933,7 +933,7 @@ Namespace f
             End Function
 
             Public Async Function GetItemPropertiesAsync(ByVal itemId As String, ByVal folderUrl As String) As Task(Of Dictionary(Of String, String)) Implements ISPListInfo.GetItemPropertiesAsync
-                Dim itemProperties As String = Await New c.an(Me.Context).abp(Me, itemId, folderUrl)
+                Dim itemProperties As String = Await New c.SoapListService(Me.Context).GetFirstItemXml(Me, itemId, folderUrl)
                 Dim fieldsWithName As Dictionary(Of String, String) = New Dictionary(Of String, String)
                 ' An empty response, or one without the pairs attribute, gives an empty dictionary
                 ' rather than an error.
@@ -946,8 +946,8 @@ Namespace f
                 End If
                 Dim allFields As String = fieldNames.Attribute(hx.ebg).Value
                 If (Me._fields Is Nothing OrElse Me._fields.Count < 0) Then
-                    Dim spListManager As c.an = New c.an(Me._context)
-                    Dim xmlNode As XmlNode = Await spListManager.abi(Me.ParentWeb, Me.Id.ToString())
+                    Dim spListManager As c.SoapListService = New c.SoapListService(Me._context)
+                    Dim xmlNode As XmlNode = Await spListManager.GetListSchema(Me.ParentWeb, Me.Id.ToString())
                     Dim fieldsNode As XmlElement = xmlNode(hx.Щ)
                     Me._fields = New List(Of ISPFieldInfo)()
                     ' Field metadata is fetched once and cached in _fields. The Fields property
@@ -1000,8 +1000,8 @@ Namespace f
                 ' On the first call the cache is filled while the traversor runs, with each field
                 ' passed on as soon as it is built. Later calls replay the cached list.
                 If (Me._fields Is Nothing OrElse Me._fields.Count < 0) Then
-                    Dim spListManager As c.an = New c.an(Me._context)
-                    Dim xmlNode As XmlNode = Await spListManager.abi(Me.ParentWeb, Me.Id.ToString())
+                    Dim spListManager As c.SoapListService = New c.SoapListService(Me._context)
+                    Dim xmlNode As XmlNode = Await spListManager.GetListSchema(Me.ParentWeb, Me.Id.ToString())
                     Dim fieldsNode As XmlElement = xmlNode(hx.Щ)
                     Me._fields = New List(Of ISPFieldInfo)()
                     For Each xmlChildNode As XmlElement In fieldsNode.ChildNodes
@@ -1017,30 +1017,30 @@ Namespace f
             End Function
 
             Public Async Function GetViewsAsync(ByVal traversor As Func(Of SPViewInfo, Task), ByVal cancelToken As System.Threading.CancellationToken) As Task Implements ISPListInfo.GetViewsAsync
-                Dim spListManager As c.an = New c.an(Me.Context)
-                Await spListManager.d4IgQ(Me, traversor, cancelToken)
+                Dim spListManager As c.SoapListService = New c.SoapListService(Me.Context)
+                Await spListManager.TraverseViews(Me, traversor, cancelToken)
             End Function
 
             Public Async Function GetViewAsync(ByVal viewId As String) As Task Implements ISPListInfo.GetViewAsync
-                Dim sPListManagerAsync As c.an = New c.an(Me.Context)
-                Dim result = Await sPListManagerAsync.abt(Me, viewId)
+                Dim sPListManagerAsync As c.SoapListService = New c.SoapListService(Me.Context)
+                Dim result = Await sPListManagerAsync.GetView(Me, viewId)
             End Function
 
             Public Async Function GetListContentTypesAsync(ByVal traversor As Func(Of ISPContentTypeInfo, Task), ByVal cancelToken As System.Threading.CancellationToken) As Task Implements ISPListInfo.GetListContentTypesAsync
-                Dim sPListManagerAsync As c.an = New c.an(Me.Context)
-                Await sPListManagerAsync.abu(Me, traversor, cancelToken)
+                Dim sPListManagerAsync As c.SoapListService = New c.SoapListService(Me.Context)
+                Await sPListManagerAsync.TraverseContentTypes(Me, traversor, cancelToken)
             End Function
 
             Public Async Function GetVersionsAsync(ByVal itemRelativeUrl As String, ByVal traversor As Func(Of SPListItemVersionInfo, Task), ByVal cancelToken As System.Threading.CancellationToken) As Task Implements ISPListInfo.GetVersionsAsync
-                Dim sPListItemManagerAsync As c.an = New c.an(Me.Context)
+                Dim sPListItemManagerAsync As c.SoapListService = New c.SoapListService(Me.Context)
                 Try
 
-                    Dim result As Boolean = Await sPListItemManagerAsync.abq(Me, itemRelativeUrl, traversor, cancelToken)
+                    Dim result As Boolean = Await sPListItemManagerAsync.TraverseItemVersions(Me, itemRelativeUrl, traversor, cancelToken)
                     ' A False result is logged and followed by exactly one more attempt. The
                     ' second result is not inspected.
                     If result Then Return
                     Logging.LogService.Trace(Sub() Logging.LogService.ActiveLogWriter.WriteLine(Guid.Empty, hx.ebb, hx.ebe, New String() {itemRelativeUrl, hx.ebf}))
-                    result = Await sPListItemManagerAsync.abq(Me, itemRelativeUrl, traversor, cancelToken)
+                    result = Await sPListItemManagerAsync.TraverseItemVersions(Me, itemRelativeUrl, traversor, cancelToken)
                 Catch exception As Exception
                     ' Exceptions are written as a plain log line, not as an error, and are not
                     ' rethrown.
@@ -1049,7 +1049,7 @@ Namespace f
             End Function
 
             Public Async Function MountAsync() As Task Implements ISPListInfo.MountAsync
-                Dim spListMetadata = Await New c.an(Me._context).abh(Me.ParentWeb, Me.Id.ToString())
+                Dim spListMetadata = Await New c.SoapListService(Me._context).GetListMetadata(Me.ParentWeb, Me.Id.ToString())
                 Me.LastModified = spListMetadata.LastModified
                 ' The server reports inherited security, so the flag is inverted: inherited means
                 ' no unique permissions.
@@ -1196,11 +1196,11 @@ Namespace f
             End Function
 
             Public Async Function GetAttachmentAsync(ItemId As String, traversor As Func(Of String, Task), ByVal cancelToken As System.Threading.CancellationToken) As Task Implements ISPListInfo.GetAttachmentAsync
-                Dim spListManagerAsync As c.an = New c.an(Me.Context)
-                Dim result As Boolean = Await spListManagerAsync.abr(Me, ItemId, traversor, cancelToken)
+                Dim spListManagerAsync As c.SoapListService = New c.SoapListService(Me.Context)
+                Dim result As Boolean = Await spListManagerAsync.TraverseItemAttachments(Me, ItemId, traversor, cancelToken)
                 ' A False result triggers a single retry. The retry's outcome is not checked.
                 If result Then Return
-                result = Await spListManagerAsync.abr(Me, ItemId, traversor, cancelToken)
+                result = Await spListManagerAsync.TraverseItemAttachments(Me, ItemId, traversor, cancelToken)
             End Function
         End Class
     End Class

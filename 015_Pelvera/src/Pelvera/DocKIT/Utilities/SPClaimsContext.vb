@@ -936,8 +936,8 @@ Namespace Pelvera.DocKIT.Utilities
         ''' </summary>
         Public Function GetWebAsync(webUrl As String) As Task(Of SPWebInfo)
             Try
-                Dim webLoader As New SPWebInfoLoader(Me)
-                Return webLoader.LoadWebAsync(New Uri(webUrl))
+                Dim webLoader As New c.SoapWebOperations(Me)
+                Return webLoader.GetWebAsync(New Uri(webUrl))
             Catch ex As Exception
                 LogService.ActiveLogWriter.WriteError(Guid.Empty, Constants.activeDirEventSource, Constants.logErrorGetServerWeb, New String() {ex.Message})
             End Try
@@ -1151,17 +1151,17 @@ Namespace Pelvera.DocKIT.Utilities
             End Function
 
             Private Function LoadUserInformationByCamlInModernSite() As Task
-                Dim usersInforController As New UsersInforController(_context)
+                Dim usersInforController As New c.SitePermissionReader(_context)
                 ' Each callback adds one principal and returns a 1 ms delay task.
-                Return usersInforController.ReadUserInformationByCamlInModernSite(_context.Web, Function(principal As ISPPrincipal)
+                Return usersInforController.GetSiteUsersAsync(_context.Web, Function(principal As ISPPrincipal)
                                                                                                    Principals.Add(principal)
                                                                                                    Return Task.Delay(1)
                                                                                                End Function)
             End Function
 
             Private Function LoadUserInformationByClientContext() As Task
-                Dim usersInforController As New UsersInforController(_context)
-                Return usersInforController.ReadPrincipalsForSite(_context.Web, Function(principal As ISPPrincipal)
+                Dim usersInforController As New c.SitePermissionReader(_context)
+                Return usersInforController.GetSiteUsersAndGroupsAsync(_context.Web, Function(principal As ISPPrincipal)
                                                                                     Principals.Add(principal)
                                                                                     Return Task.Delay(1)
                                                                                 End Function)
@@ -1310,7 +1310,7 @@ Namespace Pelvera.DocKIT.Utilities
 
         'Resolves the site url, loads the web information and the users of the site
         Private Async Function InitializeAsync() As Task
-            Dim webLoader As New SPWebInfoLoader(Me)
+            Dim webLoader As New c.SoapWebOperations(Me)
             Dim webUrl As String = Me.BaseAddress.OriginalString
             Dim partialUrl As String = String.Empty
 
@@ -1328,7 +1328,7 @@ Namespace Pelvera.DocKIT.Utilities
                 Me.BaseAddress = New Uri(webUrl)
             End If
 
-            Me._web = Await webLoader.LoadWebAsync(Me.BaseAddress)
+            Me._web = Await webLoader.GetWebAsync(Me.BaseAddress)
 
             Me._hasWebService = Await Me._web.CheckWebService()
             Await Me._web.MountAsync()
