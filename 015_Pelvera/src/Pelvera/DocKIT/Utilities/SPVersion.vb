@@ -68,7 +68,7 @@ Namespace Pelvera.DocKIT.Utilities
 		''' Object.ToString instead of this format.
 		''' </summary>
 		Public Overridable Overloads Function ToString() As String
-			Return String.Format(StringFormat.GeneralVersion, _major, _minor, _phase, _increment)
+			Return String.Format(Text.StringFormat.GeneralVersion, _major, _minor, _phase, _increment)
 		End Function
 
 		Public ReadOnly Property Family() As SPVersionFamily

@@ -2,6 +2,9 @@ Imports System.Reflection
 Namespace Pelvera.DocKIT.Utilities.Text
 
     Public Module StringFormat
+        ''' <summary>A four-part version number: major.minor.phase.increment.</summary>
+        Public Const GeneralVersion As String = "{0}.{1}.{2}.{3}"
+
         ''' <summary>
         ''' Doubles embedded single quotes and wraps the value in them, so it's becomes 'it''s'.
         ''' Nothing gives an empty quoted string.
