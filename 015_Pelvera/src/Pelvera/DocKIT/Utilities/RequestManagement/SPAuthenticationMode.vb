@@ -4,6 +4,8 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
 
     ''' <summary>
     ''' None is 4, not 0. An unset field reads as Windows, not as None.
+    ''' Default, MSOnline, Claims and ClaimsBased are the names the sign-in screens and the online
+    ''' context use for Windows, CloudIdentity and Federated; the modes after None have no older name.
     ''' </summary>
     Public Enum SPAuthenticationMode
         Windows
@@ -11,5 +13,17 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
         CloudIdentity
         Federated
         None
+        ''' <summary>An access token is asked for; no user name or password is used.</summary>
+        ForAccessToken
+        ''' <summary>Online sign-in with a user name and password instead of the sign-in window.</summary>
+        MsOnlineWithCredentials
+        ''' <summary>The user signs in in a browser window, whose cookies the context then uses.</summary>
+        Browser
+        ''' <summary>The cookies of an earlier sign-in are used again.</summary>
+        SharedCookie
+        [Default] = Windows
+        MSOnline = CloudIdentity
+        Claims = Federated
+        ClaimsBased = CloudIdentity
     End Enum
 End Namespace
