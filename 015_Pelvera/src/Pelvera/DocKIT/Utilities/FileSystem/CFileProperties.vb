@@ -71,7 +71,7 @@ Partial Friend Class CFileProperties
     ''' Builds a name-to-value set from this instance's own fields. Title, Subject, Author, Keywords
     ''' and Comments have no entry here; read them through IFSSummaryProperties.
     ''' </summary>
-    Public Function SummaryEnum() As IDictionary(Of String, Object)
+    Public Function SummaryEnum() As IDictionary(Of String, Object) Implements IFSSummaryProperties.SummaryEnum
         Try
             ' Keys must be distinct constants, or Add throws and the call fails.
             Dim obj As New Dictionary(Of String, Object)
@@ -280,7 +280,7 @@ Partial Friend Class CFileProperties
     ''' <summary>
     ''' Builds the advanced name-to-value set from this instance's fields. LinksDirty has no entry.
     ''' </summary>
-    Public Function AdvancedEnum() As IDictionary(Of String, Object)
+    Public Function AdvancedEnum() As IDictionary(Of String, Object) Implements IFSAdvancedProperties.AdvancedEnum
         Try
             Dim obj As New Dictionary(Of String, Object)
             obj.Add(KDocProperties.AdvancedProperty_Category, a_sProperty_Category)
@@ -314,7 +314,7 @@ Partial Friend Class CFileProperties
         End Set
     End Property
 
-    Property PresentationFormat() As String
+    Property PresentationFormat() As String Implements IFSAdvancedProperties.PresentationFormat
         Get
             Return a_sProperty_PresentationFormat
         End Get
