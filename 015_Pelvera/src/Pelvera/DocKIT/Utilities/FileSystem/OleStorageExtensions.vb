@@ -317,7 +317,7 @@ Friend Interface IStream
 
     Sub UnlockRegion(<[In]()> libOffset As Long, <[In]()> cb As Long, <[In]()> dwLockType As Integer)
 
-    Sub [Stat](<Out()> ByRef pstatstg As StatStg, <[In]()> grfStatFlag As StatStg.Flags)
+    Sub [Stat](<Out()> ByRef pstatstg As OleStorage.StatStg, <[In]()> grfStatFlag As OleStorage.StatStg.Flags)
 
 End Interface
 
