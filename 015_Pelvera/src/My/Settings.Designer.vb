@@ -145,6 +145,182 @@ Namespace My
             End Get
         End Property
 
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("FileProperties")>  _
+        Public ReadOnly Property LogWriter_FileProps() As String
+            Get
+                Return CType(Me("LogWriter_FileProps"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("XmpMetadata")>  _
+        Public ReadOnly Property LogWriter_XmlDoc() As String
+            Get
+                Return CType(Me("LogWriter_XmlDoc"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("OpenPropertySetStorage")>  _
+        Public ReadOnly Property IPSStorage_Create_SRId() As String
+            Get
+                Return CType(Me("IPSStorage_Create_SRId"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("The property set storage could not be opened: {0} ({1})")>  _
+        Public ReadOnly Property IPSStorage_Create_Message() As String
+            Get
+                Return CType(Me("IPSStorage_Create_Message"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Reading the custom properties failed: ")>  _
+        Public ReadOnly Property IPSStorage_ReadData_Message() As String
+            Get
+                Return CType(Me("IPSStorage_ReadData_Message"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("OpenXmlPropertyReader")>  _
+        Public ReadOnly Property OpenXmlDoc_Constructor_SRId() As String
+            Get
+                Return CType(Me("OpenXmlDoc_Constructor_SRId"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Reading the Open XML custom properties failed: ")>  _
+        Public ReadOnly Property OpenXmlDoc_Constructor_Message() As String
+            Get
+                Return CType(Me("OpenXmlDoc_Constructor_Message"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("New")>  _
+        Public ReadOnly Property XmlDoc_Constructor_SRId() As String
+            Get
+                Return CType(Me("XmlDoc_Constructor_SRId"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Reading the file failed: ")>  _
+        Public ReadOnly Property XmlDoc_Constructor_Message() As String
+            Get
+                Return CType(Me("XmlDoc_Constructor_Message"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("GetXmlData")>  _
+        Public ReadOnly Property XmlDoc_GetPropertiesXML_SRId() As String
+            Get
+                Return CType(Me("XmlDoc_GetPropertiesXML_SRId"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Reading a line failed: ")>  _
+        Public ReadOnly Property XmlDoc_GetPropertiesXML_Message() As String
+            Get
+                Return CType(Me("XmlDoc_GetPropertiesXML_Message"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("ExtractXmlMetaInfo")>  _
+        Public ReadOnly Property XmlDoc_ExtractMetaInfo_SRId() As String
+            Get
+                Return CType(Me("XmlDoc_ExtractMetaInfo_SRId"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Reading the XMP packet failed: ")>  _
+        Public ReadOnly Property XmlDoc_ExtractMetaInfo_Message() As String
+            Get
+                Return CType(Me("XmlDoc_ExtractMetaInfo_Message"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("<?xpacket begin")>  _
+        Public ReadOnly Property XmlDoc_CompanyDocument_tag() As String
+            Get
+                Return CType(Me("XmlDoc_CompanyDocument_tag"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("</x:xmpmeta>")>  _
+        Public ReadOnly Property XmlDoc_CompanyDocument_endTag() As String
+            Get
+                Return CType(Me("XmlDoc_CompanyDocument_endTag"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("rdf:Description")>  _
+        Public ReadOnly Property XmlDoc_Company_MyDocument() As String
+            Get
+                Return CType(Me("XmlDoc_Company_MyDocument"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("MetadataDate")>  _
+        Public ReadOnly Property common_FileCreated() As String
+            Get
+                Return CType(Me("common_FileCreated"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("CreateDate")>  _
+        Public ReadOnly Property common_ActualCreation() As String
+            Get
+                Return CType(Me("common_ActualCreation"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("ModifyDate")>  _
+        Public ReadOnly Property common_LastSaved() As String
+            Get
+                Return CType(Me("common_LastSaved"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("CreatorTool")>  _
+        Public ReadOnly Property XmlDoc_CreationSoftware() As String
+            Get
+                Return CType(Me("XmlDoc_CreationSoftware"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("{D5CDD505-2E9C-101B-9397-08002B2CF9AE}")>  _
+        Public ReadOnly Property guid_FMTID_UserDefinedProperties() As String
+            Get
+                Return CType(Me("guid_FMTID_UserDefinedProperties"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("{0000013A-0000-0000-C000-000000000046}")>  _
+        Public ReadOnly Property guid_IID_IPropertySetStorage() As String
+            Get
+                Return CType(Me("guid_IID_IPropertySetStorage"), String)
+            End Get
+        End Property
+
     End Class
 
     <Global.Microsoft.VisualBasic.HideModuleNameAttribute(),  _

@@ -11,6 +11,9 @@ Namespace a
 
 #Region "Varibles"
                 Private mFilePath As String
+                ' <summary>PROPSPEC kind: the property is named by its id.</summary>
+                Const PropKind As Integer = 1
+
                 Private Enum XmlDocumentType
                         docx
                         xlsx
@@ -58,9 +61,9 @@ Namespace a
                                 Dim rgelt As [Variant]
                                 Dim aCustom As New Dictionary(Of String, Object)
                                 Dim xProp As PropSpec
-                                hRes = StgOpenStorageEx(mFilePath, FSFileOpenAttr.Type.Any Or _
+                                hRes = MSStorageIO.StgOpenStorageEx(mFilePath, FSFileOpenAttr.Type.Direct Or _
                                                                                           FSFileOpenAttr.Type.Read Or _
-                                                                                          FSFileOpenAttr.Type.ShareExclusive, StgFmt.Any, 0, 0, 0, _
+                                                                                          FSFileOpenAttr.Type.ShareExclusive, StgFmt.STGFMT_ANY, 0, 0, 0, _
                                                                                           IID_IPropertySetStorage, isthstore)
                                 ' A failed open is only logged. If isthstore stays Nothing, the
                                 ' next call throws and ParseFile returns Nothing.
@@ -162,7 +165,7 @@ Namespace a
                 End Property
 
                 Private Function ReadXmlBasedDocument(ByVal Filepath As String) As IDictionary(Of String, Object)
-                        Dim oaspose As New DocumentOpenXml.OpenXmlDocument
+                        Dim oaspose As New ac
                         Try
                                 oaspose.Open(Filepath, True)
                         Catch ex As Exception
