@@ -11,7 +11,7 @@ Namespace a
 
 #Region "Varibles"
                 Private mFilePath As String
-                ' <summary>PROPSPEC kind: the property is named by its id.</summary>
+                ' PROPSPEC kind: the property is named by its id.
                 Const PropKind As Integer = 1
 
                 Private Enum XmlDocumentType
