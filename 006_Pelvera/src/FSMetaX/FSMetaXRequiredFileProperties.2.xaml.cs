@@ -1,5 +1,6 @@
 #region Assemblies
 using System;
+using MVVMSample;
 using System.Linq;
 using System.Windows;
 using System.Windows.Controls;

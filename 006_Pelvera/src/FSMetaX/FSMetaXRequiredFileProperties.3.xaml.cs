@@ -1,7 +1,6 @@
 using MVVMSample;
 using System.Windows;
 using System.Windows.Controls;
-using Pelvera.Win.FileSystem;
 using System.Windows.Media.Animation;
 using System.Data.SqlClient;
 using DocumentFormat.OpenXml;
@@ -10,8 +9,6 @@ using DocumentFormat.OpenXml.Spreadsheet;
 using DocumentFormat.OpenXml.Wordprocessing;
 
 
-using Pelvera.Win.Shared;
-using VYA = Pelvera.Win.FileSystem;
 
 namespace Pelvera.FSMetaX
 {

@@ -1,9 +1,9 @@
 using System;
+using MVVMSample;
 using System.Collections.Generic;
 using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Data;
-using Pelvera.Windows.FileSystem;
 namespace Pelvera.FSMetaX
 {
     public partial class FSMetaXRequiredFileProperties : Page

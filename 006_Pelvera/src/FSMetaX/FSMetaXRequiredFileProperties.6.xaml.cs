@@ -4,7 +4,6 @@ using MVVMSample;
 using MVVMSample.ViewModel;
 using System.Windows.Data;
 using System.Windows.Forms;
-using Pelvera.Windows.FileSystem;
 
 namespace Pelvera.FSMetaX
 {
@@ -78,16 +77,5 @@ namespace Pelvera.FSMetaX
 
 
         }
-    }
-
-    /// <summary>
-    /// One row of the details list: a property name and the group it is shown under.
-    /// </summary>
-    public class User
-    {
-        public string Name { get; set; }
-        public string Group { get; set; }
-        public User() { }
-
     }
 }

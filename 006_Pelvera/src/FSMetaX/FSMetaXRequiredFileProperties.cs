@@ -5,8 +5,6 @@ using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Data;
 using System.Windows.Markup;
-using Pelvera.Windows.Application;
-using Pelvera.Windows.FileSystem;
 
 namespace Pelvera.FSMetaX
 {

@@ -8,7 +8,6 @@ using MVVMSample.ViewModel;
 using System.Collections.Generic;
 using System.Data;
 using System.Windows.Forms;
-using Pelvera.Windows.FileSystem;
 using System.Windows.Input;
 using System.Data.OleDb;
 using System.Data.SqlClient;

@@ -2,6 +2,7 @@
 #region "Using directives"
 
 using System;
+using MVVMSample;
 using Microsoft.Win32;
 using DocumentFormat.OpenXml;
 using System.Windows;

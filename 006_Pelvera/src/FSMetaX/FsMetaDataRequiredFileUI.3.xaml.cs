@@ -1,6 +1,6 @@
+using MVVMSample;
 using System.Windows;
 using System.Windows.Controls;
-using Pelvera.Windows.FileSystem;
 namespace Pelvera.FSMetaX
 {
 	public partial class FsMetaDataRequiredFileUI : Page, System.Windows.Markup.IComponentConnector

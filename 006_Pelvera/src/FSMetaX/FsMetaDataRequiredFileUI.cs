@@ -1,12 +1,28 @@
 namespace Pelvera.FSMetaX
 {
     using System;
+    using MVVMSample;
     using System.Windows;
     using System.Windows.Controls;
     using System.Windows.Markup;
 
     public partial class FsMetaDataRequiredFileUI : Page, IComponentConnector
     {
+        internal ComboBox combobox;
+        internal ListView ExportListView;
+        internal TextBox CustomPropertyNameTextBox;
+        internal Button AddCustomPropertyButton;
+        internal Button MoveRightButton;
+        internal Button MoveLefttButton;
+        internal ListView DetailsListView;
+        internal TextBlock txtDragDropContent;
+        internal Button MoveUpButton;
+        internal Button MoveDownButton;
+        internal Button RemoveCustomPropertyButton;
+        internal Label Error;
+        internal Button SecondpageWindow;
+        private bool _contentLoaded;
+
         /// <summary>
         /// Runs at most once per instance: the _contentLoaded flag makes a second call return
         /// before the markup is loaded again, which would otherwise reconnect named elements and

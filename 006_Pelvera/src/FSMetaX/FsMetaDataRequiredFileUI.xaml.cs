@@ -4,9 +4,7 @@ using System.Collections.Generic;
 using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Forms;
-using Pelvera.Windows.FileSystem;
 using System.IO;
-using Pelvera.Common.Windows;
 using MVVMSample;
 using System.Windows.Threading;
 #endregion

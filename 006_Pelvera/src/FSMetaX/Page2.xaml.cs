@@ -1,11 +1,10 @@
 namespace Pelvera.FSMetaX
 {
     using System;
+    using MVVMSample;
     using System.Linq;
     using System.Windows;
     using System.Windows.Controls;
-    using Pelvera.Windows;
-    using Pelvera.Windows.FileSystem;
     
     /// <summary>
     /// Interaction logic for FsMetaDataRequiredFileUI.xaml

@@ -5,10 +5,7 @@ using System.Security.Policy;
 using System.IO.Compression;
 using System.IO;
 using System.Xml;
-using SPDataAccess;
-using SPDataAccess.Common.DataMapper;
-using SPDataAccess.Common.DataOperation;
-using SPDataAccess.Common.ExceptionHandling;
+using MVVMSample;
 
 
 namespace Pelvera.SPArchiver.Core.Export

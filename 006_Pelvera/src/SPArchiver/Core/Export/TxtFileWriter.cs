@@ -7,8 +7,6 @@ using System.Linq;
 using DocumentFormat.OpenXml;
 using DocumentFormat.OpenXml.Packaging;
 using DocumentFormat.OpenXml.Spreadsheet;
-using Pelvera.Windows.Application;
-using Pelvera.Windows.FileSystem.Utilities;
 using System.Xml;
 
 #endregion Using Directives

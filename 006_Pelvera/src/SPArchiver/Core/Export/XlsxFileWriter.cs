@@ -7,10 +7,6 @@ using DocumentFormat.OpenXml.Packaging;
 using DocumentFormat.OpenXml.Spreadsheet;
 using System.IO;
 using System.Xml;
-using SPDataAccess;
-using SPDataAccess.Common.DataMapper;
-using SPDataAccess.Common.DataOperation;
-using SPDataAccess.Common.ExceptionHandling;
 
 
 namespace Pelvera.SPArchiver.Core.Export
