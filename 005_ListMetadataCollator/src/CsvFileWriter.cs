@@ -2,7 +2,7 @@ using System.Collections.Generic;
 using System.Xml;
 using System;
 using System.IO;
-using Pelvera.Windows.Logging;
+using Pelvera.DocKIT.Core.Logging;
 
 namespace ListMetadataCollator
 {

@@ -40,7 +40,7 @@ namespace ListMetadataCollator
             }
             catch (Exception exception)
             {
-               Pelvera.Windows.Logging.LogService.ActiveLogWriter.WriteLine(Guid.NewGuid(), Strings.Message, cellStringValue, exception.Message);
+               Pelvera.DocKIT.Core.Logging.LogService.ActiveLogWriter.WriteLine(Guid.NewGuid(), Strings.Message, cellStringValue, exception.Message);
             }
 
         }
@@ -56,7 +56,7 @@ namespace ListMetadataCollator
             }
             catch (Exception exception)
             {
-                Pelvera.Windows.Logging.LogService.ActiveLogWriter.WriteLine(Guid.NewGuid(), Strings.Message1, Strings.AppendNumericCell, exception.Message);
+                Pelvera.DocKIT.Core.Logging.LogService.ActiveLogWriter.WriteLine(Guid.NewGuid(), Strings.Message1, Strings.AppendNumericCell, exception.Message);
             }
         }
 
@@ -85,7 +85,7 @@ namespace ListMetadataCollator
             }
             catch(Exception exception)
             {
-                Pelvera.Windows.Logging.LogService.ActiveLogWriter.WriteLine(Guid.NewGuid(), Strings.Message1, Strings.GetExcelColName, exception.Message);
+                Pelvera.DocKIT.Core.Logging.LogService.ActiveLogWriter.WriteLine(Guid.NewGuid(), Strings.Message1, Strings.GetExcelColName, exception.Message);
                 
             }
             return ColumnName;

@@ -1,6 +1,5 @@
 using System;
 using System.Collections.Generic;
-using Pelvera.SharePoint.Core;
 
 namespace ListMetadataCollator
 {

@@ -2,6 +2,7 @@ using System.Collections.Generic;
 using System.Threading.Tasks;
 using System.Xml.Serialization;
 using ListMetadataCollator.Model;
+using Pelvera.DocKIT.Core;
 
 namespace ListMetadataCollator
 {

@@ -15,7 +15,7 @@ using System.Xml.XPath;
 using System.Globalization;
 using Pelvera.SharePoint.Core;
 using Pelvera.SharePoint.Core.ListManagement;
-using Pelvera.Windows.Logging;
+using Pelvera.DocKIT.Core.Logging;
 using Pelvera.SharePoint.Remoting.Foundation;
 using System.Collections.Concurrent;
 using System.Windows.Input;
@@ -288,14 +288,14 @@ namespace ListMetadataCollator
                         }
                         catch (Exception exception)
                         {
-                            Pelvera.Windows.Logging.LogService.ActiveLogWriter.WriteError(Guid.Empty, "InitializeFileInfo", exception.Message, new string[0]);
+                            Pelvera.DocKIT.Core.Logging.LogService.ActiveLogWriter.WriteError(Guid.Empty, "InitializeFileInfo", exception.Message, new string[0]);
                         }
                     }
                 }
             }
             catch (Exception exception2)
             {
-                Pelvera.Windows.Logging.LogService.ActiveLogWriter.WriteError(Guid.Empty, "InitializeFileInfo", exception2.Message, new string[0]);
+                Pelvera.DocKIT.Core.Logging.LogService.ActiveLogWriter.WriteError(Guid.Empty, "InitializeFileInfo", exception2.Message, new string[0]);
             }
 
 

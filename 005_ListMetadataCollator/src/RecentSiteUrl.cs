@@ -4,6 +4,7 @@ using System.IO;
 using System.Xml.Serialization;
 using System.Threading.Tasks;
 using ListMetadataCollator.Model;
+using Pelvera.DocKIT.Core;
 
 namespace ListMetadataCollator
 {

@@ -2,7 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using DocumentFormat.OpenXml;
-using Pelvera.Windows.Logging;
+using Pelvera.DocKIT.Core.Logging;
 using System.IO;
 using System.Xml;
 using DocumentFormat.OpenXml.Packaging;

@@ -9,7 +9,7 @@ using System.Xml;
 using DocumentFormat.OpenXml;
 using DocumentFormat.OpenXml.Packaging;
 using DocumentFormat.OpenXml.Spreadsheet;
-using Pelvera.Windows.Logging;
+using Pelvera.DocKIT.Core.Logging;
 namespace ListMetadataCollator
 {
     /// <summary>

@@ -15,7 +15,7 @@ namespace ListMetadataCollator.View
     using System.Windows.Documents;
     using System.Windows.Forms;
     using Pelvera.SharePoint.Core;
-    using Pelvera.Windows.Logging;
+    using Pelvera.DocKIT.Core.Logging;
     using Application = System.Windows.Application;
     using CheckBox = System.Windows.Controls.CheckBox;
     using Directory = Native.Directory;
@@ -728,7 +728,7 @@ namespace ListMetadataCollator.View
                 LogService.ActiveLogWriter.WriteError(Guid.Empty, Constants.ModuleExportdatatoexcelmodule, Constants.CategoryExportingMetadata, ex.Message);
 
             }
-            Pelvera.Windows.Logging.LogService.ActiveLogWriter.WriteLine(Guid.Empty, Constants.ModuleExportdatatoexcelmodule, Constants.CategoryExportingMetadata, Constants.End_Message);
+            Pelvera.DocKIT.Core.Logging.LogService.ActiveLogWriter.WriteLine(Guid.Empty, Constants.ModuleExportdatatoexcelmodule, Constants.CategoryExportingMetadata, Constants.End_Message);
         }
         /// <summary>
         /// Cancelling the dialog leaves SelectedPath empty; the typed location is then kept rather

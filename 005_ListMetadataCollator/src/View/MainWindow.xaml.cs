@@ -5,7 +5,7 @@ using System.Windows.Controls;
 using System.Windows.Input;
 using System.Windows.Navigation;
 using System.IO;
-using Pelvera.Windows.Logging;
+using Pelvera.DocKIT.Core.Logging;
 
 namespace ListMetadataCollator.View {
     /// <summary>

@@ -13,7 +13,7 @@ using Pelvera.SharePoint.Core;
 using Pelvera.Windows;
 using Pelvera.WPF;
 using Pelvera.Windows.Profile_Manager;
-using Pelvera.Windows.Logging;
+using Pelvera.DocKIT.Core.Logging;
 using ListMetadataCollator.Native;
 
 
