@@ -14,6 +14,8 @@ using System.Xml;
 using System.Xml.XPath;
 using System.Globalization;
 using Pelvera.SharePoint.Core;
+using Pelvera.DocKIT.Utilities;
+using Pelvera.DocKIT.Utilities.RequestManagement;
 using Pelvera.SharePoint.Core.ListManagement;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.SharePoint.Remoting.Foundation;

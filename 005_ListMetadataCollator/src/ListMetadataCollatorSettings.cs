@@ -5,8 +5,9 @@ using System.IO;
 using System.Threading.Tasks;
 using System.Xml.Serialization;
 using ListMetadataCollator;
-using ListMetadataCollator.Logger;
 using Pelvera.SharePoint.Core;
+using Pelvera.DocKIT.Utilities;
+using Pelvera.DocKIT.Utilities.RequestManagement;
 using ListMetadataCollator.Model;
 using System.Windows;
 
@@ -79,6 +80,11 @@ namespace ListMetadataCollator
         /// </summary>
         public const string PROJECT_FILE_NAME = "Detail.xml";
         public const string ProductName = "List Metadata Collator";
+
+        /// <summary>
+        /// Name of the shared data folder under Common Documents.
+        /// </summary>
+        public const string APP_DATA_FOLDER = ProductName;
 
         [XmlIgnore]
         public string ProjectFolder { get { return Path.Combine(ProjectsFolderPath, Name); } }

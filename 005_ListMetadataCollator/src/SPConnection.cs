@@ -5,10 +5,9 @@ using System.Linq;
 using System.Windows;
 using System.Windows.Data;
 using ListMetadataCollator;
-using ListMetadataCollator.Utilities;
 using Pelvera.SharePoint.Core;
-using Pelvera.Security;
-using ListMetadataCollator.Logger;
+using Pelvera.DocKIT.Utilities;
+using Pelvera.DocKIT.Utilities.RequestManagement;
 using ListMetadataCollator.Model;
 
 namespace ListMetadataCollator

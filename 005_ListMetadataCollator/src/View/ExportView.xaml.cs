@@ -15,6 +15,8 @@ namespace ListMetadataCollator.View
     using System.Windows.Documents;
     using System.Windows.Forms;
     using Pelvera.SharePoint.Core;
+using Pelvera.DocKIT.Utilities;
+using Pelvera.DocKIT.Utilities.RequestManagement;
     using Pelvera.DocKIT.Core.Logging;
     using Application = System.Windows.Application;
     using CheckBox = System.Windows.Controls.CheckBox;
@@ -405,10 +407,9 @@ namespace ListMetadataCollator.View
                 {
                     try
                     {
-                        // The file checked here has Constants.CloseMetadata between the name and
-                        // the extension, matching the name searched for when the file is opened
-                        // afterwards.
-                        _filepath = Path.Combine(txtExportLocation.Text, txtMetadataFileName.Text + Constants.CloseMetadata + cmbFileType.Text);
+                        // The file checked here is the name plus the chosen extension, the file
+                        // the export writes and the name searched for when it is opened afterwards.
+                        _filepath = Path.Combine(txtExportLocation.Text, txtMetadataFileName.Text + cmbFileType.Text);
                         // GetFullPath throws on malformed paths; the catch below turns that into a
                         // message and a false result.
                         destinationpath = Path.GetFullPath(_filepath);
@@ -521,7 +522,7 @@ namespace ListMetadataCollator.View
 
                     // Version values up to 2 take the legacy organizer path. Everything else uses
                     // the ListExport pipeline below.
-                    if ((int)connectionViewModel._context.Version <= 2)
+                    if ((int)connectionViewModel._context.VersionFamily <= 2)
                     {
                         string fileExtensionLegacy = Constants.CsvExt;
                         if (cmbFileType.SelectedIndex == 1)
@@ -530,9 +531,8 @@ namespace ListMetadataCollator.View
                         }
                         _spConnectionPage._settings.MetadataFile.FileName = txtMetadataFileName.Text;
                         _spConnectionPage._settings.ExportFile.MetadatafilePath = txtExportLocation.Text;
-                        // The legacy path writes to the name plus extension without
-                        // Constants.CloseMetadata, while OnLegacyExportCompleted searches for a
-                        // name that includes it.
+                        // The legacy path writes to the name plus extension, the name
+                        // OnLegacyExportCompleted searches for.
                         _spConnectionPage._organizer.Data().filepath = Path.Combine(txtExportLocation.Text, txtMetadataFileName.Text + fileExtensionLegacy);
                         // On this path the sheet is named Constants.CloseMetadata; the other path
                         // uses the list title.
@@ -560,7 +560,7 @@ namespace ListMetadataCollator.View
                         // internal name depends on whether the server is 2010.
                         if (_spConnectionPage._organizer.Data().alldetails && connectionViewModel.ListItems.Count() > 0)
                         {
-                            if (connectionViewModel._context.Version == SPVersionFamily.Sp2010)
+                            if (connectionViewModel._context.VersionFamily == SPVersionFamily.SharePoint2010)
                             {
                                 _spConnectionPage._organizer.Data().dictfieldtypes.Add(Constants.InternalNameFileRef2010, "Special");
                                 if (_spConnectionPage._organizer.List() != null)
@@ -610,7 +610,7 @@ namespace ListMetadataCollator.View
                         _spConnectionPage._settings.ExportFile.OpenExcel = chkOpenMetadata.IsChecked.Value;
                         _spConnectionPage._settings.ExportFile.MetadatafilePath = txtExportLocation.Text;
                         string fileExtension = null;
-                        if (cmbFileType.SelectedIndex == (int)FileTypeOption.Csv)
+                        if (cmbFileType.SelectedIndex == (int)FileTypeOption.CSV)
                         {
                             fileExtension = Constants.CsvExt;
                         }
@@ -621,13 +621,13 @@ namespace ListMetadataCollator.View
                         _spConnectionPage._settings.MetadataFile.FilePath = (Path.Combine(txtExportLocation.Text, txtMetadataFileName.Text + fileExtension));
                         _spConnectionPage._settings.MetadataFile.FileType = (FileTypeOption)cmbFileType.SelectedIndex;
                         _spConnectionPage._settings.MetadataFile.SheetName = _listTitle;
-                        _spConnectionPage._settings.FolderOptions.TraversalOption = (FolderTraversalOption)cmbTraversalOptions.SelectedIndex;
+                        _spConnectionPage._settings.FolderOptions.TraversalOption = cmbTraversalOptions.SelectedIndex == 0 ? FolderTraversalOption.AllFilesAndFolders : FolderTraversalOption.TopLevelFoldersAndFilesOnly;
                         _spConnectionPage._settings.ExportFile.ExportAbsolute = RadExportAbsolute.IsChecked.Value;
                         _spConnectionPage._settings.VersionOption.VersionOption = (VersionType)cmbVersion.SelectedIndex;
                         _spConnectionPage._settings.MetadataFile.FileName = txtMetadataFileName.Text;
                         // Recursive traversal also creates the top-level folder; top-level-only
                         // traversal does not.
-                        if (_spConnectionPage._settings.FolderOptions.TraversalOption == FolderTraversalOption.FilesRecursively)
+                        if (_spConnectionPage._settings.FolderOptions.TraversalOption == FolderTraversalOption.AllFilesAndFolders)
                         {
                             _spConnectionPage._settings.FolderOptions.CreateTopLevelFolder = true;
                         }
@@ -693,7 +693,7 @@ namespace ListMetadataCollator.View
                             {
                                 // Matches the name built in PrepareExport, ignoring case and outer
                                 // spaces, and opens the first match only.
-                                if (string.Equals(f.Name.Trim(), txtMetadataFileName.Text.Trim() + Constants.CloseMetadata + cmbFileType.Text.Trim(), StringComparison.InvariantCultureIgnoreCase))
+                                if (string.Equals(f.Name.Trim(), txtMetadataFileName.Text.Trim() + cmbFileType.Text.Trim(), StringComparison.InvariantCultureIgnoreCase))
                                 {
                                     Process.Start(f.FullName);
                                     break;
@@ -768,7 +768,7 @@ namespace ListMetadataCollator.View
                     DirectoryInfo destinationFolderPath = new DirectoryInfo(_spConnectionPage._settings.ExportFile.MetadatafilePath);
                     foreach (FileInfo f in destinationFolderPath.EnumerateFiles())
                     {
-                        if (string.Equals(f.Name.Trim(), txtMetadataFileName.Text.Trim() + Constants.CloseMetadata + cmbFileType.Text.Trim(), StringComparison.InvariantCultureIgnoreCase))
+                        if (string.Equals(f.Name.Trim(), txtMetadataFileName.Text.Trim() + cmbFileType.Text.Trim(), StringComparison.InvariantCultureIgnoreCase))
                         {
                             Process.Start(f.FullName);
                             break;

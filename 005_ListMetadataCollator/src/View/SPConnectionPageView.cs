@@ -10,6 +10,8 @@ using System.Threading;
 using System.Net;
 
 using Pelvera.SharePoint.Core;
+using Pelvera.DocKIT.Utilities;
+using Pelvera.DocKIT.Utilities.RequestManagement;
 using Pelvera.Windows;
 using Pelvera.WPF;
 using Pelvera.Windows.Profile_Manager;
@@ -44,6 +46,7 @@ namespace ListMetadataCollator.View
         public SPConnectionPageView(string tempfolderPath)
         {
             InitializeComponent();
+            DataContext = new SPConnection();
             _tempFolderPath = tempfolderPath;
         }
         /// <summary>
@@ -72,7 +75,7 @@ namespace ListMetadataCollator.View
                     // which sign-in path runs.
                     var AuthenticationMode = (SPAuthenticationMode)SPConnectionOptions.SelectedIndex;
 
-                    if (AuthenticationMode == SPAuthenticationMode.MSOnlineClaims)
+                    if (AuthenticationMode == SPAuthenticationMode.CloudIdentity)
                     {
 
                         NetworkCredential Credential = UserCredentials as NetworkCredential;
@@ -273,7 +276,7 @@ namespace ListMetadataCollator.View
                         _settings.UserName = _userName;
                         // Federated sign-in has no typed password, so no profile is stored for it
                         // and the profile name is cleared.
-                        if (_settings.profileManager.AuthenticationMode != SPAuthenticationMode.MSOnlineFederated)
+                        if (_settings.profileManager.AuthenticationMode != SPAuthenticationMode.Federated)
                         {
                             ProfileManagerBase.AddProfile(_userName, _password);
                             btnConnect.IsEnabled = true;
@@ -335,6 +338,7 @@ namespace ListMetadataCollator.View
                 // The export and status pages are built once here and reused for every Connect
                 // click.
                 _spConnectionPage = new SPConnectionPageView(_tempFolderPath);
+                _spConnectionPage.DataContext = DataContext;
                 _exportPage = new ExportView(this, _tempFolderPath);
                 _statusPageView = new StatusPageView(_cts, _spConnectionPage);
                 _settings = new ListMetadataCollatorSettings();
@@ -576,7 +580,7 @@ namespace ListMetadataCollator.View
                 {
                     // When the normal connect fails and the server reports SharePoint 2010 or
                     // older, the legacy remoting path is tried with the same credentials.
-                    if ((int)connectionViewModel._context.Version <= (int)ProdVersion.SP2010)
+                    if ((int)connectionViewModel._context.VersionFamily <= (int)SPVersionFamily.SharePoint2010)
                     {
                         errormsgPanel.Visibility = Visibility.Collapsed;
 

@@ -1,4 +1,3 @@
-using Pelvera.ShpListMetadata;
 using System.Threading;
 using System.Collections.Concurrent;
 using System.Windows;

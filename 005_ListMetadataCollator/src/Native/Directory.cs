@@ -1,0 +1,15 @@
+using System.IO;
+
+namespace ListMetadataCollator.Native
+{
+    /// <summary>
+    /// Folder operations the export page calls through its Directory alias.
+    /// </summary>
+    internal static class Directory
+    {
+        internal static DirectoryInfo CreateDirectory(string path)
+        {
+            return System.IO.Directory.CreateDirectory(path);
+        }
+    }
+}
