@@ -50,6 +50,7 @@ namespace Pelvera.FSMetaX
         public FSMetaXSourceFolderAndExportOptions()
         {
             InitializeComponent();
+            DataContext = new ProjectViewModel();
             cmdRemove.IsEnabled = false;
             cmdRemoveAll.IsEnabled = false;
         }
