@@ -16,7 +16,7 @@ using System.Globalization;
 using Pelvera.SharePoint.Core;
 using Pelvera.DocKIT.Utilities;
 using Pelvera.DocKIT.Utilities.RequestManagement;
-using Pelvera.SharePoint.Core.ListManagement;
+using Pelvera.DocKIT.Utilities.ListManagement;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.SharePoint.Remoting.Foundation;
 using System.Collections.Concurrent;
@@ -56,7 +56,7 @@ namespace ListMetadataCollator
 
         public List<string> Folders = new List<string>();
         private string _FolderName = "";
-        private Pelvera.SharePoint.Core.ListManagement.Lists listservice = new Pelvera.SharePoint.Core.ListManagement.Lists(SPClaimsContext.CurrentContext);
+        private Pelvera.DocKIT.Utilities.ListManagement.Lists listservice = new Pelvera.DocKIT.Utilities.ListManagement.Lists(SPClaimsContext.CurrentContext);
         private string _filepath = string.Empty;
         private string _originalDestinationpath = string.Empty;
         private VersionSettings versionSettings = new VersionSettings();
@@ -644,7 +644,7 @@ namespace ListMetadataCollator
                 {
                     // A fresh Lists client is created for this call and disposed at the end of it.
                     // The field listservice holds the new instance afterwards.
-                    using (listservice = new Pelvera.SharePoint.Core.ListManagement.Lists(SPClaimsContext.CurrentContext))
+                    using (listservice = new Pelvera.DocKIT.Utilities.ListManagement.Lists(SPClaimsContext.CurrentContext))
                     {                        
                         listservice.Url = metadatafileversionInfo.URL + "/_vti_bin/Lists.asmx";
                         var list = _spConnectionPage._exportPage._allListsCache[new Guid(metadatafileversionInfo.ListID)];

@@ -7,8 +7,8 @@ using System.Windows.Data;
 using ListMetadataCollator;
 using Pelvera.SharePoint.Core;
 using Pelvera.DocKIT.Utilities;
-using Pelvera.DocKIT.Utilities.RequestManagement;
 using ListMetadataCollator.Model;
+using SPUIManagement.Wizards.Views;
 
 namespace ListMetadataCollator
 {

@@ -7,6 +7,11 @@ namespace ListMetadataCollator.Native
     /// </summary>
     internal static class Directory
     {
+        internal static bool Exists(string path)
+        {
+            return System.IO.Directory.Exists(path);
+        }
+
         internal static DirectoryInfo CreateDirectory(string path)
         {
             return System.IO.Directory.CreateDirectory(path);

@@ -599,7 +599,7 @@ using Pelvera.DocKIT.Utilities.RequestManagement;
                         _spConnectionPage._settings.UserName = _spConnectionPage.ProfileComboBox.Text;
                         // The casts below depend on combo box item order matching the enum values,
                         // for example index 1 of cmbVersion must be the all-versions value.
-                        _spConnectionPage._settings.Authentication = (Pelvera.SharePoint.Core.SPAuthenticationMode)_spConnectionPage.SPConnectionOptions.SelectedIndex;
+                        _spConnectionPage._settings.Authentication = (SPAuthenticationMode)_spConnectionPage.SPConnectionOptions.SelectedIndex;
                         _spConnectionPage._settings.SiteName = connectionViewModel._context.Web.Title;
                         _spConnectionPage._settings.profileManager.ProfileName = _spConnectionPage.SPConnectionOptions.Text;
                         _spConnectionPage._settings.listdetails.listid = _listId;

@@ -12,9 +12,8 @@ using System.Net;
 using Pelvera.SharePoint.Core;
 using Pelvera.DocKIT.Utilities;
 using Pelvera.DocKIT.Utilities.RequestManagement;
-using Pelvera.Windows;
 using Pelvera.WPF;
-using Pelvera.Windows.Profile_Manager;
+using Pelvera.DMS;
 using Pelvera.DocKIT.Core.Logging;
 using ListMetadataCollator.Native;
 
