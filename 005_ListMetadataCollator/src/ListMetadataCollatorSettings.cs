@@ -6,7 +6,6 @@ using System.Threading.Tasks;
 using System.Xml.Serialization;
 using ListMetadataCollator;
 using Pelvera.SharePoint.Core;
-using Pelvera.DocKIT.Utilities;
 using Pelvera.DocKIT.Utilities.RequestManagement;
 using ListMetadataCollator.Model;
 using System.Windows;

@@ -48,6 +48,14 @@ namespace ListMetadataCollator
 
         }
 
+        /// <summary>
+        /// A writer for the workbook at fileName, its sheet named after the file.
+        /// </summary>
+        internal XlsxFileWriter(string fileName)
+            : this(Path.GetFileNameWithoutExtension(fileName), new XlsxMetadataExtractor { _fileName = fileName }, new List<string>(), new List<string>())
+        {
+        }
+
         internal void CreateNewWorkSheetPartForLibrary()
         {
             try

@@ -15,8 +15,7 @@ namespace ListMetadataCollator.View
     using System.Windows.Documents;
     using System.Windows.Forms;
     using Pelvera.SharePoint.Core;
-using Pelvera.DocKIT.Utilities;
-using Pelvera.DocKIT.Utilities.RequestManagement;
+    using Pelvera.DocKIT.Utilities;
     using Pelvera.DocKIT.Core.Logging;
     using Application = System.Windows.Application;
     using CheckBox = System.Windows.Controls.CheckBox;
@@ -588,7 +587,7 @@ using Pelvera.DocKIT.Utilities.RequestManagement;
                             // The version selected in the UI is not passed here; the current
                             // version is always requested on this call, and alldetails is what
                             // carries the choice.
-                            _spConnectionPage._organizer.List().ExportMetadata(connectionViewModel.Backslash, connectionViewModel.SPSiteConnectionUrl, EnumerateFileInfo.Version.current, _tempFolderPath);
+                            _spConnectionPage._organizer.List().ExportMetadata(@"\", connectionViewModel.SPSiteConnectionUrl, ListCache.Version.current, _tempFolderPath);
                             (_spConnectionPage._organizer.Data()).close();
                         }).ContinueWith(this.OnLegacyExportCompleted);
                     }
@@ -599,7 +598,7 @@ using Pelvera.DocKIT.Utilities.RequestManagement;
                         _spConnectionPage._settings.UserName = _spConnectionPage.ProfileComboBox.Text;
                         // The casts below depend on combo box item order matching the enum values,
                         // for example index 1 of cmbVersion must be the all-versions value.
-                        _spConnectionPage._settings.Authentication = (SPAuthenticationMode)_spConnectionPage.SPConnectionOptions.SelectedIndex;
+                        _spConnectionPage._settings.Authentication = (Pelvera.DocKIT.Utilities.RequestManagement.SPAuthenticationMode)_spConnectionPage.SPConnectionOptions.SelectedIndex;
                         _spConnectionPage._settings.SiteName = connectionViewModel._context.Web.Title;
                         _spConnectionPage._settings.profileManager.ProfileName = _spConnectionPage.SPConnectionOptions.Text;
                         _spConnectionPage._settings.listdetails.listid = _listId;

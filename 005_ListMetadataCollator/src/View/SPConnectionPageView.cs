@@ -30,7 +30,7 @@ namespace ListMetadataCollator.View
         public string _password = string.Empty;
         public string _domainUserName = string.Empty;
         string _sourceUrl = string.Empty;
-        SPOrganizer _organizer = null;
+        internal SPOrganizer _organizer = null;
         internal CancellationTokenSource _cts = new CancellationTokenSource();
         public Application Window;
         internal SPConnectionPageView _spConnectionPage;
