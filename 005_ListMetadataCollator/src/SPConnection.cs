@@ -5,11 +5,10 @@ using System.Linq;
 using System.Windows;
 using System.Windows.Data;
 using ListMetadataCollator;
-using ListMetadataCollator.Utilities;
 using Pelvera.SharePoint.Core;
-using Pelvera.Security;
-using ListMetadataCollator.Logger;
+using Pelvera.DocKIT.Utilities;
 using ListMetadataCollator.Model;
+using SPUIManagement.Wizards.Views;
 
 namespace ListMetadataCollator
 {
