@@ -1,6 +1,5 @@
 Imports System.IO
 Imports Pelvera.Office.Application.Logging
-Imports System.Runtime.InteropServices
 Imports System.Text
 
 Module StartUp
@@ -8,13 +7,6 @@ Module StartUp
     Private logPath As String = String.Empty
     Private port As String = String.Empty
     Private appDataPath As String = String.Empty
-    <DllImport("shell32.dll")> _
-  Public Function SHGetFolderPath(ByVal hwndOwner As IntPtr, ByVal nFolder As Integer, ByVal hToken As IntPtr, ByVal dwFlags As UInt32, _
-                                        <Out()> ByVal pswPath As StringBuilder) As Integer
-    End Function
-    <DllImport("shell32.dll")> _
-    Public Function SHGetKnownFolderPath(<MarshalAs(UnmanagedType.LPStruct)> ByVal rfid As Guid, ByVal dwFlags As UInt32, ByVal hToken As IntPtr, ByRef pszPath As IntPtr) As Integer
-    End Function
 
     Sub Main()
         Try
@@ -60,26 +52,10 @@ Module StartUp
         Try
             Dim appConfigFilePath As String = Path.Combine(Application.StartupPath, "DockitBulkMigratorAgentConfig.xml")
 
-            Dim pathFlag As Integer
-            Dim myStr As New StringBuilder
-            pathFlag = &H2E
-            Dim pszPath As IntPtr
-
-            Dim loFolderId As Guid = New Guid("{ED4824AF-DCE4-45A8-81E2-FC7965083634}")
             Dim logFilePath As String = String.Empty
-            ' Major version above 5 uses the known-folder call, otherwise the older CSIDL call;
-            ' both branches append the same Dockit13x subfolder.
-            If (Environment.OSVersion.Version.Major > 5) Then
-                SHGetKnownFolderPath(loFolderId, 0, IntPtr.Zero, pszPath)
-                ' If the shell call fails and leaves pszPath zero, this yields Nothing,
-                ' Path.Combine then throws, and the general Catch shows the error and returns
-                ' False.
-                Dim loPathStr As String = Marshal.PtrToStringUni(pszPath)
-                logFilePath = [IO].Path.Combine(loPathStr, "Dockit13x")
-            Else
-                SHGetFolderPath(IntPtr.Zero, pathFlag, IntPtr.Zero, 0, myStr)
-                logFilePath = System.IO.Path.Combine(myStr.ToString(), "Dockit13x")
-            End If
+            ' The public documents folder (CSIDL_COMMON_DOCUMENTS, FOLDERID_PublicDocuments)
+            ' holds the Dockit13x subfolder.
+            logFilePath = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments), "Dockit13x")
             ' appDataPath is set only when the config file is absent; otherwise it stays empty for
             ' the agent window.
             If (Not File.Exists(appConfigFilePath)) Then
