@@ -1,0 +1,92 @@
+using System;
+using System.Drawing;
+using System.IO;
+using System.Windows.Forms;
+using Pelvera.Dockit.Wizards;
+using Pelvera.DMS;
+using Pelvera.Windows.Application;
+
+namespace Pelvera.Dockit
+{
+    /// <summary>
+    /// The cleanup and uninstall wizard: the user picks what to remove and Finish removes it. An
+    /// uninstall is left to the application's shutdown, which starts the uninstaller once the
+    /// wizard has closed.
+    /// </summary>
+    internal class CleanupUninstallWizard : Form, IWizardClose
+    {
+        internal readonly CleanupSettings Settings = new CleanupSettings();
+        internal readonly CheckBox chkScheduleTasks = new CheckBox { Text = "Remove the scheduled tasks" };
+        internal readonly CheckBox chkStoredProfiles = new CheckBox { Text = "Remove the stored profiles" };
+        internal readonly CheckBox chkWorkerFiles = new CheckBox { Text = "Remove the task files and their history" };
+        internal readonly CheckBox chkUninstallProduct = new CheckBox { Text = "Uninstall the product" };
+        private readonly Button btnFinish = new Button { Text = "&Finish" };
+        private readonly Button btnCancel = new Button { Text = "&Cancel", DialogResult = DialogResult.Cancel };
+
+        public CleanupUninstallWizard()
+        {
+            Text = "Cleanup and Uninstall";
+            FormBorderStyle = FormBorderStyle.FixedDialog;
+            MaximizeBox = false;
+            StartPosition = FormStartPosition.CenterScreen;
+            ClientSize = new Size(360, 190);
+            int top = 15;
+            foreach (CheckBox option in new[] { chkScheduleTasks, chkStoredProfiles, chkWorkerFiles, chkUninstallProduct })
+            {
+                option.SetBounds(20, top, 320, 24);
+                top += 30;
+                Controls.Add(option);
+            }
+            btnFinish.SetBounds(190, 150, 75, 25);
+            btnCancel.SetBounds(272, 150, 75, 25);
+            btnFinish.Click += (sender, e) => Finish();
+            Controls.Add(btnFinish);
+            Controls.Add(btnCancel);
+            AcceptButton = btnFinish;
+            CancelButton = btnCancel;
+        }
+
+        public void Finish()
+        {
+            Settings.CleanupScheduleTasks = chkScheduleTasks.Checked;
+            Settings.CleanupStoredProfiles = chkStoredProfiles.Checked;
+            Settings.CleanupWorkerFiles = chkWorkerFiles.Checked;
+            Settings.UninstallProduct = chkUninstallProduct.Checked;
+            Cleanup(Settings);
+            My.MyProject.Application.InvokeUninstall = Settings.UninstallProduct;
+            Close();
+        }
+
+        /// <summary>
+        /// Removes what the settings name: the tasks' Windows schedules (each task's folder under
+        /// the tasks folder bears its name), the stored profiles, then the task folders and the
+        /// task history.
+        /// </summary>
+        internal static void Cleanup(CleanupSettings settings)
+        {
+            string[] taskFolders = Directory.Exists(TaskManager.TasksFolderPath) ? Directory.GetDirectories(TaskManager.TasksFolderPath) : new string[0];
+            if (settings.CleanupScheduleTasks)
+            {
+                QuanoVex.ScheduleTaskSettings scheduler = new QuanoVex.ScheduleTaskSettings();
+                foreach (string taskFolder in taskFolders)
+                {
+                    string taskName = Path.GetFileName(taskFolder);
+                    if (scheduler.IsTaskExists(taskName))
+                        scheduler.DeleteTask(taskName);
+                }
+            }
+            if (settings.CleanupStoredProfiles)
+            {
+                foreach (string profile in ProfileManagerBase.GetProfiles(false))
+                    ProfileManagerBase.RemoveProfile(profile);
+            }
+            if (settings.CleanupWorkerFiles)
+            {
+                foreach (string taskFolder in taskFolders)
+                    Directory.Delete(taskFolder, true);
+                if (Directory.Exists(TaskManager.TaskHistoryFolderPath))
+                    Directory.Delete(TaskManager.TaskHistoryFolderPath, true);
+            }
+        }
+    }
+}
