@@ -30,6 +30,10 @@ Module ActivationModule
     Public BuildNumber As String
     Public ResultCallback As LicenseManager.LicenseActivatedHandler
     Public LogPath As String
+    Public ActivationEmail As String
+    Public CurrentLicenseMode As String
+    ' Entry name of the licence record's product id; its text is hidden with the other strings.
+    Public abs As String = String.Empty
     Public Const LogLineWidth As Short = 90
     Public IsFinalResult As Boolean
     Private Const DefaultFileNumber As Short = 1
@@ -2215,7 +2219,7 @@ ShowError:
 
             FileOpen(fileNumber, logFile, OpenMode.Append, OpenAccess.Default, OpenShare.Default)
 
-            Print(fileNumber, Format(Month(Now), PayloadStore.ё()) & PayloadStore.я() & Format(Day(Now), PayloadStore.ё()) & PayloadStore.я() & Format(Year(Now), PayloadStore.ђ()))
+            Print(fileNumber, Format(Month(Now), PayloadStore.ё()) & PayloadStore.я() & Format(DateAndTime.Day(Now), PayloadStore.ё()) & PayloadStore.я() & Format(Year(Now), PayloadStore.ђ()))
             Print(fileNumber, PayloadStore.Ќ() & Format(Hour(Now), PayloadStore.ё()) & PayloadStore.ѓ() & Format(Minute(Now), PayloadStore.ё()) & PayloadStore.ѓ() & Format(Second(Now), PayloadStore.ё()))
             PrintLine(fileNumber, Space(3) & source & PayloadStore.я() & location & PayloadStore.є() & CStr(errorNumber) & PayloadStore.є() & message)
         End If
