@@ -4,7 +4,7 @@ namespace App
 			/// Holds all messages as one UTF-16 buffer that is masked, unpacked and then sliced by
 			/// fixed byte offset and length. The offsets are tied to this exact buffer.
 			/// </summary>
-			internal sealed class ResourceStrings
+			internal sealed partial class ResourceStrings
 			{
 				internal static readonly byte[] PackedData;
 				internal static readonly System.Text.Encoding TextEncoding;

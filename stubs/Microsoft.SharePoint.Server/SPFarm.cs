@@ -1,0 +1,343 @@
+// Stand-in for the SharePoint farm object model: the farm and its web applications, site
+// collections, solutions, features and alerts (Microsoft.SharePoint.Administration SPFarm,
+// SPWebApplication, SPSolution …; Microsoft.SharePoint SPFeature, SPAlert …). The farm is held in
+// memory by the process that hosts the web service; a web application is made, with a root site
+// collection, the first time a request reaches its address.
+namespace Microsoft.SharePoint.Administration
+{
+    using System;
+    using System.Collections;
+    using System.Collections.Generic;
+    using System.Collections.ObjectModel;
+    using System.Globalization;
+    using System.IO;
+    using System.Linq;
+
+    public sealed class SPFarm
+    {
+        private static readonly SPFarm local = new SPFarm();
+        private readonly List<SPWebApplication> webApplications = new List<SPWebApplication>();
+
+        private SPFarm()
+        {
+            this.Solutions = new SPSolutionCollection();
+            this.FeatureDefinitions = new SPFeatureDefinitionCollection();
+            this.Services = new SPServiceCollection();
+        }
+
+        public static SPFarm Local { get { return local; } }
+
+        public SPSolutionCollection Solutions { get; private set; }
+        public SPFeatureDefinitionCollection FeatureDefinitions { get; private set; }
+        public SPServiceCollection Services { get; private set; }
+
+        /// <summary>The web whose URL is the longest start of the given URL.</summary>
+        internal SPWeb FindWeb(String url, Boolean provision)
+        {
+            Uri uri = new Uri(url);
+            String authority = uri.GetLeftPart(UriPartial.Authority);
+            lock (this.webApplications)
+            {
+                SPWebApplication application = this.webApplications.FirstOrDefault(a => String.Equals(a.Url, authority, StringComparison.OrdinalIgnoreCase));
+                if (application == null && provision)
+                {
+                    application = new SPWebApplication(this, authority);
+                    this.webApplications.Add(application);
+                    application.Sites.Add("/", String.Empty, String.Empty, 1033, "STS#0", Environment.UserName, Environment.UserName, String.Empty);
+                }
+                if (application == null)
+                    return null;
+                String target = Uri.UnescapeDataString(uri.AbsolutePath).TrimEnd('/') + "/";
+                return application.AllSites.SelectMany(s => s.AllWebs())
+                    .Where(w => target.StartsWith(w.ServerRelativeUrl.TrimEnd('/') + "/", StringComparison.OrdinalIgnoreCase))
+                    .OrderByDescending(w => w.ServerRelativeUrl.Length).FirstOrDefault();
+            }
+        }
+    }
+
+    public sealed class SPServiceCollection
+    {
+        private readonly List<Object> services = new List<Object>();
+
+        /// <summary>The farm's service of the given type, made on first use.</summary>
+        public T GetValue<T>() where T : class, new()
+        {
+            lock (this.services)
+            {
+                T service = this.services.OfType<T>().FirstOrDefault();
+                if (service == null)
+                {
+                    service = new T();
+                    this.services.Add(service);
+                }
+                return service;
+            }
+        }
+    }
+
+    public sealed class SPWebApplication
+    {
+        private readonly List<SiteData> sites = new List<SiteData>();
+
+        internal SPWebApplication(SPFarm farm, String url)
+        {
+            this.Farm = farm;
+            this.Url = url;
+            this.Sites = new SPSiteCollection(this);
+            this.WebService = new SPWebService(farm);
+            this.BlockedFileExtensions = new Collection<String> { "ade", "adp", "asa", "ashx", "asmx", "asp", "bas", "bat", "cdx", "cer", "chm", "class", "cmd", "com", "config", "cpl", "crt", "csh", "dll", "exe", "fxp", "hlp", "hta", "htr", "htw", "ida", "idc", "idq", "ins", "isp", "its", "jse", "ksh", "lnk", "mad", "maf", "mag", "mam", "maq", "mar", "mas", "mat", "mau", "mav", "maw", "mda", "mdb", "mde", "mdt", "mdw", "mdz", "msc", "msh", "msi", "msp", "mst", "ops", "pcd", "pif", "prf", "prg", "printer", "pst", "reg", "rem", "scf", "scr", "sct", "shb", "shs", "shtm", "shtml", "soap", "stm", "url", "vb", "vbe", "vbs", "ws", "wsc", "wsf", "wsh" };
+            this.MaximumFileSize = 250;
+        }
+
+        public SPFarm Farm { get; private set; }
+        internal String Url { get; private set; }
+        public SPSiteCollection Sites { get; private set; }
+        public SPWebService WebService { get; private set; }
+        public Collection<String> BlockedFileExtensions { get; private set; }
+        /// <summary>The largest upload, in megabytes.</summary>
+        public Int32 MaximumFileSize { get; set; }
+        internal IEnumerable<SiteData> AllSites { get { return this.sites; } }
+
+        public void Update() { }
+
+        internal void AddSite(SiteData site)
+        {
+            if (this.sites.Any(s => String.Equals(s.Url, site.Url, StringComparison.OrdinalIgnoreCase)))
+                throw new SPException("A site collection already exists at " + site.Url);
+            this.sites.Add(site);
+        }
+    }
+
+    public sealed class SPSiteCollection
+    {
+        private readonly SPWebApplication application;
+
+        internal SPSiteCollection(SPWebApplication application) { this.application = application; }
+
+        public SPSite Add(String siteUrl, String title, String description, UInt32 nLCID, String webTemplate, String ownerLogin, String ownerName, String ownerEmail)
+        {
+            String url = Uri.IsWellFormedUriString(siteUrl, UriKind.Absolute) ? siteUrl : this.application.Url + "/" + siteUrl.TrimStart('/');
+            var site = new SiteData { WebApplication = this.application, Url = url.TrimEnd('/') };
+            site.Owner = site.EnsureUser(ownerLogin);
+            site.Owner.Name = ownerName;
+            site.Owner.Email = ownerEmail;
+            site.RootWeb = new SPWeb(site, site.Url, title, description, webTemplate, nLCID);
+            this.application.AddSite(site);
+            return new SPSite(site, site.Url);
+        }
+    }
+
+    public sealed class SPWebService
+    {
+        internal SPWebService(SPFarm farm) { this.Farm = farm; }
+
+        internal SPFarm Farm { get; private set; }
+    }
+
+    public sealed class SPPersistedFile
+    {
+        private readonly Byte[] content;
+
+        internal SPPersistedFile(String name, Byte[] content)
+        {
+            this.Name = name;
+            this.content = content;
+        }
+
+        public String Name { get; private set; }
+
+        public void SaveAs(String fileName) { File.WriteAllBytes(fileName, this.content); }
+    }
+
+    public sealed class SPSolution
+    {
+        internal SPSolution(String name, Byte[] content)
+        {
+            this.Name = name;
+            this.SolutionFile = new SPPersistedFile(name, content);
+        }
+
+        public String Name { get; private set; }
+        public SPPersistedFile SolutionFile { get; private set; }
+        public Boolean Deployed { get; private set; }
+
+        public void Deploy(DateTime dateToDeploy, Boolean globalInstallWPPackDlls, Boolean force) { this.Deployed = true; }
+    }
+
+    public sealed class SPSolutionCollection : IEnumerable
+    {
+        private readonly List<SPSolution> solutions = new List<SPSolution>();
+
+        /// <summary>Adds the solution package at the path, under its file name.</summary>
+        public SPSolution Add(String solutionFilePath)
+        {
+            String name = Path.GetFileName(solutionFilePath);
+            if (this[name] != null)
+                throw new SPException("A solution named " + name + " has already been added.");
+            var solution = new SPSolution(name, File.ReadAllBytes(solutionFilePath));
+            this.solutions.Add(solution);
+            return solution;
+        }
+
+        public SPSolution this[String name]
+        {
+            get { return this.solutions.FirstOrDefault(s => String.Equals(s.Name, name, StringComparison.OrdinalIgnoreCase)); }
+        }
+
+        public IEnumerator GetEnumerator() { return this.solutions.ToArray().GetEnumerator(); }
+    }
+
+    public sealed class SPFeatureDefinition
+    {
+        private readonly String title;
+
+        internal SPFeatureDefinition(Guid id, String title, SPFeatureScope scope, Boolean hidden)
+        {
+            this.Id = id;
+            this.title = title;
+            this.Scope = scope;
+            this.Hidden = hidden;
+        }
+
+        public Guid Id { get; private set; }
+        public SPFeatureScope Scope { get; private set; }
+        public Boolean Hidden { get; private set; }
+
+        public String GetTitle(CultureInfo culture) { return this.title; }
+    }
+
+    /// <summary>The farm's installed features; none until a feature is installed.</summary>
+    public sealed class SPFeatureDefinitionCollection : IEnumerable
+    {
+        private readonly List<SPFeatureDefinition> definitions = new List<SPFeatureDefinition>();
+
+        internal SPFeatureDefinition this[Guid id] { get { return this.definitions.FirstOrDefault(d => d.Id == id); } }
+
+        public IEnumerator GetEnumerator() { return this.definitions.ToArray().GetEnumerator(); }
+    }
+}
+
+namespace Microsoft.SharePoint
+{
+    using System;
+    using System.Collections;
+    using System.Collections.Generic;
+    using System.Linq;
+    using Microsoft.SharePoint.Administration;
+
+    public enum SPFeatureScope { Farm, WebApplication, Site, Web }
+    public enum SPAlertType { List, Item, Custom }
+    public enum SPAlertFrequency { Immediate, Daily, Weekly }
+    public enum SPAlertStatus { On, Off }
+    [Flags] public enum SPEventType { Add = 1, Modify = 2, Delete = 4, Discussion = 4080, All = -1 }
+    [Flags] public enum SPAlertDeliveryChannels { Email = 1, Sms = 2 }
+
+    public sealed class SPFeature
+    {
+        internal SPFeature(SPFeatureDefinition definition) { this.Definition = definition; }
+
+        internal SPFeatureDefinition Definition { get; private set; }
+    }
+
+    /// <summary>The features active on a site collection or web.</summary>
+    public sealed class SPFeatureCollection
+    {
+        private readonly SPFeatureScope scope;
+        private readonly List<SPFeature> features = new List<SPFeature>();
+
+        internal SPFeatureCollection(SPFeatureScope scope) { this.scope = scope; }
+
+        public SPFeature this[Guid featureId] { get { return this.features.FirstOrDefault(f => f.Definition.Id == featureId); } }
+
+        /// <summary>Activates an installed feature of this scope.</summary>
+        public SPFeature Add(Guid featureId)
+        {
+            SPFeatureDefinition definition = SPFarm.Local.FeatureDefinitions[featureId];
+            if (definition == null)
+                throw new InvalidOperationException("Feature with Id '" + featureId + "' is not installed in this farm.");
+            if (definition.Scope != this.scope)
+                throw new InvalidOperationException("Feature '" + featureId + "' is not scoped at " + this.scope + ".");
+            var feature = new SPFeature(definition);
+            this.features.Add(feature);
+            return feature;
+        }
+    }
+
+    public sealed class SPAlert
+    {
+        internal SPAlert(SPWeb web)
+        {
+            this.Web = web;
+            this.ID = Guid.NewGuid();
+            this.Title = String.Empty;
+        }
+
+        internal SPWeb Web { get; private set; }
+        public Guid ID { get; private set; }
+        public String Title { get; set; }
+        public SPAlertType AlertType { get; set; }
+        public SPList List { get; set; }
+        public SPListItem Item
+        {
+            get { return this.List == null ? null : this.List.GetItemById(this.ItemID); }
+            set { this.List = value.ParentList; this.ItemID = value.ID; }
+        }
+        public Int32 ItemID { get; private set; }
+        public Guid MatchId { get; set; }
+        public String DynamicRecipient { get; set; }
+        public SPUser User { get; set; }
+        public SPAlertFrequency AlertFrequency { get; set; }
+        public SPAlertStatus Status { get; set; }
+        public SPAlertTemplate AlertTemplate { get; set; }
+        public String AlertTemplateName { get { return this.AlertTemplate == null ? null : this.AlertTemplate.Name; } }
+        public DateTime AlertTime { get; set; }
+        public SPEventType EventType { get; set; }
+        public SPAlertDeliveryChannels DeliveryChannels { get; set; }
+        public Boolean AlwaysNotify { get; set; }
+        public String Filter { get; set; }
+
+        /// <summary>Saves the alert in its site collection.</summary>
+        public void Update(Boolean sendMail)
+        {
+            if (this.User == null)
+                throw new SPException("An alert needs a user.");
+            if (!this.Web.SiteData.Alerts.Contains(this))
+                this.Web.SiteData.Alerts.Add(this);
+        }
+    }
+
+    public sealed class SPAlertCollection : IEnumerable
+    {
+        private readonly SPWeb web;
+
+        internal SPAlertCollection(SPWeb web) { this.web = web; }
+
+        public SPAlert Add() { return new SPAlert(this.web); }
+
+        public void Delete(Guid idAlert) { this.web.SiteData.Alerts.RemoveAll(a => a.ID == idAlert); }
+
+        public IEnumerator GetEnumerator() { return this.web.SiteData.Alerts.Where(a => a.Web == this.web).ToArray().GetEnumerator(); }
+    }
+
+    public sealed class SPAlertTemplate
+    {
+        internal SPAlertTemplate(String name) { this.Name = name; }
+
+        public String Name { get; private set; }
+    }
+
+    /// <summary>The alert templates of the farm: one per list kind the farm can hold.</summary>
+    public sealed class SPAlertTemplateCollection
+    {
+        public SPAlertTemplateCollection(SPWebService webService) { }
+
+        public SPAlertTemplate this[String name]
+        {
+            get
+            {
+                String kind = name == null ? null : name.Replace("SPAlertTemplateType.", String.Empty);
+                return Enum.GetNames(typeof(SPListTemplateType)).Contains(kind) ? new SPAlertTemplate(name) : null;
+            }
+        }
+    }
+}
