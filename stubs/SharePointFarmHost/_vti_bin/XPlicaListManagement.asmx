@@ -1,0 +1,1 @@
+<%@ WebService Language="C#" Class="Pelvera.Dockit.Services15.SPMetadataUpdaterService, App" %>
