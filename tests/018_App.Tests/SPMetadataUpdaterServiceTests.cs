@@ -1,0 +1,126 @@
+namespace Pelvera.Dockit.Services15.Tests
+{
+    using System;
+    using System.IO;
+    using System.Linq;
+    using System.Text;
+    using System.Web;
+    using Microsoft.SharePoint;
+    using Xunit;
+    using Details = Pelvera.Dockit.Services15.SPMetadataUpdaterService.SPMetadataUpdateDetails;
+
+    /// <summary>
+    /// The web methods run as in a request to a web of the farm stand-in; each test uses a web
+    /// application of its own.
+    /// </summary>
+    public class SPMetadataUpdaterServiceTests
+    {
+        private static SPWeb OpenWeb(String webUrl)
+        {
+            HttpContext.Current = new HttpContext(new HttpRequest(String.Empty, webUrl + "/_vti_bin/XPlicaListManagement.asmx", String.Empty), new HttpResponse(TextWriter.Null));
+            return SPContext.Current.Web;
+        }
+
+        private static String NewWebApplicationUrl() { return "http://farm-" + Guid.NewGuid().ToString("N") + ".test"; }
+
+        private static SPListItem AddTask(SPWeb web, Boolean versioning, params String[] titles)
+        {
+            web.Lists.Add("Tasks", String.Empty, SPListTemplateType.GenericList);
+            SPList list = web.Lists["Tasks"];
+            list.EnableVersioning = versioning;
+            SPListItem item = list.AddItem(null, SPFileSystemObjectType.File);
+            foreach (String title in titles)
+            {
+                item["Title"] = title;
+                item.Update();
+            }
+            return item;
+        }
+
+        [Fact]
+        public void Verify_IsRefusedWithoutTheLicenceService()
+        {
+            OpenWeb(NewWebApplicationUrl());
+            var service = new SPMetadataUpdaterService { ServiceHeader = new SPServiceHeader { ServiceParity = "parity", ServiceVersion = "1" } };
+
+            Assert.ThrowsAny<Exception>(() => service.Verify());
+            Assert.True(String.IsNullOrEmpty(service.ServiceHeader.ServiceTicket));
+        }
+
+        [Fact]
+        public void UpdateListItemSystemMetadata_IsRefusedAndTheItemKeepsItsMetadata()
+        {
+            SPWeb web = OpenWeb(NewWebApplicationUrl());
+            SPListItem item = AddTask(web, false, "Report");
+            Object modified = item["Modified"];
+            var service = new SPMetadataUpdaterService { UpdaterHeader = new SPMetadataUpdaterHeader { ServiceTicket = Guid.NewGuid().ToString(), RequestToken = "token", RequestParity = "parity" } };
+            var details = new Details
+            {
+                UpdateType = SPMetadataUpdaterService.SPMetadataUpdateType.UpdateSystemDates,
+                SystemDateUpdateType = SPMetadataUpdaterService.SPSystemDateUpdateType.UpdateLastModified,
+                Modified = new DateTime(2001, 2, 3, 4, 5, 6, DateTimeKind.Utc),
+            };
+
+            Assert.ThrowsAny<Exception>(() => service.UpdateListItemSystemMetadata(item.Url, details));
+            Assert.Equal(modified, web.GetListItem(item.Url)["Modified"]);
+        }
+
+        [Fact]
+        public void AddAttachment_StoresTheFileThatRemoveAttachmentThenTakesAway()
+        {
+            SPWeb web = OpenWeb(NewWebApplicationUrl());
+            SPListItem item = AddTask(web, false, "Report");
+            var service = new SPMetadataUpdaterService();
+
+            Assert.Throws<System.Web.Services.Protocols.SoapException>(() => service.RemoveAttachment(item.Url, "notes.txt"));
+            service.AddAttachment(item.Url, "notes.txt", Encoding.UTF8.GetBytes("minutes"));
+            service.RemoveAttachment(item.Url, "notes.txt");
+            Assert.Throws<System.Web.Services.Protocols.SoapException>(() => service.RemoveAttachment(item.Url, "notes.txt"));
+        }
+
+        [Fact]
+        public void GetVersions_ReturnsEachVersionNewestFirstWithItsValues()
+        {
+            SPWeb web = OpenWeb(NewWebApplicationUrl());
+            SPListItem item = AddTask(web, true, "Draft", "Final");
+
+            var versions = new SPMetadataUpdaterService().GetVersions(item.Url, out String errorMessage);
+
+            Assert.Equal(String.Empty, errorMessage);
+            Assert.Equal(new[] { "2.0", "1.0" }, versions.Select(v => v.versionID));
+            Assert.Equal(new[] { "Final", "Draft" }, versions.Select(v => v.metadataTable.Single(f => f.fieldName == "Title").value));
+            Assert.Equal(web.CurrentUser.LoginName, versions[0].metadataTable.Single(f => f.fieldName == "Editor").value);
+        }
+
+        [Fact]
+        public void CreateSiteCollection_MakesASiteThatGetSiteCollectionDescribes()
+        {
+            String webApplicationUrl = NewWebApplicationUrl();
+            OpenWeb(webApplicationUrl);
+
+            String error = new SPMetadataUpdaterService().CreateSiteCollection(webApplicationUrl, "/sites/hr", "HR", "People", 1033, "STS#0", "CONTOSO\\ann", "Ann", "ann@contoso.test");
+            OpenWeb(webApplicationUrl + "/sites/hr");
+            var site = new SPMetadataUpdaterService().GetSiteCollection();
+
+            Assert.Equal(String.Empty, error);
+            Assert.Equal("/sites/hr", site.SiteCollectionURL);
+            Assert.Equal("HR", site.Title);
+            Assert.Equal("STS#0", site.WebTemplate);
+            Assert.Equal("CONTOSO\\ann", site.OwnerLoginName);
+            Assert.NotEqual(String.Empty, new SPMetadataUpdaterService().CreateSiteCollection(webApplicationUrl, "/sites/hr", "HR", "People", 1033, "STS#0", "CONTOSO\\ann", "Ann", "ann@contoso.test"));
+        }
+
+        [Fact]
+        public void SaveWSPDocument_AddsASolutionThatGetWSPDocumentReturns()
+        {
+            OpenWeb(NewWebApplicationUrl());
+            String name = "tools-" + Guid.NewGuid().ToString("N") + ".wsp";
+            Byte[] package = Encoding.UTF8.GetBytes("solution package");
+            var service = new SPMetadataUpdaterService();
+
+            Assert.True(service.SaveWSPDocument(package, name));
+            Assert.Contains(name, service.GetFeaturesList());
+            Assert.Equal(package, service.GetWSPDocument(name));
+        }
+    }
+}
