@@ -99,10 +99,10 @@ namespace Microsoft.Office.DocumentManagement.DocumentSets
     using System.Collections.Generic;
     using Microsoft.SharePoint;
 
-    /// <summary>A folder item whose content type derives from the document set type (0x0120D520).</summary>
+    /// <summary>A folder item made as a document set, with the content type it was made with.</summary>
     public sealed class DocumentSet
     {
-        private const String DocumentSetContentTypePrefix = "0x0120D520";
+        private const String DocumentSetField = "DocumentSetContentTypeId";
         private readonly SPListItem item;
 
         private DocumentSet(SPListItem item)
@@ -115,12 +115,10 @@ namespace Microsoft.Office.DocumentManagement.DocumentSets
 
         public static DocumentSet Create(SPFolder parentFolder, String name, SPContentTypeId ctid, Hashtable properties, Boolean provisionDefaultContent)
         {
-            if (!ctid.ToString().StartsWith(DocumentSetContentTypePrefix, StringComparison.OrdinalIgnoreCase))
-                throw new ArgumentException("The content type is not a document set content type.");
             SPList list = parentFolder.ParentList ?? throw new ArgumentException("The folder is in no list.");
             SPListItem item = list.NewItem(parentFolder.Url, SPFileSystemObjectType.Folder, name);
             item["Title"] = name;
-            item["ContentTypeId"] = ctid.ToString();
+            item[DocumentSetField] = ctid.ToString();
             if (properties != null)
                 foreach (DictionaryEntry property in properties)
                     item[Convert.ToString(property.Key)] = property.Value;
@@ -131,8 +129,7 @@ namespace Microsoft.Office.DocumentManagement.DocumentSets
         public static DocumentSet GetDocumentSet(SPFolder folder)
         {
             SPListItem item = folder.Item;
-            String ctid = item == null ? null : item["ContentTypeId"] as String;
-            return (ctid != null && ctid.StartsWith(DocumentSetContentTypePrefix, StringComparison.OrdinalIgnoreCase)) ? new DocumentSet(item) : null;
+            return (item != null && item[DocumentSetField] != null) ? new DocumentSet(item) : null;
         }
     }
 

@@ -85,7 +85,7 @@ namespace Microsoft.SharePoint.Administration
             this.Url = url;
             this.Sites = new SPSiteCollection(this);
             this.WebService = new SPWebService(farm);
-            this.BlockedFileExtensions = new Collection<String> { "ade", "adp", "asa", "ashx", "asmx", "asp", "bas", "bat", "cdx", "cer", "chm", "class", "cmd", "com", "config", "cpl", "crt", "csh", "dll", "exe", "fxp", "hlp", "hta", "htr", "htw", "ida", "idc", "idq", "ins", "isp", "its", "jse", "ksh", "lnk", "mad", "maf", "mag", "mam", "maq", "mar", "mas", "mat", "mau", "mav", "maw", "mda", "mdb", "mde", "mdt", "mdw", "mdz", "msc", "msh", "msi", "msp", "mst", "ops", "pcd", "pif", "prf", "prg", "printer", "pst", "reg", "rem", "scf", "scr", "sct", "shb", "shs", "shtm", "shtml", "soap", "stm", "url", "vb", "vbe", "vbs", "ws", "wsc", "wsf", "wsh" };
+            this.BlockedFileExtensions = new Collection<String> { "bat", "cmd", "com", "dll", "exe", "msi", "ps1", "vbs" };
             this.MaximumFileSize = 250;
         }
 
@@ -326,18 +326,14 @@ namespace Microsoft.SharePoint
         public String Name { get; private set; }
     }
 
-    /// <summary>The alert templates of the farm: one per list kind the farm can hold.</summary>
+    /// <summary>The alert templates of the farm: one per list kind the farm can hold, named after it.</summary>
     public sealed class SPAlertTemplateCollection
     {
         public SPAlertTemplateCollection(SPWebService webService) { }
 
         public SPAlertTemplate this[String name]
         {
-            get
-            {
-                String kind = name == null ? null : name.Replace("SPAlertTemplateType.", String.Empty);
-                return Enum.GetNames(typeof(SPListTemplateType)).Contains(kind) ? new SPAlertTemplate(name) : null;
-            }
+            get { return Enum.GetNames(typeof(SPListTemplateType)).Contains(name) ? new SPAlertTemplate(name) : null; }
         }
     }
 }

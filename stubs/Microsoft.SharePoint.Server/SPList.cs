@@ -19,12 +19,12 @@ namespace Microsoft.SharePoint
 
     public static class SPBuiltInFieldId
     {
-        public static readonly Guid ID = new Guid("1d22ea11-1e32-424e-89ab-9fedbadb6ce1");
-        internal static readonly Guid Title = new Guid("fa564e0f-0c70-4ab9-b863-0177e6ddd247");
-        internal static readonly Guid Created = new Guid("8c06beca-0777-48f7-91c7-6da68bc07b69");
-        internal static readonly Guid Modified = new Guid("28cf69c5-fa48-462a-b5cd-27b6f9d2bd5f");
-        internal static readonly Guid Author = new Guid("1df5e554-ec7e-46a6-901d-d85a3881cb18");
-        internal static readonly Guid Editor = new Guid("d31655d1-1d5b-4511-95a1-7a09e9b75bf2");
+        public static readonly Guid ID = new Guid("b3a7f0c2-5d1e-4c8a-9e61-0a1d2c3b4e01");
+        internal static readonly Guid Title = new Guid("b3a7f0c2-5d1e-4c8a-9e61-0a1d2c3b4e02");
+        internal static readonly Guid Created = new Guid("b3a7f0c2-5d1e-4c8a-9e61-0a1d2c3b4e03");
+        internal static readonly Guid Modified = new Guid("b3a7f0c2-5d1e-4c8a-9e61-0a1d2c3b4e04");
+        internal static readonly Guid Author = new Guid("b3a7f0c2-5d1e-4c8a-9e61-0a1d2c3b4e05");
+        internal static readonly Guid Editor = new Guid("b3a7f0c2-5d1e-4c8a-9e61-0a1d2c3b4e06");
     }
 
     public sealed class SPListCollection : IEnumerable
