@@ -93,6 +93,28 @@ namespace Pelvera.Dockit.Services15.Tests
         }
 
         [Fact]
+        public void CreateAlerts_StoresAlertsThatGetAlertsReturns()
+        {
+            SPWeb web = OpenWeb(NewWebApplicationUrl());
+            AddTask(web, false, "Report");
+            var alert = new SPMetadataUpdaterService.AlertDetail
+            {
+                Title = "Task changes", UserName = web.CurrentUser.LoginName, ListName = "Tasks", AlertTemplate = "GenericList",
+                AlertType = (int)SPAlertType.List, EventType = (int)SPEventType.Modify, DeliveryChannel = (int)SPAlertDeliveryChannels.Email,
+            };
+            var service = new SPMetadataUpdaterService();
+
+            var errors = service.CreateAlerts(new[] { alert }.ToList(), out String logMessage, out var status);
+            var alerts = service.GetAlerts(out String errorMessage);
+
+            Assert.Empty(errors);
+            Assert.Equal(String.Empty, logMessage + errorMessage);
+            var stored = Assert.Single(alerts);
+            Assert.Equal(new[] { "Task changes", "Tasks", web.CurrentUser.LoginName, "GenericList" }, new[] { stored.Title, stored.ListName, stored.UserName, stored.AlertTemplate });
+            Assert.Equal((int)SPEventType.Modify, stored.EventType);
+        }
+
+        [Fact]
         public void CreateSiteCollection_MakesASiteThatGetSiteCollectionDescribes()
         {
             String webApplicationUrl = NewWebApplicationUrl();
