@@ -159,7 +159,7 @@ namespace Microsoft.SharePoint.Administration
 
         public String Name { get; private set; }
         public SPPersistedFile SolutionFile { get; private set; }
-        public Boolean Deployed { get; private set; }
+        internal Boolean Deployed { get; private set; }
 
         public void Deploy(DateTime dateToDeploy, Boolean globalInstallWPPackDlls, Boolean force) { this.Deployed = true; }
     }

@@ -91,7 +91,7 @@ namespace Microsoft.SharePoint
 
         public Guid ID { get; private set; }
         public String Title { get; set; }
-        public SPWeb ParentWeb { get; private set; }
+        internal SPWeb ParentWeb { get; private set; }
         public SPListTemplateType BaseTemplate { get; private set; }
         public Boolean EnableModeration { get; set; }
         public Boolean EnableVersioning { get; set; }
@@ -157,14 +157,12 @@ namespace Microsoft.SharePoint
             this.ParentList = list;
             this.Id = id;
             this.InternalName = internalName;
-            this.Title = internalName;
             this.Type = type;
         }
 
         internal SPList ParentList { get; private set; }
         public Guid Id { get; private set; }
         public String InternalName { get; private set; }
-        public String Title { get; set; }
         public SPFieldType Type { get; private set; }
         public Boolean ReadOnlyField { get; set; }
 
@@ -236,7 +234,7 @@ namespace Microsoft.SharePoint
         }
 
         public SPList ParentList { get; private set; }
-        public Int32 ID { get { return this.record.Id; } }
+        internal Int32 ID { get { return this.record.Id; } }
         public String Url { get { return this.record.Url; } }
         internal ItemRecord Record { get { return this.record; } }
         public SPAttachmentCollection Attachments { get { return new SPAttachmentCollection(this.record); } }
@@ -450,7 +448,6 @@ namespace Microsoft.SharePoint
         public enum SPCheckOutType { Online, Offline, None }
 
         public SPWeb Web { get; private set; }
-        public String Name { get { return this.path.Substring(this.path.LastIndexOf('/') + 1); } }
         public SPListItem Item { get { return this.Web.GetListItem(this.path); } }
         public SPCheckOutType CheckOutType { get { return this.Item.Record.CheckedOutBy == null ? SPCheckOutType.None : SPCheckOutType.Online; } }
 
