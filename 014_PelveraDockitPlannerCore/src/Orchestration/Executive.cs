@@ -5,6 +5,7 @@ using System.IO;
 using System.Threading.Tasks;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.Dockit.Planner.Core.SharePoint;
+using ICancellable = Pelvera.DocKIT.Core.Azure.ICancellable;
 
 namespace Pelvera.Dockit.Planner.Core.Orchestration
 {

@@ -4,6 +4,7 @@ using System.Xml.Serialization;
 using System.IO;
 using System.Threading.Tasks;
 using Pelvera.Dockit.Planner.Core.Utilities;
+using Product = Pelvera.DocKIT.Core.Product;
 
 namespace Pelvera.Dockit.Planner.Core.Settings
 {

@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using Pelvera.Dockit.Planner.Core.Utilities;
-using Pelvera.Dockit.Planner.Core.Migration;
 
 namespace Pelvera.Dockit.Planner.Core.Settings
 {
@@ -144,7 +143,8 @@ namespace Pelvera.Dockit.Planner.Core.Settings
         }
         public enum ProjectType
         {
-            Dockit365Migrator, DockitMigrator
+            Dockit365Migrator, DockitMigrator,
+            SharePoint, FileSystem, CSOMToOM
         }
        
     }

@@ -3,6 +3,7 @@ using System.Threading.Tasks;
 using Core.SharePoint;
 using Core.SharePoint.ClientServices;
 using Pelvera.DocKIT.Core.Logging;
+using SPWebCache = Pelvera.DocKIT.Core.SharePoint.SPWebCache;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint
 {

@@ -3,6 +3,10 @@ using System.Linq;
 using System.Xml.XPath;
 using Core.SharePoint;
 using Pelvera.Dockit.Planner.Core.Utilities;
+using SPClaimsContext = Pelvera.DocKIT.Utilities.SPClaimsContext;
+using SPPrincipalType = Pelvera.DocKIT.Core.SharePoint.SPPrincipalType;
+using SPUserQueryResultStatus = Pelvera.DocKIT.Core.SharePoint.SPUserQueryResultStatus;
+using PrincipalType = Pelvera.DocKIT.Utilities.PrincipalType;
 namespace Pelvera.Dockit.Planner.Core.SharePoint
 {
     #region SPPrincipalCache
@@ -13,7 +17,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
     /// </summary>
     public class SPPrincipalCache
     {
-        internal global::Core.SharePoint.SPClaimsContext _context;
+        internal Pelvera.DocKIT.Utilities.SPClaimsContext _context;
 
         internal Int32 ID
         {
@@ -75,7 +79,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         /// Convert.ToInt32, a missing ID gives 0, while a present but non-numeric one throws
         /// FormatException.
         /// </summary>
-        internal SPPrincipalCache(global::Core.SharePoint.SPClaimsContext context, System.Xml.XmlElement userNode)
+        internal SPPrincipalCache(Pelvera.DocKIT.Utilities.SPClaimsContext context, System.Xml.XmlElement userNode)
         {
             this._context = context;
             this.ID = Convert.ToInt32(this.GetAttributes(global::Core.SharePoint.ku.bju(), userNode));
@@ -101,12 +105,12 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         /// </summary>
         internal SPPrincipalCache(System.Xml.XPath.XPathNavigator navigator)
         {
-            this.ID = navigator.SelectSingleNode(global::Core.SharePoint.ku.ª(), global::Core.SharePoint.SPClaimsContext.DefaultNamespaces).ValueAsInt;
-            this.Name = navigator.SelectSingleNode(global::Core.SharePoint.ku.coj(), global::Core.SharePoint.SPClaimsContext.DefaultNamespaces).GetNodeValueOrEmpty();
-            this.Title = navigator.SelectSingleNode(global::Core.SharePoint.ku.Ε(), global::Core.SharePoint.SPClaimsContext.DefaultNamespaces).GetNodeValueOrEmpty();
-            this.LoginName = navigator.SelectSingleNode(global::Core.SharePoint.ku.ªΕ(), global::Core.SharePoint.SPClaimsContext.DefaultNamespaces).GetNodeValueOrEmpty();
-            this.Email = navigator.SelectSingleNode(global::Core.SharePoint.ku.ªΖ(), global::Core.SharePoint.SPClaimsContext.DefaultNamespaces).GetNodeValueOrEmpty();
-            this.Type = GetPrincipalType(navigator.SelectSingleNode(global::Core.SharePoint.ku.ªΗ(), global::Core.SharePoint.SPClaimsContext.DefaultNamespaces).GetNodeValueOrEmpty());
+            this.ID = navigator.SelectSingleNode(global::Core.SharePoint.ku.ª(), Pelvera.DocKIT.Utilities.SPClaimsContext.DefaultNamespaces).ValueAsInt;
+            this.Name = navigator.SelectSingleNode(global::Core.SharePoint.ku.coj(), Pelvera.DocKIT.Utilities.SPClaimsContext.DefaultNamespaces).GetNodeValueOrEmpty();
+            this.Title = navigator.SelectSingleNode(global::Core.SharePoint.ku.Ε(), Pelvera.DocKIT.Utilities.SPClaimsContext.DefaultNamespaces).GetNodeValueOrEmpty();
+            this.LoginName = navigator.SelectSingleNode(global::Core.SharePoint.ku.ªΕ(), Pelvera.DocKIT.Utilities.SPClaimsContext.DefaultNamespaces).GetNodeValueOrEmpty();
+            this.Email = navigator.SelectSingleNode(global::Core.SharePoint.ku.ªΖ(), Pelvera.DocKIT.Utilities.SPClaimsContext.DefaultNamespaces).GetNodeValueOrEmpty();
+            this.Type = GetPrincipalType(navigator.SelectSingleNode(global::Core.SharePoint.ku.ªΗ(), Pelvera.DocKIT.Utilities.SPClaimsContext.DefaultNamespaces).GetNodeValueOrEmpty());
             if (!string.IsNullOrEmpty(this.LoginName))
             {
                 // Only the second segment is kept, so "a|b|c" gives "b" and any later segments are

@@ -1,3 +1,4 @@
+using MetadataSourceType = Pelvera.DocKIT.Core.SharePoint.MetadataSourceType;
 namespace Pelvera.Dockit.Planner.Core.SharePoint
 {
     /// <summary>

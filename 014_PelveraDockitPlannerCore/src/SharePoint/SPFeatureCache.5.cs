@@ -21,16 +21,8 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
     /// activated features are listed by name in reports. The table is built on first read and kept
     /// for the life of the instance.
     /// </summary>
-    public class SPFeatureCache
+    public partial class SPFeatureCache
     {
-        #region "Private Variables"
-        /// <summary>
-        /// Backing store for SiteFeatureCollection2007. It stays null until the getter first runs,
-        /// and the getter treats null and empty the same way.
-        /// </summary>
-        private Dictionary<Guid, String> _SiteFeatureCollection2007;
-        #endregion
-
         #region "Data Access Properties"
         /// <summary>
         /// Maps a feature Guid to the name shown for it. Callers get the live cached dictionary,

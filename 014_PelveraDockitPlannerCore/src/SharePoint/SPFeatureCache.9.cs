@@ -8,6 +8,8 @@ using Pelvera.Dockit.Planner.Core.ListManagement;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.Dockit.Planner.Core.WebManagement;
 using static Pelvera.Dockit.Planner.Core.SharePoint.SPConstants;
+using SPClaimsContext = Pelvera.DocKIT.Utilities.SPClaimsContext;
+using SPWebCache = Pelvera.DocKIT.Core.SharePoint.SPWebCache;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint
 {
@@ -30,7 +32,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
             {
                 switch (context.Version)
                 {
-                    case SPVersions.SPVersionFamily.SharePoint2016:
+                    case Pelvera.DocKIT.Utilities.SPVersionFamily.SharePoint2016:
                         // A site-scoped lookup never consults the web table.
                         if (IsSite) SiteFeatureCollection2016.TryGetValue(key, out name);
                         else
@@ -42,7 +44,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                         }
                         break;
 
-                    case SPVersions.SPVersionFamily.SharePoint2013:
+                    case Pelvera.DocKIT.Utilities.SPVersionFamily.SharePoint2013:
                         if (IsSite) SiteFeatureCollection2013.TryGetValue(key, out name);
                         else
                         {
@@ -51,7 +53,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                         }
                         break;
 
-                    case SPVersions.SPVersionFamily.SharePoint2010:
+                    case Pelvera.DocKIT.Utilities.SPVersionFamily.SharePoint2010:
                         if (IsSite) SiteFeatureCollection2010.TryGetValue(key, out name);
                         else
                         {
@@ -61,7 +63,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                         }
                         break;
 
-                    case SPVersions.SPVersionFamily.SharePoint2007:
+                    case Pelvera.DocKIT.Utilities.SPVersionFamily.SharePoint2007:
                         if (IsSite) SiteFeatureCollection2007.TryGetValue(key, out name);
                         else
                         {

@@ -65,9 +65,9 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         {
             get { return _recordCount; }
         }
-        private global::Core.SharePoint.SPVersions.SPVersionFamily SPFamilyInfo = global::Core.SharePoint.SPVersions.SPVersionFamily.SharePoint2016;
+        private Pelvera.DocKIT.Utilities.SPVersionFamily SPFamilyInfo = Pelvera.DocKIT.Utilities.SPVersionFamily.SharePoint2016;
         private string path = SharePointMigrationConstants.DefaultSettingsFolderPath();
-        public SPFeatureReader(global::Core.SharePoint.SPVersions.SPVersionFamily SPfamily, string settingsFolderPath)
+        public SPFeatureReader(Pelvera.DocKIT.Utilities.SPVersionFamily SPfamily, string settingsFolderPath)
         {
             // path must be assigned before SetFamilyInfo runs, because that method combines it
             // with the file name. Swapping the two lines would build the path from the default
@@ -77,23 +77,23 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
             _table = new DataTable();
         }
 
-        private void SetFamilyInfo(global::Core.SharePoint.SPVersions.SPVersionFamily SPfamily)
+        private void SetFamilyInfo(Pelvera.DocKIT.Utilities.SPVersionFamily SPfamily)
         {
             try
             {
                 // A family that is not listed here leaves _FeaturePath null.
                 switch (SPfamily)
                 {
-                    case global::Core.SharePoint.SPVersions.SPVersionFamily.SharePoint2016:
+                    case Pelvera.DocKIT.Utilities.SPVersionFamily.SharePoint2016:
                         _FeaturePath = Path.Combine(path, SharePointMigrationConstants.SharePoint2016FeaturesFile());
                         break;
-                    case global::Core.SharePoint.SPVersions.SPVersionFamily.SharePoint2013:
+                    case Pelvera.DocKIT.Utilities.SPVersionFamily.SharePoint2013:
                         _FeaturePath = Path.Combine(path, SharePointMigrationConstants.SharePoint2013FeaturesFile());
                         break;
-                    case global::Core.SharePoint.SPVersions.SPVersionFamily.SharePoint2010:
+                    case Pelvera.DocKIT.Utilities.SPVersionFamily.SharePoint2010:
                         _FeaturePath = Path.Combine(path, SharePointMigrationConstants.SharePoint2010FeaturesFile());
                         break;
-                    case global::Core.SharePoint.SPVersions.SPVersionFamily.SharePoint2007:
+                    case Pelvera.DocKIT.Utilities.SPVersionFamily.SharePoint2007:
                         _FeaturePath = Path.Combine(path, SharePointMigrationConstants.SharePoint2007FeaturesFile());
                         break;
                 }

@@ -1,6 +1,8 @@
 using System;
 using System.Xml;
 using Core.SharePoint;
+using SPClaimsContext = Pelvera.DocKIT.Utilities.SPClaimsContext;
+using SPListCache = Pelvera.DocKIT.Core.SharePoint.SPListCache;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint
 {

@@ -2,6 +2,8 @@ using System;
 using System.Xml;
 using Pelvera.Dockit.Planner.Core.Utilities;
 using Microsoft.SharePoint.Client.Utilities;
+using PrincipalType = Pelvera.DocKIT.Utilities.PrincipalType;
+using ISPPrincipal = Pelvera.DocKIT.Utilities.ISPPrincipal;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint
 {
@@ -13,9 +15,9 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         private readonly string _email;
         private readonly string _description;
         private readonly PrincipalType _principalType;
-        private readonly global::Core.SharePoint.SPClaimsContext _context;
+        private readonly Pelvera.DocKIT.Utilities.SPClaimsContext _context;
 
-        internal SPPrincipal(global::Core.SharePoint.SPClaimsContext context, XmlElement userNode)
+        internal SPPrincipal(Pelvera.DocKIT.Utilities.SPClaimsContext context, XmlElement userNode)
         {
             _context = context;
 
@@ -52,7 +54,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
 
         public PrincipalType PrincipalType { get { return this._principalType; } }
 
-        public global::Core.SharePoint.SPClaimsContext Context
+        public Pelvera.DocKIT.Utilities.SPClaimsContext Context
         {
             get { return this._context; }
         }

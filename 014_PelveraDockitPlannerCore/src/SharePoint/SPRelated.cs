@@ -10,6 +10,10 @@ using Microsoft.IdentityModel.Protocols.WSTrust;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.Dockit.Planner.Core.ConnectionManager;
 using Pelvera.Dockit.Planner.Core.MessageManager;
+using SPWebCache = Pelvera.DocKIT.Core.SharePoint.SPWebCache;
+using SPListCache = Pelvera.DocKIT.Core.SharePoint.SPListCache;
+using ISQLiteEntityReadable = Pelvera.DocKIT.Core.Utilities.ISQLiteEntityReadable;
+using MappedPrincipalCacheState = Pelvera.DocKIT.Core.Azure.MappedPrincipalCacheState;
 
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint

@@ -9,7 +9,11 @@ using Pelvera.DocKIT.Core.Logging;
 using Pelvera.Dockit.Planner.Core.UserGroupManagement;
 using Pelvera.Dockit.Planner.Core.Utilities;
 using Microsoft.SharePoint.Client;
-using SPClaimsContext = global::Core.SharePoint.SPClaimsContext;
+using SPClaimsContext = Pelvera.DocKIT.Utilities.SPClaimsContext;
+using SPWebCache = Pelvera.DocKIT.Core.SharePoint.SPWebCache;
+using SPPrincipalType = Pelvera.DocKIT.Core.SharePoint.SPPrincipalType;
+using SPUserQueryType = Pelvera.DocKIT.Core.SharePoint.SPUserQueryType;
+using SPUserQueryResultStatus = Pelvera.DocKIT.Core.SharePoint.SPUserQueryResultStatus;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint
 {

@@ -5,7 +5,10 @@ using System.Threading;
 using System.Threading.Tasks;
 using Core.SharePoint;
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.Dockit.Planner.Core.Settings.ProjectSettings;
+using static Pelvera.Dockit.Planner.Core.Settings.ProjectSettings;
+using SPClaimsContext = Pelvera.DocKIT.Utilities.SPClaimsContext;
+using SPWebCache = Pelvera.DocKIT.Core.SharePoint.SPWebCache;
+using SPListCache = Pelvera.DocKIT.Core.SharePoint.SPListCache;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint
 {

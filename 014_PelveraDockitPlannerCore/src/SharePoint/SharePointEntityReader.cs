@@ -6,6 +6,7 @@ using System.Threading.Tasks.Dataflow;
 using Core.SharePoint;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.Dockit.Planner.Core.Utilities;
+using ISQLiteEntityReadable = Pelvera.DocKIT.Core.Utilities.ISQLiteEntityReadable;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint
 {

@@ -3,6 +3,8 @@ using Pelvera.DocKIT.Core.Logging;
 using System;
 using System.Collections.Generic;
 using System.Threading.Tasks;
+using SPWebCache = Pelvera.DocKIT.Core.SharePoint.SPWebCache;
+using SPListCache = Pelvera.DocKIT.Core.SharePoint.SPListCache;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint
 {

@@ -8,6 +8,8 @@ using System.Linq;
 using System.Security.Principal;
 using System.Threading.Tasks;
 using System.Threading.Tasks.Dataflow;
+using SPWebCache = Pelvera.DocKIT.Core.SharePoint.SPWebCache;
+using SPListCache = Pelvera.DocKIT.Core.SharePoint.SPListCache;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint
 {

@@ -10,6 +10,12 @@ using Core.SharePoint;
 using Newtonsoft.Json;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.Dockit.Planner.Core.Settings;
+using SPClaimsContext = Pelvera.DocKIT.Utilities.SPClaimsContext;
+using SPWebCache = Pelvera.DocKIT.Core.SharePoint.SPWebCache;
+using SPListCache = Pelvera.DocKIT.Core.SharePoint.SPListCache;
+using SPPrincipalType = Pelvera.DocKIT.Core.SharePoint.SPPrincipalType;
+using MappingScope = Pelvera.DocKIT.Core.Azure.MappingScope;
+using MappedPrincipalCacheState = Pelvera.DocKIT.Core.Azure.MappedPrincipalCacheState;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint
 {

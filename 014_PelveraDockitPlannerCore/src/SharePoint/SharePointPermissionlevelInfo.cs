@@ -1,5 +1,8 @@
 using System;
 using System.Xml;
+using SPWebCache = Pelvera.DocKIT.Core.SharePoint.SPWebCache;
+using SPRoleType = Pelvera.DocKIT.Utilities.SPRoleType;
+using ISPRoleDefinition = Pelvera.DocKIT.Utilities.ISPRoleDefinition;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint
 {
@@ -9,7 +12,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
     /// </summary>
     public class SharePointPermissionlevelInfo : ISPRoleDefinition
     {
-        private global::Core.SharePoint.SPClaimsContext _context;
+        private Pelvera.DocKIT.Utilities.SPClaimsContext _context;
         private string _ID;
         private string _name;
         private string _description;

@@ -9,6 +9,9 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
     using System.Windows.Media.Imaging;
     using System.Xml.XPath;
     using Pelvera.Dockit.Planner.Core.Settings;
+    using SPClaimsContext = Pelvera.DocKIT.Utilities.SPClaimsContext;
+    using SPWebCache = Pelvera.DocKIT.Core.SharePoint.SPWebCache;
+    using SPListCache = Pelvera.DocKIT.Core.SharePoint.SPListCache;
 
     /// <summary>
     /// Checks a source site's and its lists' templates against what the target site offers. Each

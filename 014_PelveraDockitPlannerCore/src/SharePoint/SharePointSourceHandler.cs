@@ -22,6 +22,10 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
     using System.Data.Common;
     using Pelvera.Dockit.Planner.Core.Settings;
     using System.Data.SqlClient;
+    using SPClaimsContext = Pelvera.DocKIT.Utilities.SPClaimsContext;
+    using SPWebCache = Pelvera.DocKIT.Core.SharePoint.SPWebCache;
+    using SPListCache = Pelvera.DocKIT.Core.SharePoint.SPListCache;
+    using ISQLiteEntityReadable = Pelvera.DocKIT.Core.Utilities.ISQLiteEntityReadable;
 
 
     public class SharePointSourceHandler

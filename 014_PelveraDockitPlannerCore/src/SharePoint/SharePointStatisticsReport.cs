@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using JobStageState = Pelvera.DocKIT.Core.Azure.JobStageState;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint
 {

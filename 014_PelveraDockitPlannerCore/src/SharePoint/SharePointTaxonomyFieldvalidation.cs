@@ -4,7 +4,9 @@ using System.Linq;
 using System.Threading;
 using System.Threading.Tasks;
 using Core.SharePoint;
-using Pelvera.Dockit.Planner.Core.Settings.ProjectSettings;
+using static Pelvera.Dockit.Planner.Core.Settings.ProjectSettings;
+using SPWebCache = Pelvera.DocKIT.Core.SharePoint.SPWebCache;
+using SPListCache = Pelvera.DocKIT.Core.SharePoint.SPListCache;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint
 {

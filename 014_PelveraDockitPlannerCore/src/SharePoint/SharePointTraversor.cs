@@ -1,6 +1,7 @@
 using System;
 using System.Threading.Tasks;
 using Pelvera.DocKIT.Core.Logging;
+using SPListCache = Pelvera.DocKIT.Core.SharePoint.SPListCache;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint
 {

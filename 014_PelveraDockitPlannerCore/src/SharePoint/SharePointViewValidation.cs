@@ -7,6 +7,9 @@ using Core.SharePoint;
 using Core.SharePoint.ClientServices;
 using Pelvera.Dockit.Planner.Core.Utilities;
 using Pelvera.DocKIT.Core.Logging;
+using SPClaimsContext = Pelvera.DocKIT.Utilities.SPClaimsContext;
+using SPWebCache = Pelvera.DocKIT.Core.SharePoint.SPWebCache;
+using SPListCache = Pelvera.DocKIT.Core.SharePoint.SPListCache;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint
 {

@@ -3,6 +3,8 @@ using System.Collections.Generic;
 using System.Linq;
 using Core.SharePoint;
 using Pelvera.DocKIT.Core.Logging;
+using SPWebCache = Pelvera.DocKIT.Core.SharePoint.SPWebCache;
+using SPListCache = Pelvera.DocKIT.Core.SharePoint.SPListCache;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint
 {

@@ -8,6 +8,7 @@ using Microsoft.SharePoint.Client;
 using Microsoft.SharePoint.Client.Taxonomy;
 using Pelvera.Dockit.Planner.Core.TaxonomyManagement;
 using CoreSP = global::Core.SharePoint;
+using SPWebCache = Pelvera.DocKIT.Core.SharePoint.SPWebCache;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint
 {
@@ -33,7 +34,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         private readonly string _termStoreId;
         private readonly string _termSetId;
         private readonly bool? _isEnterpriseKeywordsTermSet;
-        private readonly global::Core.SharePoint.SPClaimsContext _context;
+        private readonly Pelvera.DocKIT.Utilities.SPClaimsContext _context;
         private readonly SPWebCache _parentWeb;
         private readonly Guid _correlationId;
         /// <summary>
@@ -47,7 +48,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
 
         #region Constructor
 
-        internal TaxonomyService(global::Core.SharePoint.SPClaimsContext context, SPFieldCache field)
+        internal TaxonomyService(Pelvera.DocKIT.Utilities.SPClaimsContext context, SPFieldCache field)
         {
             _context = context;
             _parentWeb = field.ParentList.ParentWeb;
@@ -59,7 +60,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
             _correlationId = Guid.NewGuid();
         }
 
-        internal TaxonomyService(global::Core.SharePoint.SPClaimsContext context, SPWebCache parentWeb, string termStoreId, string termSetId)
+        internal TaxonomyService(Pelvera.DocKIT.Utilities.SPClaimsContext context, SPWebCache parentWeb, string termStoreId, string termSetId)
         {
             _context = context;
             _parentWeb = parentWeb;

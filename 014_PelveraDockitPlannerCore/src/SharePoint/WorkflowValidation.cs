@@ -6,6 +6,8 @@ using Core.SharePoint;
 using Core.SharePoint.ClientServices;
 using Pelvera.DocKIT.Core.Logging;
 using System.Threading;
+using SPWebCache = Pelvera.DocKIT.Core.SharePoint.SPWebCache;
+using SPListCache = Pelvera.DocKIT.Core.SharePoint.SPListCache;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint
 {
@@ -54,7 +56,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                     if (_sourceHandler.Token.IsCancellationRequested)
                         return;
                     IEnumerable<KeyValuePair<string, string>> query;
-                    if (sourceWeb.Context.Version == global::Core.SharePoint.SPVersions.SPVersionFamily.SharePoint2007)
+                    if (sourceWeb.Context.Version == Pelvera.DocKIT.Utilities.SPVersionFamily.SharePoint2007)
                         query = _BuiltInWorkflows.Where(i => string.Equals(i.Key, workflow.BaseId, StringComparison.InvariantCultureIgnoreCase));
                     else
                         query = _BuiltInWorkflows.Where(i => string.Equals(i.Value, workflow.BaseId, StringComparison.InvariantCultureIgnoreCase));

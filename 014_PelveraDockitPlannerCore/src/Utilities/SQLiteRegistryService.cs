@@ -10,6 +10,7 @@ namespace Pelvera.Dockit.Planner.Core.Utilities
     using System.Threading.Tasks.Dataflow;
 
     using Pelvera.DocKIT.Core.Logging;
+    using ISQLiteEntityReadable = Pelvera.DocKIT.Core.Utilities.ISQLiteEntityReadable;
 
     /// <summary>
     /// Queues write commands into batches of up to 50 and commits each batch in one transaction on

@@ -1,4 +1,3 @@
-using Pelvera.Web.SharePoint.Content;
 using System;
 using System.Xml.XPath;
 

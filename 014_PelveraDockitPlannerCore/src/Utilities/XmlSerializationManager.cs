@@ -9,6 +9,7 @@ using System.Xml;
 using System.Xml.Serialization;
 
 using Pelvera.DocKIT.Core.Logging;
+using Cryptographer = Pelvera.DocKIT.Core.Utilities.Cryptographer;
 
 namespace Pelvera.Dockit.Planner.Core.Utilities
 {
