@@ -3,7 +3,7 @@ using System.Linq;
 using System.Xml.XPath;
 using Core.SharePoint;
 using Pelvera.Dockit.Planner.Core.Utilities;
-using SPClaimsContext = Pelvera.DocKIT.Utilities.SPClaimsContext;
+using SPClaimsContext = Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext;
 using SPPrincipalType = Pelvera.DocKIT.Core.SharePoint.SPPrincipalType;
 using SPUserQueryResultStatus = Pelvera.DocKIT.Core.SharePoint.SPUserQueryResultStatus;
 using PrincipalType = Pelvera.DocKIT.Utilities.PrincipalType;
@@ -17,7 +17,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
     /// </summary>
     public class SPPrincipalCache
     {
-        internal Pelvera.DocKIT.Utilities.SPClaimsContext _context;
+        internal Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext _context;
 
         internal Int32 ID
         {
@@ -79,7 +79,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         /// Convert.ToInt32, a missing ID gives 0, while a present but non-numeric one throws
         /// FormatException.
         /// </summary>
-        internal SPPrincipalCache(Pelvera.DocKIT.Utilities.SPClaimsContext context, System.Xml.XmlElement userNode)
+        internal SPPrincipalCache(Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext context, System.Xml.XmlElement userNode)
         {
             this._context = context;
             this.ID = Convert.ToInt32(this.GetAttributes(global::Core.SharePoint.ku.bju(), userNode));
@@ -105,12 +105,12 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         /// </summary>
         internal SPPrincipalCache(System.Xml.XPath.XPathNavigator navigator)
         {
-            this.ID = navigator.SelectSingleNode(global::Core.SharePoint.ku.ª(), Pelvera.DocKIT.Utilities.SPClaimsContext.DefaultNamespaces).ValueAsInt;
-            this.Name = navigator.SelectSingleNode(global::Core.SharePoint.ku.coj(), Pelvera.DocKIT.Utilities.SPClaimsContext.DefaultNamespaces).GetNodeValueOrEmpty();
-            this.Title = navigator.SelectSingleNode(global::Core.SharePoint.ku.Ε(), Pelvera.DocKIT.Utilities.SPClaimsContext.DefaultNamespaces).GetNodeValueOrEmpty();
-            this.LoginName = navigator.SelectSingleNode(global::Core.SharePoint.ku.ªΕ(), Pelvera.DocKIT.Utilities.SPClaimsContext.DefaultNamespaces).GetNodeValueOrEmpty();
-            this.Email = navigator.SelectSingleNode(global::Core.SharePoint.ku.ªΖ(), Pelvera.DocKIT.Utilities.SPClaimsContext.DefaultNamespaces).GetNodeValueOrEmpty();
-            this.Type = GetPrincipalType(navigator.SelectSingleNode(global::Core.SharePoint.ku.ªΗ(), Pelvera.DocKIT.Utilities.SPClaimsContext.DefaultNamespaces).GetNodeValueOrEmpty());
+            this.ID = navigator.SelectSingleNode(global::Core.SharePoint.ku.ª(), Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.DefaultNamespaces).ValueAsInt;
+            this.Name = navigator.SelectSingleNode(global::Core.SharePoint.ku.coj(), Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.DefaultNamespaces).GetNodeValueOrEmpty();
+            this.Title = navigator.SelectSingleNode(global::Core.SharePoint.ku.Ε(), Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.DefaultNamespaces).GetNodeValueOrEmpty();
+            this.LoginName = navigator.SelectSingleNode(global::Core.SharePoint.ku.ªΕ(), Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.DefaultNamespaces).GetNodeValueOrEmpty();
+            this.Email = navigator.SelectSingleNode(global::Core.SharePoint.ku.ªΖ(), Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.DefaultNamespaces).GetNodeValueOrEmpty();
+            this.Type = GetPrincipalType(navigator.SelectSingleNode(global::Core.SharePoint.ku.ªΗ(), Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.DefaultNamespaces).GetNodeValueOrEmpty());
             if (!string.IsNullOrEmpty(this.LoginName))
             {
                 // Only the second segment is kept, so "a|b|c" gives "b" and any later segments are

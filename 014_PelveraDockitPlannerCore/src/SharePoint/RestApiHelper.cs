@@ -24,7 +24,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         /// null on a non-success status or on any exception, and the exception is logged, not
         /// rethrown.
         /// </summary>
-        internal async static System.Threading.Tasks.Task<XPathDocument> GetDocumentByCamlQueryAsync(string webUrl, string listId, string serverRelativeUrl, bool IsNext, int fsObjType, int activityRowIndex, Pelvera.DocKIT.Utilities.SPClaimsContext context)
+        internal async static System.Threading.Tasks.Task<XPathDocument> GetDocumentByCamlQueryAsync(string webUrl, string listId, string serverRelativeUrl, bool IsNext, int fsObjType, int activityRowIndex, Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext context)
         {
             XPathDocument document = null;
             try
@@ -73,7 +73,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
             XPathDocument document = null;
             try
             {
-                document = await Pelvera.DocKIT.Utilities.SPClaimsContext.CurrentContext.GetDocumentAsync(requestUri, false);
+                document = await Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.CurrentContext.GetDocumentAsync(requestUri, false);
             }
             catch (Exception ex)
             {
@@ -89,19 +89,19 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         /// Calls the traversor once for each list whose flag node is false, one at a time, waiting
         /// on each call. Template 1 keeps the full server-relative URL.
         /// </summary>
-        internal async static System.Threading.Tasks.Task GetListsAsync(Pelvera.DocKIT.Utilities.SPClaimsContext context, String webUrl, System.Func<String, System.Threading.Tasks.Task> traversor)
+        internal async static System.Threading.Tasks.Task GetListsAsync(Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext context, String webUrl, System.Func<String, System.Threading.Tasks.Task> traversor)
         {
             System.Xml.XPath.XPathDocument doc = await context.GetDocumentAsync(
                                                       String.Format(ku.dek(), webUrl), false);
             System.Xml.XPath.XPathNodeIterator listNode = doc.CreateNavigator()
-                                                             .Select(ku.bjt(), Pelvera.DocKIT.Utilities.SPClaimsContext.DefaultNamespaces);
+                                                             .Select(ku.bjt(), Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.DefaultNamespaces);
 
             foreach (System.Xml.XPath.XPathNavigator navigator in listNode)
             {
-                if (!navigator.SelectSingleNode(ku.Ξ(), Pelvera.DocKIT.Utilities.SPClaimsContext.DefaultNamespaces).ValueAsBoolean)
+                if (!navigator.SelectSingleNode(ku.Ξ(), Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.DefaultNamespaces).ValueAsBoolean)
                 {
-                    System.Int32 baseTemplateId = navigator.SelectSingleNode(ku.Η(), Pelvera.DocKIT.Utilities.SPClaimsContext.DefaultNamespaces).ValueAsInt;
-                    String serverRelativeUrl = navigator.SelectSingleNode(ku.del(), Pelvera.DocKIT.Utilities.SPClaimsContext.DefaultNamespaces).Value;
+                    System.Int32 baseTemplateId = navigator.SelectSingleNode(ku.Η(), Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.DefaultNamespaces).ValueAsInt;
+                    String serverRelativeUrl = navigator.SelectSingleNode(ku.del(), Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.DefaultNamespaces).Value;
 
                     String requestUri = System.String.Empty;
                     if (baseTemplateId == 1)
@@ -126,14 +126,14 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         /// Returns (found, list id, base template id). When nothing matches or an error occurs, it
         /// returns (false, "", -1).
         /// </summary>
-        internal async static System.Threading.Tasks.Task<Tuple<bool, string, int>> CheckIfListExistsAsync(Pelvera.DocKIT.Utilities.SPClaimsContext context, String webUrl, String listEntityName)
+        internal async static System.Threading.Tasks.Task<Tuple<bool, string, int>> CheckIfListExistsAsync(Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext context, String webUrl, String listEntityName)
         {
             try
             {
                 System.Xml.XPath.XPathDocument doc = await context.GetDocumentAsync(
                                       String.Format(ku.dek(), webUrl), false);
                 System.Xml.XPath.XPathNodeIterator listNode = doc.CreateNavigator()
-                                                             .Select(ku.bjt(), Pelvera.DocKIT.Utilities.SPClaimsContext.DefaultNamespaces);
+                                                             .Select(ku.bjt(), Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.DefaultNamespaces);
 
                 foreach (System.Xml.XPath.XPathNavigator navigator in listNode)
                 {
@@ -141,11 +141,11 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                     // scan moves on to the next list.
                     try
                     {
-                        String listUrl = System.Xml.XmlConvert.DecodeName(navigator.SelectSingleNode(ku.del(), Pelvera.DocKIT.Utilities.SPClaimsContext.DefaultNamespaces).GetNodeValueOrEmpty());
-                        Int32 baseTemplateId = navigator.SelectSingleNode(ku.Η(), Pelvera.DocKIT.Utilities.SPClaimsContext.DefaultNamespaces).ValueAsInt;
+                        String listUrl = System.Xml.XmlConvert.DecodeName(navigator.SelectSingleNode(ku.del(), Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.DefaultNamespaces).GetNodeValueOrEmpty());
+                        Int32 baseTemplateId = navigator.SelectSingleNode(ku.Η(), Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.DefaultNamespaces).ValueAsInt;
                         if (listUrl.Equals(listEntityName, StringComparison.InvariantCultureIgnoreCase))
                         {
-                            return Tuple.Create(true, navigator.SelectSingleNode(ku.ª(), Pelvera.DocKIT.Utilities.SPClaimsContext.DefaultNamespaces).GetNodeValueOrEmpty(), baseTemplateId);
+                            return Tuple.Create(true, navigator.SelectSingleNode(ku.ª(), Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.DefaultNamespaces).GetNodeValueOrEmpty(), baseTemplateId);
                         }
                         if (baseTemplateId != 1) // base template id is not equal to 1, then it is library
                         {
@@ -165,7 +165,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                             if (!String.IsNullOrWhiteSpace(serverRelativeUrl)
                                 && serverRelativeUrl.Equals(listEntityName, StringComparison.InvariantCultureIgnoreCase))
                             {
-                                return Tuple.Create(true, navigator.SelectSingleNode(ku.ª(), Pelvera.DocKIT.Utilities.SPClaimsContext.DefaultNamespaces).GetNodeValueOrEmpty(), baseTemplateId);
+                                return Tuple.Create(true, navigator.SelectSingleNode(ku.ª(), Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.DefaultNamespaces).GetNodeValueOrEmpty(), baseTemplateId);
                             }
                         }
                     }
@@ -206,10 +206,10 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         {
             var content = new StringContent(requestBody, Encoding.UTF8);
             content.Headers.Add(ku.dcw(),
-                await Pelvera.DocKIT.Utilities.SPClaimsContext.CurrentContext.GetFormDigestAsync());
+                await Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.CurrentContext.GetFormDigestAsync());
             content.Headers.ContentType = new MediaTypeHeaderValue(ku.dkg());
             content.Headers.ContentType.Parameters.Add(new NameValueWithParametersHeaderValue(ku.dkh(), ku.dki()));
-            return await Pelvera.DocKIT.Utilities.SPClaimsContext.CurrentContext.PostAsync(requestUri, content);
+            return await Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.CurrentContext.PostAsync(requestUri, content);
         }
 
         /// <summary>
@@ -219,11 +219,11 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         /// </summary>
         internal async static System.Threading.Tasks.Task<HttpResponseMessage> MergeContentRequestAsync(String requestBody, String requestUri)
         {
-            var messageHandler = Pelvera.DocKIT.Utilities.SPClaimsContext.CurrentContext._handler;
+            var messageHandler = Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.CurrentContext._handler;
             var client = new HttpClient(messageHandler);
             client.DefaultRequestHeaders.Add(ku.dkc(), ku.dkd());
             client.DefaultRequestHeaders.Add(ku.dcw(),
-                await Pelvera.DocKIT.Utilities.SPClaimsContext.CurrentContext.GetFormDigestAsync());
+                await Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.CurrentContext.GetFormDigestAsync());
             client.DefaultRequestHeaders.Add(ku.dka(), ku.dkb());
             client.DefaultRequestHeaders.Add(ku.dke(), ku.dkf());
             var httpContent = new StringContent(requestBody, Encoding.UTF8);
@@ -236,7 +236,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         /// The requestBody argument is never sent. Only the digest and one extra header go with the
         /// DELETE.
         /// </summary>
-        internal async static System.Threading.Tasks.Task<HttpResponseMessage> DeleteContentRequestAsync(String requestBody, String requestUri, Pelvera.DocKIT.Utilities.SPClaimsContext context)
+        internal async static System.Threading.Tasks.Task<HttpResponseMessage> DeleteContentRequestAsync(String requestBody, String requestUri, Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext context)
         {
             var messageHandler = context._handler;
             var client = new HttpClient(messageHandler);
@@ -266,10 +266,10 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                     {
                         // The digest is cached before the body is read, so later requests can use
                         // it even if parsing throws.
-                        Pelvera.DocKIT.Utilities.SPClaimsContext.CurrentContext.CacheFormDigestIfAvailable(response);
+                        Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.CurrentContext.CacheFormDigestIfAvailable(response);
                         var responseStream = await response.Content.ReadAsStreamAsync();
                         XPathDocument responseDocumentDoc = new XPathDocument(responseStream);
-                        return new SPPrincipalCache(responseDocumentDoc.CreateNavigator().Select(ku.bjt(), Pelvera.DocKIT.Utilities.SPClaimsContext.DefaultNamespaces));
+                        return new SPPrincipalCache(responseDocumentDoc.CreateNavigator().Select(ku.bjt(), Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.DefaultNamespaces));
                     }
                 }
             }

@@ -8,7 +8,7 @@ using Pelvera.Dockit.Planner.Core.ListManagement;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.Dockit.Planner.Core.WebManagement;
 using static Pelvera.Dockit.Planner.Core.SharePoint.SPConstants;
-using SPClaimsContext = Pelvera.DocKIT.Utilities.SPClaimsContext;
+using SPClaimsContext = Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext;
 using SPWebCache = Pelvera.DocKIT.Core.SharePoint.SPWebCache;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint

@@ -9,7 +9,7 @@ using System.Xml.XPath;
 using Core.SharePoint;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.Dockit.Planner.Core.Utilities;
-using SPClaimsContext = Pelvera.DocKIT.Utilities.SPClaimsContext;
+using SPClaimsContext = Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext;
 using SPListCache = Pelvera.DocKIT.Core.SharePoint.SPListCache;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint

@@ -1,7 +1,7 @@
 using System;
 using System.Xml;
 using Core.SharePoint;
-using SPClaimsContext = Pelvera.DocKIT.Utilities.SPClaimsContext;
+using SPClaimsContext = Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext;
 using SPListCache = Pelvera.DocKIT.Core.SharePoint.SPListCache;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint

@@ -15,9 +15,9 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         private readonly string _email;
         private readonly string _description;
         private readonly PrincipalType _principalType;
-        private readonly Pelvera.DocKIT.Utilities.SPClaimsContext _context;
+        private readonly Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext _context;
 
-        internal SPPrincipal(Pelvera.DocKIT.Utilities.SPClaimsContext context, XmlElement userNode)
+        internal SPPrincipal(Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext context, XmlElement userNode)
         {
             _context = context;
 
@@ -54,7 +54,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
 
         public PrincipalType PrincipalType { get { return this._principalType; } }
 
-        public Pelvera.DocKIT.Utilities.SPClaimsContext Context
+        public Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext Context
         {
             get { return this._context; }
         }

@@ -11,7 +11,7 @@ using Pelvera.Dockit.Planner.Core.ListManagement;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.Dockit.Planner.Core.SiteDataManagement;
 using Pelvera.Dockit.Planner.Core.Utilities;
-using SPClaimsContext = Pelvera.DocKIT.Utilities.SPClaimsContext;
+using SPClaimsContext = Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint
 {

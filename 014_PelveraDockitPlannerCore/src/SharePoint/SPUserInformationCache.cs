@@ -9,7 +9,7 @@ using Pelvera.DocKIT.Core.Logging;
 using Pelvera.Dockit.Planner.Core.UserGroupManagement;
 using Pelvera.Dockit.Planner.Core.Utilities;
 using Microsoft.SharePoint.Client;
-using SPClaimsContext = Pelvera.DocKIT.Utilities.SPClaimsContext;
+using SPClaimsContext = Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext;
 using SPWebCache = Pelvera.DocKIT.Core.SharePoint.SPWebCache;
 using SPPrincipalType = Pelvera.DocKIT.Core.SharePoint.SPPrincipalType;
 using SPUserQueryType = Pelvera.DocKIT.Core.SharePoint.SPUserQueryType;

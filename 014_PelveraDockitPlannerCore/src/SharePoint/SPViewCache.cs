@@ -2,7 +2,7 @@ using System.Xml;
 using System.Xml.XPath;
 using Pelvera.Dockit.Planner.Core.Utilities;
 using Core.SharePoint;
-using SPClaimsContext = Pelvera.DocKIT.Utilities.SPClaimsContext;
+using SPClaimsContext = Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint
 {

@@ -10,7 +10,7 @@ using Core.SharePoint;
 using Newtonsoft.Json;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.Dockit.Planner.Core.Settings;
-using SPClaimsContext = Pelvera.DocKIT.Utilities.SPClaimsContext;
+using SPClaimsContext = Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext;
 using SPWebCache = Pelvera.DocKIT.Core.SharePoint.SPWebCache;
 using SPListCache = Pelvera.DocKIT.Core.SharePoint.SPListCache;
 using SPPrincipalType = Pelvera.DocKIT.Core.SharePoint.SPPrincipalType;

@@ -12,7 +12,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
     /// </summary>
     public class SharePointPermissionlevelInfo : ISPRoleDefinition
     {
-        private Pelvera.DocKIT.Utilities.SPClaimsContext _context;
+        private Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext _context;
         private string _ID;
         private string _name;
         private string _description;

@@ -124,7 +124,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         /// </summary>
         internal async Task CloseAsync()
         {
-            await _sourceHandler._registry.CommitAsync();
+            await _sourceHandler._registry.CommitAsync(null);
             Interlocked.Add(ref _entityCount, _batchCount);
             _batchCount = 0;
 

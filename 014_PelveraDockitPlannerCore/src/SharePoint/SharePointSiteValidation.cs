@@ -9,7 +9,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
     using System.Windows.Media.Imaging;
     using System.Xml.XPath;
     using Pelvera.Dockit.Planner.Core.Settings;
-    using SPClaimsContext = Pelvera.DocKIT.Utilities.SPClaimsContext;
+    using SPClaimsContext = Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext;
     using SPWebCache = Pelvera.DocKIT.Core.SharePoint.SPWebCache;
     using SPListCache = Pelvera.DocKIT.Core.SharePoint.SPListCache;
 

@@ -22,7 +22,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
     using System.Data.Common;
     using Pelvera.Dockit.Planner.Core.Settings;
     using System.Data.SqlClient;
-    using SPClaimsContext = Pelvera.DocKIT.Utilities.SPClaimsContext;
+    using SPClaimsContext = Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext;
     using SPWebCache = Pelvera.DocKIT.Core.SharePoint.SPWebCache;
     using SPListCache = Pelvera.DocKIT.Core.SharePoint.SPListCache;
     using ISQLiteEntityReadable = Pelvera.DocKIT.Core.Utilities.ISQLiteEntityReadable;
@@ -1140,7 +1140,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
 
             if (string.IsNullOrEmpty(value))
             {
-                strQuery = AppGlobalConstants.SQLiteReadValidatorTable;
+                strQuery = AppGlobalConstants.SQLiteReadValidatorTable + AppGlobalConstants.SQLFilterClauseEnding;
             }
             else
             {

@@ -7,7 +7,7 @@ using Core.SharePoint;
 using Core.SharePoint.ClientServices;
 using Pelvera.Dockit.Planner.Core.Utilities;
 using Pelvera.DocKIT.Core.Logging;
-using SPClaimsContext = Pelvera.DocKIT.Utilities.SPClaimsContext;
+using SPClaimsContext = Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext;
 using SPWebCache = Pelvera.DocKIT.Core.SharePoint.SPWebCache;
 using SPListCache = Pelvera.DocKIT.Core.SharePoint.SPListCache;
 

@@ -34,7 +34,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         private readonly string _termStoreId;
         private readonly string _termSetId;
         private readonly bool? _isEnterpriseKeywordsTermSet;
-        private readonly Pelvera.DocKIT.Utilities.SPClaimsContext _context;
+        private readonly Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext _context;
         private readonly SPWebCache _parentWeb;
         private readonly Guid _correlationId;
         /// <summary>
@@ -48,7 +48,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
 
         #region Constructor
 
-        internal TaxonomyService(Pelvera.DocKIT.Utilities.SPClaimsContext context, SPFieldCache field)
+        internal TaxonomyService(Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext context, SPFieldCache field)
         {
             _context = context;
             _parentWeb = field.ParentList.ParentWeb;
@@ -60,7 +60,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
             _correlationId = Guid.NewGuid();
         }
 
-        internal TaxonomyService(Pelvera.DocKIT.Utilities.SPClaimsContext context, SPWebCache parentWeb, string termStoreId, string termSetId)
+        internal TaxonomyService(Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext context, SPWebCache parentWeb, string termStoreId, string termSetId)
         {
             _context = context;
             _parentWeb = parentWeb;

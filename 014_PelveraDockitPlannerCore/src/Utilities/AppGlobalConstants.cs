@@ -47,8 +47,8 @@ namespace Pelvera.Dockit.Planner.Core.Utilities
         public const string SQLiteTaskHistoryTotalErrors = "TotalErrors";
         public const string SQLiteCreateTaskHistoryTable = "CREATE TABLE IF NOT EXISTS {0} (Id INTEGER PRIMARY KEY AUTOINCREMENT, TaskName TEXT NOT NULL DEFAULT '', Source TEXT NOT NULL DEFAULT '', Target TEXT NOT NULL DEFAULT '', StartTime DATETIME, EndTime DATETIME, TotalSize TEXT NOT NULL DEFAULT '', TotalSites TEXT NOT NULL DEFAULT '', TotalLists TEXT NOT NULL DEFAULT '', TotalItems TEXT NOT NULL DEFAULT '', TotalErrors TEXT NOT NULL DEFAULT '')";
         public const string SQLiteInsertTaskHistoryTable = "INSERT INTO {0} (TaskName, Source, Target, StartTime, EndTime, TotalSize, TotalSites, TotalLists, TotalItems, TotalErrors) VALUES (IFNULL(@TaskName, ''), IFNULL(@Source, ''), IFNULL(@Target, ''), @StartTime, @EndTime, CAST(@TotalSize AS TEXT), CAST(@TotalSites AS TEXT), CAST(@TotalLists AS TEXT), CAST(@TotalItems AS TEXT), CAST(@TotalErrors AS TEXT))";
-        // The last run comes first.
-        public const string SQLiteReadTaskHistoryTable = "SELECT * FROM " + TaskHistoryTable + " ORDER BY Id DESC";
+        // Oldest first, so the last row read is the last run.
+        public const string SQLiteReadTaskHistoryTable = "SELECT * FROM " + TaskHistoryTable + " ORDER BY Id";
 
         // Site and list tables.
         public const string SQLiteWebIdParameter = "WebId";
