@@ -7,8 +7,9 @@ namespace Pelvera.Dockit.Planner.Core.Utilities
     public static class AppGlobalConstants
     {
         // Registry file and tables. The file name is appended to a folder path, so it starts with
-        // a separator.
-        public const string RegistryStorageFolderName = "Registry";
+        // a separator. The scan writes the store in Path.Combine(folder, RegistryStorageFolderName)
+        // and the readers open it in the folder itself, so both name the same file.
+        public const string RegistryStorageFolderName = "";
         public const string RegistryStorageSQLiteFileName = "/PlannerRegistry.sqlite";
         public const string SPEntityTable = "SPEntityTable";
         public const string SPListTable = "SPListTable";
