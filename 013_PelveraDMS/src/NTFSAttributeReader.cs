@@ -10,7 +10,7 @@ using System.Security;
 using System.DirectoryServices;
 using System.DirectoryServices.AccountManagement;
 using Logger = Pelvera.Windows.Application.Logging.ErrorLog;
-using Pelvera.Windows.Application.Utility;
+using Pelvera.DocKIT.Utilities.NetworkShare;
 
 namespace Pelvera.DMS
 {
