@@ -101,7 +101,7 @@ Public Class MappingCollection
         Return repositorySharePermission
 
     End Function
-    Function UserNameFromTID(ByVal serverName As String, ByVal sid As Security.Principal.SecurityIdentifier) As String
+    Function UserNameFromTID(ByVal serverName As String, ByVal sid As System.Security.Principal.SecurityIdentifier) As String
 
         Dim Network As New Network()
         Dim uName As String = ""
