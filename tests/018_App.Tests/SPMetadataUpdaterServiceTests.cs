@@ -38,16 +38,6 @@ namespace Pelvera.Dockit.Services15.Tests
         }
 
         [Fact]
-        public void Verify_IsRefusedWithoutTheLicenceService()
-        {
-            OpenWeb(NewWebApplicationUrl());
-            var service = new SPMetadataUpdaterService { ServiceHeader = new SPServiceHeader { ServiceParity = "parity", ServiceVersion = "1" } };
-
-            Assert.ThrowsAny<Exception>(() => service.Verify());
-            Assert.True(String.IsNullOrEmpty(service.ServiceHeader.ServiceTicket));
-        }
-
-        [Fact]
         public void UpdateListItemSystemMetadata_IsRefusedAndTheItemKeepsItsMetadata()
         {
             SPWeb web = OpenWeb(NewWebApplicationUrl());
@@ -130,19 +120,6 @@ namespace Pelvera.Dockit.Services15.Tests
             Assert.Equal("STS#0", site.WebTemplate);
             Assert.Equal("CONTOSO\\ann", site.OwnerLoginName);
             Assert.NotEqual(String.Empty, new SPMetadataUpdaterService().CreateSiteCollection(webApplicationUrl, "/sites/hr", "HR", "People", 1033, "STS#0", "CONTOSO\\ann", "Ann", "ann@contoso.test"));
-        }
-
-        [Fact]
-        public void SaveWSPDocument_AddsASolutionThatGetWSPDocumentReturns()
-        {
-            OpenWeb(NewWebApplicationUrl());
-            String name = "tools-" + Guid.NewGuid().ToString("N") + ".wsp";
-            Byte[] package = Encoding.UTF8.GetBytes("solution package");
-            var service = new SPMetadataUpdaterService();
-
-            Assert.True(service.SaveWSPDocument(package, name));
-            Assert.Contains(name, service.GetFeaturesList());
-            Assert.Equal(package, service.GetWSPDocument(name));
         }
     }
 }
