@@ -234,5 +234,8 @@ Namespace a
         Friend Shared Function sMsgToHeaderRead() As String
             Return String.Empty
         End Function
+        Friend Shared Function [Date]() As String
+            Return String.Empty
+        End Function
     End Class
 End Namespace

@@ -11,8 +11,11 @@ Namespace a
 
 #Region "Varibles"
                 Private mFilePath As String
-                ' PROPSPEC kind: the property is named by its id.
-                Const PropKind As Integer = 1
+                ' PROPSPEC kinds: a property is named by its name or by its id.
+                Private Enum PropKind
+                        Name = 0
+                        ID = 1
+                End Enum
 
                 Private Enum XmlDocumentType
                         docx

@@ -861,7 +861,7 @@ Partial Friend Class CFileProperties
     Private Function GetWMASpecialProperties(ByVal filename As String) As IDictionary(Of String, Object)
         Dim d = New Dictionary(Of String, Object)
         Try
-            Dim wma As New WMAV(filename)
+            Dim wma As New a.WMAV(filename)
             d.Add(KDocProperties.WMAVProperty_Album, wma.album)
             d.Add(KDocProperties.WMAVProperty_Copyright, wma.copyright)
             d.Add(KDocProperties.WMAVProperty_Genre, wma.genre)
@@ -878,7 +878,7 @@ Partial Friend Class CFileProperties
     Private Function GetMP3SpecialProperties(ByVal filename As String) As IDictionary(Of String, Object)
         Dim d = New Dictionary(Of String, Object)
         Try
-            Dim mp3File As New MP3(filename)
+            Dim mp3File As New a.MP3(filename)
             ' The WMAV keys are reused so that MP3 and WMA/WMV results share names.
             d.Add(KDocProperties.WMAVProperty_Album, mp3File.album)
             d.Add(KDocProperties.WMAVProperty_Genre, mp3File.genre)
@@ -1437,7 +1437,7 @@ Partial Friend Class CFileProperties
 
     Private Function GetWMAorWMVSummary(ByVal Filename As String) As IFSSummaryProperties
         Try
-            Dim wmv As New WMAV(Filename)
+            Dim wmv As New a.WMAV(Filename)
             Dim wmas As New CFileProperties
             wmas.Author = wmv.artist
             ' The WMA/WMV description goes into Keywords, not Comments.
@@ -1452,7 +1452,7 @@ Partial Friend Class CFileProperties
 
     Private Function GetMP3Summary(ByVal Filename As String) As IFSSummaryProperties
         Try
-            Dim wmv As New MP3(Filename)
+            Dim wmv As New a.MP3(Filename)
             Dim wmas As New CFileProperties
             wmas.Author = wmv.artist
             ' The MP3 comment goes into Comments.

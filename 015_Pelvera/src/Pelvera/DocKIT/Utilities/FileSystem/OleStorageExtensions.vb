@@ -22,7 +22,7 @@ Friend Interface IPropertySetStorage
     ''' result themselves.
     ''' </summary>
     <PreserveSig()>
-    Function Create(<[In](), MarshalAs(UnmanagedType.Struct)> ByRef rfmtid As Guid, <[In](), MarshalAs(UnmanagedType.Struct)> ByRef pclsid As Guid, <[In]()> grfFlags As Integer, <[In]()> grfMode As FSFileOpenAttr, <Out(), MarshalAs(UnmanagedType.Interface)> ByRef ppProgStg As IPropertyStorage) As Integer
+    Function Create(<[In](), MarshalAs(UnmanagedType.Struct)> ByRef rfmtid As Guid, <[In](), MarshalAs(UnmanagedType.Struct)> ByRef pclsid As Guid, <[In]()> grfFlags As Integer, <[In]()> grfMode As FSFileOpenAttr.Type, <Out(), MarshalAs(UnmanagedType.Interface)> ByRef ppProgStg As IPropertyStorage) As Integer
 
     <PreserveSig()>
     Function Open(<[In](), MarshalAs(UnmanagedType.Struct)> ByRef rfmtid As Guid, <[In]()> grfMode As FSFileOpenAttr.Type, <Out(), MarshalAs(UnmanagedType.Interface)> ByRef ppProgStg As IPropertyStorage) As Integer
@@ -228,7 +228,7 @@ End Enum
 Friend Interface IStorage
 
     <PreserveSig()>
-    Function CreateStream(<MarshalAs(UnmanagedType.LPWStr)> pwcsName As String, grfMode As FSFileOpenAttr, reserved1 As Integer, reserved2 As Integer, <Out()> ppstm As ComTypes.IStream) As Integer
+    Function CreateStream(<MarshalAs(UnmanagedType.LPWStr)> pwcsName As String, grfMode As FSFileOpenAttr.Type, reserved1 As Integer, reserved2 As Integer, <Out()> ppstm As ComTypes.IStream) As Integer
 
     ''' <summary>
     ''' OpenStream has no PreserveSig, so a failing HRESULT surfaces as a COMException and the
@@ -239,10 +239,10 @@ Friend Interface IStorage
      <[In]()> Optional reserved2 As Integer = 0) As <MarshalAs(UnmanagedType.Interface)> IStream
 
     <PreserveSig()>
-    Function CreateStorage(<MarshalAs(UnmanagedType.LPWStr)> pwcsName As String, grfMode As FSFileOpenAttr, reserved1 As Integer, reserved2 As Integer, <Out(), MarshalAs(UnmanagedType.Interface)> ppstg As IStorage) As Integer
+    Function CreateStorage(<MarshalAs(UnmanagedType.LPWStr)> pwcsName As String, grfMode As FSFileOpenAttr.Type, reserved1 As Integer, reserved2 As Integer, <Out(), MarshalAs(UnmanagedType.Interface)> ppstg As IStorage) As Integer
 
     <PreserveSig()>
-    Function OpenStorage(<MarshalAs(UnmanagedType.LPWStr)> pwcsName As String, pstgPriority As Integer, grfMode As FSFileOpenAttr, snbExclude As Integer, reserved As Integer, <Out(), MarshalAs(UnmanagedType.Interface)> ppstg As IStorage) As Integer
+    Function OpenStorage(<MarshalAs(UnmanagedType.LPWStr)> pwcsName As String, pstgPriority As Integer, grfMode As FSFileOpenAttr.Type, snbExclude As Integer, reserved As Integer, <Out(), MarshalAs(UnmanagedType.Interface)> ppstg As IStorage) As Integer
 
     <PreserveSig()>
     Function CopyTo(ciidExclude As Integer, ByRef rgiidExclude As Guid, snbExclude As Integer, <[In](), MarshalAs(UnmanagedType.Interface)> ByRef pstgDest As IStorage) As Integer
