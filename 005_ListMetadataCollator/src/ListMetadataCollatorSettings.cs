@@ -8,6 +8,7 @@ using ListMetadataCollator;
 using Pelvera.SharePoint.Core;
 using Pelvera.DocKIT.Utilities.RequestManagement;
 using ListMetadataCollator.Model;
+using Pelvera.DocKIT.Core;
 using System.Windows;
 
 namespace ListMetadataCollator
