@@ -310,6 +310,8 @@ namespace MainApp {
             _mainViewModel = new Pelvera.Dockit.Planner.ViewModel.MainViewModel();
             this.DataContext = _mainViewModel;
             _connectionBase = new Pelvera.Dockit.Planner.View.ConnectionBase();
+            _connectionBase.DataContext = new Pelvera.Dockit.Planner.ViewModel.SharePointConnectionViewModel();
+            _reportView = new Pelvera.Dockit.Planner.View.ValidationReportView { DataContext = _connectionBase.DataContext };
             _sourceConnectionPage = new Pelvera.Dockit.Planner.View.SharePointSourceConnection();
             _targetConnectionPage = new Pelvera.Dockit.Planner.View.SharePointTargetConnection();
             _connectionBase.Connect();

@@ -127,5 +127,26 @@ namespace Pelvera.Dockit.Planner.Core.Utilities
         public const string UpgradeId = "Upgrade";
         public const string UpgradeFeatureId = "UpgradeFeature";
         public const string UpgradeDependencyFeatureId = "UpgradeDependencyFeature";
+
+        // Planner window: connecting the source. A saved profile or the signed-in account needs
+        // no typed password; its box holds the placeholder, tagged with Password.
+        public const string DefaultPassword = "";
+        public const string Password = "Password";
+        public const string BackSlash = "\\";
+        public const string ForwardSlash = "/";
+        public const string DomainUserPattern = "{0}\\{1}";
+        public const string SPLocalCachePath = "Cache";
+        public const string SharePointErrorMessage = "{0} : Invalid credentials";
+        public const string ConnectionURLStringEmptyMessage = "Enter the site URL.";
+        public const string ConnectionValidationErrorMessage = "Enter the user name and the password.";
+        public const string ValidationErrorTitle = "Validation";
+        public const string NoValidInput = "The user name has no valid domain and user.";
+        public const string Log_SharePointConnection = "SharePointConnection";
+        public const string Log_SharePointSourceConnection = "ConnectToSource";
+        public const string Log_ConnectSource = "ConnectSourceSharePoint";
+        public const string Log_LoadUserProfile = "LoadUserProfiles";
+        public const string Log_ConnectionViewModel = "SharePointConnectionViewModel";
+        public const string Log_GetUserandDomainName = "GetUserAndDomainName";
+        public const string Log_Validate = "Validate";
     }
 }

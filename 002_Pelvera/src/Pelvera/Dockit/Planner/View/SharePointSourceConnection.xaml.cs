@@ -4,7 +4,9 @@ using System.Threading.Tasks;
 using System.Windows;
 using System.Linq;
 using System.Net;
-using Core.SharePoint;
+using Pelvera.DMS;
+using SPClaimsContext = Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext;
+using SPAuthenticationMode = Pelvera.DocKIT.Utilities.RequestManagement.SPAuthenticationMode;
 using Pelvera.Dockit.Planner.ViewModel;
 using Pelvera.Dockit.Planner.Core.SharePoint;
 using System.Collections.ObjectModel;
@@ -263,7 +265,7 @@ namespace Pelvera.Dockit.Planner.View
                     // the ComboBoxItems in the XAML must match the order of the enum values.
                     var mode = (SPAuthenticationMode)SPConnectionOptions.SelectedIndex;
 
-                    if (mode == SPAuthenticationMode.OnlineIdCrlCloudIdentity)
+                    if (mode == SPAuthenticationMode.CloudIdentity)
                     {
                         NetworkCredential userCredentials = (NetworkCredential)this.UserCredentials;
                         // Cloud sign-in produces a cookie container from the typed user name and
@@ -279,7 +281,7 @@ namespace Pelvera.Dockit.Planner.View
                             Result = true;
                         }
                     }
-                    else if (mode == SPAuthenticationMode.WindowsIntegrated)
+                    else if (mode == SPAuthenticationMode.Forms)
                     {
                     }
                     else if (mode == SPAuthenticationMode.Windows)
@@ -350,7 +352,7 @@ namespace Pelvera.Dockit.Planner.View
             }
             else if (mainWindow.SourceAuthenticationMode == "Forms")
             {
-                this._authenticationMode = SPAuthenticationMode.WindowsIntegrated;
+                this._authenticationMode = SPAuthenticationMode.Forms;
             }
             else if (mainWindow.SourceAuthenticationMode == "Federated")
             {
@@ -360,7 +362,7 @@ namespace Pelvera.Dockit.Planner.View
             }
             else
             {
-                this._authenticationMode = SPAuthenticationMode.OnlineIdCrlCloudIdentity;
+                this._authenticationMode = SPAuthenticationMode.CloudIdentity;
             }
 
             // Federated sign-in gets its session through cookies, not ICredentials.
@@ -456,7 +458,7 @@ namespace Pelvera.Dockit.Planner.View
                     // paired with the typed password instead.
                     if (getCredential == CredentialCache.DefaultCredentials)
                     {
-                        if (ProfileManagerBase.GetUserAndDomainName(this.ProfileComboBox.Text.Trim(), out userName, out domainName))
+                        if (ProfileManagerBase.GetUserAndDomainName(this.ProfileComboBox.Text.Trim(), ref userName, ref domainName))
                         {
                             return new NetworkCredential(userName, password, domainName);
                         }
@@ -472,7 +474,7 @@ namespace Pelvera.Dockit.Planner.View
 
                 // Any other name is treated as typed domain credentials. If it cannot be split,
                 // the process's default credentials are returned and a warning is logged.
-                if (ProfileManagerBase.GetUserAndDomainName(this.ProfileComboBox.Text.Trim(), out userName, out domainName))
+                if (ProfileManagerBase.GetUserAndDomainName(this.ProfileComboBox.Text.Trim(), ref userName, ref domainName))
                 {
                     return new NetworkCredential(userName, password, domainName);
                 }

@@ -7,7 +7,9 @@ using System.Security;
 using System.Threading.Tasks;
 using System.Windows;
 using System.Windows.Controls;
-using Core.SharePoint;
+using Pelvera.DMS;
+using SPClaimsContext = Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext;
+using SPAuthenticationMode = Pelvera.DocKIT.Utilities.RequestManagement.SPAuthenticationMode;
 using Pelvera.Dockit.Planner.Core;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.Dockit.Planner.Core.SharePoint;
@@ -205,14 +207,14 @@ namespace Pelvera.Dockit.Planner.View
             }
             else if (window.TargetAuthenticationMode == SharePointDefaultValues.AuthenticationModeFederatedIdentity)
             {
-                _authenticationMode = SPAuthenticationMode.FederatedIdentity;
+                _authenticationMode = SPAuthenticationMode.Federated;
             }
             else
             {
-                _authenticationMode = SPAuthenticationMode.ClaimsIdentity;
+                _authenticationMode = SPAuthenticationMode.CloudIdentity;
             }
 
-            if (_authenticationMode != SPAuthenticationMode.FederatedIdentity)
+            if (_authenticationMode != SPAuthenticationMode.Federated)
             {
                 // The logged-on account, matched case-insensitively, uses the process's default
                 // network credentials.
@@ -265,7 +267,7 @@ namespace Pelvera.Dockit.Planner.View
                     // This cast relies on the item order in SPConnectionOptions matching the
                     // SPAuthenticationMode values.
                     var SPConnectionOption = (SPAuthenticationMode)this.SPConnectionOptions.SelectedIndex;
-                    if (SPConnectionOption == SPAuthenticationMode.ClaimsIdentity)
+                    if (SPConnectionOption == SPAuthenticationMode.CloudIdentity)
                     {
                         var credentials = (NetworkCredential)this.UserCredentials;
                         // Cloud identity signs in with the user name and password and keeps the
@@ -348,7 +350,7 @@ namespace Pelvera.Dockit.Planner.View
                         // profile's user and domain names.
                         if (credentials == CredentialCache.DefaultCredentials)
                         {
-                            if (ProfileManagerBase.GetUserAndDomainName(ProfileComboBox.Text.Trim(), out domainName, out userName))
+                            if (ProfileManagerBase.GetUserAndDomainName(ProfileComboBox.Text.Trim(), ref domainName, ref userName))
                             {
                                 return new NetworkCredential(domainName, securePassword, userName);
                             }
@@ -366,7 +368,7 @@ namespace Pelvera.Dockit.Planner.View
                     }
                     else
                     {
-                        if (ProfileManagerBase.GetUserAndDomainName(ProfileComboBox.Text.Trim(), out domainName, out userName))
+                        if (ProfileManagerBase.GetUserAndDomainName(ProfileComboBox.Text.Trim(), ref domainName, ref userName))
                         {
                             return new NetworkCredential(domainName, securePassword, userName);
                         }

@@ -8,15 +8,14 @@ using System.Windows;
 using System.Windows.Data;
 using System.Windows.Controls;
 using System.Windows.Input;
-using Pelvera.Dockit.Planner.Core.Common;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.Dockit.Planner.Core.Settings;
-using Pelvera.Dockit.Planner.Core.SQLite;
 using Pelvera.Dockit.Planner.View;
 using System.Security;
 using System.Collections.Generic;
 using System.Threading;
 using System.Dynamic;
+using SPUIManagement.Wizards.Views;
 using System.Security.Cryptography;
 
 namespace Pelvera.Dockit.Planner.ViewModel
@@ -196,6 +195,7 @@ namespace Pelvera.Dockit.Planner.ViewModel
                     if (isSourceConnected && isTargetConnected)
                     {
                         mainWindow._validationPage = new Pelvera.Dockit.Planner.View.ValidationPageView();
+                        mainWindow._validationPage.DataContext = spConnViewModel;
                         mainWindow.WindowFrame.Navigate(mainWindow._validationPage);
                         mainWindow.connectionLoading.Visibility = Visibility.Collapsed;
                         mainWindow.btnConnect.Visibility = Visibility.Collapsed;
