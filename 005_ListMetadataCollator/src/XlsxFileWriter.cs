@@ -2,7 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using DocumentFormat.OpenXml;
-using Pelvera.Windows.Logging;
+using Pelvera.DocKIT.Core.Logging;
 using System.IO;
 using System.Xml;
 using DocumentFormat.OpenXml.Packaging;
@@ -46,6 +46,14 @@ namespace ListMetadataCollator
             _fields = fields;
             _displayfields = DisplayFields;
 
+        }
+
+        /// <summary>
+        /// A writer for the workbook at fileName, its sheet named after the file.
+        /// </summary>
+        internal XlsxFileWriter(string fileName)
+            : this(Path.GetFileNameWithoutExtension(fileName), new XlsxMetadataExtractor { _fileName = fileName }, new List<string>(), new List<string>())
+        {
         }
 
         internal void CreateNewWorkSheetPartForLibrary()

@@ -73,7 +73,7 @@ Friend Interface IPropertyStorage
     Function [Enum](<Out(), MarshalAs(UnmanagedType.Interface)> ByRef ppenum As IEnumStatPropertyStorage) As Integer
 
     <PreserveSig()>
-    Function SetTimes(<[In]()> pctime As FILETIME, <[In]()> patime As FILETIME, <[In]()> pmtime As FILETIME) As Integer
+    Function SetTimes(<[In]()> pctime As ComTypes.FILETIME, <[In]()> patime As ComTypes.FILETIME, <[In]()> pmtime As ComTypes.FILETIME) As Integer
 
     <PreserveSig()>
     Function SetClass(<[In]()> clsid As Guid) As Integer
@@ -317,7 +317,7 @@ Friend Interface IStream
 
     Sub UnlockRegion(<[In]()> libOffset As Long, <[In]()> cb As Long, <[In]()> dwLockType As Integer)
 
-    Sub [Stat](<Out()> ByRef pstatstg As StatStg, <[In]()> grfStatFlag As StatStg.Flags)
+    Sub [Stat](<Out()> ByRef pstatstg As OleStorage.StatStg, <[In]()> grfStatFlag As OleStorage.StatStg.Flags)
 
 End Interface
 
