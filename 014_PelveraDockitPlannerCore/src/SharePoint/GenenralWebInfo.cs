@@ -1,7 +1,6 @@
 using System;
 using System.Threading.Tasks;
 using Core.SharePoint;
-using Core.SharePoint.ClientServices;
 using Pelvera.DocKIT.Core.Logging;
 using SPWebCache = Pelvera.DocKIT.Core.SharePoint.SPWebCache;
 

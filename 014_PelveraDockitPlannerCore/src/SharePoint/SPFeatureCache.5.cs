@@ -3,15 +3,10 @@ using System.Collections.Generic;
 
 using Microsoft.SharePoint.Client;
 using System.Data.SQLite;
-using Pelvera.SharePoint.Remoting;
 using System.Security.Cryptography;
 using System.Security;
-using Common.FileUtility;
 using System.Xml.Serialization;
 using Microsoft.SharePoint.Client.Taxonomy;
-using Common.Utilities;
-using Common.Lib2010;
-using Microsoft.SharePoint.ClientCustom;
 using Microsoft.SharePoint.Client.Utilities;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint

@@ -4,10 +4,11 @@ using System.Collections.Generic;
 using System.Reflection;
 using System.Threading;
 using System.Threading.Tasks;
-using Pelvera.Dockit.Planner.Core.ListManagement;
+using Pelvera.DocKIT.Utilities.ListManagement;
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.Dockit.Planner.Core.WebManagement;
+using Pelvera.DocKIT.Utilities.WebManagement;
 using static Pelvera.Dockit.Planner.Core.SharePoint.SPConstants;
+using ISoapWebRequestConfigurator = Pelvera.DocKIT.Utilities.SoapServiceHandlers.ISoapWebRequestConfigurator;
 using SPClaimsContext = Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext;
 using SPWebCache = Pelvera.DocKIT.Core.SharePoint.SPWebCache;
 

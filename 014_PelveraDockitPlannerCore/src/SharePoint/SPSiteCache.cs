@@ -7,10 +7,12 @@ using System.Xml.XPath;
 using Core.SharePoint;
 using Microsoft.Online.SharePoint.TenantAdministration;
 using Microsoft.SharePoint.Client;
-using Pelvera.Dockit.Planner.Core.ListManagement;
+using Pelvera.DocKIT.Utilities.ListManagement;
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.Dockit.Planner.Core.SiteDataManagement;
+using Pelvera.DocKIT.Utilities.SiteDataManagement;
 using Pelvera.Dockit.Planner.Core.Utilities;
+using Pelvera.DocKIT.Core.Utilities;
+using ISoapWebRequestConfigurator = Pelvera.DocKIT.Utilities.SoapServiceHandlers.ISoapWebRequestConfigurator;
 using SPClaimsContext = Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint

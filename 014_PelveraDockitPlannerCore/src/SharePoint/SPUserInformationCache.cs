@@ -6,7 +6,7 @@ using System.Threading.Tasks;
 using System.Xml;
 using System.Xml.XPath;
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.Dockit.Planner.Core.UserGroupManagement;
+using Pelvera.DocKIT.Utilities.UserGroupManagement;
 using Pelvera.Dockit.Planner.Core.Utilities;
 using Microsoft.SharePoint.Client;
 using SPClaimsContext = Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext;
@@ -418,11 +418,11 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         }
 
         #region SOAP USER AND GROUP SERVICE
-        internal static Task<XmlNode> GetGroupCollectionFromSiteAsync(Pelvera.Dockit.Planner.Core.UserGroupManagement.UserGroup service)
+        internal static Task<XmlNode> GetGroupCollectionFromSiteAsync(Pelvera.DocKIT.Utilities.UserGroupManagement.UserGroup service)
         {
             var tcs = new TaskCompletionSource<XmlNode>();
 
-            service.GetGroupCollectionFromSiteCompleted += (object s, Pelvera.Dockit.Planner.Core.UserGroupManagement.GetGroupCollectionFromSiteCompletedEventArgs e) =>
+            service.GetGroupCollectionFromSiteCompleted += (object s, Pelvera.DocKIT.Utilities.UserGroupManagement.GetGroupCollectionFromSiteCompletedEventArgs e) =>
             {
                 if (e.Error != null)
                 {
@@ -505,7 +505,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
             {
                 var tcs = new TaskCompletionSource<XmlNode>();
 
-                service.GetUserCollectionFromSiteCompleted += (object s, Pelvera.Dockit.Planner.Core.UserGroupManagement.GetUserCollectionFromSiteCompletedEventArgs e) =>
+                service.GetUserCollectionFromSiteCompleted += (object s, Pelvera.DocKIT.Utilities.UserGroupManagement.GetUserCollectionFromSiteCompletedEventArgs e) =>
                 {
                     if (e.Error != null)
                     {

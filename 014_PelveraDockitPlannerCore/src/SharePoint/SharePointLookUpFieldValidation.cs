@@ -1,7 +1,6 @@
 using Core.SharePoint;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.Dockit.Planner.Core.Settings;
-using Pelvera.SharePoint.Remoting.Connector;
 using System;
 using System.Collections.Generic;
 using System.Linq;

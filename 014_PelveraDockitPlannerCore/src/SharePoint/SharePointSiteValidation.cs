@@ -1,6 +1,6 @@
 namespace Pelvera.Dockit.Planner.Core.SharePoint
 {
-    using Logging;
+    using Pelvera.DocKIT.Core.Logging;
     using System;
     using System.Collections.Generic;
     using System.Linq;
@@ -363,7 +363,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
             }
             catch (Exception ex)
             {
-                Logging.LogService.ActiveLogWriter.WriteError(System.Guid.Empty, Resources.Core.SharePoint.Resources.CP0031, Resources.Core.SharePoint.Resources.CP0115, new[] { ex.Message });
+                LogService.ActiveLogWriter.WriteError(System.Guid.Empty, Resources.Core.SharePoint.Resources.CP0031, Resources.Core.SharePoint.Resources.CP0115, new[] { ex.Message });
             }
         }
 

@@ -4,7 +4,6 @@ using System.Linq;
 using System.Threading.Tasks;
 using System.Xml;
 using Core.SharePoint;
-using Core.SharePoint.ClientServices;
 using Pelvera.Dockit.Planner.Core.Utilities;
 using Pelvera.DocKIT.Core.Logging;
 using SPClaimsContext = Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext;

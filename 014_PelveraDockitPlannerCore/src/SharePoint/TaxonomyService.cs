@@ -6,7 +6,7 @@ using Pelvera.Dockit.Planner.Core.Utilities;
 using Pelvera.DocKIT.Core.Logging;
 using Microsoft.SharePoint.Client;
 using Microsoft.SharePoint.Client.Taxonomy;
-using Pelvera.Dockit.Planner.Core.TaxonomyManagement;
+using Pelvera.DocKIT.Utilities.TaxonomyManagement;
 using CoreSP = global::Core.SharePoint;
 using SPWebCache = Pelvera.DocKIT.Core.SharePoint.SPWebCache;
 

@@ -1,6 +1,7 @@
 using System.Xml;
 using System.Xml.XPath;
 using System.Threading.Tasks;
+using ViewManagement = Pelvera.DocKIT.Utilities.ViewManagement;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint
 {

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Threading.Tasks;
 using Core.SharePoint;
-using Core.SharePoint.ClientServices;
 using Pelvera.DocKIT.Core.Logging;
 using System.Threading;
 using SPWebCache = Pelvera.DocKIT.Core.SharePoint.SPWebCache;
