@@ -58,6 +58,11 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
 
         public List<string> unresolvedSiteFeaturesList = new List<string>();
         List<string> activatedFeatures = new List<string>();
+        // The target's features found by both scans, as the workflow check reads them.
+        internal List<string> _siteCollectionActivatedFeatures => activatedFeatures;
+        internal List<string> _webActivatedFeatures => activatedFeatures;
+        internal readonly SPFeatureCache _featureCache = new SPFeatureCache();
+        internal readonly SharePointLocalization _sharePointLocalization = new SharePointLocalization();
         BufferBlock<SPListCache> bufferBlock = new BufferBlock<SPListCache>();
 
         public SharePointSourceHandler(string folderPath, string settingsFolderPath)
