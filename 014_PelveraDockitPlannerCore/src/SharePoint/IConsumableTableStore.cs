@@ -9,6 +9,8 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
     {
         string TableName { get; }
 
+        string PartitionKey { get; }
+
         long TotalEntityCount { get; }
 
         event EventHandler<EventArgs> PostBatchCommitted;

@@ -195,7 +195,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
             // LoginName is filled from the user's Email here, not from user.LoginName.
             LoginName = user.Email;
             Email = user.Email;
-            Type = user.PrincipalType;
+            Type = (SPPrincipalType)user.PrincipalType;
             // The split is done on Name, which holds the claims login. With no '|', the fallback
             // is LoginName, which here is the email address.
             if (!String.IsNullOrEmpty(Name))

@@ -63,7 +63,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
             }
             catch (Exception ex)
             {
-                Core.Logging.LogService.ActiveLogWriter.WriteError(Guid.Empty, ku.deg(), ku.dkr(), ex.Message);
+                Pelvera.DocKIT.Core.Logging.LogService.ActiveLogWriter.WriteError(Guid.Empty, ku.deg(), ku.dkr(), ex.Message);
             }
             return document;
         }
@@ -77,7 +77,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
             }
             catch (Exception ex)
             {
-                Core.Logging.LogService.ActiveLogWriter.WriteError(Guid.Empty, ku.deg(), ku.deh(), ex.Message);
+                Pelvera.DocKIT.Core.Logging.LogService.ActiveLogWriter.WriteError(Guid.Empty, ku.deg(), ku.deh(), ex.Message);
             }
             return document;
         }
@@ -171,13 +171,13 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                     }
                     catch (Exception ex)
                     {
-                        Core.Logging.LogService.ActiveLogWriter.WriteError(Guid.Empty, ku.djy(), ku.dkj(), ku.dkk(), webUrl, listEntityName, ex.Message, navigator.OuterXml);
+                        Pelvera.DocKIT.Core.Logging.LogService.ActiveLogWriter.WriteError(Guid.Empty, ku.djy(), ku.dkj(), ku.dkk(), webUrl, listEntityName, ex.Message, navigator.OuterXml);
                     }
                 }
             }
             catch (Exception ex)
             {
-                Core.Logging.LogService.ActiveLogWriter.WriteError(Guid.Empty, ku.djy(), ku.dkj(), webUrl, listEntityName, ex.Message);
+                Pelvera.DocKIT.Core.Logging.LogService.ActiveLogWriter.WriteError(Guid.Empty, ku.djy(), ku.dkj(), webUrl, listEntityName, ex.Message);
             }
             return Tuple.Create(false, string.Empty, -1);
         }
@@ -275,7 +275,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
             }
             catch (Exception ex)
             {
-                Core.Logging.LogService.ActiveLogWriter.WriteError(Guid.Empty, ku.djy(), ku.djz(), ex.Message);
+                Pelvera.DocKIT.Core.Logging.LogService.ActiveLogWriter.WriteError(Guid.Empty, ku.djy(), ku.djz(), ex.Message);
             }
             return null;
         }

@@ -6,6 +6,8 @@ using Pelvera.DocKIT.Core.Logging;
 using Pelvera.Dockit.Planner.Core.Utilities;
 using System.Data;
 using System.IO;
+using DelimitedTextFileParser = Pelvera.DocKIT.Core.Utilities.DelimitedTextFileParser;
+using ParserState = Pelvera.DocKIT.Core.Utilities.ParserState;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint
 {

@@ -19,6 +19,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
 {
     public partial class SPSiteCache
     {
+        private const string LogSource = nameof(SPSiteCache);
         private readonly AsyncLazy<List<SPFieldCache>> _siteFieldInitializer;
         public List<SPFieldCache> _siteFieldCache;
         private readonly SPClaimsContext _context;
@@ -67,7 +68,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         {           
             // SP2010 and later read site properties from the query document. Older servers go
             // through the SiteData service, and this branch does not call LoadProperties.
-            if ((int)_context.Version >= (int)Version.SP2010)
+            if ((int)_context.Version >= (int)Pelvera.DocKIT.Utilities.SPVersionFamily.SharePoint2010)
             {               
                 // The trailing slash is trimmed so the formatted URL does not hold a double slash.
                 string url = string.Format(SPQueryConstants.GetSite, _context.Web.ServerRelativeUrl.TrimEnd(new char[] { '/' }));

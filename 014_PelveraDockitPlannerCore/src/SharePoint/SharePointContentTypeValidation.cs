@@ -6,6 +6,7 @@ using System.Threading;
 using System.Threading.Tasks;
 using SPWebCache = Pelvera.DocKIT.Core.SharePoint.SPWebCache;
 using SPListCache = Pelvera.DocKIT.Core.SharePoint.SPListCache;
+using SPContentTypeCache = Pelvera.DocKIT.Core.SharePoint.SPContentTypeCache;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint
 {

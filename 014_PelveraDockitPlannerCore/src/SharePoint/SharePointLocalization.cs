@@ -13,6 +13,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         internal string DataValidationStatusFailed => "Failed";
         internal string DataValidationStatusPassed => "Passed";
         internal string DataValidationUserRemarks => "The {0} {1} was not found on the target.";
+        internal string DataValidationUserRemarks1 => " was found on the target.";
         internal string DataValidationUserRemarksInheritsPermissionFromLevel => "The site inherits its permissions from its parent.";
         internal string DataValidationUserRemarksInheritsRole => "The list inherits its permissions from its site.";
     }

@@ -185,6 +185,21 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
             get { return _userValidationFaileditems; }
             set { _userValidationFaileditems = value; }
         }
+        internal int _viewValidationFaileditems = 0;
+        public int ViewValidationFailedItems
+        {
+            get { return _viewValidationFaileditems; }
+            set { _viewValidationFaileditems = value; }
+        }
+        public bool IsViewValidationhasFailedItems { get; set; }
+        internal int _workflowValidationFaileditems = 0;
+        public int WorkflowValidationFailedItems
+        {
+            get { return _workflowValidationFaileditems; }
+            set { _workflowValidationFaileditems = value; }
+        }
+        public bool IsWorkflowValidationHasFailedItems { get; set; }
+        public int WorkflowsCount { get; set; }
         internal int _templateValidationFaileditems = 0;
         public int TemplateValidationFailedItems
         {

@@ -7,6 +7,8 @@ using Pelvera.DocKIT.Core.Logging;
 using Microsoft.SharePoint.Client;
 using Microsoft.SharePoint.Client.Taxonomy;
 using Pelvera.DocKIT.Utilities.TaxonomyManagement;
+using TaxonomyManagement = Pelvera.DocKIT.Utilities.TaxonomyManagement;
+using StringMatchOption = Pelvera.DocKIT.Utilities.TaxonomyManagement.StringMatchOption;
 using CoreSP = global::Core.SharePoint;
 using SPWebCache = Pelvera.DocKIT.Core.SharePoint.SPWebCache;
 
@@ -365,14 +367,14 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                     // timestamp; the returned timestamp is ignored.
                     int stampID = 0;
                     string timeStamp = null;
-                    using (TaxonomyManagement.Taxonomywebservice service = new Taxonomywebservice())
+                    using (TaxonomyManagement.TaxonomyWebService service = new TaxonomyWebService())
                     {
                         // Service URL has for some reason to be absolute. So calling this always relative will not work.
                         service.Url = string.Format(CoreSP.ku.dxp(), siteUrl);
 
                         // Call service
                         _entireTermSet = service.GetTermSets(sspGuid, termSetGuid,
-                            stampID, lcid, userOptionMap, out timeStamp);
+                            stampID, lcid, userOptionMap, ref timeStamp);
                         _context.UpdateTermSetCache(new Guid(_termSetId), _entireTermSet);
                         // Only a fresh download clears the cached flag, which stops GetTerm from
                         // resetting and retrying a second time.
@@ -511,7 +513,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         private Term GetTermByLabel(string termLabel, string termPath, TaxonomySearchType searchType, string termSetId)
         {
             const string lcid = "";
-            using (Taxonomywebservice service = new Taxonomywebservice())
+            using (TaxonomyWebService service = new TaxonomyWebService())
             {
                 // Call service
                 string siteUrl = _parentWeb.Url.TrimEnd('/');

@@ -7,6 +7,7 @@ using Pelvera.DocKIT.Core.Logging;
 using System.Threading;
 using SPWebCache = Pelvera.DocKIT.Core.SharePoint.SPWebCache;
 using SPListCache = Pelvera.DocKIT.Core.SharePoint.SPListCache;
+using SPWorkflow = Pelvera.DocKIT.Utilities.SPWorkflow;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint
 {
