@@ -10,15 +10,10 @@ using System.Windows.Threading;
 using DockitControls.ViewModel;
 using Pelvera.Windows.Application.Logging;
 using Pelvera.XPlica;
-using Pelvera.XPlica.WPF;
 using Pelvera.DMS;
-using Pelvera.Dockit.Utilities;
-using Pelvera.Dockit.Logging;
 using Pelvera.Dockit.Planner;
 using Pelvera.Windows.Application;
-using Pelvera.DMS.UIManagement;
 
-using Pelvera.Dockit.UIManagement;
 namespace DockitControls
 {
     /// <summary>

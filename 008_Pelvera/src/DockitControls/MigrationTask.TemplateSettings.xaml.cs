@@ -1,13 +1,10 @@
 namespace DockitControls
 {
-    using DockitControls.FileshareOrFolderProperties;
-    using Microsoft.SharePoint.Client;
     using System;
     using System.Linq;
     using System.Windows;
     using System.Windows.Controls;
     using System.Windows.Navigation;
-    using Pelvera.Dockit.UIManagement;
     using Pelvera.Windows.Application.Logging;
     /// <summary>
     /// Interaction logic for TemplateSettings.xaml

@@ -11,8 +11,6 @@ using System.IO;
 using System.Text;
 using System.Net;
 using Microsoft.VisualBasic;
-using DockitMigrator.Integration;
-using Pelvera.Dockit.CustomHub;
 using System.Diagnostics;
 using DockitMigrator.UI;
 

@@ -1,7 +1,6 @@
 using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.UX.View;
 using Pelvera.DocKIT.UX.ViewModel;
-using Pelvera.DocKIT.UX.View.Extensions;
 using Pelvera.Windows;
 
 using System;

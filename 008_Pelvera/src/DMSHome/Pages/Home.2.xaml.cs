@@ -20,10 +20,8 @@ namespace DMSHome.Pages
   using DockitMigrator.View.DMSHome;
   using Microsoft.VisualBasic.CompilerServices;
   using Pelvera.DMS;
-  using Pelvera.Dockit.UIManagement.Wizard;
   using Pelvera.DocKIT.Core.Logging;
   using Pelvera.Windows.Application.Logging;
-  using Pelvera.Windows.Application.Schedule;
   using Pelvera.Windows.Application.Usage;
 
   public partial class Home : Page, IActions, ITaskActivityController, ITaskHistory, ITask, ITemplateManager, INotifyPropertyChanged, IComponentConnector, IStyleConnector

@@ -15,19 +15,15 @@ using System.Windows.Markup;
 using System.Windows.Navigation;
 using System.Xml;
 using System.Xml.Linq;
-using DocKIT.Viewer.Alerts;
 using DockitMigrator.View.DMSHome;
 using DMSHome.Pages;
 using MainApp;
 using Pelvera.DMS;
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.Dockit.Importing.Model;
 using Pelvera.Windows.Application;
 using Pelvera.Windows.Application.Logging;
-using Pelvera.Windows.Application.Schedule;
 using Pelvera.Windows.Application.Usage;
 using Pelvera.XPlica;
-using Pelvera.XPlica.Exporting.Model;
 namespace DMSHome.Pages
 {
 	public partial class Home : Page, IActions, ITaskActivityController, ITaskHistory, ITask, ITemplateManager, INotifyPropertyChanged, IComponentConnector, IStyleConnector

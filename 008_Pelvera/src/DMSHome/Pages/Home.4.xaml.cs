@@ -11,7 +11,6 @@ using System.Windows.Navigation;
 using DMSHome;
 using Pelvera.DMS;
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.Dockit.Utilities;
 
 namespace DMSHome.Pages
 {

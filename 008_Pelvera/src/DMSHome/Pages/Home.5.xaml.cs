@@ -17,17 +17,7 @@ namespace DMSHome.Pages
     using System.Windows.Controls.Primitives;
     using Pelvera.Windows.Application.Usage;
     using Pelvera.DMS;
-    using Pelvera.XPlica.UIManagement;
-    using Pelvera.XPlica.UIManagement.Dialogs;
-    using Pelvera.XPlica.Exporting.SpecializedTasks.SharePoint;
     using System.Windows.Forms;
-    using Pelvera.XPlica.AppLicense;
-    using Pelvera.XPlica.Licensing;
-    using Dockit365Job;
-    using Pelvera.Dockit.Utilities;
-    using Pelvera.Dockit.Utilities.FormManager;
-    using Pelvera.Dockit.Utilities.QueryManager;
-    using DMS.Connectors.SDK;
     using Pelvera.XPlica;
 
 

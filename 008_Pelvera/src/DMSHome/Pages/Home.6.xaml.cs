@@ -1,4 +1,3 @@
-using Dockit365Job;
 using System;
 using System.ComponentModel;
 using System.Linq;

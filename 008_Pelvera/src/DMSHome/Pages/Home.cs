@@ -17,9 +17,7 @@ namespace DMSHome.Pages
     using System.Xml.Linq;
     
     using Pelvera.DMS;
-    using Pelvera.Dockit.Importing.Model;
     using Pelvera.XPlica;
-    using Pelvera.XPlica.SqlClient;
 
     using JobManager = Pelvera.DMS.TaskManager;
     using System.Text.RegularExpressions;

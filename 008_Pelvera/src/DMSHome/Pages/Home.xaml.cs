@@ -22,15 +22,8 @@ namespace DMSHome.Pages
     using System.Windows.Shapes;
     using System.Windows.Threading;
     using Pelvera.DMS;
-    using Pelvera.DMS.ITMigrator;
     using Pelvera.Windows.Application.Logging;
     using Pelvera.XPlica;
-    using Pelvera.XPlica.Exporting;
-    using Pelvera.Dockit.Importing;
-    using Pelvera.Dockit.AllList.Updating.Model;
-    using Pelvera.XPlica.UIManagement;
-    using Pelvera.Dockit.Importing.UIManagement;
-    using Pelvera.XPlica.Exporting.UIManagement;
     using MessageBox = System.Windows.MessageBox;
     using TaskSettings = Pelvera.Dockit.Importing.Model.TaskSettings;
 

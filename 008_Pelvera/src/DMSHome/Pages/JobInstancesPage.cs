@@ -16,19 +16,11 @@ namespace DMSHome.Pages
     using System.Windows.Media.Animation;
     using Microsoft.Win32;
     using System.Diagnostics;
-    using Dockit365Job;
     using DockitMigrator;
     using DMSHome;
     using Pelvera.DMS;
-    using Pelvera.Dockit.UIManagement;
-    using Pelvera.Dockit.UIManagement.Wizard;
     using Pelvera.Windows.Application.Logging;
     using Pelvera.Windows.Application.UI;
-    using Pelvera.XPlica.UIManagement;
-    using Pelvera.XPlica.UIManagement.Wizards;
-    using Pelvera.Dockit.AllList.UIManagement;
-    using Pelvera.Dockit.AllList.UIManagement.Wizards;
-    using Pelvera.Dockit.Utilities;
     #endregion
 
 

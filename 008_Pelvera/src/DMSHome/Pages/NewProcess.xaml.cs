@@ -12,10 +12,8 @@ namespace DMSHome.Pages
     using Microsoft.Win32;
 
     using Pelvera.DMS;
-    using Pelvera.Dockit.UIManagement;
     using Pelvera.Windows.Application.Logging;
     using Pelvera.Windows.Application.UI;
-    using Dockit365Job;
     #endregion
 
 

@@ -12,15 +12,8 @@ namespace DMSHome.Pages
     using Microsoft.Win32;
     using DMSHome;
     using Pelvera.DMS;
-    using Pelvera.Dockit.UIManagement;
-    using Pelvera.Dockit.UIManagement.Wizard;
     using Pelvera.Windows.Application.Logging;
     using Pelvera.Windows.Application.UI;
-    using Pelvera.XPlica.UIManagement;
-    using Pelvera.XPlica.UIManagement.Wizards;
-    using Pelvera.Dockit.AllList.UIManagement;
-    using Pelvera.Dockit.AllList.UIManagement.Wizards;
-    using Pelvera.Dockit.Utilities;
     #endregion
 
     /// <summary>

@@ -7,8 +7,6 @@ namespace DMSHome.Pages
     using System.Windows.Forms;
     using Microsoft.Win32;
     using Pelvera.DMS;
-    using Pelvera.Dockit.UIManagement;
-    using Pelvera.Dockit.UIManagement.Dialogs;
     using DMSHome.Pages;
     using System.Windows.Forms.Integration;
     #endregion

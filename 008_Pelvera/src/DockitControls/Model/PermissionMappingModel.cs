@@ -1,4 +1,5 @@
 using System.Collections.ObjectModel;
+using SPUIManagement.Wizards.Views;
 
 namespace DockitControls.Model
 {

@@ -1,3 +1,4 @@
+using SPUIManagement.Wizards.Views;
 namespace DockitControls.Model
 {
     /// <summary>

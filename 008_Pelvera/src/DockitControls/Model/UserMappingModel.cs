@@ -1,4 +1,5 @@
 using System.Windows;
+using SPUIManagement.Wizards.Views;
 
 namespace DockitControls.Model
 {

@@ -4,12 +4,12 @@ using System.Linq;
 using System.Windows.Input;
 using Pelvera.DMS.Controls;
 using Pelvera.Windows.Application.Logging;
-using Pelvera.Dockit.UIManagement.Dialogs;
 using System.IO;
 using System.Collections.ObjectModel;
 using Pelvera.XPlica;
 using System.Threading;
 using System.Collections.Generic;
+using SPUIManagement.Wizards.Views;
 
 namespace DockitControls.ViewModel
 {

@@ -1,4 +1,3 @@
-using DockitControls.Helper;
 using DockitControls.Model;
 using DockitControls.ViewModel;
 using System;
@@ -9,9 +8,7 @@ using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Input;
 using System.Windows.Markup;
-using Pelvera.Dockit.UIManagement;
-using Pelvera.Windows.Application.ErrorMessage;
-using Pelvera.Windows.Application.Logging.ErrorLog;
+using static Pelvera.Windows.Application.Logging.ErrorLog;
 
 namespace DockitControls.Views
 {

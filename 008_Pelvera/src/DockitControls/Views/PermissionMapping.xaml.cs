@@ -6,11 +6,8 @@ using System.Windows.Controls;
 using System.Windows.Data;
 using System.Windows.Documents;
 using System.Windows.Input;
-using DockitControls.Common;
 using DockitControls.Model;
 using DockitControls.ViewModel;
-using Pelvera.Dockit.UIManagement.Dialogs;
-using Pelvera.Dockit.UIManagement.Dialogs.Sharepoint;
 using System.Windows.Forms.Integration;
 
 namespace DockitControls.Views

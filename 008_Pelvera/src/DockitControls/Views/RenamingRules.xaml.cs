@@ -1,10 +1,9 @@
 using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Input;
-using DockitControls.Common;
 using DockitControls.Model;
 using DockitControls.ViewModel;
-using Pelvera.Windows.Application.Logging.ErrorLog;
+using static Pelvera.Windows.Application.Logging.ErrorLog;
 using Pelvera.Windows.Application;
 
 namespace DockitControls.Views

@@ -4,13 +4,9 @@ using System.Windows.Controls;
 using System.Windows.Controls.Primitives;
 using System.Windows.Data;
 using System.Windows.Input;
-using DockitControls.Common;
 using DockitControls.Model;
 using DockitControls.ViewModel;
-using Pelvera.Dockit.UIManagement.Dialogs;
-using Pelvera.Dockit.UIManagement.Dialogs.Sharepoint;
 using System.Windows.Forms.Integration;
-using Pelvera.Windows.Application.Logging.ErrorLog;
 using Pelvera.Windows.Application;
 
 namespace DockitControls.Views

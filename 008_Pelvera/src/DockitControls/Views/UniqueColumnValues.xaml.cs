@@ -3,12 +3,10 @@ using System.Windows.Controls;
 using System.Windows.Data;
 using System.Windows.Input;
 using System.Windows.Threading;
-using DockitControls.Common;
 using DockitControls.Model;
 using DockitControls.ViewModel;
-using Pelvera.Windows.Application.Logging.ErrorLog;
+using static Pelvera.Windows.Application.Logging.ErrorLog;
 using Pelvera.Windows.Application;
-using Pelvera.XPlica.Mapping;
 
 namespace DockitControls.Views
 {

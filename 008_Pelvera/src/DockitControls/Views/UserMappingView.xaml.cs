@@ -10,7 +10,7 @@ using System.Windows.Controls;
 using System.Windows.Controls.Primitives;
 using System.Windows.Data;
 using System.Windows.Input;
-using Pelvera.Windows.Application.Logging.ErrorLog;
+using static Pelvera.Windows.Application.Logging.ErrorLog;
 using MessageBox = System.Windows.Forms.MessageBox;
 
 #endregion

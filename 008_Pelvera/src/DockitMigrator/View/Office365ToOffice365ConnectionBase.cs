@@ -9,32 +9,22 @@ using System.Windows.Shapes;
 using System.Windows.Threading;
 using Pelvera.DocKIT.UX.ViewModel;
 using DocKIT = Pelvera.DocKIT.ServiceBase;
-using Microsoft.SharePoint.Client;
 using System.IO.Ports;
 using System.IO;
 using System.Xml.Serialization;
 using Pelvera.DocKIT.Core.Settings;
 using DocKIT365 = Pelvera.DocKIT.Core.Transport;
-using Pelvera.Windows.Logging;
-using Pelvera.Windows.Base;
-using Pelvera.Windows.Application.ViewModel;
 using System.IO.Compression;
-using Pelvera.Exporting.XPlica;
-using Pelvera.Dockit.Importing;
 using DocKitUpdate = Pelvera.Dockit.AllList.Updating;
 using Pelvera.Windows;
 using Pelvera.Dockit;
 using Pelvera.DocKIT.UX.View;
-using Pelvera.Windows.Presentation;
 using System.Diagnostics.Contracts;
 using CandidateLibrary = Pelvera.DocKIT.Service.ViewModel.CandidateLibrary;
 using DestinationLibrary = Pelvera.DocKIT.Service.ViewModel.DestinationLibrary;
 using System.Security.Principal;
-using Pelvera.SharePoint.Remoting.ObjectModel;
 using Pelvera.SharePoint.Remoting;
-using Pelvera.SharePointUI;
 using System.Diagnostics.Contracts;
-using Pelvera.DocKIT.Service.ViewModel;
 #pragma warning disable 1591
 
 namespace DockitMigrator.View {

@@ -3,7 +3,7 @@ using System;
 using System.ComponentModel;
 using System.Windows;
 using System.Windows.Controls;
-using Pelvera.Windows.Application.Logging.ErrorLog;
+using static Pelvera.Windows.Application.Logging.ErrorLog;
 
 namespace DockitMigrator.View.DMSHome
 {

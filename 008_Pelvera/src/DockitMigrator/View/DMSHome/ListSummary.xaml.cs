@@ -1,6 +1,5 @@
 using Pelvera.Dockit;
 using Pelvera.SharePoint.Remoting;
-using DockitMigrator.ViewModel.DMSHome;
 using System.IO;
 using System.Windows;
 using System.Windows.Controls;

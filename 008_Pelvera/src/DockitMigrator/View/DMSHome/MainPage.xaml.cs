@@ -1,7 +1,5 @@
 namespace DockitMigrator.View.DMSHome
 {
-    using DockitMigrator.Model;
-    using DockitMigrator.ViewModel;
 
     using Microsoft.Win32;
 
@@ -20,7 +18,6 @@ namespace DockitMigrator.View.DMSHome
     using System.Windows.Media.Imaging;
     using System.Web.UI.DataVisualization.Charting;
     using Pelvera.Dockit.Common;
-    using Pelvera.Dockit.Importing;
     using Pelvera.Windows.Application.Logging;
     using Pelvera.Windows.Application.Usage;
     using Pelvera.DMS;

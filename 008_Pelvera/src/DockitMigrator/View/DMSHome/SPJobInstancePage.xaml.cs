@@ -19,6 +19,7 @@ namespace DockitMigrator.View.DMSHome
     using Pelvera.DocKIT.UX.ViewModel;
     using Pelvera.Dockit.AllList;
     using Pelvera.Windows.Application.Logging;
+using SPUIManagement.Wizards.Views;
 
     /// <summary>
     /// Interaction logic for SPJobInstancePage.xaml

@@ -1,8 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.Windows;
-using DockitMigrator.Authoring;
-using DockitMigrator.Authoring.Definitions;
 using Pelvera.SharePoint.Remoting;
 
 namespace DockitMigrator.View.DMSHome

@@ -8,13 +8,9 @@ using System.Windows.Controls;
 using System.Windows.Controls.Primitives;
 using System.Windows.Data;
 using System.Windows.Media;
-using Pelvera.DocKIT.Core.Azure.CMPackageCloudStorageClient;
 using Pelvera.DocKIT.Core.Utilities;
-using Pelvera.DocKIT.UpgradeUtility.Core;
-using Pelvera.DocKIT.UpgradeUtility.View.PlannerService.FileTransfer;
 using Pelvera.DocKIT.Utilities.NetworkShare;
-using Pelvera.Windows.Application.Helper;
-using Pelvera.Windows.Application.Logging.ErrorLog;
+using static Pelvera.Windows.Application.Logging.ErrorLog;
 
 namespace DockitMigrator.View.Planner
 {

@@ -7,8 +7,6 @@ using System.Net;
 using Pelvera.DocKIT.Core;
 using Pelvera.DocKIT.Core.SharePoint;
 using Pelvera.DocKIT.Utilities;
-using Pelvera.DocKIT.Utilities.Integration;
-using Pelvera.DocKIT.Utilities.DMS;
 using Pelvera.DocKIT.Utilities.RequestManagement;
 using System.DirectoryServices.AccountManagement;
 using System.IO;
@@ -19,7 +17,6 @@ using System.Windows.Input;
 using System.Windows.Shapes;
 using System.Web;
 using Pelvera.DocKIT.Core.Settings;
-using Pelvera.DocKIT.AppFramework;
 using Pelvera.DocKIT.UX.ViewModel;
 using static Pelvera.DocKIT.UX.ViewModel.SPConnectionViewModel;
 using System.Windows.Ink;
@@ -29,10 +26,8 @@ using System.Security.Cryptography.X509Certificates;
 using System.Security;
 using System.Windows.Threading;
 using Pelvera.Windows.Application.Logging;
-using Pelvera.DocKIT.UX.ViewModel.App;
 using Pelvera.DocKIT.UX.View;
 using System.ComponentModel;
-using DockitMigrator.Function.Common;
 
 namespace DockitMigrator.View.Planner
 {

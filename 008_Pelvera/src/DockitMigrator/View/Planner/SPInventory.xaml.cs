@@ -8,19 +8,14 @@ using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Media.Animation;
 using System.Windows.Threading;
-using DockitMigrator.Resources.Properties;
 using DockitMigrator.View;
 using Pelvera.DMS;
-using Pelvera.DMS.DMSObjectModel;
 using System.Linq;
 using Pelvera.SharePoint.Remoting.RequestManagement;
 using System.Diagnostics;
 using Pelvera.DocKIT.Utilities.Text;
 using System.IO;
 using System.Text;
-using Pelvera.XPlica.Exporting;
-using Pelvera.Windows.Application.MessageBoxes.Common;
-using Pelvera.Windows.Application.UI.Dialog;
 using Pelvera.Windows.Application.UI;
 
 namespace DockitMigrator.View.Planner

@@ -1,6 +1,3 @@
-using Pelvera.Dockit.Engine.DFS;
-using Pelvera.Dockit.Engine.xPlica.TaskSchedulerTrigger;
-using Pelvera.Dockit.Engine.xPlica.Schedule;
 using Pelvera.XPlica;
 
 namespace Pelvera.Dockit.Common

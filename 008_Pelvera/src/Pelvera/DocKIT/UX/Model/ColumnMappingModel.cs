@@ -1,5 +1,6 @@
 using System.Collections.ObjectModel;
 using System.Windows;
+using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.Model
 {

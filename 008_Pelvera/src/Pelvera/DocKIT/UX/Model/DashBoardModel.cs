@@ -1,9 +1,8 @@
 using Pelvera.DocKIT.Core.Settings;
-using Pelvera.DocKIT.DataAccess.Model;
 using System;
 using Pelvera.DocKIT.UX.ViewModel;
 using System.Windows.Markup;
-using Pelvera.DocKIT.DataAccess;
+using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.Model
 {

@@ -1,7 +1,7 @@
 using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.UX.ViewModel;
 using System.Collections.ObjectModel;
-using Pelvera.DocKIT.DataAccess;
+using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.Model
 {

@@ -1,5 +1,6 @@
 using System.Windows.Media.Imaging;
 using Pelvera.DocKIT.UX.ViewModel;
+using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.Model
 {

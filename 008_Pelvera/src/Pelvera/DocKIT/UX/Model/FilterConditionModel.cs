@@ -1,8 +1,8 @@
 using System;
 using System.Collections.ObjectModel;
-using Pelvera.DocKIT.DataAccess;
 using Pelvera.DocKIT.UX.ViewModel;
 using System.Windows;
+using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.Model
 {

@@ -3,6 +3,7 @@ using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.UX.ViewModel;
 using System.Windows.Media.Imaging;
 using System.Windows;
+using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.Model
 {

@@ -1,6 +1,7 @@
 using System.Collections.ObjectModel;
 using Pelvera.DocKIT.UX.ViewModel;
 using System.Windows.Data;
+using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.Model
 {

@@ -1,5 +1,5 @@
 using Pelvera.DocKIT.UX.ViewModel;
-using Pelvera.Dockit.Utilities;
+using SPUIManagement.Wizards.Views;
 
 
 namespace  Pelvera.DocKIT.UX.Model

@@ -1,7 +1,7 @@
 using System;
 using System.Windows.Media.Imaging;
 using Pelvera.DocKIT.UX.ViewModel;
-using Pelvera.Dockit.Utilities;
+using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.Model
 {

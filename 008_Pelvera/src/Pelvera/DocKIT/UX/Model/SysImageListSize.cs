@@ -1,7 +1,5 @@
 using System.Windows;
 using IWshRuntimeLibrary;
-using Pelvera.Dockit.UlsLogging;
-using Pelvera.Dockit.Utilities;
 
 namespace Pelvera.DocKIT.UX.Model
 {

@@ -1,11 +1,8 @@
 using Pelvera.DocKIT.UX.Model;
-using Microsoft.SharePoint.Client;
 using System.Windows;
 using Pelvera.SharePoint.Remoting;
 using Pelvera.DocKIT.UX.View;
-using Pelvera.SharePoint.Utilitys;
 
-using Pelvera.DocKIT.UX.Utilities;
 
 namespace Pelvera.DocKIT.UX.Model
 {

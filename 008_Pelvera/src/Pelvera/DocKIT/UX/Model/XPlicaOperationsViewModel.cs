@@ -4,8 +4,6 @@ using System.Windows;
 using System.Windows.Markup;
 using IWshRuntimeLibrary;
 using Newtonsoft.Json;
-using Pelvera.Dockit.Utilities;
-using Pelvera.Dockit.UlsLogging;
 
 namespace Pelvera.DocKIT.UX.Model
 {

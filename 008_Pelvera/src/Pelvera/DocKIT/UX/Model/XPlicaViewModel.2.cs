@@ -2,8 +2,6 @@ using System.Collections.Generic;
 using System.IO;
 using System.Windows;
 using IWshRuntimeLibrary;
-using Pelvera.Dockit.UlsLogging;
-using Pelvera.Dockit.Utilities;
 
 namespace Pelvera.DocKIT.UX.Model
 {

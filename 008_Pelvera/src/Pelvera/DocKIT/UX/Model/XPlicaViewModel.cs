@@ -1,7 +1,5 @@
 using System.Windows;
 using IWshRuntimeLibrary;
-using Pelvera.Dockit.Utilities;
-using Pelvera.Dockit.UlsLogging;
 
 namespace Pelvera.DocKIT.UX.Model
 {

@@ -1,5 +1,6 @@
 using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.UX.ViewModel;
+using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.Model
 {

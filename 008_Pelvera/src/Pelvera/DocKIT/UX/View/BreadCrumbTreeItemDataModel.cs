@@ -4,14 +4,12 @@ using System.Windows;
 using System.Windows.Media.Imaging;
 using System.Linq;
 using System.Runtime.CompilerServices;
-using Microsoft.SharePoint.Client;
-using Pelvera.SharePoint.Visuals.SPItemDataService;
 using System.Web;
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.DocKIT.Client.Server.Communication;
 using System.IO;
 using System.Drawing.Drawing2D;
 using System.Windows.Controls;
+using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.View
 {

@@ -8,7 +8,6 @@ using System.Windows.Input;
 using System.Windows.Data;
 using System.Windows.Controls.Primitives;
 using System.Windows.Media;
-using Pelvera.Dockit.Utilities;
 using Pelvera.DocKIT.UX.ViewModel;
 using Pelvera.DocKIT.UX.Model;
 using Pelvera.DocKIT.Core.Settings;
@@ -20,7 +19,6 @@ using Pelvera.DocKIT.Core.SharePoint;
 using System.Windows.Interop;
 using Pelvera.DocKIT.Core.Orchestration;
 using Pelvera.DocKIT.Core.Azure;
-using CloudCAMApp;
 using System.ComponentModel;
 using System.Threading;
 

@@ -11,7 +11,6 @@ using System.Windows.Shapes;
 using DockitMigrator;
 using Pelvera.DocKIT.Core;
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.DocKIT.UX.Utilities;
 using Pelvera.DocKIT.UX.ViewModel;
 using static Pelvera.DocKIT.UX.Utilities.FormattedString;
 

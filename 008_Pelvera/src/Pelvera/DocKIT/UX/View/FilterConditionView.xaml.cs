@@ -1,7 +1,4 @@
 using DockitMigrator;
-using DockitMigrator.Common;
-using DockitMigrator.Controls;
-using DockitMigrator.ControlUtils;
 using System;
 using System.Windows;
 using System.Windows.Controls;

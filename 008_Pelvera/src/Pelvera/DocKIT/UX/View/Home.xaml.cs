@@ -1,7 +1,6 @@
 using System.Windows;
 using System.Windows.Controls;
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.DocKIT.UX.Control;
 using Pelvera.DocKIT.UX.ViewModel;
 
 namespace Pelvera.DocKIT.UX.View

@@ -9,7 +9,6 @@ using System.Windows.Controls;
 using System.Windows.Media;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.Settings;
-using Pelvera.DocKIT.UX.Utilities;
 using Pelvera.DocKIT.UX.ViewModel;
 using QuanoVex;
 

@@ -4,9 +4,7 @@ using System.Linq;
 using System.Threading.Tasks;
 using System.Windows;
 using System.Windows.Controls;
-using Pelvera.Dockit.UIManagement;
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.DocKIT.UX.Utilities;
 using Pelvera.DocKIT.UX.ViewModel;
 
 namespace Pelvera.DocKIT.UX.View

@@ -17,16 +17,13 @@ using System.Linq;
 using Pelvera.DocKIT.UX.ViewModel;
 using System.Windows.Media.Imaging;
 using System.Diagnostics;
-using Pelvera.DocKIT.UX.Utilities;
 using Pelvera.DocKIT.Core;
 using Pelvera.DocKIT.Core.Utilities;
 using Microsoft.Win32;
 using System.IO.Packaging;
 using DockitMigrator.Properties;
 using Pelvera.DocKIT.UX.Model;
-using Pelvera.DocKIT.UX.Resources;
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.Dockit.UIManagement.Localization;
 using System.Windows.Media.Animation;
 
 #endregion

@@ -4,12 +4,10 @@ using System;
 using DockitMigrator;
 using System.Windows;
 using System.Windows.Controls;
-using Pelvera.DocKIT.UX.Utilities;
 using Pelvera.DocKIT.UX.Model;
 using Pelvera.DocKIT.Core.Utilities;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.UX.ViewModel;
-using Pelvera.DocKIT.UX.Resources;
 
 #endregion
 

@@ -2,14 +2,12 @@ using Pelvera.DocKIT.UX.ViewModel;
 using System.Collections.Generic;
 using System.Windows;
 using System.Runtime.CompilerServices;
-using Microsoft.SharePoint.Client;
-using Pelvera.SharePoint.Visuals.SPItemDataService;
 using System.Web;
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.DocKIT.Client.Server.Communication;
 using System.IO;
 using System.Drawing.Drawing2D;
 using System.Windows.Controls;
+using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.View
 {

@@ -5,14 +5,10 @@ using System.Windows.Controls;
 using System.Windows.Input;
 using Pelvera.DocKIT.Core;
 using Pelvera.DocKIT.UX.ViewModel;
-using Pelvera.Dockit.AllList.UIManagement.Wizards;
 using Pelvera.DMS;
-using Pelvera.DocKIT.UX.Service;
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.DocKIT.UX.Utilities;
-using Pelvera.Dockit.UIManagement.Wizard;
-using Pelvera.XPlica.UIManagement.Wizards;
 using System.Net.Http;
+using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.View
 {

@@ -3,10 +3,6 @@ using System.Windows;
 using System.Windows.Controls;
 using Pelvera.DocKIT.UX.ViewModel;
 using Pelvera.DocKIT.UX.Model;
-using Pelvera.DocKIT.Core.Log;
-using Pelvera.DocKIT.Resource;
-using Pelvera.Windows.Logging;
-using Pelvera.DocKIT.UX.Utilities;
 
 namespace Pelvera.DocKIT.UX.View
 {

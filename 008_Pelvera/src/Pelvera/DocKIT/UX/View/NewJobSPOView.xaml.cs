@@ -4,8 +4,6 @@ using System.Windows.Controls;
 using System.Windows.Media.Animation;
 using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.UX.ViewModel;
-using Pelvera.Windows.Logging;
-using Pelvera.DocKIT.UX.Utilities;
 using DockitMigrator;
 using DockitMigrator.View;
 

@@ -2,7 +2,6 @@ using System;
 using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Input;
-using Pelvera.DocKIT.UX.Utilities;
 
 namespace Pelvera.DocKIT.UX.View
 {

@@ -1,4 +1,3 @@
-using Pelvera.Dockit.Utilities;
 using Pelvera.DocKIT.UX.ViewModel;
 using System;
 using System.Linq;
@@ -9,8 +8,6 @@ using Pelvera.DocKIT.UX.SPOnpremises.View;
 using System.Diagnostics;
 using Pelvera.DocKIT.Core.Settings;
 using System.IO;
-using Pelvera.Dockit.Exporting;
-using Pelvera.WinForm.UI;
 using Pelvera.DocKIT.UX;
 
 namespace Pelvera.DocKIT.UX.View

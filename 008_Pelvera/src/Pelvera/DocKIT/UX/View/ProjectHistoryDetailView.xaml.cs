@@ -20,7 +20,6 @@ namespace Pelvera.DocKIT.UX.View
     using Pelvera.DocKIT.Core.SharePoint;
     using Pelvera.DocKIT.Core.Utilities;
     using Pelvera.DocKIT.UX.Model;
-    using Pelvera.DocKIT.UX.Utilities;
     using Pelvera.DocKIT.UX.ViewModel;
     using Pelvera.DocKIT.Utilities.RequestManagement;
 

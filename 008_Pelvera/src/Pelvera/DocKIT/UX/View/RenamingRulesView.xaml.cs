@@ -4,7 +4,6 @@ using System.Windows.Controls;
 using System.Windows.Input;
 using DockitMigrator;
 using Pelvera.DocKIT.Core.SharePoint;
-using Pelvera.DocKIT.UX.Utilities;
 using Pelvera.DocKIT.UX.ViewModel;
 
 namespace Pelvera.DocKIT.UX.View

@@ -10,11 +10,8 @@ using System.Windows.Input;
 using Pelvera.Dockit;
 using Pelvera.DocKIT.UX.Model;
 using Pelvera.DocKIT.UX.ViewModel;
-using Pelvera.Infrastructure.DocKIT.Live;
-using Pelvera.Utilities.Model;
 using Pelvera.DocKIT.Core.Logging;
 using DockitMigrator;
-using Pelvera.DocKIT.UX.ODataService;
 
 namespace Pelvera.DocKIT.UX.View
 {

@@ -2,16 +2,12 @@ using System;
 using System.Windows;
 using System.Windows.Controls;
 using DockitMigrator;
-using Pelvera.Common.Licensing;
-using Pelvera.DocKIT.Common.Archiving;
 using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.UX.SPOnpremises.View;
 using Pelvera.DocKIT.UX.View;
 using Pelvera.DocKIT.UX.ViewModel;
 using System.Resources;
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.DocKIT.UX.Helpers;
-using Pelvera.DocKIT.UX.Properties;
 using System.Windows.Documents;
 
 namespace Pelvera.DocKIT.UX.View

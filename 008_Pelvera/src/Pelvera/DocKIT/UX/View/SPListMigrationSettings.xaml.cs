@@ -4,13 +4,11 @@ using System.Linq;
 using System.Windows;
 using System.Windows.Controls;
 using DockitMigrator;
-using Pelvera.DocKIT.Core.Enums;
 using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.UX.View;
 using Pelvera.DocKIT.UX.ViewModel;
 using System.Resources;
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.DocKIT.UX.Properties;
 
 namespace Pelvera.DocKIT.UX.View
 {

@@ -1,10 +1,8 @@
 using System.Windows;
 using System.Windows.Controls;
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.DocKIT.UX.Helpers;
 using Pelvera.DocKIT.UX.View;
 using Pelvera.DocKIT.UX.ViewModel;
-using Pelvera.DocKIT.UX.Properties;
 
 namespace Pelvera.DocKIT.UX.View
 {

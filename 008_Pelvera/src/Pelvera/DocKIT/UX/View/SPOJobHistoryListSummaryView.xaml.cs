@@ -1,18 +1,12 @@
 using System;
 using System.Windows.Controls;
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.DocKIT.UX.Control;
 using Pelvera.DocKIT.UX.ViewModel;
 using Microsoft.Win32;
 using System.Resources;
-using Pelvera.DocKIT.UX.Common.Dialogs;
 using System.Windows;
-using Pelvera.Dockit.Common.Libraries;
-using Pelvera.DocKIT.Core.Enums;
 using Pelvera.DocKIT.UX.Model;
-using Pelvera.DocKIT.UX.Steps;
 using DockitMigrator;
-using Pelvera.DocKIT.UX.Common.Helpers;
 
 namespace Pelvera.DocKIT.UX.View
 {

@@ -6,26 +6,13 @@ using System.Windows.Documents;
 using Pelvera.DocKIT.UX.ViewModel;
 using Pelvera.DocKIT.UX.Model;
 using Pelvera.Dockit;
-using Pelvera.Dockit365.Live;
-using Microsoft.SharePoint.Client;
-using Pelvera.DocKIT.Core.SchemaMapping;
-using Pelvera.Dockit365.Common;
 using System.Windows.Threading;
-using Pelvera.Dockit365.DocKIT.Live;
-using Pelvera.Dockit365.Import;
-using Pelvera.Utilities.Common;
-using Pelvera.Utilities.Model;
 using System.Data;
 using System.Data.SQLite;
-using Pelvera.Dockit.ContentMaping;
-using DockitMigrator.Utilities;
-using Pelvera.Dockit365.Live.Visibility;
 
 using System.Windows.Interop;
 
 using System.Web.UI.HtmlControls;
-using Pelvera.DocKIT.Core.Exporting;
-using Pelvera.DocKIT.Core.Importing;
 using System.Windows.Media.Animation;
 using ComboBox = System.Windows.Controls.ComboBox;
 using System.Windows.Controls.Primitives;
@@ -38,21 +25,13 @@ using Paragraph = System.Windows.Documents.Paragraph;
 using Newtonsoft.Json.Linq;
 
 using System.Net.Http;
-using Pelvera.DocKIT.Core.Entities;
 using System.Net.Http.Headers;
 
-using Pelvera.DocKIT.Core.Entities.SPMigration.MType;
 
 using System.Xml.Serialization;
-using Pelvera.DocKIT.Configuration;
-using Pelvera.Dockit.ExtractionRuleExportImport;
 using DataColumn = System.Data.DataColumn;
-using Pelvera.DocKIT.Core.Entities.AllListDataMigration;
-using Dockitlib.Model;
-using TranslationRules;
 
 
-using Pelvera.DocKIT.Core.Entities.AllListFromFolder;
 
 
 

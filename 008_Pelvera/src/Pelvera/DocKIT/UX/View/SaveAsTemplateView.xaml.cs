@@ -9,8 +9,6 @@ using System.Windows.Controls;
 using System.Windows.Documents;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.Settings;
-using Pelvera.DocKIT.Core.Settings.Infrastructure;
-using Pelvera.DocKIT.UX.Common;
 using Pelvera.DocKIT.UX.Model;
 using Pelvera.DocKIT.UX.ViewModel;
 using Pelvera.XPlica;

@@ -13,7 +13,6 @@ using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.UX.Model;
 using Pelvera.DocKIT.UX.ViewModel;
 using DockitMigrator;
-using DockitMigrator.UX;
 using System.Windows.Data;
 using QuanoVex;
 

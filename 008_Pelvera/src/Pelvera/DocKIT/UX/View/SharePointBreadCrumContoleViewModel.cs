@@ -14,19 +14,10 @@ using System.Web;
 using Pelvera.DocKIT.UX.ViewModel;
 using Pelvera.DocKIT.UX.View;
 using Pelvera.DocKIT.UX.Model;
-using Microsoft.SharePoint.Client;
-using Pelvera.SharePoint.Visuals.SPItemDataService;
-using Pelvera.DocKIT.UX.Threading.Utility;
-using Pelvera.DocKIT.Core.File;
-using Pelvera.DocKIT.Utility;
-using Pelvera.DocKIT.UI;
 using Pelvera.DocKIT.Core.Logging;
 using System.Windows.Data;
-using Pelvera.DocKIT.Core.Security;
-using Pelvera.DocKIT.UX.Security.AuthorizationEngine;
-using Pelvera.DocKIT.Options;
-using Pelvera.DocKIT.UX.Language;
 using System.Threading;
+using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.View
 {    

@@ -12,10 +12,7 @@ using Pelvera.DocKIT.Core.Logging;
 using System.Linq;
 using System.Collections.ObjectModel;
 using Pelvera.DocKIT.Core.SharePoint;
-using Pelvera.DocKIT.Security;
 using System.Security;
-using Pelvera.DocKIT.Core.Export;
-using Pelvera.DocKIT.Core.Export.ExportProfile;
 using System.Security.Cryptography;
 
 

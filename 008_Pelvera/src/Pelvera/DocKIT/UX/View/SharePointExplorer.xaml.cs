@@ -5,7 +5,6 @@ using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Input;
 using System.Windows.Media.Animation;
-using Pelvera.DocKIT.Core.Common;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.SharePoint;
 using Pelvera.DocKIT.UX.Model;

@@ -7,7 +7,6 @@ using System.Windows.Controls;
 using System.Windows.Controls.Primitives;
 using System.Windows.Input;
 using System.Runtime.InteropServices;
-using Microsoft.SharePoint.Client;
 using System.Data;
 using System.Data.SqlClient;
 using System.Data.OleDb;

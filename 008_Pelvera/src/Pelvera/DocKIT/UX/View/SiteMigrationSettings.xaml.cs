@@ -4,8 +4,6 @@ using Pelvera.DocKIT.UX.ViewModel;
 using System;
 using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.DockITSettings.UIWindows.Views;
-using Microsoft.SharePoint.Client;
 using System.Windows.Input;
 
 namespace Pelvera.DocKIT.UX.View

@@ -8,6 +8,7 @@ namespace Pelvera.DocKIT.UX.View
     using System.Collections.ObjectModel;
     using System.Windows;
     using System.Windows.Input;
+using SPUIManagement.Wizards.Views;
 
     /// <summary>
     /// Backs the wizard's stage bar; each StagingModel is one step, and the collection order is the

@@ -5,7 +5,6 @@ using System.IO;
 using Pelvera.DocKIT.Core;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.UX.ViewModel;
-using Pelvera.DocKIT.UX.Utilities;
 namespace Pelvera.DocKIT.UX.View
 {
 	public partial class UsageStatistics : Window

@@ -5,6 +5,7 @@ using Pelvera.Windows;
 using Pelvera.DocKIT.UX.Model;
 
 using System.Windows;
+using SPUIManagement.Wizards.Views;
 
 
 

@@ -1,7 +1,5 @@
 using System.Collections.Generic;
-using Dockit.Common.Enum;
 using Pelvera.DocKIT.UX.Model;
-using Pelvera.DocKIT.UX.Utilities;
 using Office = Microsoft.SharePoint.Client;
 
 namespace Pelvera.DocKIT.UX.ViewModel

@@ -2,11 +2,11 @@ using System;
 using System.IO;
 using System.Runtime.CompilerServices;
 using Pelvera.DocKIT.Core;
-using Pelvera.DocKIT.Core.Job.JobSummary;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.Properties;
 using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.UX.View;
+using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {

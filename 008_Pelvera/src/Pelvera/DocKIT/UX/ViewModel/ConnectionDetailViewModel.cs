@@ -8,9 +8,9 @@ using Pelvera.DocKIT.Core.Logging;
 using System.IO;
 using Pelvera.DocKIT.Core;
 using System.Windows.Controls;
-using Pelvera.DocKIT.UX.Resources;
 using Pelvera.DocKIT.UX.View;
 using System.Security.Cryptography;
+using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {

@@ -1,34 +1,24 @@
 using System;
 using System.Windows.Controls;
 using Pelvera.DocKIT.Utilities;
-using Pelvera.SharePoint.Ultimate.StapAutomation;
-using Pelvera.Windows.Controls.Input;
 using Pelvera.DocKIT.UX.Model;
-using Pelvera.DocKIT.Helpers;
 using System.Runtime.InteropServices;
 using Pelvera.Windows.Application;
 using System.Linq;
 using Pelvera.DocKIT.UX.View;
-using Pelvera.DocKIT.Database.Sqlite.DataHandling.ResultExportSettingHandling;
-using Pelvera.Windows.Controls;
 using Pelvera.DocKIT.Core.Settings;
-using Pelvera.DocKIT.UX.UserControls;
 using System.Windows.Interop;
 using System.Windows;
-using Pelvera.DocKIT.Core.JobManagement;
 using System.Threading.Tasks;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.SharePoint;
-using Pelvera.DocKIT.Contracts;
-using Pelvera.DMS.Ultimate;
 using Pelvera.DocKIT.UX.ViewModel;
 using System.Windows.Documents;
 using System.Windows.Input;
 using System.DirectoryServices;
 using System.Security.Principal;
-using Pelvera.DocKIT.Database.Sqlite;
 using DockitMigrator;
-using Pelvera.DMS.IO.File;
+using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {

@@ -4,13 +4,12 @@ using System.Linq;
 using System.Threading.Tasks;
 using System.Windows;
 using System.Xml.Linq;
-using Pelvera.Dockit.Extensions.Package;
 using static Pelvera.DocKIT.Utilities.AppErrorPopUp;
 using Path = System.IO.Path;
-using Pelvera.DocKIT.UX.Utilities;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.UX.Model;
 using System.CodeDom;
+using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {

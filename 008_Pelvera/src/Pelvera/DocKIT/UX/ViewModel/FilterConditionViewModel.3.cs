@@ -3,11 +3,8 @@ using System;
 using System.Collections.ObjectModel;
 using System.Threading.Tasks;
 using System.Windows;
-using Pelvera.DocKIT.Core.Configuration.Mapping;
-using Pelvera.DocKIT.Core.DocKIT;
-using Pelvera.DocKIT.Core.DocKIT.Importing;
-using Pelvera.DocKIT.Core.Exporting;
 using Pelvera.DocKIT.UX.Model;
+using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {

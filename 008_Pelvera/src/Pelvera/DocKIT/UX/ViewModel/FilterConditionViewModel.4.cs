@@ -3,21 +3,14 @@ using System.Collections.ObjectModel;
 using System.Data;
 using System.Linq;
 using Pelvera.DocKIT.Core;
-using Pelvera.DocKIT.Core.DataSource;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.SharePoint;
-using Pelvera.DocKIT.Migration;
-using Pelvera.DocKIT.UX.CustomMessagebox;
 using Pelvera.DocKIT.UX.Model;
-using Pelvera.DocKIT.UX.Properties;
-using Pelvera.DocKIT.Utility;
-using Pelvera.Dockit.Exporting;
-using Pelvera.Dockit.Importing;
-using Pelvera.Dockit.UIManagement;
 using System.Threading.Tasks;
 using Pelvera.DocKIT.UX.View;
 using System.Windows;
 using System.Windows.Threading;
+using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {

@@ -1,4 +1,3 @@
-using Dockit;
 using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
@@ -6,10 +5,9 @@ using System.Linq;
 using System.Threading.Tasks;
 using System.Windows;
 using System.Windows.Forms;
-using Pelvera.Common.Logging;
 using Pelvera.DocKIT.UX.Model;
 using Pelvera.DocKIT.UX.View;
-using Pelvera.Win.DocKIT.FileManager;
+using SPUIManagement.Wizards.Views;
 using static Dockit.DockitEnums;
 using Application = System.Windows.Application;
 using MessageBox = System.Windows.MessageBox;

@@ -8,6 +8,7 @@ using String = Pelvera.DocKIT.Core.Constants.String;
 using Pelvera.DocKIT.Core.Logging;
 using System.Windows;
 using Pelvera.DocKIT.Core.Settings;
+using SPUIManagement.Wizards.Views;
 
 
 namespace Pelvera.DocKIT.UX.ViewModel

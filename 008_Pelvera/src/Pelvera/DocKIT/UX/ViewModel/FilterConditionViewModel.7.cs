@@ -4,9 +4,9 @@ using System.Threading.Tasks;
 using System.Windows;
 using Pelvera.DocKIT.Core;
 using Pelvera.DocKIT.Core.Settings;
-using Pelvera.DocKIT.Core.Models;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.UX.Model;
+using SPUIManagement.Wizards.Views;
 namespace Pelvera.DocKIT.UX.ViewModel
 {
     public partial class FilterConditionViewModel : ViewModelBase

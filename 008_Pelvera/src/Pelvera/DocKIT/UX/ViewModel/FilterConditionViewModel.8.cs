@@ -1,10 +1,9 @@
 using System.Linq;
 using System.Threading.Tasks;
 using System.Windows;
-using Pelvera.DocKIT.UX.Helper;
-using Pelvera.DocKIT.UX.Helpers;
 using Pelvera.DocKIT.UX.Model;
 using Pelvera.DocKIT.UX.ViewModel;
+using SPUIManagement.Wizards.Views;
 using static c.awx;
 using static zc;
 

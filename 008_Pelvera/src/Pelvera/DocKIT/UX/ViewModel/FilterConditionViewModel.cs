@@ -4,6 +4,7 @@ using System.Threading.Tasks;
 using System.Windows;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.UX.Model;
+using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {

@@ -1,8 +1,7 @@
 using System.Threading.Tasks;
 using Pelvera.DocKIT.Core.Settings;
-using Pelvera.DocKIT.UX.Helper;
-using Pelvera.DocKIT.UX.Helpers;
 using Pelvera.DocKIT.UX.Model;
+using SPUIManagement.Wizards.Views;
 using static c.awx;
 
 namespace Pelvera.DocKIT.UX.ViewModel

@@ -1,11 +1,6 @@
-using Dockit.Common.Enum;
 using Pelvera.DocKIT.UX.Model;
-using Pelvera.DocKIT.UX.Utilities;
 using Pelvera.DocKIT.UX.View;
-using Pelvera.SharePoint.Controllers;
 using Pelvera.SharePoint.Remoting;
-using Microsoft.SharePoint.Client;
-using Pelvera.DAL.Logs;
 namespace Pelvera.DocKIT.UX.ViewModel
 {
     #region HistoryViewState

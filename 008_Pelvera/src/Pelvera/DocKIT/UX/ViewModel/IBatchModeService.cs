@@ -6,12 +6,8 @@ using Pelvera.DocKIT.UX.Model;
 using Pelvera.DocKIT.UX.View;
 using Pelvera.DocKIT.UX.BatchMode.ViewModel;
 using Pelvera.SharePoint.Remoting;
-using Microsoft.SharePoint.Client;
 
-using Pelvera.Dockit.Utilities;
 using System.Windows.Markup;
-using Dockit.Migration.UlsLogging;
-using Pelvera.SharePoint.Remoting.Resources;
 using System.Windows.Threading;
 using System.Collections.Concurrent;
 using System.Threading.Tasks;

@@ -4,35 +4,19 @@ using System.Linq;
 using System.Net.Http;
 using System.Threading.Tasks;
 using System.Windows;
-using Microsoft.SharePoint.Client;
 using Pelvera.DocKIT.Core.Azure;
-using Pelvera.DocKIT.Core.Common;
-using Pelvera.DocKIT.Core.Diagnostics;
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.DocKIT.Core.Migration;
 using Pelvera.DocKIT.Core.Orchestration;
-using Pelvera.DocKIT.Utilities.Licensing;
 using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.Core.Utilities;
-using Pelvera.DocKIT.SPLib;
-using Pelvera.DocKIT.UX.Common;
 using Pelvera.DocKIT.UX.Model;
 using Pelvera.DocKIT.UX.View;
-using Pelvera.Dockit.Migration;
-using Pelvera.Windows.Controls;
-using Pelvera.XPlica.UIManagement.WPF;
-using Pelvera.XPlica.Utilities;
-using Microsoft.SharePoint.Client.UserProfiles;
-using Pelvera.XPlica.Exporting.WinService;
 using DockitMigrator;
-using Pelvera.Dockit.Utilities;
 using System.Windows.Threading;
 using System.Data.OleDb;
 using System.Net.Mail;
-using Pelvera.XPlica.Exporting.WinService.Exporting;
 using System.Windows.Media.Effects;
-using Pelvera.DocKIT.Utilities.Extensions;
-using Pelvera.DocKIT.UX.ViewModel.Base;
+using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {

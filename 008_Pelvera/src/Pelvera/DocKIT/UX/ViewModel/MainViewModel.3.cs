@@ -6,20 +6,13 @@ using System.Linq;
 using System.Threading.Tasks;
 using DockitMigrator;
 using Pelvera.DocKIT.Core;
-using Pelvera.DocKIT.Core.Exporting;
-using Pelvera.DocKIT.Core.Importing;
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.DocKIT.Core.Model;
 using Pelvera.DocKIT.Core.Orchestration;
-using Pelvera.DocKIT.Core.Security;
 using Pelvera.DocKIT.Core.SharePoint;
-using Pelvera.DocKIT.Core.SmartMetadataView;
-using Pelvera.DocKIT.Core.Utility;
 using Pelvera.DocKIT.Core.Settings;
-using Pelvera.DocKIT.Core.VersionMobility;
-using Pelvera.DocKIT.UX.Controls;
 using Pelvera.DocKIT.UX.Model;
 using Pelvera.DocKIT.UX.View;
+using SPUIManagement.Wizards.Views;
 using static Pelvera.DocKIT.Core.VersionMobility.VersionHistorySettings;
 
 namespace Pelvera.DocKIT.UX.ViewModel

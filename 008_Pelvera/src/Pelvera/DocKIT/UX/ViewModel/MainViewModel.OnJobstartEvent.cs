@@ -1,33 +1,14 @@
-using Dockit.OneDrive.Utilities;
-using Dockit365Job.Utilities;
-using DockitMDAdapterInstaller;
-using DockitPlanner.Controllers;
-using Microsoft.SharePoint.Client;
 using System;
 using System.Runtime.CompilerServices;
 using System.Security.Cryptography;
 using System.Windows;
 using Pelvera.DocKIT.Core;
-using Pelvera.DocKIT.Core.DocumentLibrary;
-using Pelvera.DocKIT.Core.EmailNotification;
-using Pelvera.DocKIT.Core.EmailNotification.Model;
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.DocKIT.Core.Metadata;
 using Pelvera.DocKIT.Core.Orchestration;
-using Pelvera.DocKIT.Core.Orchestration.FileSystemModel;
-using Pelvera.DocKIT.Core.Orchestration.SharePoint;
-using Pelvera.DocKIT.Core.Orchestration.SharePointOnline;
-using Pelvera.DocKIT.Core.Reporting;
-using Pelvera.DocKIT.Core.Rules.Aliasing;
-using Pelvera.DocKIT.Core.Rules.CreateVersion;
-using Pelvera.DocKIT.Core.Rules.IndexedProperty;
 using Pelvera.DocKIT.Core.Settings;
-using Pelvera.DocKIT.Licensing;
 using Pelvera.DocKIT.UX.Model;
-using Pelvera.DocKIT.UX.Services;
-using Pelvera.DocKIT.UX.Utilities;
 using Pelvera.DocKIT.UX.View;
-using Pelvera.DocKIT.UX.Views;
+using SPUIManagement.Wizards.Views;
 namespace Pelvera.DocKIT.UX.ViewModel;
 
 public partial class MainViewModel : ViewModelBase, IProcessIndicator

@@ -1,23 +1,8 @@
 using System;
-using Pelvera.Dockit.UIManagement;
 using System.Windows;
 using System.IO;
 using System.ComponentModel;
-using Pelvera.Dockit.Commons;
-using Pelvera.Dockit.ServerObject.Common;
-using Pelvera.Dockit.Utility;
-using Pelvera.Dockit.Metadata;
-using Pelvera.Dockit.AllList.UXManagement;
-using Pelvera.Dockit.AllList.Metadata;
-using Pelvera.DocKIT.UX.Utility;
-using Pelvera.Dockit.AllList.Plugin.Commons;
-using Pelvera.Dockit.UIManagement.Common;
 using System.Windows.Controls;
-using Pelvera.Dockit.Provider;
-using Pelvera.Dockit.Permission;
-using Pelvera.Dockit.AllList.Plugin.CustomProperty;
-using Pelvera.Dockit.AllList.Enum;
-using Pelvera.Dockit.CrossPlatformMigrator.Common;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {

@@ -1,5 +1,6 @@
 using System.Windows;
 using System.Windows.Controls;
+using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {

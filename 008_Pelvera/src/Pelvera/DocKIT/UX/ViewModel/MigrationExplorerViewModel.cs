@@ -1,19 +1,10 @@
 using Pelvera.DocKIT.UX.Model;
-using Microsoft.SharePoint.Client;
-using Pelvera.SharePoint.Controllers;
-using Pelvera.SharePoint.Utilitys;
 using Pelvera.SharePoint.Remoting;
 using System.Windows;
 using Pelvera.DocKIT.UX.View;
 using System.Windows.Markup;
-using Pelvera.DocKIT.UX.Utilities;
-using Dockit.Migration.UlsLogging;
-using Pelvera.SharePoint.Utilitys.Office365;
 using Pelvera.DocKIT.UX.ViewModel;
-using Pelvera.Dockit.UlsLogging;
 using System.Windows.Media.Animation;
-using Pelvera.SharePoint.Utilitys.OneDrive;
-using Pelvera.Migration.UX.Utilities;
 
 using Office = Microsoft.SharePoint.Client;
 

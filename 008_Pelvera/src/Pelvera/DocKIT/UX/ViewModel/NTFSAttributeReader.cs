@@ -7,7 +7,6 @@ namespace Pelvera.DocKIT.UX.ViewModel
     using System.Security.AccessControl;
     using System.Security.Principal;
     using System.DirectoryServices;
-    using Pelvera.DocKIT.Core.LocalizationContent;
     using Pelvera.DocKIT.Utilities.NetworkShare;
     using Pelvera.DocKIT.Core.Utilities;
     using System.DirectoryServices.AccountManagement;

@@ -1,8 +1,6 @@
-using Pelvera.SharePoint.Utilitys;
 using Pelvera.DocKIT.UX.Model;
 using Pelvera.DocKIT.UX.View;
 using System.Windows;
-using Pelvera.Dockit.Utilities;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {

@@ -2,7 +2,7 @@
 
 using System.Collections.Generic;
 using System.Runtime.CompilerServices;
-using Pelvera.Windows.Application.ViewModel;
+using SPUIManagement.Wizards.Views;
 
 #endregion
 

@@ -3,6 +3,7 @@ using System.Windows;
 using Pelvera.DocKIT.Core;
 using Pelvera.DocKIT.Core.Properties;
 using Pelvera.DocKIT.UX.Model;
+using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {

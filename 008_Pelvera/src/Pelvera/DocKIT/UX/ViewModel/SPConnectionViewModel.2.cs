@@ -1,4 +1,3 @@
-using Microsoft.SharePoint.Client;
 using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
@@ -9,9 +8,9 @@ using System.Xml.XPath;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.Core.SharePoint;
-using Pelvera.DocKIT.Core.Utility;
 using Pelvera.DocKIT.UX.Model;
 using Pelvera.DocKIT.UX.View;
+using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {

@@ -8,9 +8,8 @@ using Pelvera.DocKIT.Core.SharePoint;
 using Pelvera.DocKIT.Core.Utilities;
 using Pelvera.DocKIT.Utilities;
 using Pelvera.DocKIT.Utilities.RequestManagement;
-using Pelvera.DocKIT.UX.Core.Commands;
-using Pelvera.DocKIT.UX.Layout;
 using Pelvera.DocKIT.UX.View;
+using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {

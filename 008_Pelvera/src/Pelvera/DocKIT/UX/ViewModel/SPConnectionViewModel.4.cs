@@ -9,6 +9,7 @@ using Pelvera.DocKIT.Core.SharePoint;
 using Pelvera.DocKIT.Core.Utilities;
 using Pelvera.DocKIT.Utilities;
 using Pelvera.DocKIT.UX.View;
+using SPUIManagement.Wizards.Views;
 using static Pelvera.DocKIT.Core.Logging.LogService;
 
 namespace Pelvera.DocKIT.UX.ViewModel

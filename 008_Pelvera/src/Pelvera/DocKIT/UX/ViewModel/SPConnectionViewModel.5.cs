@@ -1,26 +1,13 @@
-using Microsoft.SharePoint.Client;
 using System;
 using System.Windows;
 using System.Windows.Interop;
 using Pelvera.DocKIT.Core;
-using Pelvera.DocKIT.Core.API;
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.DocKIT.Core.Migrator.Importing;
-using Pelvera.DocKIT.Core.Report;
 using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.Core.SharePoint;
-using Pelvera.DocKIT.Core.SharePoint.Client;
-using Pelvera.DocKIT.Core.SharePoint.Client.OneDrive;
-using Pelvera.DocKIT.Core.SharePoint.Server;
-using Pelvera.DocKIT.Core.UIManagement;
-using Pelvera.DocKIT.Core.Utility;
-using Pelvera.DocKIT.Core.Utility.Client;
-using Pelvera.DocKIT.UX.Explorer;
-using Pelvera.DocKIT.UX.Interop;
-using Pelvera.DocKIT.UX.MetadataEditor;
 using Pelvera.DocKIT.UX.Model;
-using Pelvera.DocKIT.UX.Support;
 using Pelvera.DocKIT.UX.View;
+using SPUIManagement.Wizards.Views;
 using Application = System.Windows.Forms.Application;
 using vdoc = Pelvera.DocKIT.UX.R.Resources.Documents;
 

@@ -1,6 +1,5 @@
 namespace Pelvera.DocKIT.UX.ViewModel
 {
-    using Microsoft.SharePoint.Client;
     using System;
     using System.Collections.Generic;
     using System.Data.SQLite;
@@ -10,13 +9,10 @@ namespace Pelvera.DocKIT.UX.ViewModel
     using System.Xml.XPath;
     using Pelvera.DocKIT.Core;
     using Pelvera.DocKIT.Core.Logging;
-    using Pelvera.DocKIT.Core.MetadataMapper;
     using Pelvera.DocKIT.Core.Settings;
     using Pelvera.DocKIT.Core.SharePoint;
-    using Pelvera.DocKIT.UX.Move.View;
-    using Pelvera.DocKIT.UX.Move.ViewModel;
     using Pelvera.DocKIT.UX.View;
-    using Pelvera.DocKit.UX.ViewModel;
+using SPUIManagement.Wizards.Views;
     public partial class SPConnectionViewModel : ViewModelBase
     {
     async Task<bool> LogonToProject()

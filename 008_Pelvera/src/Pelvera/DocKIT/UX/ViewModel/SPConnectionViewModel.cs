@@ -5,36 +5,22 @@ using System.Windows;
 using System.Windows.Input;
 using System.Windows.Threading;
 using Pelvera.DocKIT.Core.Settings;
-using Pelvera.DocKIT.Core.Generic;
 using Pelvera.DocKIT.Utilities;
-using Pelvera.DocKIT.UX.Constants;
 using System.Xml.XPath;
 using System.Threading;
-using Microsoft.SharePoint.Client;
-using Microsoft.SharePoint.Client.Taxonomy;
 using Pelvera.DocKIT.UX.View;
-using Pelvera.DocKIT.Core.Exceptions;
-using Pelvera.DocKIT.Core.View;
 using Pelvera.DocKIT.Core.Logging;
 using Microsoft.Win32;
-using Pelvera.DocKIT.UX.Core;
 using System.Security.Principal;
 using System.Threading.Tasks;
-using Pelvera.Dockit.Importing;
-using Pelvera.DocKIT.Encryption;
 using Pelvera.DocKIT.Core.Resources;
 using System.Data;
-using Pelvera.Dockit.SelectiveMigration.UpdateService;
 using System.ServiceModel;
 using Pelvera.DocKIT.Core.SharePoint;
-using Pelvera.DocKIT.Identity;
-using Pelvera.DocKIT.Core.ERGReport;
 using Pelvera.DocKIT.Core;
-using Pelvera.DocKIT.UX.Office365.Core;
-using Pelvera.DocKIT.UX.Office365.Views;
-using Pelvera.DocKIT.AllList.UpdateService;
 using Pelvera.DocKIT.UX.Model;
 using DockitMigrator;
+using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {

@@ -1,18 +1,16 @@
-using Pelvera.DocKIT.Core.Agents;
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.DocKIT.Core.Sharepoint;
 using Pelvera.DocKIT.Core.SharePoint;
 using Pelvera.DocKIT.UX.View;
 using Pelvera.DocKIT.Utilities;
 using System;
 using System.IO;
 using System.Collections.Generic;
-using Pelvera.Windows.ViewModel;
 using System.Linq;
 using System.Threading.Tasks;
 using System.Windows.Media.Imaging;
 using System.Windows;
 using System.Xml.XPath;
+using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {

@@ -8,36 +8,12 @@ using System.Windows;
 using System.Threading.Tasks;
 using System.Xml;
 
-using Pelvera.Common.ValueConverter;
 using Pelvera.DocKIT.Core.Data;
-using Pelvera.DocKIT.Core.Exporting.Xplica;
-using Pelvera.DocKIT.Core.Filtering;
-using Pelvera.DocKIT.Core.Importing.Dockit;
-using Pelvera.DocKIT.Core.LibItems;
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.DocKIT.Core.Scheduling.PelveraScheduler;
-using Pelvera.DocKIT.Core.Sorting;
-using Pelvera.DocKIT.DataConnection.UIManagement;
-using Pelvera.DocKIT.UX.Framework;
-using Pelvera.DocKIT.UX.Jobs.Common;
-using Pelvera.DocKIT.UX.LogViewer;
 using Pelvera.DocKIT.UX.Model;
-using Pelvera.DocKIT.UX.ViewModel.LiteFileUploader;
-using Pelvera.DocKIT.UX.XPlicaExplorer;
-using Pelvera.DocKIT.UX.XPlicaExplorer.Views;
-using Pelvera.DockIT365.Remoting.Core;
 using Pelvera.DocKIT.Utilities;
-using Pelvera.DocKIT.Utilities.Collections;
-using Pelvera.DocKIT.Utilities.EventAggregator;
-using Pelvera.OnlineMigrator;
-using Pelvera.OnlineMigrator.Abstractions;
-using Pelvera.OnlineMigrator.SPO.Abstractions;
-using Pelvera.DocKIT.UX.ViewModel.PowerState;
-using Pelvera.DocKIT.UX.View.PowerState;
-using Pelvera.DocKIT.SPMigrator.Core.Security;
-using Pelvera.DocKIT.LicenseManagement;
 using Pelvera.DocKIT.Core.Utilities;
-using Pelvera.DocKIT.Core.Configuration.Framework;
+using SPUIManagement.Wizards.Views;
 
 
 namespace Pelvera.DocKIT.UX.ViewModel

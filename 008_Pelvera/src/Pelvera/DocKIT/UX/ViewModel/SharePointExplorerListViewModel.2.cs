@@ -8,6 +8,7 @@ using System.Xml.XPath;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.Core.SharePoint;
+using SPUIManagement.Wizards.Views;
 using WF = System.Windows.Forms;
 
 namespace Pelvera.DocKIT.UX.ViewModel

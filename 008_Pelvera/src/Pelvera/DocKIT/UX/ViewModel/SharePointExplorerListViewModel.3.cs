@@ -13,13 +13,13 @@ using System.ComponentModel;
 using System.Xml;
 using System.Threading.Tasks;
 using System.Collections;
-using Pelvera.Exporting.Engine;
 using System.Runtime.CompilerServices;
 using System.Collections.Concurrent;
 using System.Windows.Threading;
 using System.Windows.Controls;
 using System.Runtime.InteropServices;
 using Pelvera.DocKIT.Core;
+using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {

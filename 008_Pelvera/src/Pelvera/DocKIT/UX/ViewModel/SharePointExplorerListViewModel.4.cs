@@ -1,7 +1,5 @@
 namespace Pelvera.DocKIT.UX.ViewModel
 {
-    using Dockit365Job.Model;
-    using Microsoft.SharePoint.Client;
     using System;
     using System.Collections.Concurrent;
     using System.Data;
@@ -11,19 +9,12 @@ namespace Pelvera.DocKIT.UX.ViewModel
     using System.Windows;
     using System.Windows.Media.Imaging;
     using System.Xml.XPath;
-    using Pelvera.AllList.UIManagement;
-    using Pelvera.Dockit.TlInterfaceAdapter;
     using Pelvera.DocKIT.Core;
-    using Pelvera.DocKIT.Core.Jobs;
-    using Pelvera.DocKIT.Core.Jobs.JobItems;
-    using Pelvera.DocKIT.Core.Jobs.OutputHandlers;
     using Pelvera.DocKIT.Core.Logging;
     using Pelvera.DocKIT.Core.Settings;
     using Pelvera.DocKIT.Core.SharePoint;
-    using Pelvera.DocKIT.UX.Cache;
-    using Pelvera.DocKIT.UX.Core;
-    using Pelvera.DocKIT.UX.Utilities;
     using Pelvera.DocKIT.UX.View;
+using SPUIManagement.Wizards.Views;
     using static Pelvera.DocKIT.UX.Cache.FolderContansSubFolderCache;
     using CheckBox = System.Windows.Controls.CheckBox;
     using DataTable = System.Data.DataTable;

@@ -5,18 +5,15 @@ using Pelvera.DocKIT.UX.Model;
 using Pelvera.DocKIT.UX.View;
 using Pelvera.DocKIT.Core;
 using System.ComponentModel;
-using Microsoft.SharePoint.Client;
 using Pelvera.DocKIT.Core.SharePoint;
 using System.Windows;
-using Pelvera.DocKIT.UX.Converters;
-using Pelvera.DocKIT.Core.Controls.FileExplorer;
 using Pelvera.DocKIT.Core.Settings;
 using System.Windows.Threading;
 using Pelvera.DocKIT.Core.Logging;
 using System.Threading.Tasks;
 using System.Windows.Controls;
-using Pelvera.DocKIT.Core.Extensions;
 using Pelvera.DocKIT.Core.Utilities;
+using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {

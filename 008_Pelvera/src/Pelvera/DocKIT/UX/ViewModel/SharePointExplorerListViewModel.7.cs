@@ -3,29 +3,16 @@ using System.Collections.Generic;
 using System.Data;
 using System.Linq;
 using System.Threading.Tasks;
-using Pelvera.DocKIT.Common;
-using Pelvera.DocKIT.Common.Job;
-using Pelvera.DocKIT.Core.GetMetaData;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.SharePoint;
-using Pelvera.DocKIT.Importing;
-using Pelvera.DocKIT.UIManagement;
-using Pelvera.DocKIT.UX.BLL;
 using Pelvera.DocKIT.UX.Model;
 using Pelvera.DocKIT.Utilities;
-using Pelvera.XPlica.GetMetaData;
-using Pelvera.Dockit.AllList.Updating;
-using Pelvera.Dockit.Importing;
-using Pelvera.Dockit.Utilities;
-using Pelvera.DockIt.UX.Model;
-using Pelvera.Dockit.UIManagement;
-using Microsoft.SharePoint.Client;
-using Pelvera.SharePoint.Remoting.Client;
 using LogServicesClient = Pelvera.SharePoint.Remoting.Client.LogServicesClient;
 using Tasks = System.Threading.Tasks;
 using System.Security;
 using Newtonsoft.Json;
 using System.Linq.Expressions;
+using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {

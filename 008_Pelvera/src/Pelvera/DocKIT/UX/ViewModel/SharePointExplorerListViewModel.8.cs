@@ -10,8 +10,8 @@ using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.UX.Model;
 using Pelvera.DocKIT.UX.View;
-using Pelvera.DocKIT.UX.View.Source;
 using Pelvera.DocKIT.Utilities;
+using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {

@@ -8,18 +8,13 @@ namespace Pelvera.DocKIT.UX.ViewModel
     using System.Threading.Tasks;
     using System.Windows;
     using System.Windows.Media.Imaging;
-    using Microsoft.SharePoint.Client;
     using Pelvera.DocKIT.Core;
-    using Pelvera.DocKIT.Core.AllList;
     using Pelvera.DocKIT.Core.Logging;
     using Pelvera.DocKIT.Utilities;
-    using Pelvera.DocKIT.UX.Core;
-    using Pelvera.DocKIT.UX.Core.AllList;
     using Pelvera.DocKIT.UX.View;
-    using Pelvera.XPlica.UX.Core;
-    using Pelvera.XPlica.UX.View;
     using System.IO;
     using System.IO.Compression;
+using SPUIManagement.Wizards.Views;
 
     public partial class SharePointExplorerListViewModel : ViewModelBase
     {

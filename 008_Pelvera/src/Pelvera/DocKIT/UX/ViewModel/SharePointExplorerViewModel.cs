@@ -1,12 +1,12 @@
 #region Namespaces
 
-using Microsoft.SharePoint.Client;
 using System.Collections.Generic;
 using Pelvera.DocKIT.Core;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.UX.View;
 using Pelvera.DocKIT.Utilities;
 using System.Windows;
+using SPUIManagement.Wizards.Views;
 
 #endregion
 

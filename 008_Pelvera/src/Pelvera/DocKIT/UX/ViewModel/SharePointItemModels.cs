@@ -1,6 +1,5 @@
 #region Namespaces
 
-using Microsoft.SharePoint.Client;
 using Newtonsoft.Json;
 using System;
 using System.Collections.ObjectModel;
@@ -20,6 +19,7 @@ using Pelvera.SharePoint.Remoting;
 using OneDriveService = Pelvera.DocKIT.Core.OneDriveService;
 using OneDriveUserAccess = Pelvera.DocKIT.UX.Model.OneDriveUserAccess;
 using System.Security;
+using SPUIManagement.Wizards.Views;
 
 #endregion
 

@@ -3,7 +3,6 @@
 using System.Windows;
 using System.Windows.Controls;
 using Pelvera.DocKIT.Core;
-using Pelvera.DocKIT.Core.CoreActions;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.SharePoint.Remoting;
 using Pelvera.DocKIT.Utilities.Text;

@@ -5,7 +5,6 @@ using System.Threading.Tasks;
 using System.Windows;
 using DockitMigrator;
 using Pelvera.DocKIT.Core;
-using Pelvera.DocKIT.Core.CoreActions;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Utilities;
 using Pelvera.DocKIT.UX.View;

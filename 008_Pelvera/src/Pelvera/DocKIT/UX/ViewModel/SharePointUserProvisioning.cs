@@ -10,7 +10,6 @@ using System.Xml.Serialization;
 using System.Xml.XPath;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.SharePoint;
-using Pelvera.DocKIT.UI.Controls;
 using Pelvera.Windows.Application;
 using wsPeople = Pelvera.DocKIT.Core.SharePoint;
 

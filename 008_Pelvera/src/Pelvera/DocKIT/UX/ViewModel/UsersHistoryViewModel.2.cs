@@ -13,6 +13,7 @@ using Pelvera.DocKIT.Core.Azure;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.UX.Model;
 using Pelvera.DocKIT.UX.View;
+using SPUIManagement.Wizards.Views;
 #endregion
 
 namespace Pelvera.DocKIT.UX.ViewModel

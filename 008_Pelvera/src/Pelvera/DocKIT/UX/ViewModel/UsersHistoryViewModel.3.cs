@@ -13,13 +13,7 @@ using Pelvera.DocKIT.Core;
 using Pelvera.DocKIT.UX.Model;
 using Pelvera.DocKIT.Core.Azure;
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.DocKIT.UX.Utilities;
-using Pelvera.Dockit.JobPlanning;
-using Pelvera.DocKIT.JobScheduler;
-using Pelvera.DocKIT.UX.Properties;
-using Pelvera.DocKIT.UX.Updating;
-using Pelvera.DocKIT.UX.View.SPO365.ForgeRock;
-using Pelvera.DocKIT.UX.View.SPO365.Platform;
+using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {

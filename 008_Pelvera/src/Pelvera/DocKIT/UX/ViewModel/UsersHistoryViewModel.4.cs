@@ -6,8 +6,6 @@ using System.Data.SQLite;
 using System.Linq;
 using System.Runtime.CompilerServices;
 using Pelvera.DocKIT.UX.Model;
-using Pelvera.DocKIT.UX.Utilities;
-using Pelvera.DocKIT.Core.Entities;
 using Pelvera.DocKIT.Core.Utilities;
 using System.Windows;
 using Pelvera.DocKIT.Core.Logging;
@@ -15,6 +13,7 @@ using System.IO;
 using Pelvera.DocKIT.Core.Azure;
 using Pelvera.DocKIT.Core.Constants;
 using System.Threading.Tasks;
+using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {

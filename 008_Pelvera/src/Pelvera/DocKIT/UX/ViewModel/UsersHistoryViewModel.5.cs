@@ -1,10 +1,7 @@
-using GalaSoft.MvvmLight;
-using GalaSoft.MvvmLight.Command;
 using System;
 using System.Collections.Generic;
 using System.Linq;
 using Pelvera.DocKIT.UX.Model;
-using Pelvera.DocKIT.UX.Utilities;
 using Microsoft.Win32;
 using Pelvera.DocKIT.Core;
 using Pelvera.DocKIT.Core.Logging;
@@ -14,7 +11,7 @@ using Pelvera.DocKIT.UX.View;
 using Pelvera.DocKIT.UX.ViewModel;
 using Pelvera.DocKIT.Core.Azure;
 using System.Threading.Tasks;
-using Pelvera.DocKIT.UX.Utilities.PDFGenerator;
+using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {

@@ -13,12 +13,10 @@ using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.Core.SharePoint;
 using Pelvera.DocKIT.Core.Utilities;
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.DocKIT.Core.Azure.Validation.CMPackageCloudStorageClient;
 using Pelvera.DocKIT.UX.Model;
 using Pelvera.DocKIT.UX.View;
-using Pelvera.Dockit.UIManagement;
-using Pelvera.Dockit.CommonUILibrary;
 using DockitMigrator.View.DMSHome;
+using SPUIManagement.Wizards.Views;
 using Task = System.Threading.Tasks.Task;
 #endregion
 namespace Pelvera.DocKIT.UX.ViewModel

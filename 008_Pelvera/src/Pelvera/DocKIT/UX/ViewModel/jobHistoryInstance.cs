@@ -1,5 +1,4 @@
-using Pelvera.Dockit.Utilities;
-using Pelvera.DocKIT.UX.XPlicaHelpers.XPlicaHelpers;
+using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {

@@ -5,10 +5,7 @@ using System.Windows;
 using System.Windows.Media.Imaging;
 using Pelvera.DocKIT.UX.Model;
 using System.IO;
-using Pelvera.DocKIT.UX.DataAccess;
 using System.ComponentModel;
-using Pelvera.DocKIT.UX.Utilities;
-using Microsoft.SharePoint.Client;
 using Pelvera.DocKIT.UX.View;
 using Pelvera.DocKIT.Core.Logging;
 using Newtonsoft.Json.Linq;
@@ -18,9 +15,7 @@ using System.Net.Http;
 using Newtonsoft.Json;
 using System.Net.Http.Headers;
 using Pelvera.Dockit;
-using Pelvera.DocKIT.UX.View.Resources.Resources;
-using Pelvera.DocKIT.UX.UIManagement;
-using Pelvera.DocKIT.UX.ViewModel.LotusNotes;
+using SPUIManagement.Wizards.Views;
 #endregion NameSpaces
 
 namespace Pelvera.DocKIT.UX.ViewModel

@@ -8,18 +8,12 @@ using Pelvera.DocKIT.UX.Model;
 using Pelvera.DocKIT.UX.ViewModel;
 using System.Net.Http;
 
-using Pelvera.DocKIT.Site.Models;
-using Pelvera.DocKIT.Site.Setting;
-using Pelvera.DocKIT.Core.SPIntegration;
-using Pelvera.DocKIT.UX.ViewResources;
-using Pelvera.DocKIT.UX.Utils;
-using Pelvera.DocKIT.UX.Metadatas;
 using System.Web.UI;
 using System.Threading.Tasks.Dataflow;
-using Pelvera.DocKIT.UX.UIBase;
 using System.Windows.Threading;
 using System.Collections.Concurrent;
 using Microsoft.Win32;
+using SPUIManagement.Wizards.Views;
 
 
 namespace Pelvera.DocKIT.UX.BatchMode.ViewModel

@@ -13,6 +13,7 @@ using Pelvera.DocKIT.Core.SharePoint;
 using Pelvera.DocKIT.Core.Utilities;
 using Pelvera.DocKIT.UX.BatchMode.Model;
 using Pelvera.DocKIT.UX.ViewModel;
+using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.BatchMode.ViewModel;
 

@@ -12,14 +12,11 @@ using System.Windows.Documents;
 using System.Windows.Input;
 
 using DockitMigrator;
-using Pelvera.DocKIT.Core.Action;
 using Pelvera.DocKIT.Core.Azure;
-using Pelvera.DocKIT.Core.DataAccess.Queries;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.UX.Model;
 using Pelvera.DocKIT.UX.View;
-using Pelvera.DocKIT.UX.Utilities;
 using Pelvera.DocKIT.UX.ViewModel;
 
 namespace Pelvera.DocKIT.UX.SPOnpremises.View

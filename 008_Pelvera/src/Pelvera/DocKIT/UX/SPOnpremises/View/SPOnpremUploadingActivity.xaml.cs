@@ -7,7 +7,6 @@ using System.Windows.Controls;
 using Pelvera.DocKIT.Core;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.Orchestration;
-using Pelvera.DocKIT.UX.Utilities;
 using Pelvera.DocKIT.UX.View;
 using Pelvera.DocKIT.UX.ViewModel;
 

@@ -1,3 +1,4 @@
+using SPUIManagement.Wizards.Views;
 namespace Pelvera.DocKIT.UX.SPOnpremises.ViewModel
 {
     /// <summary>
