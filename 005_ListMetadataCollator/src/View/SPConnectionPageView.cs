@@ -10,10 +10,11 @@ using System.Threading;
 using System.Net;
 
 using Pelvera.SharePoint.Core;
-using Pelvera.Windows;
+using Pelvera.DocKIT.Utilities;
+using Pelvera.DocKIT.Utilities.RequestManagement;
 using Pelvera.WPF;
-using Pelvera.Windows.Profile_Manager;
-using Pelvera.Windows.Logging;
+using Pelvera.DMS;
+using Pelvera.DocKIT.Core.Logging;
 using ListMetadataCollator.Native;
 
 
@@ -29,7 +30,7 @@ namespace ListMetadataCollator.View
         public string _password = string.Empty;
         public string _domainUserName = string.Empty;
         string _sourceUrl = string.Empty;
-        SPOrganizer _organizer = null;
+        internal SPOrganizer _organizer = null;
         internal CancellationTokenSource _cts = new CancellationTokenSource();
         public Application Window;
         internal SPConnectionPageView _spConnectionPage;
@@ -44,6 +45,7 @@ namespace ListMetadataCollator.View
         public SPConnectionPageView(string tempfolderPath)
         {
             InitializeComponent();
+            DataContext = new SPConnection();
             _tempFolderPath = tempfolderPath;
         }
         /// <summary>
@@ -72,7 +74,7 @@ namespace ListMetadataCollator.View
                     // which sign-in path runs.
                     var AuthenticationMode = (SPAuthenticationMode)SPConnectionOptions.SelectedIndex;
 
-                    if (AuthenticationMode == SPAuthenticationMode.MSOnlineClaims)
+                    if (AuthenticationMode == SPAuthenticationMode.CloudIdentity)
                     {
 
                         NetworkCredential Credential = UserCredentials as NetworkCredential;
@@ -273,7 +275,7 @@ namespace ListMetadataCollator.View
                         _settings.UserName = _userName;
                         // Federated sign-in has no typed password, so no profile is stored for it
                         // and the profile name is cleared.
-                        if (_settings.profileManager.AuthenticationMode != SPAuthenticationMode.MSOnlineFederated)
+                        if (_settings.profileManager.AuthenticationMode != SPAuthenticationMode.Federated)
                         {
                             ProfileManagerBase.AddProfile(_userName, _password);
                             btnConnect.IsEnabled = true;
@@ -335,6 +337,7 @@ namespace ListMetadataCollator.View
                 // The export and status pages are built once here and reused for every Connect
                 // click.
                 _spConnectionPage = new SPConnectionPageView(_tempFolderPath);
+                _spConnectionPage.DataContext = DataContext;
                 _exportPage = new ExportView(this, _tempFolderPath);
                 _statusPageView = new StatusPageView(_cts, _spConnectionPage);
                 _settings = new ListMetadataCollatorSettings();
@@ -576,7 +579,7 @@ namespace ListMetadataCollator.View
                 {
                     // When the normal connect fails and the server reports SharePoint 2010 or
                     // older, the legacy remoting path is tried with the same credentials.
-                    if ((int)connectionViewModel._context.Version <= (int)ProdVersion.SP2010)
+                    if ((int)connectionViewModel._context.VersionFamily <= (int)SPVersionFamily.SharePoint2010)
                     {
                         errormsgPanel.Visibility = Visibility.Collapsed;
 
