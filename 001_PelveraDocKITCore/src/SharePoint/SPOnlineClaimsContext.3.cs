@@ -329,7 +329,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 Title = user.Title;
                 LoginName = user.Email;
                 Email = user.Email;
-                Type = user.PrincipalType;
+                Type = (SPPrincipalType)user.PrincipalType;
 
                 if (!string.IsNullOrEmpty(Name))
                 {

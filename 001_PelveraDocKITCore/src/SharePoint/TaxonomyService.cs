@@ -366,7 +366,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     using (TaxonomyWebService taxonomyProxyService = new TaxonomyWebService())
                     {
                         taxonomyProxyService.Url = string.Format(ActivityMap.TaxonomyProxyUrl, apiUrl);
-                        this.cachedTerms = taxonomyProxyService.GetTermSets(termStoreName, termSetGuid, retryCount, callGetTermSets, sharePointUrl, out resultCode);
+                        this.cachedTerms = taxonomyProxyService.GetTermSets(termStoreName, termSetGuid, retryCount, callGetTermSets, sharePointUrl, ref resultCode);
                         this.context.UpdateTermSetCache(new Guid(termSetId), this.cachedTerms);
                         // After a fresh fetch, GetTerm does not refetch on a miss, which avoids a
                         // second download of the same term set within one lookup.
@@ -493,7 +493,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             {
                 string apiUrl = parentWeb.Url.TrimEnd(new char[] { '/' });
                 taxonomyProxyService.Url = string.Format(ActivityMap.TaxonomyProxyUrl, apiUrl);
-                string directResponse = taxonomyProxyService.GetTermsByLabel(trimedTerm, 0, StringMatchOption.ExactMatch, 100, string.Empty, false);
+                string directResponse = taxonomyProxyService.GetTermsByLabel(trimedTerm, 0, Pelvera.DocKIT.Utilities.TaxonomyManagement.StringMatchOption.ExactMatch, 100, string.Empty, false);
                 return GetTermByPath(directResponse, ActivityMap.DirectResult, trimedTerm, termNode, filter, termSetId);
             }
         }
