@@ -12,7 +12,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 {
     public sealed partial class SPMetadataInterpreter
     {
-        private partial class LookupFieldInterpreterBase : InterpreterBase
+        private abstract partial class LookupFieldInterpreterBase : InterpreterBase
         {
             /// <summary>
             /// Returns the ID of the item in the lookup list whose lookup field equals the value,
