@@ -32,8 +32,6 @@ using Microsoft.WindowsAzure.Storage.Table;
 using Microsoft.WindowsAzure.Storage;
 using System.Data.SQLite;
 using System.Security.Cryptography.X509Certificates;
-using QuanoVex.Actions;
-using TaskExecution = QuanoVex.Model.TaskExecution;
 using Stream = System.IO.Stream;
 using FileSystemObjectType = Pelvera.DocKIT.Core.Azure.FileSystemObjectType;
 using System.Linq;

@@ -1,0 +1,26 @@
+// The program's own string table, which the sources read but do not hold, written from its callers.
+namespace Pelvera.DocKIT.Core
+{
+    internal static partial class Local
+    {
+        internal const string AuditColumnCancelled = "Audit column cancelled";
+        internal const string CancellingReplication = "Cancelling replication";
+        internal const string EventTaskExecute = "Event task execute";
+        internal const string ModuleName = "Module name";
+        internal const string PathFieldsRestFormat = "Path fields rest format";
+        internal const string ReplicationCompleted = "Replication completed";
+        internal const string StatusCancelled = "Status cancelled";
+        internal const string TemplateColumnBlobName = "Template column blob name";
+        internal const string TemplateColumnReplication = "Template column replication";
+        internal const string TemplateDescriptionColumnName = "Template description column name";
+        internal const string TemplateExtractExisitingSiteFields = "Template extract exisiting site fields";
+        internal const string TemplateListCacheLookup = "Template list cache lookup";
+        internal const string TemplateSiteFieldsReplicate = "Template site fields replicate";
+        internal const string TemplateTryGetFieldsReplicate = "Template try get fields replicate";
+        internal const string TypeLookup = "Type lookup";
+        internal const string TypeMultipleLookup = "Type multiple lookup";
+        internal const string XPathToEntry = "Xpath to entry";
+        internal const string XPathToInternalNameFromXml = "Xpath to internal name from xml";
+        internal const string XPathTypeKindString = "Xpath type kind string";
+    }
+}

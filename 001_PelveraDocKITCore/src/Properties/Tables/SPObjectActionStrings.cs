@@ -1,0 +1,9 @@
+// The program's own string table, which the sources read but do not hold, written from its callers.
+namespace Pelvera.DocKIT.Core
+{
+    internal static partial class SPObjectActionStrings
+    {
+        internal const string Create = "Create";
+        internal const string Delete = "Delete";
+    }
+}
