@@ -10,7 +10,7 @@ using System.Data;
 using System.Threading.Tasks;
 using System.Security.AccessControl;
 using System.Security.Principal;
-using Pelvera.DocKIT.Utilities;
+using FileSystem = Pelvera.DocKIT.Utilities.FileSystem;
 using MVVMSample;
 using MVVMSample.ViewModel;
 using System.Windows.Threading;
