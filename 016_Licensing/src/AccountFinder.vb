@@ -31,7 +31,6 @@ Public Class AccountFinder
                         pos = (rtb.SelectionStart + rtb.SelectionLength())
                         rtb.SelectionColor = Color.Red
                         rtb.SelectionFont = fnt
-                        fnt.Dispose()
                     End If
                 Next
                 pos = 0
@@ -61,13 +60,11 @@ Public Class AccountFinder
                         rtb.SelectionLength = resolvedName.Length()
                         rtb.SelectionColor = SystemColors.WindowText
                         rtb.SelectionFont = fnt2
-                        fnt2.Dispose()
                         ' Moves the caret to the end with a regular font, so text typed next is
                         ' not underlined.
                         rtb.SelectionStart = rtb.Text.Length()
                         fnt2 = New Font(Control.DefaultFont, FontStyle.Regular)
                         rtb.SelectionFont = fnt2
-                        fnt2.Dispose()
                         found = True
                     Else
                         found = False

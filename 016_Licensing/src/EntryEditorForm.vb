@@ -10,7 +10,7 @@ Public Class EntryEditorForm
     Private ReadOnly entryLabel As New Label()
     Private ReadOnly pairGrid As New DataGridView()
     Private ReadOnly okButton As New Button()
-    Private ReadOnly cancelButton As New Button()
+    Private ReadOnly cancelChoice As New Button()
     Private pairs As New Collection(Of AttributePair)
 
     Public Sub New(ByVal sub_id As String, ByVal sub_nam As String, ByVal stk_no As String, ByVal lic_no As String, ByVal act_vis As String, ByVal qty As Long)
@@ -29,12 +29,12 @@ Public Class EntryEditorForm
         okButton.SetBounds(252, 265, 75, 23)
         okButton.Text = "OK"
         okButton.DialogResult = DialogResult.OK
-        cancelButton.SetBounds(333, 265, 75, 23)
-        cancelButton.Text = "Cancel"
-        cancelButton.DialogResult = DialogResult.Cancel
+        cancelChoice.SetBounds(333, 265, 75, 23)
+        cancelChoice.Text = "Cancel"
+        cancelChoice.DialogResult = DialogResult.Cancel
         AcceptButton = okButton
-        Me.CancelButton = cancelButton
-        Controls.AddRange(New Control() {entryLabel, pairGrid, okButton, cancelButton})
+        Me.CancelButton = cancelChoice
+        Controls.AddRange(New Control() {entryLabel, pairGrid, okButton, cancelChoice})
     End Sub
 
     Public Property jIaVf() As Collection(Of AttributePair)
