@@ -14,9 +14,9 @@ using System.Xml;
 using System.Xml.XPath;
 using System.Globalization;
 using Pelvera.SharePoint.Core;
-using Pelvera.SharePoint.Core.ListManagement;
-using Pelvera.Windows.Logging;
-using Pelvera.SharePoint.Remoting.Foundation;
+using Pelvera.DocKIT.Utilities;
+using Pelvera.DocKIT.Utilities.ListManagement;
+using Pelvera.DocKIT.Core.Logging;
 using System.Collections.Concurrent;
 using System.Windows.Input;
 using System.Dynamic;
@@ -54,7 +54,7 @@ namespace ListMetadataCollator
 
         public List<string> Folders = new List<string>();
         private string _FolderName = "";
-        private Pelvera.SharePoint.Core.ListManagement.Lists listservice = new Pelvera.SharePoint.Core.ListManagement.Lists(SPClaimsContext.CurrentContext);
+        private Pelvera.DocKIT.Utilities.ListManagement.Lists listservice = new Pelvera.DocKIT.Utilities.ListManagement.Lists(SPClaimsContext.CurrentContext);
         private string _filepath = string.Empty;
         private string _originalDestinationpath = string.Empty;
         private VersionSettings versionSettings = new VersionSettings();
@@ -288,14 +288,14 @@ namespace ListMetadataCollator
                         }
                         catch (Exception exception)
                         {
-                            Pelvera.Windows.Logging.LogService.ActiveLogWriter.WriteError(Guid.Empty, "InitializeFileInfo", exception.Message, new string[0]);
+                            Pelvera.DocKIT.Core.Logging.LogService.ActiveLogWriter.WriteError(Guid.Empty, "InitializeFileInfo", exception.Message, new string[0]);
                         }
                     }
                 }
             }
             catch (Exception exception2)
             {
-                Pelvera.Windows.Logging.LogService.ActiveLogWriter.WriteError(Guid.Empty, "InitializeFileInfo", exception2.Message, new string[0]);
+                Pelvera.DocKIT.Core.Logging.LogService.ActiveLogWriter.WriteError(Guid.Empty, "InitializeFileInfo", exception2.Message, new string[0]);
             }
 
 
@@ -642,7 +642,7 @@ namespace ListMetadataCollator
                 {
                     // A fresh Lists client is created for this call and disposed at the end of it.
                     // The field listservice holds the new instance afterwards.
-                    using (listservice = new Pelvera.SharePoint.Core.ListManagement.Lists(SPClaimsContext.CurrentContext))
+                    using (listservice = new Pelvera.DocKIT.Utilities.ListManagement.Lists(SPClaimsContext.CurrentContext))
                     {                        
                         listservice.Url = metadatafileversionInfo.URL + "/_vti_bin/Lists.asmx";
                         var list = _spConnectionPage._exportPage._allListsCache[new Guid(metadatafileversionInfo.ListID)];

@@ -8,9 +8,8 @@ using System.Linq;
 using System.Text;
 using System.Web;
 using Microsoft.Win32;
-using Pelvera.DMS.InspectMetadata;
-using Pelvera.Windows.Application.Data;
-using Pelvera.Windows.Application.Logging.ErrorLog;
+using ErrorLogWriter = Pelvera.Windows.Application.Logging.ErrorLog;
+using Pelvera.DocKIT.Core.Utilities;
 
 #endregion
 
@@ -92,7 +91,7 @@ namespace Pelvera.DMS
         #region General Functions
         public static List<string> GetSheetNames(string FilePath)
         {
-            return OpenXmlManager.Getsheets(FilePath);
+            return OpenXmlManager.GetSheets(FilePath);
         }
 
         /// <summary>

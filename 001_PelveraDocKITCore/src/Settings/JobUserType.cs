@@ -6,6 +6,9 @@ namespace Pelvera.DocKIT.Core.Settings
     public enum JobUserType
     {
         CurrentUser,
-        MultipleUsers
+        MultipleUsers,
+        // Another name of the current user; files keep the first name.
+        [System.Xml.Serialization.XmlIgnore]
+        SingleUser = CurrentUser
     }
 }

@@ -2,7 +2,6 @@ using System;
 using System.Threading.Tasks;
 using System.Data;
 using Pelvera.DocKIT.Core.Utilities;
-using Pelvera.DocKIT.UX.View.Resources;
 using Pelvera.DocKIT.Core.Logging;
 using System.IO;
 using Pelvera.DocKIT.Core.Azure;
@@ -102,9 +101,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         string errValue = string.Empty;
 
                         if (!IsPagination)
-                            dtcontent = OpenXmlManager.GetExtractedMetadataTable(path, SheetName, out errValue);
+                            dtcontent = OpenXmlManager.GetExtractedMetadataTable(path, SheetName, ref errValue);
                         else
-                            dtcontent = OpenXmlManager.GetExtractedMetadataTable(path, SheetName, RowIndex, NoOfRowsCount, out errValue);
+                            dtcontent = OpenXmlManager.GetExtractedMetadataTable(path, SheetName, RowIndex, NoOfRowsCount, ref errValue);
 
                         // A non-empty error text counts as failure even when a table was returned.
                         if (dtcontent == null || !string.IsNullOrEmpty(errValue))
@@ -192,9 +191,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         string errValue = string.Empty;
 
                         if (!IsPagination)
-                            dtcontent = OpenXmlManager.GetExtractedMetadataTable(path, SheetName, out errValue);
+                            dtcontent = OpenXmlManager.GetExtractedMetadataTable(path, SheetName, ref errValue);
                         else
-                            dtcontent = OpenXmlManager.GetExtractedMetadataTable(path, SheetName, RowIndex, NoOfRowsCount, out errValue);
+                            dtcontent = OpenXmlManager.GetExtractedMetadataTable(path, SheetName, RowIndex, NoOfRowsCount, ref errValue);
 
                         if (dtcontent == null || !string.IsNullOrEmpty(errValue))
                         {
@@ -281,7 +280,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                         // If this throws, the error is logged and TotalRowsCount keeps its
                         // previous value.
-                        TotalRowsCount = OpenXmlManager.GetRowCount(path, SheetName, out errValue);
+                        TotalRowsCount = OpenXmlManager.GetRowCount(path, SheetName, ref errValue);
                     }
                     catch (Exception exc)
                     {
@@ -307,7 +306,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     {
                         string errValue = string.Empty;
 
-                        TotalRowsCount = OpenXmlManager.GetRowCount(path, SheetName, out errValue);
+                        TotalRowsCount = OpenXmlManager.GetRowCount(path, SheetName, ref errValue);
                     }
                     catch (Exception exc)
                     {

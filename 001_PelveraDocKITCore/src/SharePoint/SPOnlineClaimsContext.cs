@@ -19,7 +19,6 @@ using Pelvera.DocKIT.UX.View;
 using Pelvera.DocKIT.Utilities;
 using Pelvera.DocKIT.Utilities.RequestManagement;
 using Pelvera.DocKIT.Utilities.SoapServiceHandlers;
-using QuanoVex.Util;
 
 namespace Pelvera.DocKIT.Core.SharePoint
 {
@@ -47,7 +46,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
         private SPSiteCache _site;
 
-        private GroupCacheContainer _userInfoListContainer;
+        private SPPrincipalManager _userInfoListContainer => _termStoreCache;
 
         public SPAuthenticationMode _authenticationMode = SPAuthenticationMode.ClaimsBased;
 
@@ -214,7 +213,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
         {
             HttpResponseMessage returnMessage = await PostAsync("_api/contextinfo", new StringContent(""));
             HttpContent response = returnMessage.Content;
-            return new ContextInformation(response);
+            return new ContextInformation(new XPathDocument(await response.ReadAsStreamAsync()));
         }
 
         /// <summary>
@@ -628,6 +627,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
             return personalSiteWrapper;
         }
 
+        // A repeat of GetPersonalSiteInformation in SPOnlineClaimsContext.6.cs, left out of the build: it reads the answer in a form PersonalSiteInformation does not take.
+#if SPONLINECLAIMSCONTEXT_REPEATS
         public async Task<PersonalSiteInformation> GetPersonalSiteInformation(string accountName)
         {
             // The account name is URL-encoded before it is put into the query string.
@@ -654,6 +655,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 return result;
             }
         }
+#endif
 
         /// <summary>
         /// Queues creation of the personal site and does not wait for the site to exist. Returns

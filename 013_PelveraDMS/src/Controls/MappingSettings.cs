@@ -4,7 +4,7 @@ using System.Data;
 using System.Xml;
 using Pelvera.Windows.Application.Logging;
 using System.Xml.Serialization;
-using Pelvera.Utilities;
+using Pelvera.DocKIT.Core;
 
 namespace Pelvera.DMS.Controls
 {

@@ -3,15 +3,10 @@ using System.Collections.Generic;
 
 using Microsoft.SharePoint.Client;
 using System.Data.SQLite;
-using Pelvera.SharePoint.Remoting;
 using System.Security.Cryptography;
 using System.Security;
-using Common.FileUtility;
 using System.Xml.Serialization;
 using Microsoft.SharePoint.Client.Taxonomy;
-using Common.Utilities;
-using Common.Lib2010;
-using Microsoft.SharePoint.ClientCustom;
 using Microsoft.SharePoint.Client.Utilities;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint
@@ -21,16 +16,8 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
     /// activated features are listed by name in reports. The table is built on first read and kept
     /// for the life of the instance.
     /// </summary>
-    public class SPFeatureCache
+    public partial class SPFeatureCache
     {
-        #region "Private Variables"
-        /// <summary>
-        /// Backing store for SiteFeatureCollection2007. It stays null until the getter first runs,
-        /// and the getter treats null and empty the same way.
-        /// </summary>
-        private Dictionary<Guid, String> _SiteFeatureCollection2007;
-        #endregion
-
         #region "Data Access Properties"
         /// <summary>
         /// Maps a feature Guid to the name shown for it. Callers get the live cached dictionary,

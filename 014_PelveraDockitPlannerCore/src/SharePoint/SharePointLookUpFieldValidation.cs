@@ -1,13 +1,14 @@
 using Core.SharePoint;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.Dockit.Planner.Core.Settings;
-using Pelvera.SharePoint.Remoting.Connector;
 using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Security.Principal;
 using System.Threading.Tasks;
 using System.Threading.Tasks.Dataflow;
+using SPWebCache = Pelvera.DocKIT.Core.SharePoint.SPWebCache;
+using SPListCache = Pelvera.DocKIT.Core.SharePoint.SPListCache;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint
 {

@@ -22,6 +22,10 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
     using System.Data.Common;
     using Pelvera.Dockit.Planner.Core.Settings;
     using System.Data.SqlClient;
+    using SPClaimsContext = Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext;
+    using SPWebCache = Pelvera.DocKIT.Core.SharePoint.SPWebCache;
+    using SPListCache = Pelvera.DocKIT.Core.SharePoint.SPListCache;
+    using ISQLiteEntityReadable = Pelvera.DocKIT.Core.Utilities.ISQLiteEntityReadable;
 
 
     public class SharePointSourceHandler
@@ -54,6 +58,11 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
 
         public List<string> unresolvedSiteFeaturesList = new List<string>();
         List<string> activatedFeatures = new List<string>();
+        // The target's features found by both scans, as the workflow check reads them.
+        internal List<string> _siteCollectionActivatedFeatures => activatedFeatures;
+        internal List<string> _webActivatedFeatures => activatedFeatures;
+        internal readonly SPFeatureCache _featureCache = new SPFeatureCache();
+        internal readonly SharePointLocalization _sharePointLocalization = new SharePointLocalization();
         BufferBlock<SPListCache> bufferBlock = new BufferBlock<SPListCache>();
 
         public SharePointSourceHandler(string folderPath, string settingsFolderPath)
@@ -1136,7 +1145,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
 
             if (string.IsNullOrEmpty(value))
             {
-                strQuery = AppGlobalConstants.SQLiteReadValidatorTable;
+                strQuery = AppGlobalConstants.SQLiteReadValidatorTable + AppGlobalConstants.SQLFilterClauseEnding;
             }
             else
             {
