@@ -58,19 +58,18 @@ namespace Pelvera.Dockit
         }
 
         /// <summary>
-        /// Removes what the settings name: the tasks' Windows schedules (each task's folder under
-        /// the tasks folder bears its name), the stored profiles, then the task folders and the
-        /// task history.
+        /// Removes what the settings name: the tasks' Windows schedules (each task is a definition
+        /// file in the tasks folder, named after it), the stored profiles, then the tasks folder
+        /// and the task history.
         /// </summary>
         internal static void Cleanup(CleanupSettings settings)
         {
-            string[] taskFolders = Directory.Exists(TaskManager.TasksFolderPath) ? Directory.GetDirectories(TaskManager.TasksFolderPath) : new string[0];
-            if (settings.CleanupScheduleTasks)
+            if (settings.CleanupScheduleTasks && Directory.Exists(TaskManager.TasksFolderPath))
             {
                 QuanoVex.ScheduleTaskSettings scheduler = new QuanoVex.ScheduleTaskSettings();
-                foreach (string taskFolder in taskFolders)
+                foreach (string definition in Directory.GetFiles(TaskManager.TasksFolderPath, "*" + Constants.DEFINITION_FILE_EXTENSION))
                 {
-                    string taskName = Path.GetFileName(taskFolder);
+                    string taskName = Path.GetFileNameWithoutExtension(definition);
                     if (scheduler.IsTaskExists(taskName))
                         scheduler.DeleteTask(taskName);
                 }
@@ -82,10 +81,11 @@ namespace Pelvera.Dockit
             }
             if (settings.CleanupWorkerFiles)
             {
-                foreach (string taskFolder in taskFolders)
-                    Directory.Delete(taskFolder, true);
-                if (Directory.Exists(TaskManager.TaskHistoryFolderPath))
-                    Directory.Delete(TaskManager.TaskHistoryFolderPath, true);
+                foreach (string folder in new[] { TaskManager.TasksFolderPath, TaskManager.TaskHistoryFolderPath })
+                {
+                    if (Directory.Exists(folder))
+                        Directory.Delete(folder, true);
+                }
             }
         }
     }
