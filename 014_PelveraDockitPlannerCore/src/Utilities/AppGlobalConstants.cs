@@ -47,7 +47,7 @@ namespace Pelvera.Dockit.Planner.Core.Utilities
         public const string SQLiteTaskHistoryTotalItems = "TotalItems";
         public const string SQLiteTaskHistoryTotalErrors = "TotalErrors";
         public const string SQLiteCreateTaskHistoryTable = "CREATE TABLE IF NOT EXISTS {0} (Id INTEGER PRIMARY KEY AUTOINCREMENT, TaskName TEXT NOT NULL DEFAULT '', Source TEXT NOT NULL DEFAULT '', Target TEXT NOT NULL DEFAULT '', StartTime DATETIME, EndTime DATETIME, TotalSize TEXT NOT NULL DEFAULT '', TotalSites TEXT NOT NULL DEFAULT '', TotalLists TEXT NOT NULL DEFAULT '', TotalItems TEXT NOT NULL DEFAULT '', TotalErrors TEXT NOT NULL DEFAULT '')";
-        public const string SQLiteInsertTaskHistoryTable = "INSERT INTO {0} (TaskName, Source, Target, StartTime, EndTime, TotalSize, TotalSites, TotalLists, TotalItems, TotalErrors) VALUES (IFNULL(@TaskName, ''), IFNULL(@Source, ''), IFNULL(@Target, ''), @StartTime, @EndTime, CAST(@TotalSize AS TEXT), CAST(@TotalSites AS TEXT), CAST(@TotalLists AS TEXT), CAST(@TotalItems AS TEXT), CAST(@TotalErrors AS TEXT))";
+        public const string SQLiteInsertTaskHistoryTable = "INSERT INTO {0} (TaskName, Source, Target, StartTime, EndTime, TotalSize, TotalSites, TotalLists, TotalItems, TotalErrors) VALUES (IFNULL(@TaskName, ''), IFNULL(@Source, ''), IFNULL(@Target, ''), @StartTime, @EndTime, IFNULL(CAST(@TotalSize AS TEXT), ''), IFNULL(CAST(@TotalSites AS TEXT), ''), IFNULL(CAST(@TotalLists AS TEXT), ''), IFNULL(CAST(@TotalItems AS TEXT), ''), IFNULL(CAST(@TotalErrors AS TEXT), ''))";
         // Oldest first, so the last row read is the last run.
         public const string SQLiteReadTaskHistoryTable = "SELECT * FROM " + TaskHistoryTable + " ORDER BY Id";
 
