@@ -39,21 +39,14 @@ namespace Pelvera.Dockit.Planner.ViewModel
         private int _totalLists;
 
         /// <summary>
-        /// The handler is made on first use and kept: a new one starts a new store, so every row
-        /// of the window and every later read goes through this one.
+        /// The handler starts a new store under the task folder; every row of the window and every
+        /// later read goes through it.
         /// </summary>
-        private SharePointSourceHandler SourceHandler
+        public SharePointExplorerViewModel()
         {
-            get
-            {
-                if (_sourceHanlder == null)
-                {
-                    MainWindow mainWindow = Application.Current.MainWindow as MainWindow;
-                    _sourceHanlder = new SharePointSourceHandler(mainWindow.FolderPath, mainWindow.SettingsFolderPath);
-                    _sourceHanlder._jobName = mainWindow.TaskName;
-                }
-                return _sourceHanlder;
-            }
+            MainWindow mainWindow = Application.Current.MainWindow as MainWindow;
+            _sourceHanlder = new SharePointSourceHandler(mainWindow.FolderPath, mainWindow.SettingsFolderPath);
+            _sourceHanlder._jobName = mainWindow.TaskName;
         }
 
         /// <summary>
@@ -72,7 +65,7 @@ namespace Pelvera.Dockit.Planner.ViewModel
         /// </summary>
         public async Task LoadValidationAsync(SharePointConnectionViewModel connectionViewModel, SPClaimsContext context)
         {
-            SharePointSourceHandler handler = SourceHandler;
+            SharePointSourceHandler handler = _sourceHanlder;
             SharePointStatisticsReport report = handler.StatisticsReporter;
             SPWebCache sourceWeb = connectionViewModel.SourceWebCache;
             SPWebCache targetWeb = connectionViewModel._targetWebCache;
@@ -154,8 +147,8 @@ namespace Pelvera.Dockit.Planner.ViewModel
         /// </summary>
         public Task GetTaskHistoryAsync(SharePointConnectionViewModel connectionViewModel)
         {
-            SharePointStatisticsReport report = SourceHandler.StatisticsReporter;
-            report.TaskName = SourceHandler._jobName;
+            SharePointStatisticsReport report = _sourceHanlder.StatisticsReporter;
+            report.TaskName = _sourceHanlder._jobName;
             report.SourceSharePoint = connectionViewModel.SPSourceSiteConnectionUrl;
             report.TargetSharePoint = connectionViewModel.SPTargetSiteConnectionUrl;
             report.StartTime = connectionViewModel.StartTime;
@@ -167,7 +160,7 @@ namespace Pelvera.Dockit.Planner.ViewModel
 
         public Task SaveTaskHistoryAsync()
         {
-            return SourceHandler.SaveTaskHistoryAsync();
+            return _sourceHanlder.SaveTaskHistoryAsync();
         }
 
         /// <summary>
@@ -178,7 +171,7 @@ namespace Pelvera.Dockit.Planner.ViewModel
             JobStageState state;
             if (Enum.TryParse(stage, true, out state))
             {
-                SourceHandler.StatisticsReporter.ScanStageState = state;
+                _sourceHanlder.StatisticsReporter.ScanStageState = state;
             }
             return Task.CompletedTask;
         }
@@ -189,7 +182,7 @@ namespace Pelvera.Dockit.Planner.ViewModel
         /// </summary>
         public async Task GetValidationresultsAsync(CancellationToken token, string value)
         {
-            List<ValidationReport> results = await SourceHandler.GetPreValidationResultsAsync(token, value);
+            List<ValidationReport> results = await _sourceHanlder.GetPreValidationResultsAsync(token, value);
             MainWindow mainWindow = Application.Current.MainWindow as MainWindow;
             var connectionViewModel = mainWindow._connectionBase.DataContext as SharePointConnectionViewModel;
             connectionViewModel.PreValidationResults = new ObservableCollection<ValidationReport>(results);
@@ -198,7 +191,7 @@ namespace Pelvera.Dockit.Planner.ViewModel
 
         public async Task GetTaskHistoryResultAsync(CancellationToken token)
         {
-            _taskHistoryResult = await SourceHandler.GetTaskHistoryResultsAsync(token);
+            _taskHistoryResult = await _sourceHanlder.GetTaskHistoryResultsAsync(token);
         }
     }
 }
