@@ -1,0 +1,46 @@
+using System.Windows;
+using System.Windows.Controls;
+
+namespace DockitMigrator
+{
+    /// <summary>
+    /// The main window: one frame, first showing the home menu; the migration pages replace it.
+    /// The screens reach that frame under several names, all of which are this one frame.
+    /// </summary>
+    public partial class MainWindow : Window
+    {
+        public MainWindow()
+        {
+            InitializeComponent();
+            MainFrame.Navigate(new View.DMSHome.MainPage());
+        }
+
+        public Frame mainFrame => MainFrame;
+        public Frame fnw => MainFrame;
+        public Frame pageFrame => MainFrame;
+        public Frame PageFrame => MainFrame;
+        public Frame mainWindowFrame => MainFrame;
+        public Frame WindowPage => MainFrame;
+        public Frame WindowFrame => MainFrame;
+        public Frame pnlMigration => MainFrame;
+        public Frame fraMain => MainFrame;
+        public Frame View => MainFrame;
+        public Frame MainNavigation => MainFrame;
+        public Frame ContentFrame => MainFrame;
+        public Frame hyperLinkFrame => MainFrame;
+        public Frame NavigationFrame => MainFrame;
+        public Frame CurrentPageFrame => MainFrame;
+        public Frame ContentHolder => MainFrame;
+        public Frame mWindow => MainFrame;
+        public Frame frmNavigation => MainFrame;
+        public Frame _RootContainer => MainFrame;
+        public Frame DmsFrame => MainFrame;
+        public Frame Pages => MainFrame;
+        public Frame MigrationTabControl => MainFrame;
+        public Frame InformationContainer => MainFrame;
+        public Frame MainContainer => MainFrame;
+        public Frame mainview => MainFrame;
+        public Frame scStack => MainFrame;
+        public Frame gdv => MainFrame;
+    }
+}
