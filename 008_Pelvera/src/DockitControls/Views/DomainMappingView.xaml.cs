@@ -8,6 +8,7 @@ using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Input;
 using System.Windows.Markup;
+using Pelvera.Windows.Application.Logging;
 using static Pelvera.Windows.Application.Logging.ErrorLog;
 
 namespace DockitControls.Views

@@ -3,6 +3,7 @@ using System.IO.Compression;
 using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Input;
+using Pelvera.Windows.Application.Logging;
 using static Pelvera.Windows.Application.Logging.ErrorLog;
 
 namespace DockitMigrator.View.DMSHome

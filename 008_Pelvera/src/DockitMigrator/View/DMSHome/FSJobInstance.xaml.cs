@@ -3,6 +3,7 @@ using System;
 using System.ComponentModel;
 using System.Windows;
 using System.Windows.Controls;
+using Pelvera.Windows.Application.Logging;
 using static Pelvera.Windows.Application.Logging.ErrorLog;
 
 namespace DockitMigrator.View.DMSHome

@@ -3,6 +3,7 @@
 using System;
 using System.ComponentModel;
 using System.Windows.Media;
+using Pelvera.Windows.Application.Logging;
 using static Pelvera.Windows.Application.Logging.ErrorLog;
 
 #endregion Using Directives

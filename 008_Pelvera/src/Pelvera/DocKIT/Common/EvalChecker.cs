@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
+using Pelvera.Windows.Application.Logging;
 using static Pelvera.Windows.Application.Logging.ErrorLog;
 using System.Windows.Forms;
 using System.Diagnostics;
