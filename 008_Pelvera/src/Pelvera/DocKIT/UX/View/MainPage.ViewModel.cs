@@ -1,0 +1,24 @@
+using System.Windows;
+using Pelvera.DocKIT.UX.ViewModel;
+
+namespace Pelvera.DocKIT.UX.View
+{
+    public partial class MainPage
+    {
+        /// <summary>The wizard's state, shared by every screen shown in this page.</summary>
+        public MainViewModel _mainViewModel;
+
+        /// <summary>The stage list the connection screens load.</summary>
+        public Stages MigrationActionList = new Stages();
+
+        /// <summary>The project history list the dashboard opens.</summary>
+        public ProjectHistoriesView projectHistoriesView = new ProjectHistoriesView();
+
+        partial void CreateViewModel()
+        {
+            _mainViewModel = new MainViewModel();
+            DataContext = _mainViewModel;
+            Loaded += (s, e) => { if (Application.Current.MainWindow != null) Application.Current.MainWindow.DataContext = _mainViewModel; };
+        }
+    }
+}
