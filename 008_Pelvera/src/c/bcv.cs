@@ -1,0 +1,103 @@
+namespace c
+{
+/// <summary>
+/// Accessors of a hidden string table whose class is not among the sources: each accessor the
+/// program calls is declared and answers an empty string; nothing is decoded.
+/// </summary>
+internal static class bcv {
+  internal static string ooe() { return string.Empty; }
+  internal static string oof() { return string.Empty; }
+  internal static string oou() { return string.Empty; }
+  internal static string oqv() { return string.Empty; }
+  internal static string osd() { return string.Empty; }
+  internal static string ose() { return string.Empty; }
+  internal static string ouf() { return string.Empty; }
+  internal static string ouo() { return string.Empty; }
+  internal static string oup() { return string.Empty; }
+  internal static string ouq() { return string.Empty; }
+  internal static string our() { return string.Empty; }
+  internal static string ous() { return string.Empty; }
+  internal static string pgn() { return string.Empty; }
+  internal static string pgo() { return string.Empty; }
+  internal static string ppw() { return string.Empty; }
+  internal static string prw() { return string.Empty; }
+  internal static string pwi() { return string.Empty; }
+  internal static string pwj() { return string.Empty; }
+  internal static string pwk() { return string.Empty; }
+  internal static string pwl() { return string.Empty; }
+  internal static string pwz() { return string.Empty; }
+  internal static string pxg() { return string.Empty; }
+  internal static string pxh() { return string.Empty; }
+  internal static string pxm() { return string.Empty; }
+  internal static string pzn() { return string.Empty; }
+  internal static string qaq() { return string.Empty; }
+  internal static string qcw() { return string.Empty; }
+  internal static string qcx() { return string.Empty; }
+  internal static string qdd() { return string.Empty; }
+  internal static string qdm() { return string.Empty; }
+  internal static string qgh() { return string.Empty; }
+  internal static string qkg() { return string.Empty; }
+  internal static string qkj() { return string.Empty; }
+  internal static string qkk() { return string.Empty; }
+  internal static string qkl() { return string.Empty; }
+  internal static string qkm() { return string.Empty; }
+  internal static string qob() { return string.Empty; }
+  internal static string qoi() { return string.Empty; }
+  internal static string qoj() { return string.Empty; }
+  internal static string qok() { return string.Empty; }
+  internal static string qol() { return string.Empty; }
+  internal static string qom() { return string.Empty; }
+  internal static string qon() { return string.Empty; }
+  internal static string qoo() { return string.Empty; }
+  internal static string qop() { return string.Empty; }
+  internal static string qoq() { return string.Empty; }
+  internal static string qox() { return string.Empty; }
+  internal static string qoy() { return string.Empty; }
+  internal static string qoz() { return string.Empty; }
+  internal static string qpf() { return string.Empty; }
+  internal static string qpg() { return string.Empty; }
+  internal static string qph() { return string.Empty; }
+  internal static string qpk() { return string.Empty; }
+  internal static string qvt() { return string.Empty; }
+  internal static string qwk() { return string.Empty; }
+  internal static string qwl() { return string.Empty; }
+  internal static string qwm() { return string.Empty; }
+  internal static string qwo() { return string.Empty; }
+  internal static string qwp() { return string.Empty; }
+  internal static string qwq() { return string.Empty; }
+  internal static string qwr() { return string.Empty; }
+  internal static string qws() { return string.Empty; }
+  internal static string qwt() { return string.Empty; }
+  internal static string qwu() { return string.Empty; }
+  internal static string qwv() { return string.Empty; }
+  internal static string ssz() { return string.Empty; }
+  internal static string syt() { return string.Empty; }
+  internal static string syu() { return string.Empty; }
+  internal static string syv() { return string.Empty; }
+  internal static string syw() { return string.Empty; }
+  internal static string toy() { return string.Empty; }
+  internal static string tpk() { return string.Empty; }
+  internal static string tpl() { return string.Empty; }
+  internal static string tpm() { return string.Empty; }
+  internal static string tpn() { return string.Empty; }
+  internal static string tpo() { return string.Empty; }
+  internal static string tpp() { return string.Empty; }
+  internal static string tpq() { return string.Empty; }
+  internal static string tpr() { return string.Empty; }
+  internal static string tps() { return string.Empty; }
+  internal static string tpt() { return string.Empty; }
+  internal static string tpu() { return string.Empty; }
+  internal static string tpv() { return string.Empty; }
+  internal static string tpw() { return string.Empty; }
+  internal static string tpx() { return string.Empty; }
+  internal static string tpy() { return string.Empty; }
+  internal static string tpz() { return string.Empty; }
+  internal static string tqa() { return string.Empty; }
+  internal static string tqb() { return string.Empty; }
+  internal static string ugv() { return string.Empty; }
+  internal static string ugw() { return string.Empty; }
+  internal static string η() { return string.Empty; }
+  internal static string Є() { return string.Empty; }
+  internal static string ш() { return string.Empty; }
+}
+}
