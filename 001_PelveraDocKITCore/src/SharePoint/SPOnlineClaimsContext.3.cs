@@ -8,6 +8,7 @@ using System.Xml.XPath;
 using Microsoft.SharePoint.Client;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.Utilities;
+using static Pelvera.DocKIT.Utilities.NetworkShare.Network;
 using Pelvera.DocKIT.Utilities.SoapServiceHandlers;
 using Pelvera.DocKIT.Core.SharePoint;
 
@@ -15,7 +16,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 {
     public partial class SPOnlineClaimsContext : HttpClient, ISoapWebRequestConfigurator
     {
-        private sealed partial class g5Xgy
+        private sealed partial class SPPrincipalManager
         {
             /// <summary>
             /// Exposes the owning context that supplies documents and client contexts for this

@@ -3,11 +3,11 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Threading.Tasks;
 using Core.SharePoint;
-using Core.SharePoint.ClientServices;
 using Pelvera.DocKIT.Core.Logging;
 using System.Threading;
 using SPWebCache = Pelvera.DocKIT.Core.SharePoint.SPWebCache;
 using SPListCache = Pelvera.DocKIT.Core.SharePoint.SPListCache;
+using SPWorkflow = Pelvera.DocKIT.Utilities.SPWorkflow;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint
 {
