@@ -1,0 +1,4 @@
+namespace Pelvera.XPlica.Exporting.Model
+{
+    public class TaskSettings { }
+}
