@@ -12,12 +12,14 @@ using Pelvera.DocKIT.Core.Logging;
 using System.Runtime.CompilerServices;
 using Pelvera.DocKIT.Utilities.Dialogs;
 using System.Linq;
+using Pelvera.DocKIT.Stats;
 
 namespace Pelvera.DocKIT.Core
 {
     public partial class ProductLicenseManager
     {
         private EvalTypes evalType;
+        private PelveraLicensing_UIType licensingManager;
 
         public ProductLicenseManager()
         {

@@ -1,0 +1,8 @@
+// The program's own string table, which the sources read but do not hold, written from its callers.
+namespace Pelvera.DocKIT.Core
+{
+    internal static partial class EventCategory
+    {
+        internal const string AppOutput = "AppOutput";
+    }
+}
