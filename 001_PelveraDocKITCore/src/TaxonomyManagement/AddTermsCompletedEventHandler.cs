@@ -1,5 +1,6 @@
 namespace Pelvera.DocKIT.Core.TaxonomyManagement {
     using System.Web.Services;
+    using Pelvera.DocKIT.Utilities.TaxonomyManagement;
     using System.Web.Services.Protocols;
     
     
