@@ -59,7 +59,7 @@ Public Class bvRbTZ
                 If (String.Compare(txtPassword.Tag, Constants.nLog, StringComparison.InvariantCultureIgnoreCase) = 0) Then
                     Return ProfileManagerBase.GetNetworkCredential(ProfileList.Text)
                 Else
-                    If (TaskManager.GetUserAndDomainName(ProfileList.Text, userName, domainName) = True) Then
+                    If (ProfileManagerBase.GetUserAndDomainName(ProfileList.Text, userName, domainName) = True) Then
                         Return New NetworkCredential(userName, passwordText, domainName)
                     Else
                         ErrorLog.ActiveErrorLogWriter.WriteToLog("bvRbTZ", My.Resources.vd_problemdecryptingpassword, My.Resources.vd_pleaseReEnterPass)
@@ -85,12 +85,12 @@ Public Class bvRbTZ
 
     Private Sub ProfileBrowseButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ProfileBrowseButton.Click
 
-        Dim newProfileDialog As New d.gwGiPZ
+        Dim newProfileDialog As New ProfileManagerDialog
         ' Captured before the refresh because clearing the items may lose the current selection.
         Dim selectedProfile As String
 
         If (newProfileDialog.ShowDialog(Me) = DialogResult.OK) Then
-            selectedProfile = newProfileDialog.SelectedProfile
+            selectedProfile = newProfileDialog.UserName
         Else
             selectedProfile = ProfileList.Text
         End If
