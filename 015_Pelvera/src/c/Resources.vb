@@ -1,7 +1,8 @@
 Namespace c
     ''' <summary>
     ''' Service paths, reply attribute names, request fragments and log texts of the web, list
-    ''' template and taxonomy readers.
+    ''' template and taxonomy readers. The five list template attributes are the ones the list
+    ''' template reader passes on as type, display name, name, base type and feature id.
     ''' </summary>
     Friend NotInheritable Class Resources
         Friend Const WebsServiceUrl As String = "{0}/_vti_bin/Webs.asmx"
@@ -19,11 +20,11 @@ Namespace c
         Friend Const WebLabel As String = "web"
         Friend Const Features As String = "0"
         Friend Const SitePrefix As String = "S"
-        Friend Const OnQuickLaunchAttribute As String = "OnQuickLaunch"
-        Friend Const NameAttribute As String = "Name"
-        Friend Const TypeAttribute As String = "Type"
-        Friend Const SecurityBitsAttribute As String = "SecurityBits"
-        Friend Const DisplayNameAttribute As String = "DisplayName"
+        Friend Const OnQuickLaunchAttribute As String = "Type"
+        Friend Const NameAttribute As String = "DisplayName"
+        Friend Const TypeAttribute As String = "Name"
+        Friend Const SecurityBitsAttribute As String = "BaseType"
+        Friend Const DisplayNameAttribute As String = "FeatureId"
         Friend Const ContentTypeIdAttribute As String = "ID"
         Friend Const SharepointListItemCollection As String = "ContentTypes"
         Friend Const ClientTimeStamps As String = "<timeStamps><timeStamp>0</timeStamp></timeStamps>"

@@ -1,0 +1,76 @@
+Imports System.IO
+Imports System.Net
+Imports System.Threading
+Imports Pelvera.DocKIT.Core.Logging
+Imports Pelvera.DocKIT.Utilities
+Imports SharePointStandIn
+
+' Runs 015's reading of a SharePoint site against the SharePoint stand-in server on loopback.
+Public Class SharePointReadTests
+    Implements IDisposable
+
+    Private Const Farm As String = "{""Sites"":[{""RootWeb"":{""Title"":""Team"",""ServerRelativeUrl"":""/sites/team"",""Webs"":[{""Title"":""Projects"",""ServerRelativeUrl"":""/sites/team/projects""}]}}]}"
+
+    Private ReadOnly _folder As String = Path.Combine(Path.GetTempPath(), "standin-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly _server As StandInServer
+
+    Public Sub New()
+        ' The program opens its log before it connects; so do the tests, once.
+        SyncLock GetType(LogService)
+            If LogService.ActiveLogWriter Is Nothing Then LogService.CreateLogWriter(Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "015-tests-" & Guid.NewGuid().ToString("N"))).FullName, "015_Pelvera.Tests", New Dictionary(Of String, String))
+        End SyncLock
+        Directory.CreateDirectory(_folder)
+        _server = StandInServer.StartOnFreePort(_folder)
+        _server.Seed(Farm)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _server.Dispose()
+        Directory.Delete(_folder, True)
+    End Sub
+
+    Private Function Connect() As SPClaimsContext
+        Return SPClaimsContext.CreateContextAsync(_server.BaseUrl & "/sites/team", New NetworkCredential("admin", "secret", "standin")).Result
+    End Function
+
+    ' J015-1: the context signs in, learns the server's version and mounts the site's web.
+    <Fact>
+    Public Sub ContextConnectsToTheSite()
+        Using context = Connect()
+            Assert.Equal("Team", context.Web.Title)
+            Assert.Equal(SPVersionFamily.SharePoint2016, context.VersionFamily)
+        End Using
+    End Sub
+
+    ' J015-2: the web's subwebs and columns come back through the web services.
+    <Fact>
+    Public Sub WebReadsItsSubwebsAndColumns()
+        Using context = Connect()
+            Dim subwebs As New List(Of String)
+            context.Web.GetWebTraversorAsync(Function(web)
+                                                 subwebs.Add(web.Title)
+                                                 Return Task.CompletedTask
+                                             End Function, CancellationToken.None).Wait()
+            Assert.Equal({"Projects"}, subwebs)
+
+            Dim columns As New List(Of String)
+            context.Web.GetFieldsAsync(Function(field)
+                                           columns.Add(field.InternalName)
+                                           Return Task.CompletedTask
+                                       End Function, CancellationToken.None).Wait()
+            Assert.Contains("Title", columns)
+        End Using
+    End Sub
+
+    ' J015-11: the list templates the site offers.
+    <Fact>
+    Public Sub WebListsItsListTemplates()
+        Using context = Connect()
+            Dim templates = context.Web.GetListTemplates().Result
+            Dim library = Assert.Single(templates, Function(t) t.TemplateType = 101)
+            Assert.Equal("Document Library", library.TemplateDisplayName)
+            Assert.Equal("DocumentLibrary", library.TemlateName)
+        End Using
+    End Sub
+
+End Class
