@@ -73,4 +73,17 @@ Public Class SharePointReadTests
         End Using
     End Sub
 
+    ' J015-4: the web's role assignments, each with its member, come back through the client object model.
+    <Fact>
+    Public Sub WebReadsItsRoleAssignments()
+        Using context = Connect()
+            Dim members As New List(Of String)
+            context.Web.GetRoleAssignmentsUsingCsomAsync(Function(assignment)
+                                                             members.Add(assignment.Member.Title)
+                                                             Return Task.CompletedTask
+                                                         End Function, CancellationToken.None).Wait()
+            Assert.Equal({"Team Owners", "Team Visitors", "Team Members"}, members)
+        End Using
+    End Sub
+
 End Class

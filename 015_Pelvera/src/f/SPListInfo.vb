@@ -917,6 +917,17 @@ Namespace f
             End Function
 
             Public Async Function GetListRoleAssignmentsUsingCsomAsync(ByVal traversor As Func(Of Microsoft.SharePoint.Client.RoleAssignment, Task), ByVal cancelToken As System.Threading.CancellationToken) As Task Implements ISPListInfo.GetListRoleAssignmentsUsingCsomAsync
+                ' Each assignment is passed on with its member and role definition bindings loaded;
+                ' cancellation stops the walk between assignments.
+                Using clientContext As ClientContext = _context.CreateClientContextAsync(Me.ParentWeb.Url)
+                    Dim assignments As RoleAssignmentCollection = clientContext.Web.Lists.GetById(Me.Id).RoleAssignments
+                    clientContext.Load(assignments, Function(all) all.Include(Function(r) r.Member, Function(r) r.RoleDefinitionBindings))
+                    Await Task.Run(Sub() clientContext.ExecuteQuery())
+                    For Each assignment As Microsoft.SharePoint.Client.RoleAssignment In assignments
+                        If cancelToken.IsCancellationRequested Then Exit For
+                        Await traversor(assignment)
+                    Next
+                End Using
             End Function
             Public Async Function GetListRoleAssignmentsUsingAgentAsync(ByVal traversor As Func(Of XPlicaListManagement12.RoleAssignment, Task), ByVal cancelToken As System.Threading.CancellationToken) As Task Implements ISPListInfo.GetListRoleAssignmentsUsingAgentAsync
                 ' Only the 2007 family is handled. For others the task completes with no
