@@ -388,6 +388,7 @@ namespace SharePointStandIn
                 row.SetAttributeValue("ows_ID", it.Id);
                 row.SetAttributeValue("ows_owshiddenversion", it.IsFolder ? 1 : it.Versions.Count);
                 row.SetAttributeValue("ows_FileRef", it.Id + ";#" + it.FileRef.TrimStart('/'));
+                row.SetAttributeValue("ows_FileLeafRef", it.Id + ";#" + it.LeafName);
                 row.SetAttributeValue("ows_FileDirRef", it.Id + ";#" + (it.DirRef ?? "").TrimStart('/'));
                 row.SetAttributeValue("ows_FSObjType", it.Id + ";#" + (it.IsFolder ? 1 : 0));
                 row.SetAttributeValue("ows_UniqueId", it.Id + ";#{" + it.UniqueId + "}");

@@ -90,7 +90,7 @@ namespace SharePointStandIn
                 else if ((cut = path.IndexOf("/_api/", StringComparison.OrdinalIgnoreCase)) >= 0 || path.EndsWith("/_api", StringComparison.OrdinalIgnoreCase)) new RestHandler(this, req, path.Substring(0, Math.Max(0, cut < 0 ? path.Length - 5 : cut))).Run(path.Substring(cut < 0 ? path.Length : cut + 5));
                 else if ((cut = path.IndexOf("/_vti_bin/listdata.svc", StringComparison.OrdinalIgnoreCase)) >= 0) new RestHandler(this, req, path.Substring(0, cut)).RunListData(path.Substring(cut + "/_vti_bin/listdata.svc".Length));
                 else if ((cut = path.IndexOf("/_vti_bin/", StringComparison.OrdinalIgnoreCase)) >= 0 && path.EndsWith(".asmx", StringComparison.OrdinalIgnoreCase)) new SoapHandler(this, req, path.Substring(0, cut), Path.GetFileNameWithoutExtension(path)).Run();
-                else if (path.EndsWith("/_forms/default.aspx", StringComparison.OrdinalIgnoreCase) || path.EndsWith("/_layouts/15/Authenticate.aspx", StringComparison.OrdinalIgnoreCase)) SignIn(req);
+                else if (path.TrimEnd('/').EndsWith("/_vti_bin/idcrl.svc", StringComparison.OrdinalIgnoreCase) || path.EndsWith("/_forms/default.aspx", StringComparison.OrdinalIgnoreCase) || path.EndsWith("/_layouts/15/Authenticate.aspx", StringComparison.OrdinalIgnoreCase)) SignIn(req);
                 else Page(req);
             }
             catch (Exception ex)
@@ -110,7 +110,8 @@ namespace SharePointStandIn
         /// <summary>Plain sign-in stand-in: any user is accepted and gets the authentication cookies.</summary>
         private void SignIn(Request req)
         {
-            var user = req.Form("UserName") ?? req.Form("login") ?? req.Query("user") ?? "user";
+            var auth = req.Header("Authorization") ?? "";
+            var user = req.Form("UserName") ?? req.Form("login") ?? req.Query("user") ?? (auth.StartsWith("BPOSIDCRL ") ? auth.Substring(10) : null) ?? req.UserName ?? "user";
             req.SetAuthCookies(user);
             req.Send(200, "text/html", "<html><body>signed in</body></html>");
         }
@@ -194,6 +195,7 @@ namespace SharePointStandIn
             _ctx.Response.AppendCookie(new Cookie("FedAuth", Convert.ToBase64String(Encoding.UTF8.GetBytes(user ?? ""))) { Path = "/" });
             _ctx.Response.AppendCookie(new Cookie("rtFa", Guid.NewGuid().ToString("N")) { Path = "/" });
             _ctx.Response.AppendCookie(new Cookie("StandInUser", v) { Path = "/" });
+            _ctx.Response.AppendCookie(new Cookie("SPOIDCRL", v) { Path = "/" });
         }
 
         public void Send(int status, string contentType, string text, string version = "16.0.0.0") => Send(status, contentType, Encoding.UTF8.GetBytes(text ?? ""), version);
