@@ -241,7 +241,7 @@ namespace Microsoft.SharePoint.Client
                 if (kv.Key == "_id") Identity = kv.Value?.ToString();
                 else if (kv.Key == "_null") ServerObjectIsNull = (bool)kv.Value;
                 else if (kv.Key == "_items") FillItems((ArrayList)kv.Value);
-                else if (kv.Value is Dictionary<string, object> child && child.ContainsKey("_id") && GetType().GetProperty(kv.Key)?.PropertyType.IsSubclassOf(typeof(ClientObject)) == true)
+                else if (kv.Value is Dictionary<string, object> child && (child.ContainsKey("_id") || child.ContainsKey("_null") || child.ContainsKey("_items")) && GetType().GetProperty(kv.Key)?.PropertyType.IsSubclassOf(typeof(ClientObject)) == true)
                     ChildObject(kv.Key, GetType().GetProperty(kv.Key).PropertyType).Fill(child);
                 else Props[kv.Key] = kv.Value;
             }

@@ -46,7 +46,7 @@ namespace SharePointStandIn
                                     _objs[id] = n; break;
                                 }
                             case "ident": _objs[id] = model.Resolve((string)op["identity"]); break;
-                            case "load": loads.Add((id, op["props"] as Dictionary<string, object>)); break;
+                            case "load": Missing(_objs[id], op["props"] as Dictionary<string, object>); loads.Add((id, op["props"] as Dictionary<string, object>)); break;
                             case "set": Set(model, _objs[id], (string)op["name"], Value(op["value"])); break;
                             case "call":
                                 {
@@ -72,6 +72,27 @@ namespace SharePointStandIn
             }
             answer["objects"] = objects;
             _req.Send(200, "application/json", Newtonsoft.Json.JsonConvert.SerializeObject(answer), _server.Store.Farm.Version);
+        }
+
+        /// <summary>Loading an object that does not exist fails as the server does, but for those it reports as null (terms, content types …).</summary>
+        private static void Missing(Node n, Dictionary<string, object> spec)
+        {
+            bool missing = n.Key == null && n.Data as string == "null";
+            if (n.Kind == "file" && n.Item == null) missing = !(spec != null && spec.Count == 1 && spec.ContainsKey("Exists"));
+            if (!missing) return;
+            switch (n.Kind)
+            {
+                case "list": throw new InvalidOperationException("List does not exist at the site. It may have been deleted by another user.");
+                case "item": throw new InvalidOperationException("Item does not exist. It may have been deleted by another user.");
+                case "file": case "folder": throw new System.IO.FileNotFoundException("File Not Found.");
+                case "user": throw new InvalidOperationException("User cannot be found.");
+                case "group": throw new InvalidOperationException("Group cannot be found.");
+                case "field": throw new ArgumentException("Column does not exist. It may have been deleted by another user.");
+                case "view": throw new ArgumentException("The specified view is invalid.");
+                case "web": throw new System.IO.FileNotFoundException("The web does not exist.");
+                case "roledef": throw new ArgumentException("The role definition does not exist.");
+                case "roleassignment": throw new ArgumentException("Can not find the principal with id.");
+            }
         }
 
         private object[] Args(Dictionary<string, object> op) => op.TryGetValue("args", out var a) && a is ArrayList al ? al.Cast<object>().Select(Value).ToArray() : new object[0];
@@ -121,7 +142,7 @@ namespace SharePointStandIn
             if (n.IsCollection)
             {
                 var itemSpec = spec != null && spec.TryGetValue("_items", out var s) ? s as Dictionary<string, object> : null;
-                d["_items"] = n.ItemsFn().Select(x => (object)Serialize(model, x, itemSpec)).ToList();
+                d["_items"] = n.ItemsFn().Select((x, i) => { if (x.Key == null && n.Key != null && x.Data as string != "null") x.Key = n.Key + "#@" + i; return (object)Serialize(model, x, itemSpec); }).ToList();
             }
             else if (n.Kind == "viewfields") d["_items"] = ((ViewData)n.Data).ViewFields.ToList();
             if (spec != null)

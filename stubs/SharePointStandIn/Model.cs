@@ -73,7 +73,8 @@ namespace SharePointStandIn
             foreach (var p in parts.Skip(1))
             {
                 var open = p.IndexOf('(');
-                n = open > 0 ? Call(n, p.Substring(0, open), new object[] { p.Substring(open + 1, p.Length - open - 2) }, out _) : Prop(n, p);
+                if (p.StartsWith("@")) { var all = n.ItemsFn(); var i = int.Parse(p.Substring(1)); n = i < all.Count ? all[i] : null; if (n != null && n.Key == null) n.Key = identity.Substring(0, identity.IndexOf(p) + p.Length); }
+                else n = open > 0 ? Call(n, p.Substring(0, open), new object[] { p.Substring(open + 1, p.Length - open - 2) }, out _) : Prop(n, p);
                 if (n == null) throw new InvalidOperationException("Object not found: " + identity);
             }
             return n;
