@@ -8,6 +8,10 @@ namespace Pelvera.DocKIT.Core.Settings
         Office365,
         OneDrive,
         PersonalSite,
-        SPOnPremises
+        SPOnPremises,
+        OfflineCleanUp,
+        // Another name of the on-premises source; files keep the first name.
+        [System.Xml.Serialization.XmlIgnore]
+        SP2013OnPrem = SPOnPremises
     }
 }

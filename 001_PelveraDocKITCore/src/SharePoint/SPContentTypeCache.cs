@@ -10,7 +10,6 @@ using System.Xml;
 using System.Xml.XPath;
 
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.DocKIT.Core.Graph;
 using Pelvera.DocKIT.Core.Utilities;
 
 namespace Pelvera.DocKIT.Core.SharePoint
@@ -39,7 +38,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             DefaultNamespaces = new XmlNamespaceManager(new NameTable());
             DefaultNamespaces.AddNamespace(Constants.XtremePrefix, Constants.XtremeNS);
             DefaultNamespaces.AddNamespace(Constants.WelcomePrefix, Constants.WelcomeNS);
-            DefaultNamespaces.AddNamespace(Schemas.DocKITNamespacePrefix, Schemas.DocKITNamespace);
+            DefaultNamespaces.AddNamespace(Constants.DocKITNamespacePrefix, Constants.DocKITNamespace);
         }
 
         public SPContentTypeCache(SPListCache parentList, XPathNavigator navigator)

@@ -6,7 +6,6 @@ using System.Threading.Tasks;
 
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.Settings;
-using Pelvera.DocKIT.Core.Action;
 using Pelvera.DocKIT.Core.Schemas.DeploymentManifest;
 
 using SharePointClient = Microsoft.SharePoint.Client;
@@ -20,7 +19,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
     public sealed partial class SPMetadataInterpreter
     {
 
-        abstract partial class ChoiceInterpretTaskBase : InterpretTaskBase
+        abstract partial class ChoiceInterpretTaskBase : InterpreterBase
         {
             protected bool TryGetRelativeLanguageChoice(string raw, out string parsed)
             {
@@ -228,7 +227,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
         }
 
-        sealed class UserInterpreter : InterpretTaskBase
+        sealed class UserInterpreter : InterpreterBase
         {
             public UserInterpreter(SPFieldCache field, SPMetadataInterpreter interpreter)
                 : base(field, interpreter)
@@ -305,7 +304,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             }
         }
 
-        sealed class MultiUserInterpreter : InterpretTaskBase
+        sealed class MultiUserInterpreter : InterpreterBase
         {
             public MultiUserInterpreter(SPFieldCache field, SPMetadataInterpreter interpreter)
                 : base(field, interpreter)
@@ -392,7 +391,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
         /// Base for PictureInterpreter and HTMLInterpreter, which reuse the scheme and Uri check
         /// and change only how an accepted value is formatted.
         /// </summary>
-        class HyperLinkInterpreter : InterpretTaskBase
+        class HyperLinkInterpreter : InterpreterBase
         {
             public HyperLinkInterpreter(SPFieldCache field, SPMetadataInterpreter interpreter)
                 : base(field, interpreter)
@@ -551,7 +550,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
         }
 
-        partial class LookupInterpreter : InterpretTaskBase
+        partial class LookupInterpreter : InterpreterBase
         {
             public LookupInterpreter(SPFieldCache field, SPMetadataInterpreter interpreter)
                 : base(field, interpreter)

@@ -5,7 +5,6 @@ using System.Threading.Tasks;
 using System.Xml.XPath;
 using Pelvera.DocKIT.Core.Azure;
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.DocKIT.Core.SharePoint.Interoperability;
 using Pelvera.DocKIT.Core.Schemas.DeploymentManifest;
 using Pelvera.DocKIT.Core.Utilities;
 using Pelvera.DocKIT.Utilities;
@@ -14,7 +13,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 {
     public sealed partial class SPMetadataInterpreter
     {
-        private partial class nv : T0ISr
+        private partial class nv : InterpreterBase
         {
             /// <summary>
             /// Two requests are made: one for the title and ID, one for the server-relative URL. If
@@ -166,7 +165,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 				base.Result.Fields [0].Value = "{" + text + "}";
 			}
 		}
-		private partial class evT78Z : T0ISr
+		private partial class evT78Z : InterpreterBase
 		{
 			public evT78Z (SPFieldCache field, SPMetadataInterpreter interpreter) : base (field, interpreter)
 			{

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Text;
 using System.Threading.Tasks;
 using Microsoft.SharePoint.Client;
-using Pelvera.DocKIT.Core.SharePoint.UserProfile;
 using Pelvera.DocKIT.Core.Utilities;
 using Microsoft.BusinessData.MetadataModel.Collections;
 using Microsoft.BusinessData.Runtime;
@@ -13,7 +12,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 {
     public sealed partial class SPMetadataInterpreter
     {
-        private partial class LookupFieldInterpreterBase : FieldInterpreterBase
+        private abstract partial class LookupFieldInterpreterBase : InterpreterBase
         {
             /// <summary>
             /// Returns the ID of the item in the lookup list whose lookup field equals the value,

@@ -21,7 +21,6 @@ using System.Windows.Controls;
 using System.Xml.Linq;
 using System.Xml.XPath;
 using Pelvera.DocKIT.Core.Logging;
-using Pelvera.DocKIT.Core.SharePoint.Managed.Extensions;
 using Pelvera.DocKIT.Core.Utilities;
 using Pelvera.DocKIT.Utilities.RequestManagement;
 using Pelvera.DocKIT.Utilities.SoapServiceHandlers;
@@ -452,7 +451,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
         #region FormDigestValueCache
 
-        public sealed class FormDigestCache
+        public sealed partial class FormDigestCache
         {
             #region Instance construction
 
@@ -487,7 +486,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
         #region GSpoUserInfo
 
-        public sealed class SpoUserInformation
+        public sealed partial class SpoUserInformation
         {
             #region Instance construction
 
@@ -514,7 +513,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
             public string UserName { get; private set; }
 
-            public string AccountName { get; private set; }
+            public string AccountName { get; set; }
 
             public string SipAddress { get; private set; }
 
@@ -527,7 +526,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
         #region PersonalSiteInformation
 
-        public sealed class PersonalSiteInformation
+        public sealed partial class PersonalSiteInformation
         {
             #region Constants
 

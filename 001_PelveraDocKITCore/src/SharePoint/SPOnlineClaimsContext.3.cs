@@ -8,7 +8,7 @@ using System.Xml.XPath;
 using Microsoft.SharePoint.Client;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.Utilities;
-using Pelvera.DocKIT.Utilities.NetworkShare.Network;
+using static Pelvera.DocKIT.Utilities.NetworkShare.Network;
 using Pelvera.DocKIT.Utilities.SoapServiceHandlers;
 using Pelvera.DocKIT.Core.SharePoint;
 
@@ -16,7 +16,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 {
     public partial class SPOnlineClaimsContext : HttpClient, ISoapWebRequestConfigurator
     {
-        private sealed partial class g5Xgy
+        private sealed partial class SPPrincipalManager
         {
             /// <summary>
             /// Exposes the owning context that supplies documents and client contexts for this
@@ -254,7 +254,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             }
         }
 
-        public sealed class SPPrincipalCache
+        public sealed partial class SPPrincipalCache
         {
             public int ID { get; private set; }
 
@@ -264,7 +264,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
             public string LoginName { get; private set; }
 
-            public string Email { get; private set; }
+            public string Email { get; set; }
 
             public string TrimmedLoginName { get; private set; }
 
@@ -329,7 +329,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 Title = user.Title;
                 LoginName = user.Email;
                 Email = user.Email;
-                Type = user.PrincipalType;
+                Type = (SPPrincipalType)user.PrincipalType;
 
                 if (!string.IsNullOrEmpty(Name))
                 {

@@ -10,14 +10,8 @@ using System.Security.Cryptography.X509Certificates;
 using System.Threading.Tasks;
 using System.Web;
 using System.Xml.XPath;
-using Pelvera.DocKIT.Core.AOP;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.Utilities; 
-using Pelvera.DocKIT.DataAccess.DocDataSet;
-using Pelvera.DocKIT.DataAccess.DocDataSetTableAdapters;
-using Pelvera.DocKIT.EntityModel.CustomExceptions;
-using Pelvera.DocKIT.EntityModel.Entity;
-using Pelvera.DocKIT.EntityModel.SqliteCustomFunctions;
 using Pelvera.DocKIT.Utilities.SoapServiceHandlers; 
 #endregion
 
@@ -58,7 +52,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 await _site.GetSiteQuota().ConfigureAwait(false);
             }
 
-            _termStoreCache = new TermStoreCache(this);
+            _termStoreCache = new SPPrincipalManager(this);
             // The principals cache is taken from the term store only when mounting succeeds. On
             // failure it is logged and _allPrincipalsCache keeps its previous value.
             if (await _termStoreCache.MountAsync())
@@ -106,6 +100,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
             }
         }
 
+        // A repeat of GetContextInformationAsync in SPOnlineClaimsContext.cs, left out of the build: its endpoint comes from the hidden string table.
+#if SPONLINECLAIMSCONTEXT_REPEATS
         /// <summary>
         /// Posts an empty body to the context info endpoint. Returns null on a non-success status
         /// or an exception; both are logged, not thrown.
@@ -133,6 +129,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             }
             return null;
         }
+#endif
 
         #region public members
         /// <summary>
@@ -207,7 +204,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             // Version is read from siteInformation both for the client context and for the
             // property.
             context.IntializeCleintContext(siteInformation.Version, context);
-            context.Version = siteInformation.Version;
+            context._onlineVersion = siteInformation.Version;
            
             if (_cookieNames != null && _cookieNames.Count > 0)
             {

@@ -93,7 +93,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
         /// Returns null when the request fails or the response holds no properties entry. Errors
         /// are logged and not rethrown.
         /// </summary>
-        private async Task<SPOnlineClaimsContext.PersonalSiteInformation> GetPersonalSiteInformation(
+        public async Task<SPOnlineClaimsContext.PersonalSiteInformation> GetPersonalSiteInformation(
           string accountName)
         {
             PersonalSiteInformation siteInformation = null;
@@ -275,7 +275,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
         /// </summary>
         public async Task<List<SPPrincipalCache>> GetAllUserGroupsAsync()
         {
-            var principalManager = new PrincipalManager(this);
+            var principalManager = new SPPrincipalManager(this);
             await principalManager.MountAsync();
             return principalManager._allPrincipalsCache.Values.ToList();
         }

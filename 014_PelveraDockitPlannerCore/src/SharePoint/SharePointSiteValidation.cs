@@ -1,6 +1,6 @@
 namespace Pelvera.Dockit.Planner.Core.SharePoint
 {
-    using Logging;
+    using Pelvera.DocKIT.Core.Logging;
     using System;
     using System.Collections.Generic;
     using System.Linq;
@@ -9,6 +9,9 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
     using System.Windows.Media.Imaging;
     using System.Xml.XPath;
     using Pelvera.Dockit.Planner.Core.Settings;
+    using SPClaimsContext = Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext;
+    using SPWebCache = Pelvera.DocKIT.Core.SharePoint.SPWebCache;
+    using SPListCache = Pelvera.DocKIT.Core.SharePoint.SPListCache;
 
     /// <summary>
     /// Checks a source site's and its lists' templates against what the target site offers. Each
@@ -360,7 +363,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
             }
             catch (Exception ex)
             {
-                Logging.LogService.ActiveLogWriter.WriteError(System.Guid.Empty, Resources.Core.SharePoint.Resources.CP0031, Resources.Core.SharePoint.Resources.CP0115, new[] { ex.Message });
+                LogService.ActiveLogWriter.WriteError(System.Guid.Empty, Resources.Core.SharePoint.Resources.CP0031, Resources.Core.SharePoint.Resources.CP0115, new[] { ex.Message });
             }
         }
 

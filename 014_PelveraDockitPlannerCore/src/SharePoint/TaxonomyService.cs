@@ -6,8 +6,11 @@ using Pelvera.Dockit.Planner.Core.Utilities;
 using Pelvera.DocKIT.Core.Logging;
 using Microsoft.SharePoint.Client;
 using Microsoft.SharePoint.Client.Taxonomy;
-using Pelvera.Dockit.Planner.Core.TaxonomyManagement;
+using Pelvera.DocKIT.Utilities.TaxonomyManagement;
+using TaxonomyManagement = Pelvera.DocKIT.Utilities.TaxonomyManagement;
+using StringMatchOption = Pelvera.DocKIT.Utilities.TaxonomyManagement.StringMatchOption;
 using CoreSP = global::Core.SharePoint;
+using SPWebCache = Pelvera.DocKIT.Core.SharePoint.SPWebCache;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint
 {
@@ -33,7 +36,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         private readonly string _termStoreId;
         private readonly string _termSetId;
         private readonly bool? _isEnterpriseKeywordsTermSet;
-        private readonly global::Core.SharePoint.SPClaimsContext _context;
+        private readonly Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext _context;
         private readonly SPWebCache _parentWeb;
         private readonly Guid _correlationId;
         /// <summary>
@@ -47,7 +50,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
 
         #region Constructor
 
-        internal TaxonomyService(global::Core.SharePoint.SPClaimsContext context, SPFieldCache field)
+        internal TaxonomyService(Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext context, SPFieldCache field)
         {
             _context = context;
             _parentWeb = field.ParentList.ParentWeb;
@@ -59,7 +62,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
             _correlationId = Guid.NewGuid();
         }
 
-        internal TaxonomyService(global::Core.SharePoint.SPClaimsContext context, SPWebCache parentWeb, string termStoreId, string termSetId)
+        internal TaxonomyService(Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext context, SPWebCache parentWeb, string termStoreId, string termSetId)
         {
             _context = context;
             _parentWeb = parentWeb;
@@ -364,14 +367,14 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                     // timestamp; the returned timestamp is ignored.
                     int stampID = 0;
                     string timeStamp = null;
-                    using (TaxonomyManagement.Taxonomywebservice service = new Taxonomywebservice())
+                    using (TaxonomyManagement.TaxonomyWebService service = new TaxonomyWebService())
                     {
                         // Service URL has for some reason to be absolute. So calling this always relative will not work.
                         service.Url = string.Format(CoreSP.ku.dxp(), siteUrl);
 
                         // Call service
                         _entireTermSet = service.GetTermSets(sspGuid, termSetGuid,
-                            stampID, lcid, userOptionMap, out timeStamp);
+                            stampID, lcid, userOptionMap, ref timeStamp);
                         _context.UpdateTermSetCache(new Guid(_termSetId), _entireTermSet);
                         // Only a fresh download clears the cached flag, which stops GetTerm from
                         // resetting and retrying a second time.
@@ -510,7 +513,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         private Term GetTermByLabel(string termLabel, string termPath, TaxonomySearchType searchType, string termSetId)
         {
             const string lcid = "";
-            using (Taxonomywebservice service = new Taxonomywebservice())
+            using (TaxonomyWebService service = new TaxonomyWebService())
             {
                 // Call service
                 string siteUrl = _parentWeb.Url.TrimEnd('/');

@@ -3,7 +3,8 @@
 using System;
 using System.ComponentModel;
 using System.Windows.Media;
-using Pelvera.Windows.Application.Logging.ErrorLog;
+using Pelvera.Windows.Application.Logging;
+using static Pelvera.Windows.Application.Logging.ErrorLog;
 
 #endregion Using Directives
 
