@@ -661,14 +661,14 @@ namespace DockitMigrator.View.DMSHome
                         }
                         else
                         {
-                            Pelvera.Dockit.UIManagement.Dialogs.SettingsCopierConfirmationDialog dialog = new Pelvera.Dockit.UIManagement.Dialogs.SettingsCopierConfirmationDialog();
+                            TaskManager.Dialogs.SettingsCopierConfirmationDialog dialog = new TaskManager.Dialogs.SettingsCopierConfirmationDialog();
                             if (dialog.ShowDialog() == System.Windows.Forms.DialogResult.OK)
                             {
-                                Pelvera.Dockit.UIManagement.Dialogs.SettingsCopierConfirmationType result = dialog.SettingsCopierConfirmationDialogResult;
+                                TaskManager.Dialogs.SettingsCopierConfirmationType result = dialog.SettingsCopierConfirmationDialogResult;
 
-                                // Only the YesMove answer moves the data. Every other OK answer
+                                // Only the MoveSettings answer moves the data. Every other OK answer
                                 // from the dialog copies it.
-                                bool isMoveData = (result == Pelvera.Dockit.UIManagement.Dialogs.SettingsCopierConfirmationType.YesMove);
+                                bool isMoveData = (result == TaskManager.Dialogs.SettingsCopierConfirmationType.MoveSettings);
                                 oldCommonDataPath = new DirectoryInfo(currentCommonDataPath).FullName;
                                 MoveFileAndDirectory(new DirectoryInfo(currentCommonDataPath), new DirectoryInfo(TaskManagerBase.CommonUserDataPath), isMoveData);
                             }
