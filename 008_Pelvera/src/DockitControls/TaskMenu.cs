@@ -2,6 +2,7 @@ namespace DockitControls
 {
     #region using
     using System.Collections.ObjectModel;
+    using DockitMigrator.View.DMSHome;
     using System.IO;
     using System.Windows;
     using System.Windows.Controls;

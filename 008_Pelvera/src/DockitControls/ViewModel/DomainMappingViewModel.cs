@@ -3,6 +3,7 @@ using System;
 using System.Linq;
 using System.Windows.Input;
 using Pelvera.DMS.Controls;
+using Pelvera.DocKIT.Core.Settings;
 using Pelvera.Windows.Application.Logging;
 using System.IO;
 using System.Collections.ObjectModel;

@@ -56,7 +56,7 @@ namespace DockitMigrator.View {
         
         
         #line 24 "..\..\..\View\Office365ToOffice365Connection.xaml"
-        internal Pelvera.DocKIT.UX.View.WindowLoadingStyle WinLoad;
+        internal Pelvera.DocKIT.UX.BatchMode.View.WindowLoadingStyle WinLoad;
         
         #line default
         #line hidden
@@ -119,7 +119,7 @@ namespace DockitMigrator.View {
         
         
         #line 24 "..\..\..\View\Office365ToOffice365Connection.xaml"
-        internal Pelvera.DocKIT.UX.View.WindowLoadingStyle WinLoadTarget;
+        internal Pelvera.DocKIT.UX.BatchMode.View.WindowLoadingStyle WinLoadTarget;
         
         #line default
         #line hidden
@@ -276,7 +276,7 @@ namespace DockitMigrator.View {
             this.SpConnectionGrid = ((System.Windows.Controls.Grid)(target));
             return;
             case 5:
-            this.WinLoad = ((Pelvera.DocKIT.UX.View.WindowLoadingStyle)(target));
+            this.WinLoad = ((Pelvera.DocKIT.UX.BatchMode.View.WindowLoadingStyle)(target));
             return;
             case 6:
             this.SourceTopPanel = ((System.Windows.Controls.Grid)(target));
@@ -303,7 +303,7 @@ namespace DockitMigrator.View {
             this.DestinationTopPanel = ((System.Windows.Controls.Grid)(target));
             return;
             case 14:
-            this.WinLoadTarget = ((Pelvera.DocKIT.UX.View.WindowLoadingStyle)(target));
+            this.WinLoadTarget = ((Pelvera.DocKIT.UX.BatchMode.View.WindowLoadingStyle)(target));
             return;
             case 15:
             this.DestinationCloud = ((System.Windows.Controls.Grid)(target));

@@ -8,7 +8,7 @@ namespace Pelvera.DocKIT.UX.Model
     /// Defines the Column Mapping Model to be data bind on the Windows item control.
 	/// Has all the properties and methods defined to Map the source Sharepoint Column to the target Sharepoint Column
     /// </summary>
-    public class ColumnMappingModel : Pelvera.DocKIT.UX.ViewModel.ViewModelBase
+    public class ColumnMappingModel : SPUIManagement.Wizards.Views.ViewModelBase
     {
         #region Private Members
 

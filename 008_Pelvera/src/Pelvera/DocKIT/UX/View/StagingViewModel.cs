@@ -14,7 +14,7 @@ using SPUIManagement.Wizards.Views;
     /// Backs the wizard's stage bar; each StagingModel is one step, and the collection order is the
     /// order shown.
     /// </summary>
-    public class StagingViewModel : Pelvera.DocKIT.UX.ViewModel.ViewModelBase
+    public class StagingViewModel : SPUIManagement.Wizards.Views.ViewModelBase
     {
         private ObservableCollection<StagingModel> _stages;
         private RelayCommand _stageCommand;
@@ -334,7 +334,7 @@ using SPUIManagement.Wizards.Views;
     /// <summary>
     /// Staging Model
     /// </summary>
-    public class StagingModel : Pelvera.DocKIT.UX.ViewModel.ViewModelBase
+    public class StagingModel : SPUIManagement.Wizards.Views.ViewModelBase
     {
         /// <summary>
         /// Defaults to 1, so only a step given RowIndex 0 counts as the first.

@@ -1,6 +1,5 @@
 using System.Collections.Generic;
 using Pelvera.DocKIT.UX.Model;
-using Office = Microsoft.SharePoint.Client;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {

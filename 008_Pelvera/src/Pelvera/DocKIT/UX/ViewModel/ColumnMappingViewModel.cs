@@ -16,6 +16,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
     using Pelvera.DocKIT.UX.View;
     using Pelvera.Windows.Application.Logging;
     using Pelvera.XPlica;
+    using Pelvera.DMS.Controls;
 using SPUIManagement.Wizards.Views;
 
     public class ColumnMappingViewModel : ViewModelBase

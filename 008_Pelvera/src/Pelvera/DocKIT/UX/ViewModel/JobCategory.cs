@@ -3,8 +3,6 @@ using System.Windows;
 using Pelvera.DocKIT.UX.View;
 using System.Windows.Markup;
 using Pelvera.DocKIT.UX.ViewModel;
-using J = Dockit.DAL.Jobs;
-using Y = Dockit.DAL.MigrationItem;
 using UxForm = System.Windows.Forms;
 using VisualBasic = Microsoft.VisualBasic;
 

@@ -7,7 +7,6 @@ using Pelvera.DocKIT.UX.View;
 using System.Windows.Markup;
 using Pelvera.DocKIT.UX.ViewModel;
 using System.Windows.Media.Animation;
-using Office = Microsoft.SharePoint.Client;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {

@@ -5,7 +5,7 @@ namespace Pelvera.DocKIT.UX.SPOnpremises.ViewModel
     /// Holds the three inclusion-list texts for binding. Each setter raises change notification
     /// even when the value is unchanged.
     /// </summary>
-    public class EnclusionInclusionListViewModel : Pelvera.DocKIT.UX.ViewModel.ViewModelBase
+    public class EnclusionInclusionListViewModel : SPUIManagement.Wizards.Views.ViewModelBase
     {
         #region Variables
 
