@@ -12,7 +12,7 @@ namespace DockitMigrator
         public MainWindow()
         {
             InitializeComponent();
-            MainFrame.Navigate(new View.DMSHome.MainPage());
+            MainFrame.Navigate(new System.Uri("/DockIT_Migrator;component/DockitMigrator/View/DMSHome/MainPage.xaml", System.UriKind.Relative));
         }
 
         public Frame mainFrame => MainFrame;

@@ -13,7 +13,6 @@ using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.UX.Model;
 using Pelvera.DocKIT.UX.View;
 using SPUIManagement.Wizards.Views;
-using static Pelvera.DocKIT.Core.VersionMobility.VersionHistorySettings;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {

@@ -1,0 +1,20 @@
+using Pelvera.DocKIT.Core.Azure;
+
+namespace Pelvera.DocKIT.UX.ViewModel
+{
+    public partial class MainViewModel
+    {
+        /// <summary>
+        /// The running job's reports, passed on by the orchestration hub: upload progress goes to
+        /// the task progress display as its percentage and path; the statistics have no display.
+        /// </summary>
+        public void ReportProgress(CMPackageCloudUploadProgressReport progress)
+        {
+            TaskProgress(new object[] { progress.PercentageCompleted, progress.Path }, 0);
+        }
+
+        public void ReportProgress(CMPackageCloudUploadStatisticsReport statistics)
+        {
+        }
+    }
+}
