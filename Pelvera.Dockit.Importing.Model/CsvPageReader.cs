@@ -6,7 +6,7 @@ using System.Linq;
 namespace Pelvera.Dockit.Importing.Model
 {
     /// <summary>Reads a comma-separated content or metadata file a page of records at a time.</summary>
-    static class CsvPageReader
+    public static class CsvPageReader
     {
         public static int CountRecords(string path)
         {

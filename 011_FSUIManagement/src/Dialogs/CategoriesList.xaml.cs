@@ -14,7 +14,7 @@ using System.Windows.Controls;
 using System.Windows.Documents;
 using System.Windows.Input;
 using System.Windows.Media;
-using Pelvera.Windows.Application.Logging.ErrorLog;
+using static Pelvera.Windows.Application.Logging.ErrorLog;
 
 namespace FSUIManagement.Dialogs
 {

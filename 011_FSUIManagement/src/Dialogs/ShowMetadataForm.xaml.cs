@@ -10,7 +10,7 @@ using System.Windows.Controls;
 using System.Windows.Forms;
 using Pelvera.Dockit.Importing.Model;
 using Pelvera.Windows.Application.Data;
-using Pelvera.Windows.Application.Logging.ErrorLog;
+using static Pelvera.Windows.Application.Logging.ErrorLog;
 using Pelvera.Windows.Application.UI;
 
 namespace FSUIManagement.Dialogs

@@ -10,7 +10,7 @@ using System.Windows.Media.Animation;
 using System.Windows.Interop;
 using Pelvera.Dockit.AllList;
 using Pelvera.Windows.Application.UI;
-using Pelvera.Windows.Application.Logging.ErrorLog;
+using static Pelvera.Windows.Application.Logging.ErrorLog;
 using SPUIManagement.Properties;
 using SPUIManagement.SPUIPage;
 

@@ -1,7 +1,7 @@
 using System;
 using System.Windows;
 using System.Windows.Controls;
-using Pelvera.Windows.Application.Logging.ErrorLog;
+using static Pelvera.Windows.Application.Logging.ErrorLog;
 using Pelvera.DMS;
 using System.Windows.Media.Effects;
 using SPUIManagement.Properties;

@@ -5,6 +5,7 @@ using System.Windows.Media;
 using System.Xml;
 using Pelvera.XPlica;
 using Pelvera.XPlica.Exporting.Model;
+using TaskSettings = Pelvera.XPlica.Exporting.Model.TaskSettings;
 using QuanoVex;
 using System.Collections.Generic;
 using Pelvera.Dockit.AllList;

@@ -4,7 +4,7 @@ using SPUIManagement.Dialogs;
 using SPUIManagement.SPUIPage;
 using System;
 using System.Windows.Controls;
-using Pelvera.Windows.Application.Logging.ErrorLog;
+using static Pelvera.Windows.Application.Logging.ErrorLog;
 using Pelvera.XPlica.Exporting.Model;
 using Pelvera.XPlica.Exporting.Model.FileOptions;
 using Pelvera.XPlica.Exporting.Model.MetadataSettings;

@@ -1,7 +1,7 @@
 using System.Windows;
-using FSUIManagement.Wizard.Pages;
+using SPUIManagement.Wizards.Views;
 
-namespace SPUIManagement.ViewModel
+namespace FSUIManagement.ViewModel
 {
   public class FSSettingsModel : ViewModelBase
   {
