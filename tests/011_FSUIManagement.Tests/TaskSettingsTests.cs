@@ -1,0 +1,93 @@
+using Pelvera.Dockit.Importing.Model;
+using Xunit;
+using ListTaskSettings = Pelvera.Dockit.AllList.Updating.Model.TaskSettings;
+
+namespace FSUIManagement.Tests
+{
+    public class TaskSettingsTests : DataFolderTest
+    {
+        const string ImportType = "Import";
+
+        // J011-1/J011-3: the task page saves a file-share job under its name; the job list opens it
+        // by folder name and reads back its type, description, category and options.
+        [Fact]
+        public void SavedImportJobIsReadBackByName()
+        {
+            var job = new TaskSettings("Shares A", ImportType);
+            job.Description = "Move the share";
+            job.CategoryName = "Red";
+            job.FileOptions.Option = FileOptions.ExistingFileSettingsOptions.NewVersion;
+            job.FolderOptions.CharacterMapping = "Rules1";
+            job.SourceMoveItem.MoveOption = SourceMoveItem.MoveOptions.Backup;
+            job.SourceMoveItem.TargetLocation = @"\\server\backup";
+            job.PermissionsMappingOptions.UserTemplateName = "Users1";
+            job.Save(false);
+
+            var read = new TaskSettings("Shares A", ImportType);
+
+            Assert.Equal(ImportType, read.TaskType);
+            Assert.Equal("Move the share", read.Description);
+            Assert.Equal("Red", read.CategoryName);
+            Assert.Equal(FileOptions.ExistingFileSettingsOptions.NewVersion, read.FileOptions.Option);
+            Assert.Equal("Rules1", read.FolderOptions.CharacterMapping);
+            Assert.Equal(SourceMoveItem.MoveOptions.Backup, read.SourceMoveItem.MoveOption);
+            Assert.Equal(@"\\server\backup", read.SourceMoveItem.TargetLocation);
+            Assert.Equal("Users1", read.PermissionsMappingOptions.UserTemplateName);
+        }
+
+        // A job that was never saved opens with its defaults, not another job's values.
+        [Fact]
+        public void UnsavedJobOpensEmpty()
+        {
+            new TaskSettings("Saved", ImportType) { Description = "kept" }.Save(false);
+
+            var other = new TaskSettings("Other", ImportType);
+
+            Assert.Equal(string.Empty, other.Description);
+            Assert.Equal(SourceMoveItem.MoveOptions.None, other.SourceMoveItem.MoveOption);
+        }
+
+        // J011-1 (list jobs): a list-update job keeps its lookup and metadata options as well as
+        // the import options it shares.
+        [Fact]
+        public void ListJobKeepsLookupAndMetadataOptions()
+        {
+            var job = ListTaskSettings.CreateInstance("Lists B", "AllListMigration");
+            job.Lookup.TemplateName = "Columns1";
+            job.Metadata.ReferenceColumn = "Path";
+            job.Metadata.ItemAction = Pelvera.Dockit.AllList.Updating.Model.ItemActionOptions.AddVersion;
+            job.FileOptions.DoNotImportWithErrors = true;
+            job.Save(false);
+
+            var read = ListTaskSettings.CreateInstance("Lists B", "AllListMigration");
+
+            Assert.Equal("Columns1", read.Lookup.TemplateName);
+            Assert.Equal("Path", read.Metadata.ReferenceColumn);
+            Assert.Equal(Pelvera.Dockit.AllList.Updating.Model.ItemActionOptions.AddVersion, read.Metadata.ItemAction);
+            Assert.True(read.FileOptions.DoNotImportWithErrors);
+        }
+
+        // J011-1 step 2: the items chosen are written to the task's content file, which the
+        // viewers then read a page at a time; quoted commas stay in one field.
+        [Fact]
+        public void ItemsToImportAreWrittenAndReadAsPages()
+        {
+            var job = new TaskSettings("Shares C", ImportType);
+            int count = 0;
+            job.ItemsToImport.Add(null, @"C:\data\a,b", "Shared Documents", true, "Yes", "HWC", "", ref count, "", "", "", null);
+            job.ItemsToImport.Add(null, @"C:\data\c", "Shared Documents/c", true, "No", "CO", "", ref count, "", "", "", null);
+            job.ContentFileName = job.TaskSettingsCSVFile;
+            job.ItemsToImport.ContentFileName = job.ContentFileName;
+            job.ItemsToImport.Save();
+
+            job.ReadAsPage(1, 10);
+
+            Assert.Equal(2, count);
+            Assert.Equal(2, job.TotalSourceCount);
+            Assert.Single(job.ContentTable.Rows);
+            Assert.Equal(@"C:\data\c", job.ContentTable.Rows[0]["SourcePath"]);
+            job.ReadAsPage(0, 1);
+            Assert.Equal(@"C:\data\a,b", job.ContentTable.Rows[0]["SourcePath"]);
+        }
+    }
+}
