@@ -7,7 +7,6 @@ using System.Windows.Forms;
 using Pelvera.DMS;
 using Pelvera.Dockit.AllList;
 using System.Xml;
-using Pelvera.Dockit.Utilities;
 using System.Runtime.Remoting.Messaging; 
 using System.Windows;
 using System.Windows.Controls;

@@ -2,13 +2,9 @@ using System;
 using System.Collections.Generic;
 using System.Windows;
 using System.Windows.Controls;
-using Pelvera.Windows.Application.Events;
 using Pelvera.Windows.Application.Logging;
 using Pelvera.Windows.Application.UI;
-using FSUIManagement.FolderStructure;
-using Pelvera.Windows.Application.Threading;
 using Pelvera.Windows.Application.UI;
-using Pelvera.Windows.Application.Events;
 
 using System.Windows.Media;
 using System.Drawing;

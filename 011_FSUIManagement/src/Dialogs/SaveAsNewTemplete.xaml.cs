@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Input;
-using Pelvera.Dockit.ListTemplating.Manager;
 using Pelvera.DMS.Controls;
 using Pelvera.Windows.Application.Logging;
 using FSUIManagement.NavigatePage;

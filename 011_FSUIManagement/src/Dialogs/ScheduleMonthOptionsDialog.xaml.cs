@@ -6,7 +6,6 @@ using System.Windows.Controls;
 using QuanoVex;
 using FSUIManagement.NavigatePage;
 using System.Resources;
-using Pelvera.Dockit.ListTemplating.Manager;
 
 namespace FSUIManagement.Dialogs
 {
