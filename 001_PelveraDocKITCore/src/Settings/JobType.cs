@@ -12,6 +12,12 @@ namespace Pelvera.DocKIT.Core.Settings
         OfflineCleanUp,
         // Another name of the on-premises source; files keep the first name.
         [System.Xml.Serialization.XmlIgnore]
-        SP2013OnPrem = SPOnPremises
+        SP2013OnPrem = SPOnPremises,
+        // The screens' names of the file share to SharePoint Online job and of the personal
+        // site job; files keep the first names.
+        [System.Xml.Serialization.XmlIgnore]
+        Basic = Office365,
+        [System.Xml.Serialization.XmlIgnore]
+        MigrateToOneDrivePersonalSite = PersonalSite
     }
 }

@@ -9,6 +9,11 @@ namespace Pelvera.DocKIT.Core.Settings
         MultipleUsers,
         // Another name of the current user; files keep the first name.
         [System.Xml.Serialization.XmlIgnore]
-        SingleUser = CurrentUser
+        SingleUser = CurrentUser,
+        // The screens' short names of the two; files keep the first names.
+        [System.Xml.Serialization.XmlIgnore]
+        Single = CurrentUser,
+        [System.Xml.Serialization.XmlIgnore]
+        Multiple = MultipleUsers
     }
 }
