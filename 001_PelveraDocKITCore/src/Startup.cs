@@ -22,6 +22,7 @@ using Product = Pelvera.DocKIT.Core.Product;
 using Owin;
 using Microsoft.AspNet.SignalR;
 using System.Reflection;
+using Pelvera.DMS;
 
 namespace Pelvera.DocKIT.Core
 {
@@ -371,7 +372,7 @@ namespace Pelvera.DocKIT.Core
                                         Product.Project.profileManager.TargetProfileName,
                                         Startup.CanPromptUser()
                                     );
-                                    dialog.txtDescription.Text = Resources.Core_TargetCredentials_Text;
+                                    dialog.dialogDesc.Text = Resources.Core_TargetCredentials_Text;
                                     dialog.OnSuccess = () =>
                                     {
                                         if (dialog.Result)
@@ -383,6 +384,7 @@ namespace Pelvera.DocKIT.Core
                                         dialog.Close();
                                         return Task.FromResult(true);
                                     };
+                                    dialog.ShowDialog();
                                 }));
                             }
                             else if
@@ -536,6 +538,7 @@ namespace Pelvera.DocKIT.Core
                         dialog.Close();
                         return Task.FromResult(true);
                     };
+                    dialog.ShowDialog();
                 }));
             }
             else if
@@ -618,7 +621,7 @@ namespace Pelvera.DocKIT.Core
                         Product.Project.profileManager.TargetProfileName,
                         Startup.CanPromptUser()
                     );
-                    dialog.txtDescription.Text = Resources.Core_TargetCredentials_Text;
+                    dialog.dialogDesc.Text = Resources.Core_TargetCredentials_Text;
                     dialog.OnSuccess = () =>
                     {
                         if (dialog.Result)
@@ -630,6 +633,7 @@ namespace Pelvera.DocKIT.Core
                         dialog.Close();
                         return Task.FromResult(true);
                     };
+                    dialog.ShowDialog();
                 }));
             }
             else if

@@ -14,6 +14,7 @@ using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Utilities.RequestManagement;
 using Pelvera.DocKIT.Core;
 using Pelvera.DocKIT.Core.Settings;
+using Pelvera.DMS;
 
 
 namespace Pelvera.DocKIT.UX.View
