@@ -24,17 +24,17 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 ActivityDate = DateTime.Now,
                 ProjectName = _storageClient.Project.Name,
                 UniqueID = Guid.NewGuid(),
-                WebID = _parentWeb.ID,
+                WebID = targetWeb.ID,
                 BlobName = string.Format(ata.hna(), list.Title, ata.lie()),
                 Path = _contextUrl,
                 SourceIndex = 1,
                 ObjectType = Pelvera.DocKIT.Core.Azure.FileSystemObjectType.Column,
-                TargetPath = _parentWeb.Url,
+                TargetPath = targetWeb.Url,
                 EntityState = JobEntityState.Replicate,
                 PercentageCompleted = 0,
                 UploadState = CMPackageCloudUploadState.Preparing
             };
-            var targetPath = _parentWeb.Url;
+            var targetPath = targetWeb.Url;
             try
             {
                

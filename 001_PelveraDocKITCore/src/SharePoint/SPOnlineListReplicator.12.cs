@@ -53,8 +53,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
 				{
 					ActivityDate = DateTime.Now,
 					ProjectName = this._storageClient.Project.Name,
-					UniqueID = new Guid(this.biz),
-					WebID = this.biw.ID,
+					UniqueID = new Guid(this._listid),
+					WebID = this.targetWeb.ID,
 					BlobName = String.Format(ata.hna(), field.DisplayName, ata.lhq()),
 					Path = this.KSsPu,
 					SourceIndex = 1,
@@ -250,7 +250,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 											}
 										}
 									),
-									string.Format(ata.lkv(), targetPath, this.biz)
+									string.Format(ata.lkv(), targetPath, this._listid)
 								))
 								{
 									this._storageClient.TargetContext.CacheFormDigestIfAvailable(message);
@@ -299,7 +299,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 										}
 									}
 								),
-								string.Format(ata.lkv(), targetPath, this.biz)
+								string.Format(ata.lkv(), targetPath, this._listid)
 							))
 							{
 								this._storageClient.TargetContext.CacheFormDigestIfAvailable(message);
@@ -313,8 +313,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
 					{
 						await this._storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
 						{
-							WebId = this.biw.ID,
-							ListId = new Guid(this.biz),
+							WebId = this.targetWeb.ID,
+							ListId = new Guid(this._listid),
 							SourceUrl = this.KSsPu,
 							TargetUrl = this.bja,
 							Action = ata.lnh(),
@@ -331,8 +331,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
 					{
 						await this._storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
 						{
-							WebId = this.biw.ID,
-							ListId = new Guid(this.biz),
+							WebId = this.targetWeb.ID,
+							ListId = new Guid(this._listid),
 							SourceUrl = this.KSsPu,
 							TargetUrl = this.bja,
 							Action = ata.lnh(),

@@ -419,10 +419,10 @@ namespace Pelvera.DocKIT.Core.SharePoint
         public string TargetListTitle => sGmvh;
 
         /// <summary>
-        /// A new Guid is parsed from biz on each read; an unparseable value throws FormatException
+        /// A new Guid is parsed from _listid on each read; an unparseable value throws FormatException
         /// here.
         /// </summary>
-        public Guid TargetListId => new Guid(biz);
+        public Guid TargetListId => new Guid(_listid);
 
 
         public string TargetListUrl => bja;

@@ -201,7 +201,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 // This is read before MirrorList runs, so it reflects whether a parent container
                 // was already present before this replication.
                 var hasListExist = _parentContainer != null;
-                var listResult = await MirrorList(list, _targetPath, _objectWeb.Url);
+                var listResult = await MirrorList(list, _targetPath, targetWeb.Url);
                 result.Remarks = listResult.Remarks;
                 result.StatusMessage = listResult.StatusMessage;
                 result.Result = listResult.Result;
@@ -215,10 +215,10 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     _storageClient.StatisticsReporter.Report(_storageClient._statisticsReport);
 
                     // These fields are only read after MirrorList succeeds and are assumed to be
-                    // set by then. _objectList must be a parseable Guid string, or the constructor
+                    // set by then. _listid must be a parseable Guid string, or the constructor
                     // throws and the catch marks the report Faulted.
-                    progressReport.WebID = _objectWeb.ID;
-                    progressReport.UniqueID = new Guid(_objectList);
+                    progressReport.WebID = targetWeb.ID;
+                    progressReport.UniqueID = new Guid(_listid);
                     progressReport.TargetPath = this._targetWebID;
                     // 25 marks the list itself as replicated. Permissions, columns, views and
                     // content types still follow.
@@ -232,8 +232,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         progressReport.Status = Constants.EntityStatus.NewStatus;
                         await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation()
                         {
-                            WebId = _objectWeb.ID,
-                            ListId = new Guid(_objectList),
+                            WebId = targetWeb.ID,
+                            ListId = new Guid(_listid),
                             SourceUrl = _sourcePath,
                             TargetUrl = targetPath,
                             Action = Constants.Actions.UpdateAction,
@@ -245,7 +245,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     }
                     // Timestamp logs are kept per web ID and list ID under the project folder.
                     // Creating the folder is skipped when it already exists.
-                    var logFolderPath = Path.Combine(_storageClient.Project.TimestampLogsFolder, this._objectWeb.ID.ToString(), this._objectList);
+                    var logFolderPath = Path.Combine(_storageClient.Project.TimestampLogsFolder, this.targetWeb.ID.ToString(), this._listid);
                     if (!Directory.Exists(logFolderPath))
                         Directory.CreateDirectory(logFolderPath);
                     // Cancellation is checked again before the slower sub-steps. Returning inside
@@ -292,10 +292,10 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     }
                     // A failed cache store is logged only. The run still reports success text and
                     // counts as succeeded.
-                    var cacheStore = await ReplicateListsToCache(new Guid(_objectList));
+                    var cacheStore = await ReplicateListsToCache(new Guid(_listid));
                     if (cacheStore == null)
                     {
-                        LogService.ActiveLogWriter.WriteError(Guid.Empty, Constants.General.SPOnlineListReplicator, Constants.General.MirrorSchema, Resource.UnableToStoreListInformation, _objectList, list.Title, list.Url, targetPath);
+                        LogService.ActiveLogWriter.WriteError(Guid.Empty, Constants.General.SPOnlineListReplicator, Constants.General.MirrorSchema, Resource.UnableToStoreListInformation, _listid, list.Title, list.Url, targetPath);
                     }
                     {
                         _storageClient._statisticsReport._replicationText = string.Format(Resource.ReplicationSucceeded, list.Title);

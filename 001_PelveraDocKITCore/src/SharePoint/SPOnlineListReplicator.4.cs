@@ -30,7 +30,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     SPListCache spListCache = null;
                     // A list missing from the cache is logged and skipped rather than thrown, so
                     // one absent list does not stop the run.
-                    if (this._storageClient._allListsCache.TryGetValue(new Guid(this.biz), out spListCache))
+                    if (this._storageClient._allListsCache.TryGetValue(new Guid(this._listid), out spListCache))
                     {
                         if (Product.Project.ListElement.Views)
                         {
@@ -90,7 +90,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             cmpackageCloudUploadProgressReport.ActivityDate = DateTime.Now;
             cmpackageCloudUploadProgressReport.ProjectName = this._storageClient.Project.Name;
             cmpackageCloudUploadProgressReport.UniqueID = Guid.NewGuid();
-            cmpackageCloudUploadProgressReport.WebID = this.biw.ID;
+            cmpackageCloudUploadProgressReport.WebID = this.targetWeb.ID;
             cmpackageCloudUploadProgressReport.BlobName = string.Format(Pelvera.DocKIT.UX.View.ata.hna(), list.Title, Pelvera.DocKIT.UX.View.ata.hmq());
             cmpackageCloudUploadProgressReport.Path = this.KSsPu;
             // The report always describes a single list entry, so the source index is fixed at 1.

@@ -86,8 +86,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
             var report = new CMPackageCloudUploadProgressReport();
             report.ActivityDate = DateTime.Now;
             report.ProjectName = _storageClient.Project.Name;
-            report.UniqueID = new Guid(biz);
-            report.WebID = biw.ID;
+            report.UniqueID = new Guid(_listid);
+            report.WebID = targetWeb.ID;
             report.BlobName = string.Format(ata.hna(), principal.Name, ata.jef());
             report.Path = KSsPu;
             report.SourceIndex = 1;
@@ -99,10 +99,10 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
             try
             {
-                var roleDefinitions = await biw.RoleDefinitions;
+                var roleDefinitions = await targetWeb.RoleDefinitions;
                 // If mapping throws, the outer catch logs it and the report stays in Preparing
                 // when it is sent.
-                var mapped = await _storageClient.TryGetMappedPrincipal(principal, biw, targetPath, MappingScope.FullMapping);
+                var mapped = await _storageClient.TryGetMappedPrincipal(principal, targetWeb, targetPath, MappingScope.FullMapping);
                 var memberName = mapped.MappedUserTitleOrName;
 
                 var logSPAction = ata.hxi();
@@ -181,7 +181,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                         using (var response = await RestApiHelper.CreateContentRequestAsync(string.Empty,
                                             string.Format(ata.jei(),
                                                 targetPath,
-                                                biz,
+                                                _listid,
                                                 roleUserId,
                                                 roleBindingElm.Attribute(ata.ф()).Value
                                             )))
@@ -203,7 +203,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                     using (var response = await RestApiHelper.CreateContentRequestAsync(string.Empty,
                                         string.Format(ata.jei(), 
                                             targetPath,
-                                            biz,
+                                            _listid,
                                             roleUserId,
                                             targetSpecialRole.Id
                                         )))
@@ -222,7 +222,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             using (var response = await RestApiHelper.CreateContentRequestAsync(string.Empty,
                                 string.Format(ata.jei(),
                                     targetPath,
-                                    biz,
+                                    _listid,
                                     roleUserId,
                                     targetRole.Id
                                 )))
@@ -249,7 +249,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     // caching the digest.
                     await _storageClient.WriteTargetUsersAsync(new CMPackageCloudStorageClient.MappedUsers()
                     {
-                        ListId = new Guid(biz),
+                        ListId = new Guid(_listid),
                         SourceId = int.Parse(principal.Id),
                         SourceName = principal.LoginName,
                         TargetId = roleUserId,
@@ -259,8 +259,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     await _storageClient._replicatorAudit.RegisterAsync(
                         new CMPackageCloudStorageClient.AuditInformation()
                         {
-                            WebId = biw.ID,
-                            ListId = new Guid(biz),
+                            WebId = targetWeb.ID,
+                            ListId = new Guid(_listid),
                             SourceUrl = KSsPu,
                             TargetUrl = bja,
                             Action = ata.jel(),
@@ -290,8 +290,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     await _storageClient._replicatorAudit.RegisterAsync(
                         new CMPackageCloudStorageClient.AuditInformation()
                         {
-                            WebId = biw.ID,
-                            ListId = new Guid(biz),
+                            WebId = targetWeb.ID,
+                            ListId = new Guid(_listid),
                             SourceUrl = KSsPu,
                             TargetUrl = bja,
                             Action = ata.jel(),

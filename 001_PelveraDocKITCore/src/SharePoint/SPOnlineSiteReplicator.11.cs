@@ -52,7 +52,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             // The form digest is cached from every response, including responses
                             // to member adds and role grants. This way later POSTs can reuse the
                             // newest digest.
-                            _replicationContext.TargetContext.CacheFormDigestIfAvailable(responseMessage);
+                            _storageClient.TargetContext.CacheFormDigestIfAvailable(responseMessage);
                             using (var responseContent = await responseMessage.Content.ReadAsStreamAsync())
                             {
                                 var xpathDocument = new XPathDocument(responseContent);
@@ -67,11 +67,11 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         }
                         else
                         {
-                            string errorMessage = await _replicationContext.TargetContext.GetMessage(responseMessage);
+                            string errorMessage = await _storageClient.TargetContext.GetMessage(responseMessage);
                             LogService.ActiveLogWriter.WriteError(Guid.Empty, Constants.CAT_MIGRATE, StatusMessages.UNABLE_TO_MIGRATE_PERMISSIONS,
                                 new[] { SPOnlineAPIConstants.TAG_REPLICATION, mappedPrincipalCache.MappedUserTitleOrName, errorMessage });
 
-                            await _replicationContext._replicatorAudit.RegisterAsync(new Azure.CMPackageCloudStorageClient.AuditInformation
+                            await _storageClient._replicatorAudit.RegisterAsync(new Azure.CMPackageCloudStorageClient.AuditInformation
                                         {
                                             WebId = new Guid(_webId),
                                             ListId = Guid.Empty,
@@ -100,7 +100,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 if (targetPrincipalValue > 0)
                 {
                     status = true;
-                    await _replicationContext._replicatorAudit.RegisterAsync(new Azure.CMPackageCloudStorageClient.AuditInformation
+                    await _storageClient._replicatorAudit.RegisterAsync(new Azure.CMPackageCloudStorageClient.AuditInformation
                     {
                         WebId = new Guid(_webId),
                         ListId = Guid.Empty,
@@ -125,7 +125,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         {
                             string sourceLoginName = string.Empty;
                             string principalName = string.Empty;
-                            var targetPrincipalCache = await _replicationContext.TryGetMappedPrincipal(sourceUser, targetWeb, targetPath, MappingScope.FullMapping);
+                            var targetPrincipalCache = await _storageClient.TryGetMappedPrincipal(sourceUser, targetWeb, targetPath, MappingScope.FullMapping);
 
                             // A target user found in the mapping is added by login name when that
                             // name starts with "_claims", compared without regard to case.
@@ -154,7 +154,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             string webRequestUrl = string.Format("{0}/_api/web/sitegroups({1})/users", targetPath, targetPrincipalValue);
                             using (HttpResponseMessage responseMessage = await RestApiHelper.CreateContentRequestAsync(requestContent, webRequestUrl))
                             {
-                                _replicationContext.TargetContext.CacheFormDigestIfAvailable(responseMessage);
+                                _storageClient.TargetContext.CacheFormDigestIfAvailable(responseMessage);
 
                                 // A member add that fails is logged and audited against the group
                                 // title, with the user's title and the server message in the
@@ -176,11 +176,11 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                     };
 
                                     string userTitle = principalName;
-                                    var runtimeMessage = await _replicationContext.TargetContext.GetMessage(responseMessage);
+                                    var runtimeMessage = await _storageClient.TargetContext.GetMessage(responseMessage);
                                     string detailedMessage = String.Format(StatusMessages.MSG_E02_2_MAPPEDUSER, userTitle, runtimeMessage);
                                     parameters.Remarks = detailedMessage;
                                     parameters.Category = StatusMessages.CATG_CONTENT_ITEM;
-                                    await _replicationContext._replicatorAudit.RegisterAsync(parameters);
+                                    await _storageClient._replicatorAudit.RegisterAsync(parameters);
                                 }
                             }
                         }
@@ -199,7 +199,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     LogService.ActiveLogWriter.WriteError(Guid.Empty, Constants.CAT_MIGRATE, StatusMessages.UNABLE_TO_MIGRATE_PERMISSIONS,
                                                           new[] { mappedPrincipalCache.MappedUserTitleOrName, StatusMessages.MSG_E02_4_EMPTYGROUPID });
 
-                    await _replicationContext._replicatorAudit.RegisterAsync(new Azure.CMPackageCloudStorageClient.AuditInformation
+                    await _storageClient._replicatorAudit.RegisterAsync(new Azure.CMPackageCloudStorageClient.AuditInformation
                        {
                            WebId = new Guid(_webId),
                            ListId = Guid.Empty,
@@ -233,7 +233,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             {
                 // The target roles are loaded once before the loop. Each binding is then matched
                 // against this list, not by asking the server again.
-                List<SPWebCache.SPRoleCache> targetRoleDefs = await _replicationContext.TargetContext.GetRolesAsync().ConfigureAwait(false);
+                List<SPWebCache.SPRoleCache> targetRoleDefs = await _storageClient.TargetContext.GetRolesAsync().ConfigureAwait(false);
                 foreach (RoleDefinition roleDef in roleDefCollection)
                 {
                     try
@@ -270,15 +270,15 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                 string webRequestUrl = string.Format("{0}/_api/web/sitegroups({1})/roleassignments/addroleassignment(principalid={1},roledefid={2})", targetPath, id, targetRoleCache.ID);
                                 using (HttpResponseMessage responseMessage = await RestApiHelper.CreateContentRequestAsync(requestContent, webRequestUrl).ConfigureAwait(false))
                                 {
-                                    _replicationContext.TargetContext.CacheFormDigestIfAvailable(responseMessage);
+                                    _storageClient.TargetContext.CacheFormDigestIfAvailable(responseMessage);
 
                                     if (responseMessage.IsSuccessStatusCode == false)
                                     {
                                         LogService.ActiveLogWriter.WriteError(Guid.Empty, Constants.CAT_MIGRATE, StatusMessages.UNABLE_TO_MIGRATE_LIST_PERMISSIONS,
-                                                                              new[] { targetPath, await _replicationContext.TargetContext.GetMessage(responseMessage).ConfigureAwait(false) });
+                                                                              new[] { targetPath, await _storageClient.TargetContext.GetMessage(responseMessage).ConfigureAwait(false) });
                                     }
                                     else
-                                        await _replicationContext._replicatorAudit.RegisterAsync(new Azure.CMPackageCloudStorageClient.AuditInformation
+                                        await _storageClient._replicatorAudit.RegisterAsync(new Azure.CMPackageCloudStorageClient.AuditInformation
                                         {
                                             WebId = new Guid(_webId),
                                             ListId = Guid.Empty,
@@ -296,7 +296,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             {
                                 LogService.ActiveLogWriter.WriteWarning(Guid.Empty, Constants.CAT_MIGRATE, StatusMessages.MIGRATE_SECURITIES_TARGET_UNKOWN,
                                                                     new[] { targetPath, roleDef.Name });
-                                await _replicationContext._replicatorAudit.RegisterAsync(new Azure.CMPackageCloudStorageClient.AuditInformation
+                                await _storageClient._replicatorAudit.RegisterAsync(new Azure.CMPackageCloudStorageClient.AuditInformation
                                 {
                                     WebId = new Guid(_webId),
                                     ListId = Guid.Empty,

@@ -30,7 +30,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         var targetRights = roleDefItem.Name;
                         // The source permission name is replaced by the mapped name before any
                         // lookup. Every later match and log entry uses the mapped text.
-                        targetRights = bkt.HasPermissionMapped(targetRights);
+                        targetRights = _storageClient.HasPermissionMapped(targetRights);
                         // Role names are compared without regard to case. This runs first, so a
                         // target role whose name itself contains a comma matches here and is never
                         // split.
@@ -64,7 +64,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                                 // A successful response may carry a form digest. It
                                                 // is cached on the target context so later requests
                                                 // can reuse it.
-                                                bkt.TargetContext.CacheFormDigestIfAvailable(response);
+                                                _storageClient.TargetContext.CacheFormDigestIfAvailable(response);
                                             }
                                             else
                                             {
@@ -73,7 +73,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                                 // The error body is read before the log call so the
                                                 // target's message is recorded next to the role name
                                                 // that failed.
-                                                var result = await bkt.TargetContext.GetMessage(response);
+                                                var result = await _storageClient.TargetContext.GetMessage(response);
                                                 logWriter.WriteError(Guid.Empty, ata.jbl(), ata.lfs(), new[] { ata.lfr(), rightsMapped, result });
                                             }
                                         }
@@ -85,13 +85,13 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                         {
                                             if (response.IsSuccessStatusCode)
                                             {
-                                                bkt.TargetContext.CacheFormDigestIfAvailable(response);
+                                                _storageClient.TargetContext.CacheFormDigestIfAvailable(response);
                                             }
                                             else
                                             {
                                                 var logWriter = LogService.ActiveLogWriter;
                                                 var rightsMapped = targetRole;
-                                                var result = await bkt.TargetContext.GetMessage(response);
+                                                var result = await _storageClient.TargetContext.GetMessage(response);
                                                 logWriter.WriteError(Guid.Empty, ata.jbl(), ata.lfs(), new[] { ata.lfr(), rightsMapped, result });
                                             }
                                         }
@@ -112,12 +112,12 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             {
                                 if (response.IsSuccessStatusCode)
                                 {
-                                    bkt.TargetContext.CacheFormDigestIfAvailable(response);
+                                    _storageClient.TargetContext.CacheFormDigestIfAvailable(response);
                                 }
                                 else
                                 {
                                     var logWriter = LogService.ActiveLogWriter;
-                                    var result = await bkt.TargetContext.GetMessage(response);
+                                    var result = await _storageClient.TargetContext.GetMessage(response);
                                     // The whole mapped name matched one role, so the log entry
                                     // carries only the target's message, without a role name.
                                     logWriter.WriteError(Guid.Empty, ata.jbl(), ata.lfs(), new[] { ata.lfr(), result });
@@ -156,7 +156,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     try
                     {
                         var targetRights = roleDefItem.Name;
-                        targetRights = bkt.HasPermissionMapped(targetRights);
+                        targetRights = _storageClient.HasPermissionMapped(targetRights);
                         var role = targetRoleDefinitions.FirstOrDefault(c => c.Name.Equals(targetRights, StringComparison.InvariantCultureIgnoreCase));
                         if (role == null)
                         {
@@ -175,13 +175,13 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                         {
                                             if (response.IsSuccessStatusCode)
                                             {
-                                                bkt.TargetContext.CacheFormDigestIfAvailable(response);
+                                                _storageClient.TargetContext.CacheFormDigestIfAvailable(response);
                                             }
                                             else
                                             {
                                                 var logWriter = Pelvera.DocKIT.Core.Logging.LogService.ActiveLogWriter;
                                                 var rightsMapped = targetRole;
-                                                var result = await bkt.TargetContext.GetMessage(response);
+                                                var result = await _storageClient.TargetContext.GetMessage(response);
                                                 logWriter.WriteError(Guid.Empty, ata.jbl(), ata.lfs(), new[] { ata.lfr(), rightsMapped, result });
                                             }
                                         }
@@ -193,13 +193,13 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                         {
                                             if (response.IsSuccessStatusCode)
                                             {
-                                                bkt.TargetContext.CacheFormDigestIfAvailable(response);
+                                                _storageClient.TargetContext.CacheFormDigestIfAvailable(response);
                                             }
                                             else
                                             {
                                                 var logWriter = Pelvera.DocKIT.Core.Logging.LogService.ActiveLogWriter;
                                                 var rightsMapped = targetRole;
-                                                var result = await bkt.TargetContext.GetMessage(response);
+                                                var result = await _storageClient.TargetContext.GetMessage(response);
                                                 logWriter.WriteError(Guid.Empty, ata.jbl(), ata.lfs(), new[] { ata.lfr(), rightsMapped, result });
                                             }
                                         }
@@ -220,12 +220,12 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             {
                                 if (response.IsSuccessStatusCode)
                                 {
-                                    bkt.TargetContext.CacheFormDigestIfAvailable(response);
+                                    _storageClient.TargetContext.CacheFormDigestIfAvailable(response);
                                 }
                                 else
                                 {
                                     var logWriter = LogService.ActiveLogWriter;
-                                    var result = await bkt.TargetContext.GetMessage(response);
+                                    var result = await _storageClient.TargetContext.GetMessage(response);
                                     logWriter.WriteError(System.Guid.Empty, ata.jbl(), ata.lfs(), new[] { ata.lfr(), result });
                                 }
                             }

@@ -41,7 +41,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         // The mapped value is either a single target role name or a
                         // comma-separated list of names. An exact match is tried first, then the
                         // list is split.
-                        targetRights = bkt.HasPermissionMapped(targetRights);
+                        targetRights = _storageClient.HasPermissionMapped(targetRights);
 
                         var roleDefCache = spRoleCacheCollection.FirstOrDefault((roleDef) => roleDef.Name == targetRights);
                         if (roleDefCache != null)
@@ -56,11 +56,11 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                     // A successful response may carry a fresh form digest. Caching
                                     // it keeps later requests in this loop valid without another
                                     // round trip.
-                                    bkt.TargetContext.CacheFormDigestIfAvailable(responseRoleDef);
+                                    _storageClient.TargetContext.CacheFormDigestIfAvailable(responseRoleDef);
                                 }
                                 else
                                 {
-                                    LogService.ActiveLogWriter.WriteError(new Guid(), ata.jbl(), ata.lfs(), ata.lfq(), ata.lfr(), await bkt.TargetContext.GetMessage(responseRoleDef));
+                                    LogService.ActiveLogWriter.WriteError(new Guid(), ata.jbl(), ata.lfs(), ata.lfq(), ata.lfr(), await _storageClient.TargetContext.GetMessage(responseRoleDef));
                                 }
                             }
                         }
@@ -85,11 +85,11 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                         {
                                             if (responseRoleSetRF.IsSuccessStatusCode)
                                             {
-                                                bkt.TargetContext.CacheFormDigestIfAvailable(responseRoleSetRF);
+                                                _storageClient.TargetContext.CacheFormDigestIfAvailable(responseRoleSetRF);
                                             }
                                             else
                                             {
-                                                LogService.ActiveLogWriter.WriteError(new Guid(), ata.jbl(), ata.lfs(), ata.lfq(), ata.lfr(), targetRole, await bkt.TargetContext.GetMessage(responseRoleSetRF));
+                                                LogService.ActiveLogWriter.WriteError(new Guid(), ata.jbl(), ata.lfs(), ata.lfq(), ata.lfr(), targetRole, await _storageClient.TargetContext.GetMessage(responseRoleSetRF));
                                             }
                                         }
 
@@ -104,11 +104,11 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                         {
                                             if (responseRoleDefRF.IsSuccessStatusCode)
                                             {
-                                                bkt.TargetContext.CacheFormDigestIfAvailable(responseRoleDefRF);
+                                                _storageClient.TargetContext.CacheFormDigestIfAvailable(responseRoleDefRF);
                                             }
                                             else
                                             {
-                                                LogService.ActiveLogWriter.WriteError(new Guid(), ata.jbl(), ata.lfs(), ata.lfq(), ata.lfr(), targetRole, await bkt.TargetContext.GetMessage(responseRoleDefRF));
+                                                LogService.ActiveLogWriter.WriteError(new Guid(), ata.jbl(), ata.lfs(), ata.lfq(), ata.lfr(), targetRole, await _storageClient.TargetContext.GetMessage(responseRoleDefRF));
                                             }
                                         }
                                     }

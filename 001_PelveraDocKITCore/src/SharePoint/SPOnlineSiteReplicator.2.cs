@@ -26,7 +26,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             var _progressReport = new CMPackageCloudUploadProgressReport
             {
                 ActivityDate = DateTime.Now,
-                ProjectName = _context.Project.Name,
+                ProjectName = _storageClient.Project.Name,
                 UniqueID = Guid.NewGuid(),
                 WebID = Guid.Empty,
                 BlobName = string.Format("{0}.{1}", web.Title, FileExtension.XMLFile),
@@ -41,9 +41,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
             // When the context cannot proceed, nothing is mounted or created. Because this return
             // comes before the try block, no progress report is sent for a cancelled run.
-            if (_context.CanProceed == false)
+            if (_storageClient.CanProceed == false)
             {
-                LogService.Trace(() => _context.TargetContext.WebAppUrl =
+                LogService.Trace(() => _storageClient.TargetContext.WebAppUrl =
                 (SPOnlineClaimsContext.CurrentContext.WebAppContext == null ?
                 SPOnlineClaimsContext.CurrentContext.Web.GetWebApplicationUrl() :
                 SPOnlineClaimsContext.CurrentContext.WebAppContext.Web.GetWebApplicationUrl()));
@@ -60,7 +60,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                 var webTemplateName = web.WebTemplate;
 
-                var targetWeb = await _context.TargetContext.GetWebAsync(targetPath, webEntityName);
+                var targetWeb = await _storageClient.TargetContext.GetWebAsync(targetPath, webEntityName);
 
                 // An existing target is only removed under DeleteAndCreate. With any other option
                 // it is kept, and the else branch near the end records it as already existing.
@@ -72,7 +72,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     if(_subSites.Count > 0)
                     {
                         // Child sites are removed before the site itself.
-                        await DeleteChildSitesAsync(targetWeb.Url, _context.TargetContext);
+                        await DeleteChildSitesAsync(targetWeb.Url, _storageClient.TargetContext);
 
                         DeleteSubSiteResult _deleteStatus = await DeleteSubSiteAsync();
 
@@ -81,7 +81,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             _progressReport.UploadState = CMPackageCloudUploadState.Faulted;
                             // When the delete result carries no site info, the audit falls back to
                             // the looked-up target's ID and the requested target path.
-                            await _context._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
+                            await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
                             {
                                 WebId = _deleteStatus.SiteInfo == null ? targetWeb.ID : new Guid(_deleteStatus.SiteInfo.Id),
                                 ListId = Guid.Empty,
@@ -106,7 +106,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         // new site.
                         targetWeb = null;
 
-                        targetWeb = await _context.TargetContext.GetWebAsync(targetPath, webEntityName);
+                        targetWeb = await _storageClient.TargetContext.GetWebAsync(targetPath, webEntityName);
                     }
                 }
 
@@ -126,7 +126,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         _progressReport.UploadState = CMPackageCloudUploadState.Faulted;
                         _exceptionInfo += SPExceptionStrings.InvalidWebTemplateEntry;
 
-                        await _context._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
+                        await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
                         {
                             WebId = Guid.Empty,
                             ListId = Guid.Empty,
@@ -155,7 +155,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     {
                         _progressReport.UploadState = CMPackageCloudUploadState.Faulted;
                         _exceptionInfo += SPExceptionStrings.WebTemplateDoesnotExists + webTemplateName + SPExceptionStrings.InvalidWebTemplateSuffix;
-                        await _context._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
+                        await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
                         {
                             WebId = _rootWeb.ID,
                             ListId = Guid.Empty,
@@ -227,7 +227,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             _progressReport.PercentageCompleted = 100;
                             _progressReport.UploadState = CMPackageCloudUploadState.Completed;
 
-                            await _context._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
+                            await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
                             {
                                 WebId = _siteID,
                                 ListId = Guid.Empty,
@@ -246,7 +246,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             // The source and target web pair is queued so the default-page web
                             // parts can be processed later. This is done both for newly created
                             // and for reused sites.
-                            _context._defaultPageWebparts.Add(new WebPartManager
+                            _storageClient._defaultPageWebparts.Add(new WebPartManager
                             {
                                 SourceUrl = web.Url,
                                 TargetUrl = _newWebTargetUrl,
@@ -256,12 +256,12 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                             // The form digest from this response is kept so later requests can
                             // reuse it.
-                            _context.TargetContext.CacheFormDigestIfAvailable(_request);
+                            _storageClient.TargetContext.CacheFormDigestIfAvailable(_request);
 
                             // The ID is added only if it is not already present, so _newWebs holds
                             // no duplicates.
-                            if (_context._newWebs.Contains(_siteID) == false)
-                                _context._newWebs.Add(_siteID);
+                            if (_storageClient._newWebs.Contains(_siteID) == false)
+                                _storageClient._newWebs.Add(_siteID);
 
                             _siteID = Guid.Empty;
                         }
@@ -269,7 +269,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         {
                             // The service's own error text is preferred, with the HTTP reason
                             // phrase as a fallback. No audit entry is written on this path.
-                            string _errorMessage = await _context.TargetContext.GetMessage(_request);
+                            string _errorMessage = await _storageClient.TargetContext.GetMessage(_request);
                             _result.Remarks = (string.IsNullOrWhiteSpace(_errorMessage) ? _request.ReasonPhrase : _errorMessage);
                             _result.StatusMessage = ReplicationState.Failed;
                             _progressReport.UploadState = CMPackageCloudUploadState.Faulted;
@@ -282,10 +282,10 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 {
                     // An existing target is logged as a warning and treated as a completed
                     // replication, not an error.
-                    LogService.ActiveLogWriter.WriteWarning(_context.CorrelationID, LogInformationTypeStrings.SiteReplication,
+                    LogService.ActiveLogWriter.WriteWarning(_storageClient.CorrelationID, LogInformationTypeStrings.SiteReplication,
                                                                 LogInformationActionStrings.Processing, "Site", web.Url);
 
-                    _context._defaultPageWebparts.Add(new WebPartManager
+                    _storageClient._defaultPageWebparts.Add(new WebPartManager
                     {
                         SourceUrl = web.Url,
                         TargetUrl = targetWeb.Url,
@@ -299,7 +299,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                     // TargetUrl here uses _newWebTargetUrl before it is set to targetWeb.Url a few
                     // lines below, so it holds whatever value that field had before.
-                    await _context._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
+                    await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
                         {
                             WebId = targetWeb.ID,
                             ListId = Guid.Empty,
@@ -331,7 +331,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             {
                 // Any exception only marks the report Faulted. The returned result keeps whatever
                 // state it had reached, which may have Result still false and no status set.
-                LogService.ActiveLogWriter.WriteError(_context.CorrelationID, LogInformationTypeStrings.SiteReplication, LogInformationActionStrings.Failed, _exception.Message);
+                LogService.ActiveLogWriter.WriteError(_storageClient.CorrelationID, LogInformationTypeStrings.SiteReplication, LogInformationActionStrings.Failed, _exception.Message);
                 _progressReport.UploadState = CMPackageCloudUploadState.Faulted;
                 _exceptionInfo += _exception.Message;
             }
@@ -340,7 +340,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 // This runs on every exit path after the try, including the early returns for
                 // delete failure and template errors, so each path must set UploadState before
                 // returning.
-                _context.ProgressReporter.Report(_progressReport);
+                _storageClient.ProgressReporter.Report(_progressReport);
             }
             return _result;
         }

@@ -75,7 +75,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             var deleteSubSiteResult = new DeleteSubSiteResult();
             deleteSubSiteResult.Result = true;
                 deleteSubSiteResult.Status = DeletionState.Success;
-            var targetContext = bkt.TargetContext;
+            var targetContext = _storageClient.TargetContext;
             try
             {
                 while (bks.Count > 0)
@@ -92,7 +92,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                 deleteSubSiteResult.Result = false;
                                 deleteSubSiteResult.SiteInfo = siteInfo;
                                 deleteSubSiteResult.Status = DeletionState.Failed;
-                                var errorMessage = await bkt.TargetContext.GetMessage(response);
+                                var errorMessage = await _storageClient.TargetContext.GetMessage(response);
                                 deleteSubSiteResult.Remarks = errorMessage;
                                 // Stops at the first failed deletion, and SiteInfo names that
                                 // subsite. Entries still on bks stay queued, and the earlier
@@ -107,7 +107,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                 // new Guid throws a FormatException if siteInfo.Id is not a GUID
                                 // string. The outer catch then stops the whole run, even though
                                 // this subsite was already deleted.
-                                await bkt._replicatorAudit.RegisterAsync(new AuditInformation
+                                await _storageClient._replicatorAudit.RegisterAsync(new AuditInformation
                                 {
                                     WebId = new Guid(siteInfo.Id),
                                     ListId = Guid.Empty,
@@ -179,7 +179,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         {
                             if (result.IsSuccessStatusCode)
                             {
-                                bkt.TargetContext.CacheFormDigestIfAvailable(result);
+                                _storageClient.TargetContext.CacheFormDigestIfAvailable(result);
                                 // Records success so that later features sharing this dependency
                                 // skip it.
                                 vfvWGZ.Add(depfeaturelist.Id);
@@ -194,7 +194,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                     resulted_dependencies.Add(depfeaturelist.Id);
                                     if (result.StatusCode == HttpStatusCode.InternalServerError)
                                     {
-                                        var reqMessage = await bkt.TargetContext.GetMessage(result);
+                                        var reqMessage = await _storageClient.TargetContext.GetMessage(result);
                                         LogService.ActiveLogWriter.WriteError(Guid.Empty, global::Pelvera.DocKIT.UX.View.Strings.deletingSubSite, global::Pelvera.DocKIT.UX.View.Strings.sp2010DeployFeaturesTargetWebFailedMessage,
                                                  depfeaturelist.Id, depfeaturelist.DisplayName, reqMessage);
                                     }

@@ -32,7 +32,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 			CMPackageCloudUploadProgressReport progressReport = new CMPackageCloudUploadProgressReport
 			{
 				ActivityDate = DateTime.Now,
-				ProjectName = bkt.Project.Name,
+				ProjectName = _storageClient.Project.Name,
 				UniqueID = Guid.NewGuid(),
 				WebID = new Guid(j1z6T),
 				BlobName = string.Format(Pelvera.DocKIT.UX.View.ata.hna(), web.Title, Pelvera.DocKIT.UX.View.ata.lim()),
@@ -72,7 +72,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
 				progressReport.Status = Pelvera.DocKIT.UX.View.ata.lip();
 
-				bkt.ProgressReporter.Report(progressReport);
+				_storageClient.ProgressReporter.Report(progressReport);
 
 				var featureReader = new SPFeatureReader(web.Context.VersionFamily);
 
@@ -80,15 +80,15 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
 				// The total is the count of features already on the target, taken before any
 				// activation; later additions to vfvWGZ do not change it.
-				Interlocked.Exchange(ref bkt._statisticsReport._totalFeatures, (long)vfvWGZ.Count);
+				Interlocked.Exchange(ref _storageClient._statisticsReport._totalFeatures, (long)vfvWGZ.Count);
 
-				bkt.StatisticsReporter.Report(bkt._statisticsReport);
+				_storageClient.StatisticsReporter.Report(_storageClient._statisticsReport);
 
 				await web.GetActivatedSiteFeaturesAsync(async featureId =>
 				{
 					// Cancellation only marks the outer report; each later callback returns at
 					// once, so the enumeration still runs to its end and result becomes true.
-					if (!bkt.CanProceed)
+					if (!_storageClient.CanProceed)
 					{
 						progressReport.PercentageCompleted = 0;
 
@@ -100,14 +100,14 @@ namespace Pelvera.DocKIT.Core.SharePoint
 					// Blank ids, ids already on the target and ids rejected by
 					// CanAllowSiteORWebFeature are dropped before the entity count, so they never
 					// appear in the statistics or progress reports.
-					if (string.IsNullOrWhiteSpace(featureId) || vfvWGZ.Contains(featureId, StringComparer.InvariantCultureIgnoreCase) || !bkt.CanAllowSiteORWebFeature(featureId)) return;
+					if (string.IsNullOrWhiteSpace(featureId) || vfvWGZ.Contains(featureId, StringComparer.InvariantCultureIgnoreCase) || !_storageClient.CanAllowSiteORWebFeature(featureId)) return;
 
-					Interlocked.Increment(ref bkt._statisticsReport._entities);
+					Interlocked.Increment(ref _storageClient._statisticsReport._entities);
 
 					var replicateProgressReport = new CMPackageCloudUploadProgressReport
 					{
 						ActivityDate = DateTime.Now,
-						ProjectName = bkt.Project.Name,
+						ProjectName = _storageClient.Project.Name,
 						UniqueID = new Guid(j1z6T),
 						WebID = new Guid(j1z6T),
 						BlobName = string.Format(Pelvera.DocKIT.UX.View.ata.hna(), featureReader.TryGeFeatureDisplayname(featureId), Pelvera.DocKIT.UX.View.ata.jcb()),
@@ -148,7 +148,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 							// failed dependencies instead of the server message.
 							if (response.IsSuccessStatusCode && failedDependentFeatures.Count() == 0)
 							{
-								await bkt._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
+								await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
 								{
 									WebId = new Guid(j1z6T),
 									ListId = Guid.Empty,
@@ -165,13 +165,13 @@ namespace Pelvera.DocKIT.Core.SharePoint
 								{
 									// Added to vfvWGZ so later callbacks naming the same feature
 									// are skipped.
-									bkt.TargetContext.CacheFormDigestIfAvailable(response);
+									_storageClient.TargetContext.CacheFormDigestIfAvailable(response);
 
 									vfvWGZ.Add(dependentFeature.Id);
 
-									Interlocked.Increment(ref bkt._statisticsReport._totalCompletedFeatures);
+									Interlocked.Increment(ref _storageClient._statisticsReport._totalCompletedFeatures);
 
-									bkt.StatisticsReporter.Report(bkt._statisticsReport);
+									_storageClient.StatisticsReporter.Report(_storageClient._statisticsReport);
 								}
 
 								replicateProgressReport.PercentageCompleted = 100;
@@ -186,12 +186,12 @@ namespace Pelvera.DocKIT.Core.SharePoint
 								// failures fall back to the default text.
 								if (response.StatusCode == HttpStatusCode.InternalServerError)
 								{
-									message = await bkt.TargetContext.GetMessage(response).ConfigureAwait(false);
+									message = await _storageClient.TargetContext.GetMessage(response).ConfigureAwait(false);
 								}
 
 								if (string.IsNullOrWhiteSpace(message)) message = Pelvera.DocKIT.UX.View.ata.jch();
 
-								await bkt._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
+								await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
 								{
 									WebId = new Guid(j1z6T),
 									ListId = Guid.Empty,
@@ -220,10 +220,10 @@ namespace Pelvera.DocKIT.Core.SharePoint
 					{
 						// Runs for every feature that passed the skip checks, including Ignored
 						// and Faulted ones, so each counted entity gets exactly one report.
-						bkt.ProgressReporter.Report(replicateProgressReport);
-						bkt.StatisticsReporter.Report(bkt._statisticsReport);
+						_storageClient.ProgressReporter.Report(replicateProgressReport);
+						_storageClient.StatisticsReporter.Report(_storageClient._statisticsReport);
 					}
-				}, bkt.Token).ConfigureAwait(false);
+				}, _storageClient.Token).ConfigureAwait(false);
 
 				result = true;
 
@@ -241,7 +241,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 			{
 				// The outer report is always sent; after an exception it still carries the last
 				// state it reached, such as InProgress at 25 percent.
-				bkt.ProgressReporter.Report(progressReport);
+				_storageClient.ProgressReporter.Report(progressReport);
 			}
 
 			return result;

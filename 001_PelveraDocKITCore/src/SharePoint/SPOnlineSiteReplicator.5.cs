@@ -29,7 +29,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             CMPackageCloudUploadProgressReport progressReport = new CMPackageCloudUploadProgressReport()
             {
                 ActivityDate = DateTime.Now,
-                ProjectName = this.bkt.Project.Name,
+                ProjectName = this._storageClient.Project.Name,
                 UniqueID = Guid.NewGuid(),
                 WebID = new Guid(this.j1z6T),
                 BlobName = string.Format(View.ata.hna(), web.Title, View.ata.lim()),
@@ -53,7 +53,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 progressReport.PercentageCompleted = 25; 
                 progressReport.UploadState = CMPackageCloudUploadState.InProgress;
                 progressReport.Status = View.ata.lin();
-                this.bkt.ProgressReporter.Report(progressReport);
+                this._storageClient.ProgressReporter.Report(progressReport);
 
                 SPFeatureReader featureReader = new SPFeatureReader(web.Context.VersionFamily);                
                 await featureReader.MountAsync().ConfigureAwait(false);
@@ -61,8 +61,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 // The total is raised by the number of ids known before any activation, that is
                 // the features already on the target; the completed counter only grows as
                 // activations succeed.
-                Interlocked.Add(ref this.bkt._statisticsReport._totalFeatures, this.vfvWGZ.Count);
-                this.bkt.StatisticsReporter.Report(this.bkt._statisticsReport);
+                Interlocked.Add(ref this._storageClient._statisticsReport._totalFeatures, this.vfvWGZ.Count);
+                this._storageClient.StatisticsReporter.Report(this._storageClient._statisticsReport);
 
                 // The callback runs once per activated source feature; cancellation is checked per
                 // feature, so features already in progress finish while later ones are skipped.
@@ -71,7 +71,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     // On cancellation only the overall report is marked cancelled; it is
                     // overwritten with Completed after enumeration returns, since processed is
                     // still set then.
-                    if (!this.bkt.CanProceed)
+                    if (!this._storageClient.CanProceed)
                     {
                         progressReport.PercentageCompleted = 0;
                         progressReport.UploadState = CMPackageCloudUploadState.Cancelled;
@@ -80,12 +80,12 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     {
                         // Features rejected by this filter are neither counted as entities nor
                         // reported.
-                        if (this.bkt.CanAllowSiteORWebFeature(featureId))
+                        if (this._storageClient.CanAllowSiteORWebFeature(featureId))
                         {
-                            Interlocked.Increment(ref this.bkt._statisticsReport._entities);
+                            Interlocked.Increment(ref this._storageClient._statisticsReport._entities);
                             CMPackageCloudUploadProgressReport replicationReport = new CMPackageCloudUploadProgressReport();
                             replicationReport.ActivityDate = DateTime.Now;
-                            replicationReport.ProjectName = this.bkt.Project.Name;
+                            replicationReport.ProjectName = this._storageClient.Project.Name;
                             // UniqueID reuses the web id rather than a fresh Guid, so every
                             // feature report from this web shares one identifier, unlike the
                             // overall report above.
@@ -137,7 +137,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                     // remark.
                                     if (responseMessage.IsSuccessStatusCode && dependentFeatures.Count() == 0)
                                     {
-                                        await this.bkt._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation()
+                                        await this._storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation()
                                         {
                                             WebId = new Guid(this.j1z6T),
                                             ListId = Guid.Empty,
@@ -157,14 +157,14 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                             // A successful response may carry a fresh form digest;
                                             // caching it lets later requests against the target
                                             // reuse it.
-                                            this.bkt.TargetContext.CacheFormDigestIfAvailable(responseMessage);
+                                            this._storageClient.TargetContext.CacheFormDigestIfAvailable(responseMessage);
 
                                             // Recording the id stops a later callback for the same
                                             // feature, or a dependency activated through bkw, from
                                             // activating it again.
                                             this.vfvWGZ.Add(featureId);
-                                            Interlocked.Increment(ref this.bkt._statisticsReport._totalCompletedFeatures);
-                                            this.bkt.StatisticsReporter.Report(this.bkt._statisticsReport);
+                                            Interlocked.Increment(ref this._storageClient._statisticsReport._totalCompletedFeatures);
+                                            this._storageClient.StatisticsReporter.Report(this._storageClient._statisticsReport);
                                         }
                                         replicationReport.PercentageCompleted = 100;
                                         replicationReport.UploadState = CMPackageCloudUploadState.Completed;                                                                           
@@ -176,12 +176,12 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                         // 500 status; any other failure, or an empty body, falls
                                         // back to the default message below.
                                         if (responseMessage.StatusCode == HttpStatusCode.InternalServerError)
-                                            errorMessage = await this.bkt.TargetContext.GetMessage(responseMessage).ConfigureAwait(false);
+                                            errorMessage = await this._storageClient.TargetContext.GetMessage(responseMessage).ConfigureAwait(false);
 
                                         if (string.IsNullOrWhiteSpace(errorMessage))
                                             errorMessage = View.ata.jch();
 
-                                        await this.bkt._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation()
+                                        await this._storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation()
                                         {
                                             WebId = new Guid(this.j1z6T),
                                             ListId = Guid.Empty,
@@ -211,13 +211,13 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             {
                                 // Runs for every outcome, so each feature that passes the filter
                                 // yields exactly one progress report.
-                                this.bkt.ProgressReporter.Report(replicationReport);                                
-                                this.bkt.StatisticsReporter.Report(this.bkt._statisticsReport);                                
+                                this._storageClient.ProgressReporter.Report(replicationReport);                                
+                                this._storageClient.StatisticsReporter.Report(this._storageClient._statisticsReport);                                
                             }
                         }
                     }
                 },
-                this.bkt.Token).ConfigureAwait(false);
+                this._storageClient.Token).ConfigureAwait(false);
                 // Only reached when reading the target features, mounting the reader and
                 // enumerating finished without throwing; any exception leaves the result false,
                 // while the final report is still sent.
@@ -232,7 +232,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             }
             finally
             {
-                this.bkt.ProgressReporter.Report(progressReport);
+                this._storageClient.ProgressReporter.Report(progressReport);
             }
             return processed;
         }
@@ -286,10 +286,10 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 CMPackageCloudUploadProgressReport progressReport = new CMPackageCloudUploadProgressReport()
                 {
                     ActivityDate = DateTime.Now,
-                    ProjectName = bkt.Project.Name,
+                    ProjectName = _storageClient.Project.Name,
                     UniqueID = Guid.NewGuid(),
                     WebID = new Guid(j1z6T),
-                    BlobName = string.Format(View.ata.hna(), bkt.TargetContext.UserAgent.ActiveSite.Title, View.ata.hog()),
+                    BlobName = string.Format(View.ata.hna(), _storageClient.TargetContext.UserAgent.ActiveSite.Title, View.ata.hog()),
                     Path = web.Url,
                     SourceIndex = 1,
                     ObjectType = FileSystemObjectType.Field,
@@ -304,14 +304,14 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 {
                     try
                     {
-                        Interlocked.Increment(ref this.bkt._statisticsReport._totalColumns);
+                        Interlocked.Increment(ref this._storageClient._statisticsReport._totalColumns);
                         await this.bla(field, web, targetPath, fieldCollection, progressReport).ConfigureAwait(false);
                     }
                     catch (Exception ex)
                     {
                         LogService.ActiveLogWriter.WriteError(Guid.Empty, View.ata.jbl(), View.ata.jca(), field.DisplayName, web.Url, ex.Message);
                     }
-                }, this.bkt.Token);
+                }, this._storageClient.Token);
             }
             catch (Exception ex)
             {

@@ -32,7 +32,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 			var progressReport = new CMPackageCloudUploadProgressReport
 			{
 				ActivityDate = DateTime.Now,
-				ProjectName = jobContext.Project.Name,
+				ProjectName = _storageClient.Project.Name,
 				UniqueID = Guid.NewGuid(),
 				WebID = new Guid(sourceWebId),
 				BlobName = string.Format(View.ReplicatorCloudBlobSiteColumn, web.Title, View.AllSiteColumns),
@@ -51,7 +51,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
 				// Cancellation is checked before any network call. The Cancelled state set here is
 				// sent by the finally block, and Completed is never reached.
-				if (!jobContext.CanProceed)
+				if (!_storageClient.CanProceed)
 				{
 					LogService.Trace(() => LogService.ActiveLogWriter.WriteLine(Guid.Empty, Resources.CategorySiteReplicator, Resources.MethodCallerReplicateSiteFields, web.Url, targetPath, Resources.ReplicatorCancelled));
 					progressReport.PercentageCompleted = 0;
@@ -62,7 +62,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 				progressReport.PercentageCompleted = 25;
 				progressReport.UploadState = CMPackageCloudUploadState.InProgress;
 				progressReport.Status = Resources.FetchingTargetColumns;
-				jobContext.ProgressReporter.Report(progressReport);
+				_storageClient.ProgressReporter.Report(progressReport);
 
 				Dictionary<String, String> fieldCollection;
 				// The target's existing fields are read once, keyed by internal name, and used to
@@ -70,12 +70,12 @@ namespace Pelvera.DocKIT.Core.SharePoint
 				fieldCollection = await GetTargetFieldsAsync(string.Format(View.ReplicatorCallerSiteFields, targetPath));
 
 				progressReport.PercentageCompleted = 50;
-				jobContext.ProgressReporter.Report(progressReport);
+				_storageClient.ProgressReporter.Report(progressReport);
 
 				// Each source field is handed to ReplicateSiteColumn with the same parent report
 				// and the same snapshot of target fields, so columns created during this run are
 				// not added to that snapshot.
-				await web.GetFieldsAsync(field => ReplicateSiteColumn(web, targetPath, field, progressReport, fieldCollection), jobContext.Token);
+				await web.GetFieldsAsync(field => ReplicateSiteColumn(web, targetPath, field, progressReport, fieldCollection), _storageClient.Token);
 
 				progressReport.PercentageCompleted = 100;
 				progressReport.UploadState = CMPackageCloudUploadState.Completed;
@@ -88,7 +88,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 			}
 			finally
 			{
-				jobContext.ProgressReporter.Report(progressReport);
+				_storageClient.ProgressReporter.Report(progressReport);
 			}
 		}
 
@@ -102,7 +102,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 			// On cancellation this writes to the shared parent report, not to a column report;
 			// nothing is reported here, and the parent's finally sends whatever state it holds
 			// last.
-			if (!jobContext.CanProceed)
+			if (!_storageClient.CanProceed)
 			{
 				progressReport.PercentageCompleted = 0;
 				progressReport.UploadState = CMPackageCloudUploadState.Cancelled;
@@ -112,13 +112,13 @@ namespace Pelvera.DocKIT.Core.SharePoint
 			// The entity count rises before any outcome is known, so skipped, faulted and
 			// cancelled-after-this-point columns are all counted. Interlocked keeps the count
 			// exact if fields are processed concurrently.
-			Interlocked.Increment(ref jobContext._statisticsReport._entities);
-			jobContext.StatisticsReporter.Report(jobContext._statisticsReport);
+			Interlocked.Increment(ref _storageClient._statisticsReport._entities);
+			_storageClient.StatisticsReporter.Report(_storageClient._statisticsReport);
 
 			var columnProgressReport = new CMPackageCloudUploadProgressReport
 			{
 				ActivityDate = DateTime.Now,
-				ProjectName = jobContext.Project.Name,
+				ProjectName = _storageClient.Project.Name,
 				UniqueID = Guid.NewGuid(),
 				WebID = new Guid(sourceWebId),
 				BlobName = string.Format(View.ReplicatorCloudBlobSiteColumn, field.DisplayName, View.SiteColumns),
@@ -163,7 +163,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 						{
 							columnProgressReport.UploadState = CMPackageCloudUploadState.Completed;
 							LogService.Trace(() => LogService.ActiveLogWriter.WriteLine(Guid.Empty, Resources.CategorySiteReplicator, Resources.MethodCallerReplicateSiteFields, web.Url, targetPath, field.DisplayName, Resources.ReplicationCompleted));
-							await jobContext._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
+							await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
 							{
 								WebId = new Guid(sourceWebId),
 								ListId = Guid.Empty,
@@ -177,13 +177,13 @@ namespace Pelvera.DocKIT.Core.SharePoint
 							});
 							// Only successful creations count as completed columns; failures leave
 							// this count unchanged.
-							Interlocked.Increment(ref jobContext._statisticsReport._totalCompletedColumns);
+							Interlocked.Increment(ref _storageClient._statisticsReport._totalCompletedColumns);
 						}
 						else
 						{
 							columnProgressReport.UploadState = CMPackageCloudUploadState.Faulted;
 							LogService.ActiveLogWriter.WriteError(Guid.Empty, Resources.CategorySiteReplicator, Resources.MethodCallerReplicateSiteFields, web.Url, targetPath, field.DisplayName, Resources.ReplicationFailed);
-							await jobContext._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
+							await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
 							{
 								WebId = new Guid(sourceWebId),
 								ListId = Guid.Empty,
@@ -207,7 +207,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 						{
 							columnProgressReport.UploadState = CMPackageCloudUploadState.Completed;
 							LogService.Trace(() => LogService.ActiveLogWriter.WriteLine(Guid.Empty, Resources.CategorySiteReplicator, Resources.MethodCallerReplicateSiteFields, web.Url, targetPath, field.DisplayName, Resources.ReplicationCompleted));
-							await jobContext._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
+							await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
 							{
 								WebId = new Guid(sourceWebId),
 								ListId = Guid.Empty,
@@ -219,7 +219,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 								Remarks = Resources.ReplicationCompleted,
 								Category = Resources.AuditCat_Site_Fields
 							});
-							Interlocked.Increment(ref jobContext._statisticsReport._totalCompletedColumns);
+							Interlocked.Increment(ref _storageClient._statisticsReport._totalCompletedColumns);
 						}
 						else
 						{
@@ -233,9 +233,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
 								{
 									// A successful response may carry a fresh form digest; it is
 									// cached on the target context so later requests can reuse it.
-									jobContext.TargetContext.CacheFormDigestIfAvailable(response);
+									_storageClient.TargetContext.CacheFormDigestIfAvailable(response);
 									columnProgressReport.UploadState = CMPackageCloudUploadState.Completed;
-									await jobContext._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
+									await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
 									{
 										WebId = new Guid(sourceWebId),
 										ListId = Guid.Empty,
@@ -248,13 +248,13 @@ namespace Pelvera.DocKIT.Core.SharePoint
 										Category = Resources.AuditCat_Site_Fields
 									});
 									LogService.Trace(() => LogService.ActiveLogWriter.WriteLine(Guid.Empty, Resources.CategorySiteReplicator, Resources.MethodCallerReplicateSiteFields, web.Url, targetPath, field.DisplayName, Resources.ReplicationCompleted));
-									Interlocked.Increment(ref jobContext._statisticsReport._totalCompletedColumns);
+									Interlocked.Increment(ref _storageClient._statisticsReport._totalCompletedColumns);
 								}
 								else
 								{
 									columnProgressReport.UploadState = CMPackageCloudUploadState.Faulted;
 									LogService.ActiveLogWriter.WriteError(Guid.Empty, Resources.CategorySiteReplicator, Resources.MethodCallerReplicateSiteFields, web.Url, targetPath, field.DisplayName, response.ReasonPhrase, Resources.ReplicationFailed);
-									await jobContext._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
+									await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
 									{
 										WebId = new Guid(sourceWebId),
 										ListId = Guid.Empty,
@@ -277,7 +277,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 				}
 				else
 				{
-					await jobContext._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
+					await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
 					{
 						WebId = new Guid(sourceWebId),
 						ListId = Guid.Empty,
@@ -301,7 +301,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 			}
 			finally
 			{
-				jobContext.ProgressReporter.Report(columnProgressReport);
+				_storageClient.ProgressReporter.Report(columnProgressReport);
 			}
 		}
 	}

@@ -78,7 +78,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 // Once the job cannot proceed, each remaining item returns before any work. The
                 // report set here is a separate object that is never sent, so skipped items leave
                 // no progress entry.
-                if (!_job.CanProceed)
+                if (!_storageClient.CanProceed)
 
                 {
 
@@ -91,16 +91,16 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 }
                 // Interlocked is used because the statistics object is shared with other parts of
                 // the job that update it in parallel.
-                Interlocked.Increment(ref _job._statisticsReport._totalContentTypes);
+                Interlocked.Increment(ref _storageClient._statisticsReport._totalContentTypes);
 
-                Interlocked.Increment(ref _job._statisticsReport._entities);
+                Interlocked.Increment(ref _storageClient._statisticsReport._entities);
 
-                _job.StatisticsReporter.Report(_job._statisticsReport);
+                _storageClient.StatisticsReporter.Report(_storageClient._statisticsReport);
                 var ProgressReport = new CMPackageCloudUploadProgressReport();
 
                 ProgressReport.ActivityDate = DateTime.Now;
 
-                ProgressReport.ProjectName = _job.Project.Name;
+                ProgressReport.ProjectName = _storageClient.Project.Name;
 
                 ProgressReport.UniqueID = new Guid(this._webId);
 
@@ -164,7 +164,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                             context.ExecuteQuery();
 
-                            await _job._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation()
+                            await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation()
                             {
                                 WebId = new Guid(this._webId),
                                 ListId = Guid.Empty,
@@ -177,7 +177,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                 Category = ata.hnw()
                             });
 
-                            Interlocked.Increment(ref _job._statisticsReport._totalCompletedContentTypes);
+                            Interlocked.Increment(ref _storageClient._statisticsReport._totalCompletedContentTypes);
 
                             // Taken right after creation, these lists show the links and fields
                             // inherited from the parent, which the duplicate check below compares
@@ -299,7 +299,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                     else
                     {
-                        await this._job._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation()
+                        await this._storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation()
                         {
                             WebId = new Guid(this._webId),
                             ListId = Guid.Empty,
@@ -337,7 +337,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                 {
 
-                    _job.ProgressReporter.Report(ProgressReport);
+                    _storageClient.ProgressReporter.Report(ProgressReport);
 
                 }
 

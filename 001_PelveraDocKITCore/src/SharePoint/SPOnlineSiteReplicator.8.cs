@@ -23,7 +23,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             var progressReport = new CMPackageCloudUploadProgressReport
             {
                 ActivityDate = DateTime.Now,
-                ProjectName = _agent.Project.Name,
+                ProjectName = _storageClient.Project.Name,
                 UniqueID = new Guid(jobId),
                 WebID = new Guid(jobId),
                 BlobName = String.Format(DisplayText.ProgressReportUrlStructure, web.Title, DisplayText.ProgressReportWebPermission),
@@ -70,7 +70,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             var progressReport1 = new CMPackageCloudUploadProgressReport
             {
                 ActivityDate = DateTime.Now,
-                ProjectName = _agent.Project.Name,
+                ProjectName = _storageClient.Project.Name,
                 UniqueID = Guid.NewGuid(),
                 WebID = new Guid(jobId),
                 BlobName = String.Format(DisplayText.ProgressReportUrlStructure, web.Title, DisplayText.ProgressReportItemPermission),
@@ -91,7 +91,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 {
                     LogService.Trace(() => LogService.ActiveLogWriter.WriteLine(Guid.Empty, ErrorMessage.ErrorCategory_Replication, ErrorMessage.ErrorCode_Replication_SiteService, web.Url, targetPath, ErrorMessage.ErrorCode_Replication_SiteCheckError_1));
 
-                    await _agent._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
+                    await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
                     {
                         WebId = new Guid(jobId),
                         ListId = Guid.Empty,
@@ -108,13 +108,13 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     progressReport1.Status = DisplayText.ReplicationSiteSourceNotFoundRemark;
                     // The return below still runs the finally block, so this report is sent a
                     // second time there.
-                    _agent.ProgressReporter.Report(progressReport1);
+                    _storageClient.ProgressReporter.Report(progressReport1);
                     return;
                 }
 
-                if (!_agent.CanProceed)
+                if (!_storageClient.CanProceed)
                 {
-                    LogService.Trace(() => LogService.ActiveLogWriter.WriteLine(_agent.CorrelationID,
+                    LogService.Trace(() => LogService.ActiveLogWriter.WriteLine(_storageClient.CorrelationID,
                         ErrorMessage.ErrorCategory_Replication,
                         ErrorMessage.ErrorCode_Replication_SiteService,
                         web.Url,
@@ -127,7 +127,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     return;
                 }
 
-                LogService.Trace(() => LogService.ActiveLogWriter.WriteLine(_agent.CorrelationID,
+                LogService.Trace(() => LogService.ActiveLogWriter.WriteLine(_storageClient.CorrelationID,
                     ErrorMessage.ErrorCategory_Replication,
                     ErrorMessage.ErrorCode_Replication_SitePermission,
                     ErrorMessage.ErrorCode_Replication_SitePermission_2,
@@ -141,19 +141,19 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 {
                     if (response.IsSuccessStatusCode)
                     {
-                        LogService.Trace(() => LogService.ActiveLogWriter.WriteLine(_agent.CorrelationID,
+                        LogService.Trace(() => LogService.ActiveLogWriter.WriteLine(_storageClient.CorrelationID,
                             ErrorMessage.ErrorCategory_Replication,
                             ErrorMessage.ErrorCode_Replication_SiteService,
                             "Site break role inheritance success.",
                             web.Url));
                         // Keeps the form digest returned with this response for later write
                         // requests on the target context.
-                        _agent.TargetContext.CacheFormDigestIfAvailable(response);
+                        _storageClient.TargetContext.CacheFormDigestIfAvailable(response);
 
                     }
                     else
                     {
-                        LogService.Trace(() => LogService.ActiveLogWriter.WriteLine(_agent.CorrelationID,
+                        LogService.Trace(() => LogService.ActiveLogWriter.WriteLine(_storageClient.CorrelationID,
                             ErrorMessage.ErrorCategory_Replication,
                             ErrorMessage.ErrorCode_Replication_SiteService,
                             "Site break role inheritance failed.",
@@ -161,7 +161,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     }
                 }
 
-                LogService.Trace(() => LogService.ActiveLogWriter.WriteLine(_agent.CorrelationID,
+                LogService.Trace(() => LogService.ActiveLogWriter.WriteLine(_storageClient.CorrelationID,
                     ErrorMessage.ErrorCategory_Replication,
                     ErrorMessage.ErrorCode_Replication_SiteService,
                     ErrorMessage.ErrorCode_Replication_SitePermission_4,
@@ -171,7 +171,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 progressReport1.PercentageCompleted = 25;
                 progressReport1.UploadState = CMPackageCloudUploadState.InProgress;
                 progressReport1.Status = DisplayText.ReplicationStatusInProgress;
-                _agent.ProgressReporter.Report(progressReport1);
+                _storageClient.ProgressReporter.Report(progressReport1);
                 // The target web is fetched once here and shared by every assignment callback.
                 var targetWeb = await SPOnlineClaimsContext.CurrentContext.GetWebAsync(targetPath);
                 await web.GetRoleAssignmentsUsingCsomAsync(async (roleAssignment) =>
@@ -180,7 +180,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                     // Returning here skips only this member's assignment. It does not stop the
                     // enumeration in the call that invokes this callback.
-                    if (!_agent.CanProceed)
+                    if (!_storageClient.CanProceed)
                     {
                         progressReport1.PercentageCompleted = 0;
                         progressReport1.UploadState = CMPackageCloudUploadState.Cancelled;
@@ -188,12 +188,12 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     }
                     // Interlocked keeps the entity count correct if callbacks overlap. The count
                     // goes up before the outcome is known, so failed members are counted too.
-                    System.Threading.Interlocked.Increment(ref this._agent._statisticsReport._entities);
-                    this._agent.StatisticsReporter.Report(this._agent._statisticsReport);
+                    System.Threading.Interlocked.Increment(ref this._storageClient._statisticsReport._entities);
+                    this._storageClient.StatisticsReporter.Report(this._storageClient._statisticsReport);
                     var progressReport = new CMPackageCloudUploadProgressReport
                     {
                         ActivityDate = DateTime.Now,
-                        ProjectName = _agent.Project.Name,
+                        ProjectName = _storageClient.Project.Name,
                         UniqueID = new Guid(jobId),
                         WebID = new Guid(jobId),
                         BlobName = String.Format(DisplayText.ProgressReportUrlStructure, roleAssignment.Member.Title, DisplayText.ProgressReportRoleAssignments),
@@ -210,7 +210,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         // The member is resolved to its target principal before branching. A
                         // failure in mapping or assignment falls into the catch and marks only
                         // this member Faulted.
-                        mappedPrincipal = await _agent.TryGetMappedPrincipal(roleAssignment.Member, targetWeb, targetPath, MappingScope.FullMapping);
+                        mappedPrincipal = await _storageClient.TryGetMappedPrincipal(roleAssignment.Member, targetWeb, targetPath, MappingScope.FullMapping);
 
                         bool isSuccesful = false;
                         // This is an exact type comparison, so derived types do not match. A
@@ -246,9 +246,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     {
                         // Every member that passes the cancellation check gets exactly one report,
                         // whether it succeeded, failed or threw.
-                        _agent.ProgressReporter.Report(progressReport);
+                        _storageClient.ProgressReporter.Report(progressReport);
                     }
-                }, _agent.Token);
+                }, _storageClient.Token);
                 // These values are set only after enumeration returns without throwing. An
                 // exception skips them, and the report keeps the 25% InProgress state.
                 progressReport1.PercentageCompleted = 100;
@@ -263,7 +263,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             }
             finally
             {
-                _agent.ProgressReporter.Report(progressReport1);
+                _storageClient.ProgressReporter.Report(progressReport1);
             }
         }
 

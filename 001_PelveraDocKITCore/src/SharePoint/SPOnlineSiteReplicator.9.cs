@@ -51,7 +51,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             var progressReport = new CMPackageCloudUploadProgressReport()
             {
                 ActivityDate = DateTime.Now,
-                ProjectName = bkt.Project.Name,
+                ProjectName = _storageClient.Project.Name,
                 UniqueID = Guid.NewGuid(),
                 WebID = new Guid(j1z6T),
                 BlobName = string.Format(UX.View.ata.hna(), web.Title, UX.View.ata.lgp()),
@@ -72,7 +72,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 {
                     LogService.Trace(() => $"- {web.Url} existing permission is garded.");
 
-                    await bkt._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation()
+                    await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation()
                     {
                         WebId = new System.Guid(j1z6T),
                         ListId = System.Guid.Empty,
@@ -87,7 +87,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                     progressReport.UploadState = CMPackageCloudUploadState.Ignored;
                     progressReport.Status = UX.View.ata.lgq();
-                    bkt.ProgressReporter.Report(progressReport);
+                    _storageClient.ProgressReporter.Report(progressReport);
 
                     return;
                 }
@@ -96,7 +96,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 // without unique permissions is still audited and reported as Ignored even after
                 // the job is cancelled. This path does not report on its own; the outer finally
                 // reports the Cancelled state.
-                if (!bkt.CanProceed)
+                if (!_storageClient.CanProceed)
                 {
                     LogService.Trace(() => $"- {web.Url} Copying permission(s) cancelled.");
 
@@ -117,7 +117,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     if (responseMessage.IsSuccessStatusCode)
                     {
                         LogService.Trace(() => $"- {web.Url} REST API - Caching Form Digest from response headers.");
-                        bkt.TargetContext.CacheFormDigestIfAvailable(responseMessage);
+                        _storageClient.TargetContext.CacheFormDigestIfAvailable(responseMessage);
                     }
                     else
                     {
@@ -131,7 +131,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 progressReport.PercentageCompleted = 25;
                 progressReport.UploadState = CMPackageCloudUploadState.InProgress;
                 progressReport.Status = ata.lgs();
-                bkt.ProgressReporter.Report(progressReport);
+                _storageClient.ProgressReporter.Report(progressReport);
 
                 var targetWeb = await SPOnlineClaimsContext.CurrentContext.GetWebAsync(targetPath);
 
@@ -142,7 +142,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         // on every call. It only marks the shared outer report as Cancelled and
                         // skips this assignment; the outer report is later overwritten with
                         // Completed once the enumeration returns.
-                        if (!bkt.CanProceed)
+                        if (!_storageClient.CanProceed)
                         {
                             progressReport.PercentageCompleted = 0;
                             progressReport.UploadState = CMPackageCloudUploadState.Cancelled;
@@ -156,8 +156,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             return;
 
                         // Increment the count of processed entities
-                        Interlocked.Increment(ref bkt._statisticsReport._entities);
-                        bkt.StatisticsReporter.Report(bkt._statisticsReport);
+                        Interlocked.Increment(ref _storageClient._statisticsReport._entities);
+                        _storageClient.StatisticsReporter.Report(_storageClient._statisticsReport);
 
                         // The member is looked up by Id in the source context's user list. When it
                         // is not found, an error is logged and the assignment is dropped without a
@@ -177,7 +177,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         var innerProgressReport = new CMPackageCloudUploadProgressReport()
                         {
                             ActivityDate = DateTime.Now,
-                            ProjectName = bkt.Project.Name,
+                            ProjectName = _storageClient.Project.Name,
                             UniqueID = new System.Guid(j1z6T),
                             WebID = new System.Guid(j1z6T),
                             BlobName = string.Format(UX.View.ata.hna(), user.Name, UX.View.ata.jbn()),
@@ -194,7 +194,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                         try
                         {
-                            var userPrincipalCache = await bkt.TryGetMappedPrincipal(user, targetWeb, targetPath, MappingScope.FullMapping);
+                            var userPrincipalCache = await _storageClient.TryGetMappedPrincipal(user, targetWeb, targetPath, MappingScope.FullMapping);
 
                             // Only users, local security groups and distribution lists are mapped.
                             // Any other principal type leaves isMapped false, so its report ends
@@ -230,9 +230,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         }
                         finally
                         {
-                            bkt.ProgressReporter.Report(innerProgressReport);
+                            _storageClient.ProgressReporter.Report(innerProgressReport);
                         }
-                    }, bkt.Token);
+                    }, _storageClient.Token);
 
                 // Completed is set once enumeration returns, even when individual assignments
                 // faulted or cancellation was hit inside the callback.
@@ -248,7 +248,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             }
             finally
             {
-                bkt.ProgressReporter.Report(progressReport);
+                _storageClient.ProgressReporter.Report(progressReport);
             }
         }
 
@@ -291,7 +291,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 // audited with the unmapped status, and nothing is applied to the target.
                 if (userPrincipalCache.PrincipalCache == null)
                 {
-                    await bkt._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation()
+                    await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation()
                     {
                         WebId = new System.Guid(j1z6T),
                         ListId = System.Guid.Empty,
@@ -308,7 +308,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 else
                 {
 
-                    await bkt._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation()
+                    await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation()
                     {
                         WebId = new System.Guid(j1z6T),
                         ListId = System.Guid.Empty,

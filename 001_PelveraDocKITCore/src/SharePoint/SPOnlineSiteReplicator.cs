@@ -38,6 +38,15 @@ namespace Pelvera.DocKIT.Core.SharePoint
     {
         private List<VT.ISPFieldInfo> _siteFields;
         private string _targetWebUrl;
+        /// <summary>The job this replicator works for: its target, reports, audit and cancel.</summary>
+        private readonly CMPackageCloudStorageClient _storageClient;
+        /// <summary>The target's subsites waiting to be deleted, most recently found first.</summary>
+        private readonly System.Collections.Concurrent.ConcurrentStack<SubSiteInfo> bks = new System.Collections.Concurrent.ConcurrentStack<SubSiteInfo>();
+
+        public SPOnlineSiteReplicator(CMPackageCloudStorageClient storageClient)
+        {
+            _storageClient = storageClient;
+        }
 
         /// <summary>
         /// Replicates one web, then its optional parts, in this order: file links, site and folder
@@ -49,7 +58,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             CMPackageCloudUploadProgressReport progReport = new CMPackageCloudUploadProgressReport();
 
             progReport.ActivityDate = DateTime.Now;
-            progReport.ProjectName = _projectLog.Project.Name;
+            progReport.ProjectName = _storageClient.Project.Name;
             progReport.UniqueID = Guid.NewGuid();
             progReport.WebID = Guid.Empty;
             progReport.BlobName = string.Format(Pelvera.DocKIT.UX.View.res.hna, web.Title, Pelvera.DocKIT.UX.View.res.ksd);
@@ -62,13 +71,13 @@ namespace Pelvera.DocKIT.Core.SharePoint
             progReport.UploadState = CMPackageCloudUploadState.Preparing;
             ReplicationResult result = new ReplicationResult();
 
-            if (!_projectLog.CanProceed)
+            if (!_storageClient.CanProceed)
             {
                 // Cancellation is checked before any work. This return sits outside the try block,
                 // so no progress report is written and the registry is not committed.
                 LogService.Trace(() =>
                 {
-                    LogService.ActiveLogWriter.WriteLine(_projectLog.CorrelationID, res.jbl, res.ljg, targetPath, res.ljj);
+                    LogService.ActiveLogWriter.WriteLine(_storageClient.CorrelationID, res.jbl, res.ljg, targetPath, res.ljj);
                 });
                 progReport.PercentageCompleted = 0;
                 progReport.UploadState = CMPackageCloudUploadState.Cancelled;
@@ -95,14 +104,14 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 if (siteResult.Result)
                 {
                     result.Result = true;
-                    Interlocked.Increment(ref _projectLog._statisticsReport._totalCompletedSites);
-                    this._projectLog.StatisticsReporter.Report(this._projectLog._statisticsReport);
+                    Interlocked.Increment(ref _storageClient._statisticsReport._totalCompletedSites);
+                    this._storageClient.StatisticsReporter.Report(this._storageClient._statisticsReport);
                     LogService.Trace(() =>
                     {
                         LogService.ActiveLogWriter.WriteLine(Guid.Empty, res.jbl, res.ljg, web.Url, targetPath, res.ljt);
                     });
-                    Interlocked.Increment(ref _projectLog._statisticsReport._totalSites);
-                    this._projectLog.StatisticsReporter.Report(this._projectLog._statisticsReport);
+                    Interlocked.Increment(ref _storageClient._statisticsReport._totalSites);
+                    this._storageClient.StatisticsReporter.Report(this._storageClient._statisticsReport);
                     // CurrentWebId must be in GUID format. Otherwise the constructor throws, and
                     // the catch marks the report Faulted.
                     Guid currentWebId = new Guid(this.CurrentWebId);
@@ -114,7 +123,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     progReport.UploadState = CMPackageCloudUploadState.InProgress;
 
                     // Each target web gets its own log folder under the run's timestamp folder.
-                    string siteLogFolder = Path.Combine(_projectLog.Project.TimestampLogsFolder, CurrentWebId);
+                    string siteLogFolder = Path.Combine(_storageClient.Project.TimestampLogsFolder, CurrentWebId);
                     if (!Directory.Exists(siteLogFolder))
                     {
                         Directory.CreateDirectory(siteLogFolder);
@@ -123,11 +132,11 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     // Cancellation is checked again once the site exists. This return is inside
                     // the try block, so the finally block still reports progress. The registry
                     // commit after the finally block is skipped.
-                    if (!this._projectLog.CanProceed)
+                    if (!this._storageClient.CanProceed)
                     {                    
                         LogService.Trace(() =>
                         {
-                            LogService.ActiveLogWriter.WriteLine(this._projectLog.CorrelationID, res.jbl, res.ljg, targetPath, res.ljj);
+                            LogService.ActiveLogWriter.WriteLine(this._storageClient.CorrelationID, res.jbl, res.ljg, targetPath, res.ljj);
                         });
                         progReport.PercentageCompleted = 0;
                         progReport.UploadState = CMPackageCloudUploadState.Cancelled;
@@ -137,18 +146,18 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                     if (Product.Project.SiteElement.Features)
                     {
-                        _projectLog._statisticsReport._statusMsg = string.Format(res.ljk, web.Title);
-                        _projectLog._statisticsReport._replicationText = string.Format(res.ljl);
-                        _projectLog.StatisticsReporter.Report(_projectLog._statisticsReport);
+                        _storageClient._statisticsReport._statusMsg = string.Format(res.ljk, web.Title);
+                        _storageClient._statisticsReport._replicationText = string.Format(res.ljl);
+                        _storageClient.StatisticsReporter.Report(_storageClient._statisticsReport);
                         await CreateFileLinks(web, currentWebUrl);
                         await CreateFavoriteFileLinks(web, currentWebUrl);
                     }
 
                     if (Product.Project.SiteElement.Permission)
                     {
-                        _projectLog._statisticsReport._statusMsg = string.Format(res.ljm, web.Title);
-                        _projectLog._statisticsReport._replicationText = string.Format(res.ljn);
-                        _projectLog.StatisticsReporter.Report(_projectLog._statisticsReport);
+                        _storageClient._statisticsReport._statusMsg = string.Format(res.ljm, web.Title);
+                        _storageClient._statisticsReport._replicationText = string.Format(res.ljn);
+                        _storageClient.StatisticsReporter.Report(_storageClient._statisticsReport);
                         await CreateSitePermissions(web, targetPath);
                         // MOSS2007 sources use a different folder permission path from later
                         // versions.
@@ -161,25 +170,25 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             await CreatFolderPermissions(web, currentWebUrl);
                         }
                     }
-                    _projectLog._statisticsReport._statusMsg = string.Format(res.ljo, web.Title);
-                    _projectLog._statisticsReport._replicationText = string.Format(res.ljp);
-                    _projectLog.StatisticsReporter.Report(_projectLog._statisticsReport);
+                    _storageClient._statisticsReport._statusMsg = string.Format(res.ljo, web.Title);
+                    _storageClient._statisticsReport._replicationText = string.Format(res.ljp);
+                    _storageClient.StatisticsReporter.Report(_storageClient._statisticsReport);
 
                     // Views are replicated whatever the project settings say.
                     await CreateViews(web, currentWebUrl);
                     if (Product.Project.SiteElement.ContentType)
                     {
-                        _projectLog._statisticsReport._statusMsg = string.Format(res.ljq, web.Title);
-                        _projectLog._statisticsReport._replicationText = string.Format(res.ljr);
-                        _projectLog.StatisticsReporter.Report(_projectLog._statisticsReport);
+                        _storageClient._statisticsReport._statusMsg = string.Format(res.ljq, web.Title);
+                        _storageClient._statisticsReport._replicationText = string.Format(res.ljr);
+                        _storageClient.StatisticsReporter.Report(_storageClient._statisticsReport);
                         await CreateSubliteContentTypes(web, currentWebUrl);
                     }
 
                     // The status text is cleared so the reporter does not keep showing the last
                     // step.
-                    _projectLog._statisticsReport._statusMsg = string.Empty;
-                    _projectLog._statisticsReport._replicationText = string.Empty;
-                    _projectLog.StatisticsReporter.Report(_projectLog._statisticsReport);
+                    _storageClient._statisticsReport._statusMsg = string.Empty;
+                    _storageClient._statisticsReport._replicationText = string.Empty;
+                    _storageClient.StatisticsReporter.Report(_storageClient._statisticsReport);
                    
                     progReport.PercentageCompleted = 100;
                     progReport.UploadState = CMPackageCloudUploadState.Completed;
@@ -190,10 +199,10 @@ namespace Pelvera.DocKIT.Core.SharePoint
                    
                     // On failure, an audit entry records why. When the site step gave no remarks,
                     // a fallback text is used.
-                    _projectLog._statisticsReport._statusMsg = string.Empty;
-                    _projectLog._statisticsReport._replicationText = string.Empty;
-                    _projectLog.StatisticsReporter.Report(_projectLog._statisticsReport);
-                    await _projectLog._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
+                    _storageClient._statisticsReport._statusMsg = string.Empty;
+                    _storageClient._statisticsReport._replicationText = string.Empty;
+                    _storageClient.StatisticsReporter.Report(_storageClient._statisticsReport);
+                    await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
                     {
                         WebId = Guid.Empty,
                         ListId = Guid.Empty,
@@ -209,7 +218,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             }
             catch (Exception e)
             {
-                LogService.ActiveLogWriter.WriteError(_projectLog.CorrelationID, res.jbl, res.ljg, e.Message);
+                LogService.ActiveLogWriter.WriteError(_storageClient.CorrelationID, res.jbl, res.ljg, e.Message);
                 // The error text is appended to the field rather than replacing it, so messages
                 // build up across calls on this instance.
                 _errorMessage += e.Message;
@@ -221,16 +230,16 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 // that reached the try block reports once. The statistics category and title are
                 // reset here as well.
                 progReport.Remarks = _errorMessage;
-                _projectLog.ProgressReporter.Report(progReport);
-                _projectLog._tracker.WriteActivity(progReport);
+                _storageClient.ProgressReporter.Report(progReport);
+                _storageClient._tracker.WriteActivity(progReport);
 
-                _projectLog._statisticsReport.ReplicationCategory = ReplicationCategory.None;
-                _projectLog._statisticsReport.ReplicationTitle = string.Empty;
-                _projectLog._statisticsReport._replicationText = string.Empty;
-                _projectLog.StatisticsReporter.Report(_projectLog._statisticsReport);
+                _storageClient._statisticsReport.ReplicationCategory = ReplicationCategory.None;
+                _storageClient._statisticsReport.ReplicationTitle = string.Empty;
+                _storageClient._statisticsReport._replicationText = string.Empty;
+                _storageClient.StatisticsReporter.Report(_storageClient._statisticsReport);
             }
             // The registry is committed only when the method does not return early.
-            await _projectLog.CommitRegistryAsync();
+            await _storageClient.CommitRegistryAsync();
             
             return result;
         }
@@ -365,7 +374,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             }
             catch (Exception ex)
             {
-                LogService.ActiveLogWriter.WriteLine(this._projectLog.CorrelationID, res.jbl, res.mis, targetPath, Id, ex.Message);
+                LogService.ActiveLogWriter.WriteLine(this._storageClient.CorrelationID, res.jbl, res.mis, targetPath, Id, ex.Message);
             }
         }
         private async Task CreateCrossRef(List<VT.ISPRoleDefinition> roleDefCollection, string targetPath, int Id, SPWebCache targetWeb)
@@ -380,7 +389,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             }
             catch (Exception ex)
             {
-                LogService.ActiveLogWriter.WriteLine(this._projectLog.CorrelationID, res.jbl, res.mis, targetPath, Id, ex.Message);
+                LogService.ActiveLogWriter.WriteLine(this._storageClient.CorrelationID, res.jbl, res.mis, targetPath, Id, ex.Message);
             }
         }
 
