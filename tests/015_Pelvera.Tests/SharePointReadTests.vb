@@ -86,4 +86,15 @@ Public Class SharePointReadTests
         End Using
     End Sub
 
+    ' J015-1 with the federated sign-in: the site's cookies open the context, and its REST reads use them.
+    <Fact>
+    Public Sub CookiesFromTheSignInOpenTheContext()
+        Dim cookies = SPClaimsContext.GetCookiesAsync(_server.BaseUrl & "/sites/team", False).Result
+        Assert.NotNull(cookies)
+        Using context = SPClaimsContext.CreateContextAsync(_server.BaseUrl & "/sites/team", cookies).Result
+            Dim web = context.GetDocumentAsyncWithRetry("/sites/team/_api/web").Result
+            Assert.Equal("Team", web.CreateNavigator().SelectSingleNode("//m:properties/d:Title", SPClaimsContext.DefaultNamespaces).Value)
+        End Using
+    End Sub
+
 End Class

@@ -68,7 +68,7 @@ Namespace Pelvera.DocKIT.Utilities
         ''' Nothing until InitializeAsync finishes loading users.
         ''' </summary>
         Public Users As ConcurrentBag(Of ISPPrincipal)
-        Private _throttleCount As Integer = 0
+        Private Shared _throttleCount As Integer = 0
 
         ''' <summary>
         ''' XPath needs a prefix for every namespace. The Atom URI is registered under two prefixes,
@@ -1083,9 +1083,10 @@ Namespace Pelvera.DocKIT.Utilities
         ''' <summary>
         ''' Any HitThrottle since the last check causes one 5-second pause, after which the count
         ''' resets. Several hits collapse into one pause, and concurrent callers that see the count
-        ''' before the reset each sleep.
+        ''' before the reset each sleep. The count is kept for the whole process, so callers
+        ''' without a context wait too.
         ''' </summary>
-        Public Sub WaitIfThrottled()
+        Public Shared Sub WaitIfThrottled()
             If (Interlocked.Read(_throttleCount) > 0) Then
                 Thread.Sleep(5000)
                 Interlocked.Exchange(_throttleCount, 0)

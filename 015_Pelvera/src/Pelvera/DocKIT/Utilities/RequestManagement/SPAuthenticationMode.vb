@@ -25,5 +25,14 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
         MSOnline = CloudIdentity
         Claims = Federated
         ClaimsBased = CloudIdentity
+        ''' <summary>The planner's and the login dialog's names for the same modes.</summary>
+        WindowsIntegrated = Windows
+        Ntlm = Windows
+        FederatedIdentity = Federated
+        WebSso = Federated
+        ClaimsIdentity = CloudIdentity
+        OnlineIdCrlCloudIdentity = CloudIdentity
+        ''' <summary>The online sign-in the task loader checks for; no position of its mode list gives it.</summary>
+        Saml = SharedCookie + 1
     End Enum
 End Namespace

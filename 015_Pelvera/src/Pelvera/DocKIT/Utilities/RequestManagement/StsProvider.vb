@@ -10,5 +10,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
 		[Default]
 		Federated
 		Office365
+		SharePointOnPremises = [Default]
+		SharePointOnline = Office365
 	End Enum
 End Namespace
