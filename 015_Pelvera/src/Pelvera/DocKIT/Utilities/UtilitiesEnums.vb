@@ -37,6 +37,8 @@ Public Enum SPVersionFamily
     SharePoint2013
     SharePoint2016
     SharePointOnline
+    ''' <summary>The connection screens' name for SharePointOnline.</summary>
+    Office365 = SharePointOnline
 
 End Enum
 
