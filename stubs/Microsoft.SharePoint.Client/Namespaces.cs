@@ -9,23 +9,6 @@ namespace Microsoft.SharePoint.Client.Utilities
 {
     [Flags]
     public enum PrincipalType { None = 0, User = 1, DistributionList = 2, SecurityGroup = 4, SharePointGroup = 8, All = 15 }
-
-    public class Utility
-    {
-        public static ClientResult<PrincipalInfo> ResolvePrincipal(ClientRuntimeContext context, Web web, string input, PrincipalType scopes, PrincipalSource sources, UserCollection usersContainer, bool inputIsEmailOnly)
-            => web.CallValue<PrincipalInfo>("ResolvePrincipal", input, scopes);
-    }
-
-    public enum PrincipalSource { None = 0, UserInfoList = 1, Windows = 2, MembershipProvider = 4, RoleProvider = 8, All = 15 }
-
-    public class PrincipalInfo
-    {
-        public int PrincipalId { get; set; }
-        public string LoginName { get; set; }
-        public string DisplayName { get; set; }
-        public string Email { get; set; }
-        public PrincipalType PrincipalType { get; set; }
-    }
 }
 
 namespace Microsoft.SharePoint.Client.Taxonomy
@@ -35,7 +18,6 @@ namespace Microsoft.SharePoint.Client.Taxonomy
         public static TaxonomySession GetTaxonomySession(ClientRuntimeContext context) => Make<TaxonomySession>(context, null, "TaxonomySession");
         public TermStoreCollection TermStores => Child<TermStoreCollection>("TermStores");
         public TermStore GetDefaultKeywordsTermStore() => PathTo<TermStore>("GetDefaultKeywordsTermStore");
-        public TermStore GetDefaultSiteCollectionTermStore() => PathTo<TermStore>("GetDefaultSiteCollectionTermStore");
     }
 
     public class TaxonomyItem : ClientObject
@@ -51,7 +33,6 @@ namespace Microsoft.SharePoint.Client.Taxonomy
         public TermSet KeywordsTermSet => Child<TermSet>("KeywordsTermSet");
         public TermSet GetTermSet(Guid termSetId) => PathTo<TermSet>("GetTermSet", termSetId);
         public Term GetTerm(Guid termId) => PathTo<Term>("GetTerm", termId);
-        public TermGroup GetGroup(Guid id) => PathTo<TermGroup>("GetGroup", id);
         public void CommitAll() => Invoke("CommitAll");
     }
 
@@ -72,7 +53,6 @@ namespace Microsoft.SharePoint.Client.Taxonomy
     {
         public Term CreateTerm(string name, int lcid, Guid newTermId) => Call<Term>("CreateTerm", name, lcid, newTermId);
         public TermCollection Terms => Child<TermCollection>("Terms");
-        public bool IsAvailableForTagging => Get<bool>("IsAvailableForTagging");
     }
 
     public class TermSet : TermSetItem
@@ -82,7 +62,6 @@ namespace Microsoft.SharePoint.Client.Taxonomy
         public TermGroup Group => Child<TermGroup>("Group");
         public Term GetTerm(Guid termId) => PathTo<Term>("GetTerm", termId);
         public TermCollection GetTerms(LabelMatchInformation labelMatchInformation) => PathTo<TermCollection>("GetTerms", labelMatchInformation);
-        public TermCollection GetAllTerms() => PathTo<TermCollection>("GetAllTerms");
     }
 
     public class TermSetCollection : ClientObjectCollection<TermSet>
@@ -95,7 +74,6 @@ namespace Microsoft.SharePoint.Client.Taxonomy
     {
         public string PathOfTerm => Get<string>("PathOfTerm");
         public bool IsRoot => Get<bool>("IsRoot");
-        public bool IsDeprecated => Get<bool>("IsDeprecated");
         public TermSet TermSet => Child<TermSet>("TermSet");
         public Term Parent => Child<Term>("Parent");
     }
@@ -110,23 +88,11 @@ namespace Microsoft.SharePoint.Client.Taxonomy
     {
         public LabelMatchInformation(ClientRuntimeContext context) { }
         public string TermLabel { get; set; }
-        public int Lcid { get; set; }
         public bool TrimUnavailable { get; set; }
-        public bool TrimDeprecated { get; set; }
-        public bool ExcludeKeyword { get; set; }
-        public bool DefaultLabelOnly { get; set; }
-        public int ResultCollectionSize { get; set; }
         public StringMatchOption StringMatchOption { get; set; }
     }
 
     public enum StringMatchOption { StartsWith = 0, ExactMatch = 1 }
-
-    public class TaxonomyFieldValue : ClientValueObject
-    {
-        public string Label { get; set; }
-        public string TermGuid { get; set; }
-        public int WssId { get; set; }
-    }
 }
 
 namespace Microsoft.SharePoint.Client.UserProfiles

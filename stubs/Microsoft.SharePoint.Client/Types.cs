@@ -17,7 +17,6 @@ namespace Microsoft.SharePoint.Client
         public string ServerRelativeUrl => Get<string>("ServerRelativeUrl");
         public Guid Id => Get<Guid>("Id");
         public Web OpenWeb(string strUrl) => PathTo<Web>("OpenWeb", strUrl);
-        public Web OpenWebById(Guid gWebId) => PathTo<Web>("OpenWebById", gWebId);
     }
 
     public class SecurableObject : ClientObject
@@ -25,7 +24,6 @@ namespace Microsoft.SharePoint.Client
         public bool HasUniqueRoleAssignments => Get<bool>("HasUniqueRoleAssignments");
         public RoleAssignmentCollection RoleAssignments => Child<RoleAssignmentCollection>("RoleAssignments");
         public void BreakRoleInheritance(bool copyRoleAssignments, bool clearSubscopes) => Invoke("BreakRoleInheritance", copyRoleAssignments, clearSubscopes);
-        public void ResetRoleInheritance() => Invoke("ResetRoleInheritance");
     }
 
     public class Web : SecurableObject
@@ -45,7 +43,6 @@ namespace Microsoft.SharePoint.Client
         public FieldCollection Fields => Child<FieldCollection>("Fields");
         public FieldCollection AvailableFields => Child<FieldCollection>("AvailableFields");
         public ContentTypeCollection ContentTypes => Child<ContentTypeCollection>("ContentTypes");
-        public ContentTypeCollection AvailableContentTypes => Child<ContentTypeCollection>("AvailableContentTypes");
         public UserCollection SiteUsers => Child<UserCollection>("SiteUsers");
         public GroupCollection SiteGroups => Child<GroupCollection>("SiteGroups");
         public RoleDefinitionCollection RoleDefinitions => Child<RoleDefinitionCollection>("RoleDefinitions");
@@ -54,16 +51,11 @@ namespace Microsoft.SharePoint.Client
         public Folder RootFolder => Child<Folder>("RootFolder");
         public Web ParentWeb => Child<Web>("ParentWeb");
         public FeatureCollection Features => Child<FeatureCollection>("Features");
-        public Group AssociatedOwnerGroup => Child<Group>("AssociatedOwnerGroup");
-        public Group AssociatedMemberGroup => Child<Group>("AssociatedMemberGroup");
-        public Group AssociatedVisitorGroup => Child<Group>("AssociatedVisitorGroup");
         public RegionalSettings RegionalSettings => Child<RegionalSettings>("RegionalSettings");
         public WebCollection GetSubwebsForCurrentUser(SubwebQuery query) => PathTo<WebCollection>("GetSubwebsForCurrentUser", query);
         public User EnsureUser(string logonName) => Call<User>("EnsureUser", logonName);
         public List GetList(string strUrl) => PathTo<List>("GetList", strUrl);
         public File GetFileByServerRelativeUrl(string serverRelativeUrl) => PathTo<File>("GetFileByServerRelativeUrl", serverRelativeUrl);
-        public Folder GetFolderByServerRelativeUrl(string serverRelativeUrl) => PathTo<Folder>("GetFolderByServerRelativeUrl", serverRelativeUrl);
-        public User GetUserById(int userId) => PathTo<User>("GetUserById", userId);
         public WebTemplateCollection GetAvailableWebTemplates(uint lcid, bool doIncludeCrossLanguage) => PathTo<WebTemplateCollection>("GetAvailableWebTemplates", lcid, doIncludeCrossLanguage);
         public ListTemplateCollection ListTemplates => Child<ListTemplateCollection>("ListTemplates");
         public Microsoft.BusinessData.MetadataModel.Entity GetEntity(string @namespace, string name) => PathTo<Microsoft.BusinessData.MetadataModel.Entity>("GetEntity", @namespace, name);
@@ -73,8 +65,6 @@ namespace Microsoft.SharePoint.Client
 
     public class SubwebQuery : ClientValueObject
     {
-        public int WebTemplateFilter { get; set; } = -1;
-        public int ConfigurationFilter { get; set; } = -1;
     }
 
     public class RegionalSettings : ClientObject
@@ -94,23 +84,9 @@ namespace Microsoft.SharePoint.Client
     {
         public int Bias { get; set; }
         public int DaylightBias { get; set; }
-        public int StandardBias { get; set; }
     }
 
-    public class WebCollection : ClientObjectCollection<Web>
-    {
-        public Web Add(WebCreationInformation parameters) => Call<Web>("Add", parameters);
-    }
-
-    public class WebCreationInformation : ClientValueObject
-    {
-        public string Url { get; set; }
-        public string Title { get; set; }
-        public string Description { get; set; }
-        public string WebTemplate { get; set; }
-        public int Language { get; set; }
-        public bool UseSamePermissionsAsParentSite { get; set; }
-    }
+    public class WebCollection : ClientObjectCollection<Web> { }
 
     public class WebTemplate : ClientObject
     {
@@ -118,7 +94,6 @@ namespace Microsoft.SharePoint.Client
         public string Title => Get<string>("Title");
         public string Description => Get<string>("Description");
         public int Id => Get<int>("Id");
-        public uint Lcid => Get<uint>("Lcid");
         public bool IsHidden => Get<bool>("IsHidden");
     }
 
@@ -186,7 +161,6 @@ namespace Microsoft.SharePoint.Client
         public ListItemCollection GetItems(CamlQuery query) => PathTo<ListItemCollection>("GetItems", query);
         public ListItem GetItemById(int id) => PathTo<ListItem>("GetItemById", id);
         public ListItem GetItemById(string id) => PathTo<ListItem>("GetItemById", int.Parse(id));
-        public ListItem AddItem(ListItemCreationInformation parameters) => Call<ListItem>("AddItem", parameters);
         public void Update() => Invoke("Update");
         public void DeleteObject() => Invoke("DeleteObject");
 
@@ -217,33 +191,19 @@ namespace Microsoft.SharePoint.Client
         public string Url { get; set; }
         public int TemplateType { get; set; }
         public Guid TemplateFeatureId { get; set; }
-        public QuickLaunchOptions QuickLaunchOption { get; set; }
         public string DocumentTemplateType { get; set; }
     }
-
-    public enum QuickLaunchOptions { Off, On, DefaultValue }
 
     public class CamlQuery : ClientValueObject
     {
         public string ViewXml { get; set; }
         public string FolderServerRelativeUrl { get; set; }
         public ListItemCollectionPosition ListItemCollectionPosition { get; set; }
-        public bool DatesInUtc { get; set; } = true;
-        public static CamlQuery CreateAllItemsQuery() => new CamlQuery { ViewXml = "<View Scope=\"RecursiveAll\"><Query></Query></View>" };
-        public static CamlQuery CreateAllItemsQuery(int rowLimit, params string[] viewFields) => new CamlQuery { ViewXml = "<View Scope=\"RecursiveAll\"><RowLimit>" + rowLimit + "</RowLimit></View>" };
-        public static CamlQuery CreateAllFoldersQuery() => new CamlQuery { ViewXml = "<View Scope=\"RecursiveAll\"><Query><Where><Eq><FieldRef Name=\"FSObjType\"/><Value Type=\"Integer\">1</Value></Eq></Where></Query></View>" };
     }
 
     public class ListItemCollectionPosition : ClientValueObject
     {
         public string PagingInfo { get; set; }
-    }
-
-    public class ListItemCreationInformation : ClientValueObject
-    {
-        public string FolderUrl { get; set; }
-        public string LeafName { get; set; }
-        public FileSystemObjectType UnderlyingObjectType { get; set; }
     }
 
     public enum FileSystemObjectType { Invalid = -1, File = 0, Folder = 1, Web = 2 }
@@ -259,7 +219,6 @@ namespace Microsoft.SharePoint.Client
         public File File => Child<File>("File");
         public Folder Folder => Child<Folder>("Folder");
         public List ParentList => Child<List>("ParentList");
-        public AttachmentCollection AttachmentFiles => Child<AttachmentCollection>("AttachmentFiles");
 
         public object this[string fieldName]
         {
@@ -291,20 +250,6 @@ namespace Microsoft.SharePoint.Client
             get { var r = new Dictionary<string, string>(); foreach (var kv in Props) r[kv.Key] = kv.Value?.ToString(); return r; }
         }
         public object this[string fieldName] => Props.TryGetValue(fieldName, out var v) ? v?.ToString() : null;
-    }
-
-    public class Attachment : ClientObject
-    {
-        public string FileName => Get<string>("FileName");
-        public string ServerRelativeUrl => Get<string>("ServerRelativeUrl");
-    }
-
-    public class AttachmentCollection : ClientObjectCollection<Attachment> { }
-
-    public class FieldUserValue : FieldLookupValue
-    {
-        public string Email { get; set; }
-        public static FieldUserValue FromUser(string userName) => new FieldUserValue { LookupValue = userName };
     }
 
     public class FieldLookupValue : ClientValueObject
@@ -343,7 +288,6 @@ namespace Microsoft.SharePoint.Client
         public string Group { get => Get<string>("Group"); set => Set("Group", value); }
         public FieldType FieldTypeKind { get => Get<FieldType>("FieldTypeKind"); set => Set("FieldTypeKind", value); }
         public string TypeAsString { get => Get<string>("TypeAsString"); set => Set("TypeAsString", value); }
-        public string TypeDisplayName => Get<string>("TypeDisplayName");
         public string SchemaXml { get => Get<string>("SchemaXml"); set => Set("SchemaXml", value); }
         public string SchemaXmlWithResourceTokens => Get<string>("SchemaXmlWithResourceTokens");
         public bool Hidden { get => Get<bool>("Hidden"); set => Set("Hidden", value); }
@@ -351,13 +295,11 @@ namespace Microsoft.SharePoint.Client
         public bool Required { get => Get<bool>("Required"); set => Set("Required", value); }
         public bool Sealed => Get<bool>("Sealed");
         public bool FromBaseType => Get<bool>("FromBaseType");
-        public bool CanBeDeleted => Get<bool>("CanBeDeleted");
         public bool EnforceUniqueValues { get => Get<bool>("EnforceUniqueValues"); set => Set("EnforceUniqueValues", value); }
         public bool Indexed { get => Get<bool>("Indexed"); set => Set("Indexed", value); }
         public string DefaultValue { get => Get<string>("DefaultValue"); set => Set("DefaultValue", value); }
         public string Scope => Get<string>("Scope");
         public void Update() => Invoke("Update");
-        public void UpdateAndPushChanges(bool pushChangesToLists) => Invoke("UpdateAndPushChanges", pushChangesToLists);
         public void DeleteObject() => Invoke("DeleteObject");
     }
 
@@ -409,7 +351,6 @@ namespace Microsoft.SharePoint.Client
         public bool ReadOnly => Get<bool>("ReadOnly");
         public bool Sealed => Get<bool>("Sealed");
         public string SchemaXml => Get<string>("SchemaXml");
-        public string DocumentTemplate { get => Get<string>("DocumentTemplate"); set => Set("DocumentTemplate", value); }
         public ContentType Parent => Child<ContentType>("Parent");
         public FieldCollection Fields => Child<FieldCollection>("Fields");
         public FieldLinkCollection FieldLinks => Child<FieldLinkCollection>("FieldLinks");
@@ -420,7 +361,6 @@ namespace Microsoft.SharePoint.Client
     public class ContentTypeCollection : ClientObjectCollection<ContentType>
     {
         public ContentType Add(ContentTypeCreationInformation parameters) => Call<ContentType>("Add", parameters);
-        public ContentType AddExistingContentType(ContentType contentType) => Call<ContentType>("AddExistingContentType", contentType);
         public ContentType GetById(string contentTypeId) => PathTo<ContentType>("GetById", contentTypeId);
     }
 
@@ -456,20 +396,8 @@ namespace Microsoft.SharePoint.Client
 
     public class ViewCollection : ClientObjectCollection<View>
     {
-        public View Add(ViewCreationInformation parameters) => Call<View>("Add", parameters);
         public View GetByTitle(string strTitle) => PathTo<View>("GetByTitle", strTitle);
         public View GetById(Guid guidId) => PathTo<View>("GetById", guidId);
-    }
-
-    public class ViewCreationInformation : ClientValueObject
-    {
-        public string Title { get; set; }
-        public string Query { get; set; }
-        public uint RowLimit { get; set; }
-        public bool Paged { get; set; }
-        public bool SetAsDefaultView { get; set; }
-        public string[] ViewFields { get; set; }
-        public bool PersonalView { get; set; }
     }
 
     public class ViewFieldCollection : ClientObject, IEnumerable<string>
@@ -534,7 +462,6 @@ namespace Microsoft.SharePoint.Client
         public string ServerRelativeUrl => Get<string>("ServerRelativeUrl");
         public string Url => Get<string>("Url");
         public long Length => Get<long>("Length");
-        public string UIVersionLabel => Get<string>("UIVersionLabel");
         public int UIVersion => Get<int>("UIVersion");
         public DateTime TimeCreated => Get<DateTime>("TimeCreated");
         public DateTime TimeLastModified => Get<DateTime>("TimeLastModified");
@@ -546,15 +473,7 @@ namespace Microsoft.SharePoint.Client
         public User CheckedOutByUser => Child<User>("CheckedOutByUser");
         public ListItem ListItemAllFields => Child<ListItem>("ListItemAllFields");
         public FileVersionCollection Versions => Child<FileVersionCollection>("Versions");
-        public ClientResult<Stream> OpenBinaryStream()
-        {
-            var r = CallValue<byte[]>("OpenBinary");
-            var s = new ClientResult<Stream>();
-            Context.RunAfter(() => s.Value = new MemoryStream(r.Value ?? new byte[0]));
-            return s;
-        }
         public void CheckIn(string comment, CheckinType checkInType) => Invoke("CheckIn", comment, checkInType);
-        public void CheckOut() => Invoke("CheckOut");
         public void UndoCheckOut() => Invoke("UndoCheckOut");
         public void Publish(string comment) => Invoke("Publish", comment);
         public void Approve(string comment) => Invoke("Approve", comment);
@@ -568,12 +487,6 @@ namespace Microsoft.SharePoint.Client
             return new FileInformation(new MemoryStream(r.Value ?? new byte[0]));
         }
 
-        public static void SaveBinaryDirect(ClientContext context, string serverRelativeUrl, Stream stream, bool overwriteIfExists)
-        {
-            var ms = new MemoryStream(); stream.CopyTo(ms);
-            context.Web.Invoke("SaveBinary", serverRelativeUrl, ms.ToArray(), overwriteIfExists);
-            context.ExecuteQuery();
-        }
     }
 
     public class FileInformation : IDisposable
@@ -586,19 +499,7 @@ namespace Microsoft.SharePoint.Client
     public enum CheckOutType { Online = 0, Offline = 1, None = 2 }
     public enum CheckinType { MinorCheckIn = 0, MajorCheckIn = 1, OverwriteCheckIn = 2 }
 
-    public class FileCollection : ClientObjectCollection<File>
-    {
-        public File Add(FileCreationInformation parameters) => Call<File>("Add", parameters);
-        public File GetByUrl(string url) => PathTo<File>("GetByUrl", url);
-    }
-
-    public class FileCreationInformation : ClientValueObject
-    {
-        public string Url { get; set; }
-        public bool Overwrite { get; set; }
-        public byte[] Content { get; set; }
-        public Stream ContentStream { get; set; }
-    }
+    public class FileCollection : ClientObjectCollection<File> { }
 
     public class FileVersion : ClientObject
     {
@@ -610,13 +511,6 @@ namespace Microsoft.SharePoint.Client
         public string Url => Get<string>("Url");
         public int Size => Get<int>("Size");
         public User CreatedBy => Child<User>("CreatedBy");
-        public ClientResult<Stream> OpenBinaryStream()
-        {
-            var r = CallValue<byte[]>("OpenBinary");
-            var s = new ClientResult<Stream>();
-            Context.RunAfter(() => s.Value = new MemoryStream(r.Value ?? new byte[0]));
-            return s;
-        }
     }
 
     public class FileVersionCollection : ClientObjectCollection<FileVersion> { }
@@ -627,7 +521,6 @@ namespace Microsoft.SharePoint.Client
         public string LoginName => Get<string>("LoginName");
         public string Title { get => Get<string>("Title"); set => Set("Title", value); }
         public Utilities.PrincipalType PrincipalType => Get<Utilities.PrincipalType>("PrincipalType");
-        public bool IsHiddenInUI => Get<bool>("IsHiddenInUI");
     }
 
     public class User : Principal
@@ -648,25 +541,11 @@ namespace Microsoft.SharePoint.Client
     public class UserCollection : ClientObjectCollection<User>
     {
         public User GetById(int id) => PathTo<User>("GetById", id);
-        public User GetByLoginName(string loginName) => PathTo<User>("GetByLoginName", loginName);
-        public User GetByEmail(string emailAddress) => PathTo<User>("GetByEmail", emailAddress);
-        public User Add(UserCreationInformation parameters) => Call<User>("Add", parameters);
-        public User AddUser(User user) => Call<User>("AddUser", user);
-        public void RemoveById(int id) => Invoke("RemoveById", id);
-        public void RemoveByLoginName(string loginName) => Invoke("RemoveByLoginName", loginName);
-    }
-
-    public class UserCreationInformation : ClientValueObject
-    {
-        public string LoginName { get; set; }
-        public string Title { get; set; }
-        public string Email { get; set; }
     }
 
     public class Group : Principal
     {
         public string Description { get => Get<string>("Description"); set => Set("Description", value); }
-        public string OwnerTitle => Get<string>("OwnerTitle");
         public Principal Owner { get => Child<Principal>("Owner"); set => Set("Owner", value); }
         public UserCollection Users => Child<UserCollection>("Users");
         public bool AllowMembersEditMembership { get => Get<bool>("AllowMembersEditMembership"); set => Set("AllowMembersEditMembership", value); }
@@ -678,13 +557,6 @@ namespace Microsoft.SharePoint.Client
     {
         public Group GetById(int id) => PathTo<Group>("GetById", id);
         public Group GetByName(string name) => PathTo<Group>("GetByName", name);
-        public Group Add(GroupCreationInformation parameters) => Call<Group>("Add", parameters);
-    }
-
-    public class GroupCreationInformation : ClientValueObject
-    {
-        public string Title { get; set; }
-        public string Description { get; set; }
     }
 
     public class RoleAssignment : ClientObject
@@ -699,8 +571,6 @@ namespace Microsoft.SharePoint.Client
     public class RoleAssignmentCollection : ClientObjectCollection<RoleAssignment>
     {
         public RoleAssignment Add(Principal principal, RoleDefinitionBindingCollection roleBindings) => Call<RoleAssignment>("Add", principal, roleBindings);
-        public RoleAssignment GetByPrincipalId(int principalId) => PathTo<RoleAssignment>("GetByPrincipalId", principalId);
-        public RoleAssignment GetByPrincipal(Principal principalToFind) => PathTo<RoleAssignment>("GetByPrincipal", principalToFind);
     }
 
     public class RoleDefinition : ClientObject
@@ -723,7 +593,6 @@ namespace Microsoft.SharePoint.Client
         public RoleDefinition Add(RoleDefinitionCreationInformation parameters) => Call<RoleDefinition>("Add", parameters);
         public RoleDefinition GetById(int id) => PathTo<RoleDefinition>("GetById", id);
         public RoleDefinition GetByName(string name) => PathTo<RoleDefinition>("GetByName", name);
-        public RoleDefinition GetByType(RoleType roleType) => PathTo<RoleDefinition>("GetByType", roleType);
     }
 
     public class RoleDefinitionCreationInformation : ClientValueObject

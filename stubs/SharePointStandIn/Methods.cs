@@ -58,19 +58,6 @@ namespace SharePointStandIn
                     }
                 case "web.ResetRoleInheritance": case "list.ResetRoleInheritance": case "item.ResetRoleInheritance":
                     { var t = Securable(n); if (!(n.Kind == "web" && S.ParentOf(n.Web) == null)) { t.HasUniqueRoleAssignments = false; t.RoleAssignments.Clear(); } Changed = true; return null; }
-                case "web.SaveBinary":
-                    {
-                        var url = Str(a[0]); var (w, l, it) = S.FindByUrl(url.Substring(0, url.LastIndexOf('/')));
-                        l = l ?? n.Web.Lists.FirstOrDefault(x => url.StartsWith(x.RootFolderUrl + "/", StringComparison.OrdinalIgnoreCase)) ?? throw new InvalidOperationException("No library for " + url);
-                        C.SaveFile(l, url, Convert.FromBase64String(Str(a[1]) ?? ""), Bool(a[2]), User.Id); Changed = true; return null;
-                    }
-                case "web.ResolvePrincipal":
-                    {
-                        var input = Str(a[0]); var u = S.FindUser(n.Site, input); var g = n.Site.Groups.FirstOrDefault(x => string.Equals(x.Title, input, StringComparison.OrdinalIgnoreCase));
-                        value = u != null ? new Dictionary<string, object> { ["PrincipalId"] = u.Id, ["LoginName"] = u.LoginName, ["DisplayName"] = u.Title, ["Email"] = u.Email, ["PrincipalType"] = 1 }
-                              : g != null ? new Dictionary<string, object> { ["PrincipalId"] = g.Id, ["LoginName"] = g.Title, ["DisplayName"] = g.Title, ["PrincipalType"] = 8 } : null;
-                        return null;
-                    }
                 case "webs.Add":
                     {
                         var info = Dict(a[0]);
