@@ -114,7 +114,7 @@ namespace SharePointStandIn
             var auth = req.Header("Authorization") ?? "";
             var user = req.Form("UserName") ?? req.Form("login") ?? req.Query("user") ?? (auth.StartsWith("BPOSIDCRL ") ? auth.Substring(10) : null) ?? req.UserName ?? "user";
             req.SetAuthCookies(user);
-            req.Send(200, "text/html", "<html><body>signed in</body></html>");
+            req.Send(200, "text/html", "<html><body>signed in</body></html>", Store.Farm.Version);
         }
 
         /// <summary>Any other page: answers with the server's version header and the web's title.</summary>
@@ -123,8 +123,8 @@ namespace SharePointStandIn
             lock (Sync)
             {
                 var (site, web) = Store.FindWeb(req.Path);
-                if (web == null) { req.Send(404, "text/html", "<html><body>404 NOT FOUND</body></html>"); return; }
-                req.Send(200, "text/html", "<html><head><title>" + WebUtility.HtmlEncode(web.Title) + "</title></head><body></body></html>");
+                if (web == null) { req.Send(404, "text/html", "<html><body>404 NOT FOUND</body></html>", Store.Farm.Version); return; }
+                req.Send(200, "text/html", "<html><head><title>" + WebUtility.HtmlEncode(web.Title) + "</title></head><body></body></html>", Store.Farm.Version);
             }
         }
 

@@ -1,6 +1,11 @@
 // Stand-in for a SharePoint farm's content database: the sites, webs, lists, fields, content types, views, items,
 // files, versions, users, groups, role definitions/assignments and term stores the stand-in server answers from.
 // Kept as farm.json (file contents under files/) in the data folder; a seed.json there fills a new data folder.
+// Seed format (what is left out gets defaults: a root site "/", a Documents library, groups, role definitions):
+//   {"Version":"15.0.0.4569","Sites":[{"RootWeb":{"Title":"Team","ServerRelativeUrl":"/sites/team",
+//     "Lists":[{"Title":"Docs","BaseTemplate":101,"Items":[{"Values":{"FileLeafRef":"a.docx","Title":"A"}}]}],
+//     "Webs":[{"Title":"Sub","ServerRelativeUrl":"/sites/team/sub"}]},
+//     "Users":[{"Id":7,"LoginName":"i:0#.w|contoso\\bob","Title":"Bob"}]}]}
 using System;
 using System.Collections.Generic;
 using System.IO;
