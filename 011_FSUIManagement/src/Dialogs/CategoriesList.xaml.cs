@@ -7,14 +7,13 @@ using System.Windows.Forms;
 using Pelvera.DMS;
 using Pelvera.Dockit.AllList;
 using System.Xml;
-using Pelvera.Dockit.Utilities;
 using System.Runtime.Remoting.Messaging; 
 using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Documents;
 using System.Windows.Input;
 using System.Windows.Media;
-using Pelvera.Windows.Application.Logging.ErrorLog;
+using static Pelvera.Windows.Application.Logging.ErrorLog;
 
 namespace FSUIManagement.Dialogs
 {
