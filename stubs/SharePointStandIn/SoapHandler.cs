@@ -155,13 +155,13 @@ namespace SharePointStandIn
                     {
                         var eff = _server.Store.EffectiveSecurable(web, null, null);
                         return new List<object> { E(method + "Result", 0),
-                            E("sWebMetadata", E("URLSegment", web.ServerRelativeUrl.TrimEnd('/').Split('/').Last()), E("Title", web.Title), E("Description", web.Description), E("Author", site.Users.First().LoginName),
+                            E("sWebMetadata", E("URL", _m.Abs(web.ServerRelativeUrl).TrimEnd('/')), E("Theme", ""), E("URLSegment", web.ServerRelativeUrl.TrimEnd('/').Split('/').Last()), E("Title", web.Title), E("Description", web.Description), E("Author", site.Users.First().LoginName),
                                 E("Language", web.Language), E("LastModified", web.LastItemModifiedDate.ToString("o")), E("LastModifiedForceRecrawl", web.LastItemModifiedDate.ToString("o")), E("NoIndex", "False"),
                                 E("ValidSecurityInfo", "true"), E("InheritedSecurity", (!web.HasUniqueRoleAssignments).ToString().ToLower()), E("AllowAnonymousAccess", "false"), E("AnonymousViewListItems", "false"),
                                 E("Permissions", ""), E("ExternalSecurity", ""), E("CategoryId", ""), E("CategoryName", ""), E("CategoryIdName", ""), E("IsBucketWeb", "false"), E("UsedInAutocat", "false"), E("CategoryBucketID", ""), E("WebID", "{" + web.Id + "}")),
                             E("vWebs", web.Webs.Select(w => E("_sWebWithTime", E("Url", _m.Abs(w.ServerRelativeUrl)), E("LastModified", w.LastItemModifiedDate.ToString("o"))))),
                             E("vLists", web.Lists.Select(l => E("_sListWithTime", E("InternalName", "{" + l.Id + "}"), E("LastModified", l.LastItemModifiedDate.ToString("o")), E("IsEmpty", (l.Items.Count == 0).ToString().ToLower())))),
-                            E("vFPUrls", web.Lists.Select(l => E("_sFPUrl", E("Url", _m.Abs(l.RootFolderUrl)), E("LastModified", l.LastItemModifiedDate.ToString("o")), E("FSObjType", "1")))),
+                            E("vFPUrls", web.Lists.Select(l => E("_sFPUrl", E("Url", _m.Abs(l.RootFolderUrl)), E("LastModified", l.LastItemModifiedDate.ToString("o")), E("IsFolder", "true")))),
                             E("strRoles", string.Join(";", eff.RoleAssignments.Select(r => r.PrincipalId))),
                             E("vRolesUsers", eff.RoleAssignments.Where(r => site.Users.Any(u => u.Id == r.PrincipalId)).Select(r => E("string", site.Users.First(u => u.Id == r.PrincipalId).LoginName))),
                             E("vRolesGroups", eff.RoleAssignments.Where(r => site.Groups.Any(g => g.Id == r.PrincipalId)).Select(r => E("string", site.Groups.First(g => g.Id == r.PrincipalId).Title))) };
