@@ -236,13 +236,19 @@ namespace SharePointStandIn
                         var container = new XElement("Container");
                         foreach (var ts in _server.Store.Farm.TermStores.Where(t => storeIds.Count == 0 || storeIds.Any(x => Guid.TryParse(x, out var g) && g == t.Id)))
                             foreach (var set in ts.Groups.SelectMany(g => g.TermSets).Where(s => ids.Any(x => Guid.TryParse(x, out var g) && g == s.Id)))
-                                container.Add(new XElement("TermStore", set.Terms.Select(t => new XElement("T", new XAttribute("a9", t.Id), new XAttribute("a21", B(t.IsDeprecated).ToLower()),
-                                    new XElement("LS", new[] { t.Name }.Concat(t.Labels).Select((lab, i) => new XElement("TL", new XAttribute("a32", lab), new XAttribute("a31", i == 0 ? "true" : "false")))),
-                                    new XElement("TMS", new XElement("TM", new XAttribute("a24", set.Id), new XAttribute("a12", set.Name), t.ParentId != Guid.Empty ? new XAttribute("a25", t.ParentId) : null, new XAttribute("a17", B(set.IsOpenForTermCreation).ToLower())))))));
+                                container.Add(new XElement("TermStore",
+                                    new XElement("TS", new XAttribute("a9", set.Id), new XAttribute("a12", set.Name), new XAttribute("a16", B(set.IsOpenForTermCreation).ToLower()), new XAttribute("a68", ts.Id)),
+                                    set.Terms.Select(t => TermElement(XNamespace.None, set, t))));
                         return new List<object> { E(method + "Result", container.ToString(SaveOptions.DisableFormatting)), E("serverTermSetTimeStampXml", "<TimeStamps><TS>" + DateTime.UtcNow.Ticks + "</TS></TimeStamps>") };
                     }
-                case "taxonomyclientservice.GetChildTermsInTermSet": case "taxonomyclientservice.GetTermsByLabel":
-                    return Result(method, "<TermStore/>");
+                case "taxonomyclientservice.GetTermsByLabel":
+                    {
+                        var label = P("label") ?? ""; bool exact = (P("matchOption") ?? "ExactMatch") == "ExactMatch"; int max = int.TryParse(P("resultCollectionSize"), out var mx) && mx > 0 ? mx : 100;
+                        var tax = XNamespace.Get("http://schemas.microsoft.com/sharepoint/taxonomy/soap/");
+                        var found = _server.Store.Farm.TermStores.SelectMany(ts => ts.Groups.SelectMany(g => g.TermSets)).SelectMany(set => set.Terms.Select(t => (set, t)))
+                            .Where(x => !x.t.IsDeprecated && new[] { x.t.Name }.Concat(x.t.Labels).Any(l => exact ? string.Equals(l, label, StringComparison.OrdinalIgnoreCase) : l.StartsWith(label, StringComparison.OrdinalIgnoreCase))).Take(max);
+                        return Result(method, new XElement(tax + "TermStore", found.Select(x => TermElement(tax, x.set, x.t))).ToString(SaveOptions.DisableFormatting));
+                    }
                 // ---- People.asmx ----
                 case "people.ResolvePrincipals":
                     {
@@ -271,6 +277,16 @@ namespace SharePointStandIn
                 case "xplicalistmanagement.Verify": return Result(method, "false");
             }
             throw new NotSupportedException("The stand-in does not answer " + _service + "." + method);
+        }
+
+        /// <summary>A term as the taxonomy service writes it: T (a9 id) with its labels (LS/TL a32) and its term set (TM: a24 id, a12 name, a40 parent path, a25 parent id).</summary>
+        private static XElement TermElement(XNamespace ns, TermSetData set, TermData t)
+        {
+            var path = new List<string>(); for (var p = set.Terms.FirstOrDefault(x => x.Id == t.ParentId); p != null; p = set.Terms.FirstOrDefault(x => x.Id == p.ParentId)) path.Insert(0, p.Name);
+            return new XElement(ns + "T", new XAttribute("a9", t.Id), new XAttribute("a21", B(t.IsDeprecated).ToLower()),
+                new XElement(ns + "LS", new[] { t.Name }.Concat(t.Labels).Select((lab, i) => new XElement(ns + "TL", new XAttribute("a32", lab), new XAttribute("a31", i == 0 ? "true" : "false")))),
+                new XElement(ns + "TMS", new XElement(ns + "TM", new XAttribute("a24", set.Id), new XAttribute("a12", set.Name), path.Count > 0 ? new XAttribute("a40", string.Join(":", path)) : null,
+                    t.ParentId != Guid.Empty ? new XAttribute("a25", t.ParentId) : null, new XAttribute("a17", B(set.IsOpenForTermCreation).ToLower()))));
         }
 
         private static List<string> Inner(string xml, string name)
