@@ -109,7 +109,7 @@ namespace SharePointStandIn
             return v;
         }
 
-        private static void Set(Model model, Node n, string name, object value)
+        internal static void Set(Model model, Node n, string name, object value)
         {
             object target = n.Kind == "web" ? n.Web : n.Kind == "list" ? n.List : n.Data;
             if (n.Kind == "field" && (name == "SchemaXml"))

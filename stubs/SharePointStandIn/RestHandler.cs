@@ -20,10 +20,11 @@ namespace SharePointStandIn
         private static readonly XNamespace D = "http://schemas.microsoft.com/ado/2007/08/dataservices";
         private readonly StandInServer _server; private readonly Request _req; private readonly string _webPath;
         private Model _m;
+        private bool _last;
 
         public RestHandler(StandInServer server, Request req, string webPath) { _server = server; _req = req; _webPath = webPath; }
 
-        private string Verb => (_req.Header("X-HTTP-Method") ?? _req.Method).ToUpperInvariant();
+        private string Verb => _last ? (_req.Header("X-HTTP-Method") ?? _req.Method).ToUpperInvariant() : "GET";
         private bool Json => (_req.Header("Accept") ?? "").IndexOf("json", StringComparison.OrdinalIgnoreCase) >= 0;
         private bool Verbose => (_req.Header("Accept") ?? "").IndexOf("verbose", StringComparison.OrdinalIgnoreCase) >= 0 || (_req.Header("Accept") ?? "").Trim().Equals("application/json", StringComparison.OrdinalIgnoreCase);
 
@@ -36,6 +37,15 @@ namespace SharePointStandIn
                 {
                     _m = new Model(_server, _req, _webPath);
                     result = Walk(rest.Trim('/'));
+                    _last = true;
+                    if (result is Node target && target.Key != null && (Verb == "MERGE" || Verb == "PATCH" || Verb == "PUT"))
+                    {
+                        var body = BodyJson();
+                        if (target.Kind == "item") { SetValues(target, body); _m.Call(target, "Update", new object[0], out _); }
+                        else foreach (var p in body.Properties().Where(p => p.Name != "__metadata")) CsomHandler.Set(_m, target, p.Name, p.Value.ToObject<object>());
+                        _m.Changed = true; result = null;
+                    }
+                    else if (result is Node gone && gone.Key != null && Verb == "DELETE") { Delete(gone); result = null; }
                     if (_m.Changed) _server.Store.Save();
                 }
                 catch (Exception ex)
@@ -117,8 +127,11 @@ namespace SharePointStandIn
         private object Walk(string path)
         {
             object cur = null;
-            foreach (var (rawName, args) in Segments(path))
+            var segs = Segments(path).ToList();
+            for (int si = 0; si < segs.Count; si++)
             {
+                var (rawName, args) = segs[si];
+                _last = si == segs.Count - 1;
                 var name = rawName.ToLowerInvariant();
                 var arg = args == null ? null : Alias(Unquote(args));
                 if (cur == null)

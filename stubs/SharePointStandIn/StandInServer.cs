@@ -1,5 +1,5 @@
 // Stand-in for a SharePoint server on this machine: an HttpListener on 127.0.0.1 that answers the REST endpoints
-// (/_api/...), the classic SOAP web services (/_vti_bin/*.asmx), the client object model stand-in's requests
+// (/_api/...), the classic SOAP web services (/_vti_bin/*.asmx), FrontPage RPC, the client object model stand-in's requests
 // (/_vti_bin/client.svc/ProcessQuery) and a plain sign-in that accepts the user it is given, from the data it keeps.
 // Tests start it in-process: using (var s = StandInServer.StartOnFreePort(dataFolder)) { ... s.BaseUrl ... }
 // and put data in with s.Seed(json) or a seed.json in the data folder, or POST /_standin/seed.
@@ -90,6 +90,7 @@ namespace SharePointStandIn
                 else if ((cut = path.IndexOf("/_api/", StringComparison.OrdinalIgnoreCase)) >= 0 || path.EndsWith("/_api", StringComparison.OrdinalIgnoreCase)) new RestHandler(this, req, path.Substring(0, Math.Max(0, cut < 0 ? path.Length - 5 : cut))).Run(path.Substring(cut < 0 ? path.Length : cut + 5));
                 else if ((cut = path.IndexOf("/_layouts/15/getcontextwebinformation.aspx", StringComparison.OrdinalIgnoreCase)) >= 0) new RestHandler(this, req, path.Substring(0, cut)).Run("/contextinfo");
                 else if ((cut = path.IndexOf("/_vti_bin/listdata.svc", StringComparison.OrdinalIgnoreCase)) >= 0) new RestHandler(this, req, path.Substring(0, cut)).RunListData(path.Substring(cut + "/_vti_bin/listdata.svc".Length));
+                else if ((cut = path.IndexOf("/_vti_bin/shtml.dll/_vti_rpc", StringComparison.OrdinalIgnoreCase)) >= 0 || (cut = path.IndexOf("/_vti_bin/_vti_aut/author.dll", StringComparison.OrdinalIgnoreCase)) >= 0) new RpcHandler(this, req, path.Substring(0, cut)).Run();
                 else if ((cut = path.IndexOf("/_vti_bin/", StringComparison.OrdinalIgnoreCase)) >= 0 && path.EndsWith(".asmx", StringComparison.OrdinalIgnoreCase)) new SoapHandler(this, req, path.Substring(0, cut), Path.GetFileNameWithoutExtension(path)).Run();
                 else if (path.TrimEnd('/').EndsWith("/_vti_bin/idcrl.svc", StringComparison.OrdinalIgnoreCase) || path.EndsWith("/_forms/default.aspx", StringComparison.OrdinalIgnoreCase) || path.EndsWith("/_layouts/15/Authenticate.aspx", StringComparison.OrdinalIgnoreCase)) SignIn(req);
                 else Page(req);
