@@ -306,6 +306,11 @@ namespace Microsoft.SharePoint.Client
         }
     }
 
+    internal static class ClientObjectFactory
+    {
+        internal static T Root<T>(ClientRuntimeContext context, string name) where T : ClientObject => ClientObject.Make<T>(context, null, name);
+    }
+
     public class ClientResult<T>
     {
         public T Value { get; internal set; }

@@ -198,3 +198,20 @@ namespace Microsoft.SharePoint.Client.Runtime { internal static class NamespaceM
 namespace Microsoft.SharePoint.Client.StrategyInsights { internal static class NamespaceMarker { } }
 namespace Microsoft.SharePoint.Client.Programmability.BusinessData { internal static class NamespaceMarker { } }
 namespace Microsoft.SharePoint.ClientCustom { internal static class NamespaceMarker { } }
+
+namespace Microsoft.Office.Server.ReputationModel
+{
+    /// <summary>Ratings and likes of list items; queued on the context and sent by ExecuteQuery.</summary>
+    public static class Reputation
+    {
+        public static void SetRating(ClientRuntimeContext context, string listID, int itemID, int rating) => Target(context).Send("SetRating", listID, itemID, rating);
+        public static void SetLike(ClientRuntimeContext context, string listID, int itemID, bool like) => Target(context).Send("SetLike", listID, itemID, like);
+
+        private static Service Target(ClientRuntimeContext context) => ClientObjectFactory.Root<Service>(context, "Reputation");
+
+        internal sealed class Service : ClientObject
+        {
+            internal void Send(string name, params object[] args) => Invoke(name, args);
+        }
+    }
+}

@@ -295,6 +295,25 @@ namespace SharePointStandIn
                         var (s, w) = S.FindWeb(url); if (s == null) throw new InvalidOperationException("No site at " + a[0]);
                         S.EnsureUser(s, Str(a[1])).IsSiteAdmin = Bool(a[2]); Changed = true; return null;
                     }
+                // --- ratings and likes (Reputation) ---
+                case "reputation.SetRating": case "reputation.SetLike":
+                    {
+                        var list = n.Web.Lists.FirstOrDefault(l => l.Id == Gid(a[0])) ?? throw new InvalidOperationException("List does not exist.");
+                        var it = list.Items.FirstOrDefault(i => i.Id == Int(a[1])) ?? throw new InvalidOperationException("Item does not exist.");
+                        List<int> Ids(string k) => it.Value(k) is System.Collections.IEnumerable e && !(it.Value(k) is string) ? e.Cast<object>().Select(Int).ToList() : new List<int>();
+                        if (name == "SetRating")
+                        {
+                            var by = Ids("RatedBy"); var ratings = (Str(it.Value("Ratings")) ?? "").Split(new[] { ',' }, StringSplitOptions.RemoveEmptyEntries).Select(int.Parse).ToList();
+                            var at = by.IndexOf(User.Id); if (at < 0) { by.Add(User.Id); ratings.Add(Int(a[2])); } else ratings[at] = Int(a[2]);
+                            it.Values["RatedBy"] = by; it.Values["Ratings"] = string.Join(",", ratings) + ","; it.Values["RatingCount"] = ratings.Count; it.Values["AverageRating"] = ratings.Average();
+                        }
+                        else
+                        {
+                            var by = Ids("LikedBy"); if (Bool(a[2])) { if (!by.Contains(User.Id)) by.Add(User.Id); } else by.Remove(User.Id);
+                            it.Values["LikedBy"] = by; it.Values["LikesCount"] = by.Count;
+                        }
+                        Changed = true; return null;
+                    }
                 // --- business data ---
                 case "bcsentity.GetIdentifiers": { var e = (BcsEntityData)n.Data; return Coll(n, name, "bcsidentifiers", () => e.Identifiers.Select((id, i) => Sub(n, "bcsidentifier", null, new[] { id, i < e.IdentifierTypes.Count ? e.IdentifierTypes[i] : "System.String" })).ToList()); }
                 case "bcsentity.GetLobSystem": return Sub(n, "bcssystem", null, ((BcsEntityData)n.Data).Namespace);

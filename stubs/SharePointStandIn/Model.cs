@@ -61,6 +61,7 @@ namespace SharePointStandIn
                 case "TaxonomySession": return new Node { Kind = "taxsession", Key = "taxsession", Site = Site, Web = Web };
                 case "ProfileLoader": return new Node { Kind = "profileloader", Key = "profileloader", Site = Site, Web = Web };
                 case "Tenant": return new Node { Kind = "tenant", Key = "tenant", Site = Site, Web = Web };
+                case "Reputation": return new Node { Kind = "reputation", Key = null, Site = Site, Web = Web };
                 case "NewRoleDefinitionBindingCollection": return new Node { Kind = "bindings", Key = null, Site = Site, Web = Web, Data = new List<int>(), ItemsFn = null };
             }
             throw new NotSupportedException("Unknown root object " + name);
