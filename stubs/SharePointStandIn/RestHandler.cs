@@ -361,7 +361,7 @@ namespace SharePointStandIn
                     var t = f?.TypeAsString ?? "";
                     if (t == "User" || t == "UserMulti" || (t.StartsWith("Lookup") && f.Attr("List") != null && !kv.Key.StartsWith("File") && kv.Key != "FSObjType" && kv.Key != "UniqueId"))
                         r[kv.Key + "Id"] = Plain(kv.Value);
-                    else if (!(kv.Key == "FSObjType" || kv.Key == "UniqueId")) r[kv.Key] = Plain(kv.Value);
+                    else r[kv.Key] = Plain(kv.Value);
                 }
                 r["OData__UIVersionString"] = n.Item.Value("_UIVersionString");
                 return r;
