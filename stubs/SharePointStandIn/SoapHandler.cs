@@ -151,6 +151,19 @@ namespace SharePointStandIn
                         var u = P("Url"); var path = u.StartsWith("http") ? new Uri(u).AbsolutePath : u; var (s2, w2) = _server.Store.FindWeb(path);
                         return new List<object> { E(method + "Result", 0), E("siteUrl", _m.Abs((s2 ?? site).Url).TrimEnd('/')), E("siteId", "{" + (s2 ?? site).Id + "}") };
                     }
+                case "sitedata.GetSiteAndWeb":
+                    {
+                        var u = P("strUrl"); var path = u.StartsWith("http") ? new Uri(u).AbsolutePath : u; var (s2, w2) = _server.Store.FindWeb(path);
+                        if (w2 == null) throw new InvalidOperationException("There is no Web named \"" + u + "\".");
+                        return new List<object> { E(method + "Result", 0), E("strSite", _m.Abs(s2.Url).TrimEnd('/')), E("strWeb", _m.Abs(w2.ServerRelativeUrl).TrimEnd('/')) };
+                    }
+                case "sitedata.GetURLSegments":
+                    {
+                        var u = P("strURL"); var path = u.StartsWith("http") ? new Uri(u).AbsolutePath : u; var (w, l, it) = _server.Store.FindByUrl(path);
+                        var (s2, w2) = _server.Store.FindWeb(path);
+                        return new List<object> { E(method + "Result", (w2 != null).ToString().ToLower()), E("strWebID", w2 == null ? "" : "{" + w2.Id + "}"), E("strBucketID", ""),
+                            E("strListID", l == null ? "" : "{" + l.Id + "}"), E("strItemID", it == null ? "" : it.Id.ToString()) };
+                    }
                 case "sitedata.GetWeb":
                     {
                         var eff = _server.Store.EffectiveSecurable(web, null, null);
