@@ -9,6 +9,11 @@ using System.Xml.Linq;
 
 namespace SharePointStandIn
 {
+    internal static class Fluent
+    {
+        internal static TResult Let<T, TResult>(this T value, Func<T, TResult> f) => f(value);
+    }
+
     internal sealed class SoapHandler
     {
         private static readonly XNamespace Soap = "http://schemas.xmlsoap.org/soap/envelope/";
@@ -126,6 +131,73 @@ namespace SharePointStandIn
                         _server.Store.WriteContent(bytes); if (!it.Attachments.Contains(name)) it.Attachments.Add(name); _m.Changed = true;
                         return Result(method, _m.Abs(l.RootFolderUrl + "/Attachments/" + it.Id + "/" + name));
                     }
+                case "lists.AddList":
+                    {
+                        var node = _m.Call(_m.WebNode(site, web).Let(w => _m.Prop(w, "Lists")), "Add", new object[] { new Dictionary<string, object> { ["Title"] = P("listName"), ["Description"] = P("description"), ["TemplateType"] = int.Parse(P("templateID") ?? "100") } }, out _);
+                        return Result(method, ListElement(node.List, true));
+                    }
+                case "lists.UpdateList":
+                    {
+                        var l = List(P("listName")); var props = PX("listProperties");
+                        if (props != null)
+                            foreach (var a in props.Attributes())
+                                switch (a.Name.LocalName)
+                                {
+                                    case "Title": l.Title = a.Value; break; case "Description": l.Description = a.Value; break;
+                                    case "EnableVersioning": l.EnableVersioning = Bool(a.Value); break; case "EnableMinorVersion": l.EnableMinorVersions = Bool(a.Value); break;
+                                    case "EnableModeration": l.EnableModeration = Bool(a.Value); break; case "EnableAttachments": l.EnableAttachments = Bool(a.Value); break;
+                                    case "Hidden": l.Hidden = Bool(a.Value); break; case "RequireCheckout": l.ForceCheckout = Bool(a.Value); break;
+                                    case "MajorVersionLimit": l.MajorVersionLimit = int.Parse(a.Value); break; case "MajorWithMinorVersionsLimit": l.MajorWithMinorVersionsLimit = int.Parse(a.Value); break;
+                                    case "EnableFolderCreation": l.EnableFolderCreation = Bool(a.Value); break; case "ContentTypesEnabled": l.ContentTypesEnabled = Bool(a.Value); break;
+                                }
+                        var ln = _m.ListNode(site, web, l);
+                        var added = Methods(PX("newFields")).Select(x => (x.id, f: _m.AddField(ln, StripNs(x.field).ToString(), false, 8))).ToList();
+                        foreach (var (id, f) in Methods(PX("updateFields")))
+                        {
+                            var nf = FieldData.FromSchema(StripNs(f).ToString()); var cur = l.Fields.FirstOrDefault(x => x.InternalName == nf.InternalName || x.Id == nf.Id);
+                            if (cur != null) { cur.SchemaXml = StripNs(f).ToString(); cur.Title = nf.Title; cur.Hidden = nf.Hidden; cur.Required = nf.Required; cur.ReadOnlyField = nf.ReadOnlyField; }
+                        }
+                        foreach (var (id, f) in Methods(PX("deleteFields"))) l.Fields.RemoveAll(x => x.InternalName == f.Attribute("Name")?.Value);
+                        _m.Changed = true;
+                        return Result(method, E("Results", E("NewFields", added.Select(x => E("Method", new XAttribute("ID", x.id), E("ErrorCode", "0x00000000"), Retag(XElement.Parse(x.f.Schema()), _ns)))),
+                            E("UpdateFields"), E("DeleteFields"), ListElement(l, false).Let(e => { e.Name = _ns + "ListProperties"; return e; })));
+                    }
+                case "lists.CreateContentType": case "webs.CreateContentType":
+                    {
+                        var l = _service == "lists" ? List(P("listName")) : null;
+                        var owner = l != null ? _m.ListNode(site, web, l) : _m.WebNode(site, web);
+                        var parentId = P("parentType") ?? "0x01";
+                        var coll = _m.Prop(owner, "ContentTypes");
+                        var ct = (ContentTypeData)_m.Call(coll, "Add", new object[] { new Dictionary<string, object> { ["Name"] = P("displayName"), ["Id"] = parentId + "00" + Guid.NewGuid().ToString("N").ToUpper() } }, out _).Data;
+                        var props = PX("contentTypeProperties"); if (props != null) { ct.Description = props.Attribute("Description")?.Value ?? ct.Description; ct.Group = props.Attribute("Group")?.Value ?? ct.Group; }
+                        AddFieldRefs(ct, PX(_service == "lists" ? "fields" : "newFields"), l);
+                        _m.Changed = true; return Result(method, ct.Id);
+                    }
+                case "lists.UpdateContentType": case "webs.UpdateContentType":
+                    {
+                        var l = _service == "lists" ? List(P("listName")) : null; var ct = FindCt(l, P("contentTypeId"));
+                        var props = PX("contentTypeProperties");
+                        if (props != null) { ct.Name = props.Attribute("Name")?.Value ?? ct.Name; ct.Description = props.Attribute("Description")?.Value ?? ct.Description; ct.Group = props.Attribute("Group")?.Value ?? ct.Group; }
+                        AddFieldRefs(ct, PX("newFields"), l);
+                        foreach (var (id, f) in Methods(PX("deleteFields"))) if (Guid.TryParse(f.Attribute("ID")?.Value?.Trim('{', '}'), out var g)) ct.FieldLinks.Remove(g);
+                        _m.Changed = true; return Result(method, E("Results", E("Method", new XAttribute("ID", "1"), E("ErrorCode", "0x00000000"))));
+                    }
+                case "lists.DeleteContentType": case "webs.DeleteContentType":
+                    {
+                        var l = _service == "lists" ? List(P("listName")) : null; var ct = FindCt(l, P("contentTypeId"));
+                        (l != null ? l.ContentTypes : web.ContentTypes).Remove(ct); _m.Changed = true; return Result(method, E("Success"));
+                    }
+                case "lists.UpdateContentTypeXmlDocument": case "webs.UpdateContentTypeXmlDocument":
+                    { var l = _service == "lists" ? List(P("listName")) : null; FindCt(l, P("contentTypeId")); _m.Changed = true; return Result(method, E("Success")); }
+                // ---- Permissions.asmx ----
+                case "permissions.GetPermissionCollection":
+                    {
+                        var type = (P("objectType") ?? "Web").ToLowerInvariant();
+                        var sec = type == "list" ? _server.Store.EffectiveSecurable(web, List(P("objectName")), null) : _server.Store.EffectiveSecurable(web, null, null);
+                        return Result(method, E("GetPermissionCollection", E("Permissions", sec.RoleAssignments.Select(r => E("Permission", new XAttribute("MemberID", r.PrincipalId), new XAttribute("Mask", Mask(r)),
+                            new XAttribute("MemberIsUser", B(site.Users.Any(u => u.Id == r.PrincipalId))), new XAttribute("MemberGlobal", B(site.Groups.Any(g => g.Id == r.PrincipalId))),
+                            site.Users.Any(u => u.Id == r.PrincipalId) ? new XAttribute("UserLogin", site.Users.First(u => u.Id == r.PrincipalId).LoginName) : new XAttribute("GroupName", site.Groups.FirstOrDefault(g => g.Id == r.PrincipalId)?.Title ?? ""))))));
+                    }
                 // ---- Webs.asmx ----
                 case "webs.GetWeb":
                     {
@@ -164,6 +236,10 @@ namespace SharePointStandIn
                         return new List<object> { E(method + "Result", (w2 != null).ToString().ToLower()), E("strWebID", w2 == null ? "" : "{" + w2.Id + "}"), E("strBucketID", ""),
                             E("strListID", l == null ? "" : "{" + l.Id + "}"), E("strItemID", it == null ? "" : it.Id.ToString()) };
                     }
+                case "sitedata.GetListCollection":
+                    return new List<object> { E(method + "Result", 0), E("vLists", web.Lists.Select(l => E("_sList", E("InternalName", "{" + l.Id + "}"), E("Title", l.Title), E("Description", l.Description), E("BaseType", l.BaseType == 1 ? "DocumentLibrary" : "GenericList"),
+                        E("BaseTemplate", TemplateName(l.BaseTemplate)), E("DefaultViewUrl", l.Views.FirstOrDefault(v => v.DefaultView)?.ServerRelativeUrl), E("LastModified", l.LastItemModifiedDate.ToString("o")),
+                        E("PermId", ""), E("InheritedSecurity", (!l.HasUniqueRoleAssignments).ToString().ToLower()), E("AllowAnonymousAccess", "false"), E("AnonymousViewListItems", "false"), E("ReadSecurity", "1")))) };
                 case "sitedata.GetWeb":
                     {
                         var eff = _server.Store.EffectiveSecurable(web, null, null);
@@ -234,6 +310,13 @@ namespace SharePointStandIn
                         var ids = eff.RoleAssignments.Where(r => r.PrincipalId == g.Id).SelectMany(r => r.RoleDefinitionIds).Distinct();
                         return Wrapped(method, E("Roles", site.RoleDefinitions.Where(r => ids.Contains(r.Id)).Select(RoleElement)));
                     }
+                case "usergroup.GetRoleInfo": return Wrapped(method, RoleElement(Role(P("roleName"))));
+                case "usergroup.GetUserCollectionFromRole": case "usergroup.GetGroupCollectionFromRole":
+                    {
+                        var r = Role(P("roleName")); var eff = _server.Store.EffectiveSecurable(web, null, null);
+                        var ids = eff.RoleAssignments.Where(x => x.RoleDefinitionIds.Contains(r.Id)).Select(x => x.PrincipalId).ToList();
+                        return method.Contains("User") ? Wrapped(method, E("Users", site.Users.Where(u => ids.Contains(u.Id)).Select(UserElement))) : Wrapped(method, E("Groups", site.Groups.Where(g => ids.Contains(g.Id)).Select(GroupElement)));
+                    }
                 case "usergroup.GetRolesAndPermissionsForSite": case "usergroup.GetRolesAndPermissionsForCurrentUser":
                     {
                         var eff = _server.Store.EffectiveSecurable(web, null, null);
@@ -300,6 +383,27 @@ namespace SharePointStandIn
                 new XElement(ns + "LS", new[] { t.Name }.Concat(t.Labels).Select((lab, i) => new XElement(ns + "TL", new XAttribute("a32", lab), new XAttribute("a31", i == 0 ? "true" : "false")))),
                 new XElement(ns + "TMS", new XElement(ns + "TM", new XAttribute("a24", set.Id), new XAttribute("a12", set.Name), path.Count > 0 ? new XAttribute("a40", string.Join(":", path)) : null,
                     t.ParentId != Guid.Empty ? new XAttribute("a25", t.ParentId) : null, new XAttribute("a17", B(set.IsOpenForTermCreation).ToLower()))));
+        }
+
+        private static bool Bool(string v) => string.Equals(v, "TRUE", StringComparison.OrdinalIgnoreCase) || v == "1";
+
+        private RoleDefData Role(string name) => _m.Site.RoleDefinitions.FirstOrDefault(r => string.Equals(r.Name, name, StringComparison.OrdinalIgnoreCase)) ?? throw new InvalidOperationException("Role cannot be found.");
+
+        /// <summary>The Method elements of an update batch, with their field or field reference.</summary>
+        private static IEnumerable<(string id, XElement field)> Methods(XElement batch) =>
+            batch == null ? Enumerable.Empty<(string, XElement)>() : batch.Elements().Where(e => e.Name.LocalName == "Method").Select(m => (m.Attribute("ID")?.Value ?? "1", m.Elements().FirstOrDefault())).Where(x => x.Item2 != null);
+
+        private ContentTypeData FindCt(ListData l, string id) => (l != null ? l.ContentTypes : AllCts()).FirstOrDefault(c => string.Equals(c.Id, id, StringComparison.OrdinalIgnoreCase)) ?? throw new InvalidOperationException("Content type not found.");
+
+        private void AddFieldRefs(ContentTypeData ct, XElement batch, ListData l)
+        {
+            foreach (var (id, f) in Methods(batch))
+            {
+                var fid = Guid.TryParse(f.Attribute("ID")?.Value?.Trim('{', '}'), out var g) ? g : Guid.Empty; var name = f.Attribute("Name")?.Value;
+                var field = (l != null ? l.Fields : AllFields()).FirstOrDefault(x => x.Id == fid || (name != null && x.InternalName == name));
+                if (field == null && l != null) { var wf = AllFields().FirstOrDefault(x => x.Id == fid || x.InternalName == name); if (wf != null) { field = wf.Copy(); l.Fields.Add(field); } }
+                if (field != null && !ct.FieldLinks.Contains(field.Id)) ct.FieldLinks.Add(field.Id);
+            }
         }
 
         private static List<string> Inner(string xml, string name)
