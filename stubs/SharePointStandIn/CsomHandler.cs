@@ -118,6 +118,19 @@ namespace SharePointStandIn
                 f.SchemaXml = (string)value; f.Title = nf.Title; f.Hidden = nf.Hidden; f.Required = nf.Required; f.ReadOnlyField = nf.ReadOnlyField; f.Group = nf.Group;
                 model.Changed = true; return;
             }
+            if (n.Kind == "field" && (name == "Choices" || name == "FieldTypeKind"))
+            {
+                var f = (FieldData)n.Data;
+                if (name == "Choices" && value is System.Collections.IEnumerable list)
+                {
+                    var x = System.Xml.Linq.XElement.Parse(f.Schema());
+                    x.Elements("CHOICES").Remove();
+                    x.Add(new System.Xml.Linq.XElement("CHOICES", list.Cast<object>().Select(c => new System.Xml.Linq.XElement("CHOICE", c))));
+                    f.SchemaXml = x.ToString(System.Xml.Linq.SaveOptions.DisableFormatting);
+                }
+                else if (name == "FieldTypeKind" && Convert.ToInt32(value) == 15 && f.TypeAsString == "Choice") f.TypeAsString = "MultiChoice";
+                model.Changed = true; return;
+            }
             if (n.Kind == "view" && name == "ViewQuery") name = "Query";
             if (n.Kind == "group" && name == "Owner" && value is Node owner) { ((GroupData)n.Data).OwnerId = owner.Data is UserData u ? u.Id : ((GroupData)owner.Data).Id; model.Changed = true; return; }
             if (n.Kind == "roledef" && name == "BasePermissions" && value is Dictionary<string, object> bp)

@@ -24,7 +24,7 @@ namespace SharePointStandIn
 
         public RestHandler(StandInServer server, Request req, string webPath) { _server = server; _req = req; _webPath = webPath; }
 
-        private string Verb => _last ? (_req.Header("X-HTTP-Method") ?? _req.Method).ToUpperInvariant() : "GET";
+        private string Verb => _last ? (_req.Header("X-HTTP-Method") ?? (_req.Method == "POST" && _req.Header("If-Match") != null ? "MERGE" : _req.Method)).ToUpperInvariant() : "GET";
         private bool Json => (_req.Header("Accept") ?? "").IndexOf("json", StringComparison.OrdinalIgnoreCase) >= 0;
         private bool Verbose => (_req.Header("Accept") ?? "").IndexOf("verbose", StringComparison.OrdinalIgnoreCase) >= 0 || (_req.Header("Accept") ?? "").Trim().Equals("application/json", StringComparison.OrdinalIgnoreCase);
 
@@ -42,7 +42,8 @@ namespace SharePointStandIn
                     {
                         var body = BodyJson();
                         if (target.Kind == "item") { SetValues(target, body); _m.Call(target, "Update", new object[0], out _); }
-                        else foreach (var p in body.Properties().Where(p => p.Name != "__metadata")) CsomHandler.Set(_m, target, p.Name, p.Value.ToObject<object>());
+                        else foreach (var p in body.Properties().Where(p => p.Name != "__metadata"))
+                            CsomHandler.Set(_m, target, p.Name, p.Value is JObject jo && jo["results"] != null ? new System.Collections.ArrayList(jo["results"].ToObject<List<object>>()) : p.Value.ToObject<object>());
                         _m.Changed = true; result = null;
                     }
                     else if (result is Node gone && gone.Key != null && Verb == "DELETE") { Delete(gone); result = null; }
