@@ -124,7 +124,7 @@ namespace SharePointStandIn
                 if (name == "Choices" && value is System.Collections.IEnumerable list)
                 {
                     var x = System.Xml.Linq.XElement.Parse(f.Schema());
-                    x.Elements("CHOICES").Remove();
+                    System.Xml.Linq.Extensions.Remove(x.Elements("CHOICES"));
                     x.Add(new System.Xml.Linq.XElement("CHOICES", list.Cast<object>().Select(c => new System.Xml.Linq.XElement("CHOICE", c))));
                     f.SchemaXml = x.ToString(System.Xml.Linq.SaveOptions.DisableFormatting);
                 }
