@@ -28,7 +28,6 @@ namespace Microsoft.SharePoint.Client
         public ClientRuntimeContext(string webFullUrl) { Url = webFullUrl?.TrimEnd('/'); }
         public string Url { get; }
         public ICredentials Credentials { get; set; }
-        public int RequestTimeout { get; set; } = 180000;
         public Version ServerVersion { get; private set; }
         public object Tag { get; set; }
         public event EventHandler<WebRequestEventArgs> ExecutingWebRequest;
@@ -134,11 +133,9 @@ namespace Microsoft.SharePoint.Client
             var request = (HttpWebRequest)WebRequest.Create(Url + "/_vti_bin/client.svc/ProcessQuery");
             request.Method = "POST";
             request.ContentType = "application/json";
-            request.Timeout = RequestTimeout;
             request.Credentials = Credentials;
             request.CookieContainer = new CookieContainer();
-            if (Credentials is SharePointOnlineCredentials spo) request.Headers["X-StandIn-User"] = spo.UserName;
-            else if (Credentials is NetworkCredential nc && !string.IsNullOrEmpty(nc.UserName))
+            if (Credentials is NetworkCredential nc && !string.IsNullOrEmpty(nc.UserName))
                 request.Headers["X-StandIn-User"] = string.IsNullOrEmpty(nc.Domain) ? nc.UserName : nc.Domain + "\\" + nc.UserName;
             ExecutingWebRequest?.Invoke(this, new WebRequestEventArgs(new WebRequestExecutor(request)));
             var body = Encoding.UTF8.GetBytes(Json.Serialize(new Dictionary<string, object> { ["ops"] = ops }));
@@ -160,7 +157,7 @@ namespace Microsoft.SharePoint.Client
             foreach (var obj in loaded)
                 if (objects.TryGetValue(obj.ObjectId.ToString(), out var data)) obj.Fill(data as Dictionary<string, object>);
             if (answer.TryGetValue("error", out var err) && err is Dictionary<string, object> e)
-                throw new ServerException(e.TryGetValue("message", out var m) ? m?.ToString() : "error", e.TryGetValue("type", out var t) ? t?.ToString() : null);
+                throw new ServerException(e.TryGetValue("message", out var m) ? m?.ToString() : "error");
             foreach (var a in after) a();
         }
 
@@ -176,10 +173,7 @@ namespace Microsoft.SharePoint.Client
         public ClientContext(Uri webFullUrl) : base(webFullUrl.AbsoluteUri) { }
         public Web Web => _web ?? (_web = ClientObject.Make<Web>(this, null, "Web"));
         public Site Site => _site ?? (_site = ClientObject.Make<Site>(this, null, "Site"));
-        public ClientAuthenticationMode AuthenticationMode { get; set; }
     }
-
-    public enum ClientAuthenticationMode { Default, FormsAuthentication, Anonymous }
 
     public class WebRequestExecutor
     {
@@ -195,22 +189,12 @@ namespace Microsoft.SharePoint.Client
 
     public class ServerException : Exception
     {
-        public ServerException(string message, string type) : base(message) { ServerErrorTypeName = type; }
-        public string ServerErrorTypeName { get; }
+        public ServerException(string message) : base(message) { }
     }
 
     public class PropertyOrFieldNotInitializedException : InvalidOperationException
     {
         public PropertyOrFieldNotInitializedException(string name) : base("The property or field '" + name + "' has not been initialized.") { }
-    }
-
-    /// <summary>Plain stand-in for the online sign-in: the stand-in server accepts the user it is given.</summary>
-    public class SharePointOnlineCredentials : ICredentials
-    {
-        public SharePointOnlineCredentials(string username, System.Security.SecureString password) { UserName = username; }
-        public string UserName { get; }
-        public NetworkCredential GetCredential(Uri uri, string authType) => new NetworkCredential(UserName, "");
-        public string GetAuthenticationCookie(Uri url) => "SPOIDCRL=" + Uri.EscapeDataString(UserName ?? "");
     }
 
     /// <summary>A server object the client reaches by a path (property or method of a parent) or by the identity the server gave it.</summary>
@@ -250,9 +234,6 @@ namespace Microsoft.SharePoint.Client
 
         internal virtual void FillItems(ArrayList items) { }
 
-        public bool IsPropertyAvailable(string propertyName) => Props.ContainsKey(propertyName);
-        public bool IsObjectPropertyInstantiated(string propertyName) => _children.ContainsKey(propertyName) && _children[propertyName].ServerObjectIsNull == false;
-        public void RefreshLoad() { }
 
         protected internal T Get<T>(string name)
         {
@@ -334,7 +315,6 @@ namespace Microsoft.SharePoint.Client
         internal virtual Type ItemType => typeof(ClientObject);
         internal IEnumerable<ClientObject> Items => ItemList;
         public int Count => ItemList.Count;
-        public bool AreItemsAvailable => ServerObjectIsNull == false;
         internal override void FillItems(ArrayList items)
         {
             ItemList.Clear();

@@ -614,7 +614,7 @@ namespace Microsoft.SharePoint.Client
         public void Add(RoleDefinition roleDefinition) { AddLocal(roleDefinition); Invoke("Add", roleDefinition); }
         public void Remove(RoleDefinition roleDefinition) { ItemList.Remove(roleDefinition); Invoke("Remove", roleDefinition); }
         public void RemoveAll() { ItemList.Clear(); Invoke("RemoveAll"); }
-        public RoleDefinition GetById(int id) => this.FirstOrDefault(r => r.IsPropertyAvailable("Id") && r.Id == id) ?? PathTo<RoleDefinition>("GetById", id);
+        public RoleDefinition GetById(int id) => this.FirstOrDefault(r => r.Props.ContainsKey("Id") && r.Id == id) ?? PathTo<RoleDefinition>("GetById", id);
     }
 
     public enum PermissionKind
