@@ -72,7 +72,13 @@ namespace Microsoft.SharePoint.Client
         internal void QueueAction(ClientObject target, string name, object[] args, ClientObject result = null)
         {
             Emit(target);
-            foreach (var a in args ?? new object[0]) if (a is ClientObject co) Emit(co);
+            foreach (var a in args ?? new object[0])
+            {
+                if (a is ClientObject co) Emit(co);
+                else if (a is ClientValueObject cv)
+                    foreach (var p in cv.GetType().GetProperties(BindingFlags.Public | BindingFlags.Instance))
+                        if (p.GetIndexParameters().Length == 0 && p.GetValue(cv) is ClientObject inner) Emit(inner);
+            }
             var op = new Dictionary<string, object> { ["op"] = "call", ["id"] = target?.ObjectId ?? 0, ["name"] = name, ["args"] = (args ?? new object[0]).Select(Wire).ToArray() };
             if (result != null) { op["result"] = result.ObjectId; _emitted.Add(result.ObjectId); _loaded.Add(result); }
             _ops.Add(op);
