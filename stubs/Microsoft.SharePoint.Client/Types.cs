@@ -428,7 +428,12 @@ namespace Microsoft.SharePoint.Client
         public Folder ParentFolder => Child<Folder>("ParentFolder");
         public ListItem ListItemAllFields => Child<ListItem>("ListItemAllFields");
         public PropertyValues Properties => Child<PropertyValues>("Properties");
-        public void Update() => Invoke("Update");
+        /// <summary>Saves the folder with the property bag values set through Properties.FieldValues.</summary>
+        public void Update()
+        {
+            foreach (var kv in Properties.FieldValues) Properties.Invoke("SetValue", kv.Key, kv.Value);
+            Invoke("Update");
+        }
         public void DeleteObject() => Invoke("DeleteObject");
     }
 
