@@ -234,6 +234,25 @@ namespace DMSHome.Pages
             // The page is its own binding source, so the XAML binds to JobListItemCollection and
             // the other public properties directly.
             DataContext = this;
+            StartRunningJobsFeed();
+        }
+
+        private static IDisposable _runningJobsFeed;
+
+        /// <summary>
+        /// Hosts the running-jobs hub (DMSHub) at serverURL once, so the running jobs report to this list.
+        /// </summary>
+        private static void StartRunningJobsFeed()
+        {
+            try
+            {
+                if (_runningJobsFeed == null)
+                    _runningJobsFeed = Microsoft.Owin.Hosting.WebApp.Start<DocKITWebLibrary.SignalRStartup>(serverURL);
+            }
+            catch (Exception ex)
+            {
+                ErrorLog.ActiveErrorLogWriter.WriteToLog("Home", "StartRunningJobsFeed", ex.Message);
+            }
         }
         #endregion
 
