@@ -3,9 +3,7 @@ using System.Collections.Generic;
 using Pelvera.XPlica.Exporting.Model;
 using System.Windows;
 using System.Windows.Controls;
-using Pelvera.XPlica.Exporting.Common;
 using Pelvera.Windows.Application.Logging;
-using SPUIManagement.Common;
 
 namespace SPUIManagement.Dialogs
 {

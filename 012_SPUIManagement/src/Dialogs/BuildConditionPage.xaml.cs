@@ -1,6 +1,5 @@
 namespace SPUIManagement.Dialogs
 {
-    using SPUIManagement.Components;
     using System;
     using System.Text;
     using System.Windows;

@@ -7,21 +7,13 @@ using System.Linq;
 using System.Net;
 using System.Windows;
 using System.Windows.Controls;
-using Pelvera.Dockit.Dms;
-using Pelvera.Dockit.FileSystemManagement;
-using Pelvera.Windows.Application.Data;
 using Pelvera.Windows.Application.Logging;
 using Pelvera.Windows.Application.UI;
 using Pelvera.XPlica;
-using Pelvera.XPlica.Client;
 using Pelvera.XPlica.Exporting.Model;
-using SPUIManagement.SnapFrappe;
 using Pelvera.SharePoint.Remoting.RequestManagement;
 using SPUIManagement.Wizards;
 using SPUIManagement.SPUIPage;
-using Pelvera.XPlica.jZnhJQ;
-using SPUIManagement.Migrationist;
-using BatchCommunity;
 
 namespace SPUIManagement.Dialogs
 {

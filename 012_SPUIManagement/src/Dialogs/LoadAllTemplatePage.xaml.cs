@@ -2,12 +2,9 @@ namespace SPUIManagement.Dialogs
 {
     using FSUIManagement;
     using System.Windows.Controls;
-    using Pelvera.DMS.AllList;
     using System.Windows.Input;
     using System.Windows.Resources;
     using SPUIManagement.SPUIPage;
-    using Pelvera.Dockit.Utilities;
-    using Pelvera.Dockit.Utilities.Collections;
 
     public partial class LoadAllTemplatePage : Page
     {

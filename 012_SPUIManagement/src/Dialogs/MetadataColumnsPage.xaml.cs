@@ -12,7 +12,6 @@ namespace SPUIManagement.Dialogs
     using Pelvera.Windows.Application.Logging;
     using Pelvera.XPlica;
     using Pelvera.XPlica.Exporting.Model;
-    using Pelvera.XPlica.Lookup;
     /// <summary>
     /// Interaction logic for MetadataColumnsPage.xaml
     /// </summary>

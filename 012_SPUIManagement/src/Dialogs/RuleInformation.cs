@@ -1,8 +1,6 @@
 namespace SPUIManagement.Dialogs
 {
     using System.Windows.Controls;
-    using Pelvera.Windows.Application.Components;
-    using Pelvera.Windows.Application.Components.DatePickers;
 
     ///**************************************************************************************************
     /// ClassName: RuleInformation

@@ -4,14 +4,12 @@ using System;
 using System.Net;
 using System.Windows;
 using System.Windows.Controls;
-using Pelvera.DocKIT.Migration.Contexts;
 using Pelvera.DocKIT.UX.ViewModel;
 using Pelvera.SharePoint.Remoting.RequestManagement;
 using Pelvera.DocKIT.Utilities.RequestManagement;
 using Pelvera.Windows.Application;
 using Pelvera.Windows.Application.Logging;
 using Pelvera.XPlica;
-using Pelvera.DocKIT.UX.RequestManagement;
 using System.Runtime.ExceptionServices;
 
 namespace SPUIManagement.Dialogs

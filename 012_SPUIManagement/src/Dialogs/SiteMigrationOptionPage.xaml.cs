@@ -8,7 +8,6 @@ using System.Windows.Controls;
 using Pelvera.DocKIT.UX.ViewModel;
 using Pelvera.DocKIT.Utilities.RequestManagement;
 using Pelvera.XPlica;
-using DockitMigrator.Languages;
 
 namespace SPUIManagement.Dialogs
 {

@@ -3,7 +3,6 @@ using System.Windows;
 using System.Windows.Controls;
 using System.Collections.Generic;
 using System.Linq;
-using Pelvera.Dockit.Utilities;
 using SPUIManagement.Wizards.Views;
 
 namespace SPUIManagement.SPUIUserControl

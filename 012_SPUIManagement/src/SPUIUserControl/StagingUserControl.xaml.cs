@@ -1,6 +1,5 @@
 using System.Windows;
 using System.Windows.Controls;
-using Pelvera.Dockit.Utilities;
 namespace SPUIManagement.SPUIUserControl
 {
     public partial class StagingUserControl : UserControl

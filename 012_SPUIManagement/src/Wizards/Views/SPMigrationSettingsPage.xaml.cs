@@ -1,6 +1,5 @@
 using SPUIManagement.SPUIPage;
 using SPUIManagement.SPUIUserControl;
-using SPUIManagement.Wizards.Models;
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -9,7 +8,6 @@ using System.Windows.Controls;
 using System.Windows.Input;
 using System.Windows.Media;
 using System.Windows.Media.Animation;
-using Pelvera.XPlica.FS;
 
 namespace SPUIManagement.Wizards.Views
 {
@@ -79,7 +77,7 @@ namespace SPUIManagement.Wizards.Views
         {
             // In this task type index 4 is never recoloured, so it keeps whatever border it was
             // given when the list was built.
-            if (_movingPage.TaskSettings.TaskType == Resources.classReplacement.vs)
+            if (_movingPage.TaskSettings.TaskType == Properties.Resources.classReplacement.vs)
             {
                 if (_movingPage.TaskSettings.Lookup.ColumnMappingTemplate != string.Empty)
                 {
@@ -87,7 +85,7 @@ namespace SPUIManagement.Wizards.Views
                 }
                 else
                 {
-                    (SettingsStackListView.ItemsSource as List<SettingsStackListViewTitle>)[0].BorderColor = (Brush)new BrushConverter().ConvertFromString(Resources.classReplacement.bq);
+                    (SettingsStackListView.ItemsSource as List<SettingsStackListViewTitle>)[0].BorderColor = (Brush)new BrushConverter().ConvertFromString(Properties.Resources.classReplacement.bq);
                 }
                 if (_movingPage.TaskSettings.Lookup.DomainTemplateName != string.Empty)
                 {
@@ -95,7 +93,7 @@ namespace SPUIManagement.Wizards.Views
                 }
                 else
                 {
-                    (SettingsStackListView.ItemsSource as List<SettingsStackListViewTitle>)[1].BorderColor = (Brush)new BrushConverter().ConvertFromString(Resources.classReplacement.bq);
+                    (SettingsStackListView.ItemsSource as List<SettingsStackListViewTitle>)[1].BorderColor = (Brush)new BrushConverter().ConvertFromString(Properties.Resources.classReplacement.bq);
                 }
                 if (_movingPage.TaskSettings.Lookup.UserTemplateName != string.Empty)
                 {
@@ -103,7 +101,7 @@ namespace SPUIManagement.Wizards.Views
                 }
                 else
                 {
-                    (SettingsStackListView.ItemsSource as List<SettingsStackListViewTitle>)[2].BorderColor = (Brush)new BrushConverter().ConvertFromString(Resources.classReplacement.bq);
+                    (SettingsStackListView.ItemsSource as List<SettingsStackListViewTitle>)[2].BorderColor = (Brush)new BrushConverter().ConvertFromString(Properties.Resources.classReplacement.bq);
                 }
                 if (_movingPage.TaskSettings.Lookup.PermissionMappingTemplate != string.Empty)
                 {
@@ -111,17 +109,17 @@ namespace SPUIManagement.Wizards.Views
                 }
                 else
                 {
-                    (SettingsStackListView.ItemsSource as List<SettingsStackListViewTitle>)[3].BorderColor = (Brush)new BrushConverter().ConvertFromString(Resources.classReplacement.bq);
+                    (SettingsStackListView.ItemsSource as List<SettingsStackListViewTitle>)[3].BorderColor = (Brush)new BrushConverter().ConvertFromString(Properties.Resources.classReplacement.bq);
                 }
                 // Index 5 is the last entry in the six-entry list; in the eight-entry list the
                 // same check uses index 7.
-                if (_movingPage.TaskSettings.BatchOptions.MigrationOption == Resources.classReplacement.vx)
+                if (_movingPage.TaskSettings.BatchOptions.MigrationOption == Properties.Resources.classReplacement.vx)
                 {
                     (SettingsStackListView.ItemsSource as List<SettingsStackListViewTitle>)[5].BorderColor = Brushes.Orange;
                 }
                 else
                 {
-                    (SettingsStackListView.ItemsSource as List<SettingsStackListViewTitle>)[5].BorderColor = (Brush)new BrushConverter().ConvertFromString(Resources.classReplacement.bq);
+                    (SettingsStackListView.ItemsSource as List<SettingsStackListViewTitle>)[5].BorderColor = (Brush)new BrushConverter().ConvertFromString(Properties.Resources.classReplacement.bq);
                 }
             }
             else
@@ -133,7 +131,7 @@ namespace SPUIManagement.Wizards.Views
                 }
                 else
                 {
-                    (SettingsStackListView.ItemsSource as List<SettingsStackListViewTitle>)[0].BorderColor = (Brush)new BrushConverter().ConvertFromString(Resources.classReplacement.bq);
+                    (SettingsStackListView.ItemsSource as List<SettingsStackListViewTitle>)[0].BorderColor = (Brush)new BrushConverter().ConvertFromString(Properties.Resources.classReplacement.bq);
                 }
                 if (_movingPage.TaskSettings.Lookup.ColumnMappingTemplate != string.Empty)
                 {
@@ -141,7 +139,7 @@ namespace SPUIManagement.Wizards.Views
                 }
                 else
                 {
-                    (SettingsStackListView.ItemsSource as List<SettingsStackListViewTitle>)[1].BorderColor = (Brush)new BrushConverter().ConvertFromString(Resources.classReplacement.bq);
+                    (SettingsStackListView.ItemsSource as List<SettingsStackListViewTitle>)[1].BorderColor = (Brush)new BrushConverter().ConvertFromString(Properties.Resources.classReplacement.bq);
                 }
                 if (_movingPage.TaskSettings.Lookup.DomainTemplateName != string.Empty)
                 {
@@ -149,7 +147,7 @@ namespace SPUIManagement.Wizards.Views
                 }
                 else
                 {
-                    (SettingsStackListView.ItemsSource as List<SettingsStackListViewTitle>)[2].BorderColor = (Brush)new BrushConverter().ConvertFromString(Resources.classReplacement.bq);
+                    (SettingsStackListView.ItemsSource as List<SettingsStackListViewTitle>)[2].BorderColor = (Brush)new BrushConverter().ConvertFromString(Properties.Resources.classReplacement.bq);
                 }
                 if (_movingPage.TaskSettings.Lookup.UserTemplateName != string.Empty)
                 {
@@ -157,7 +155,7 @@ namespace SPUIManagement.Wizards.Views
                 }
                 else
                 {
-                    (SettingsStackListView.ItemsSource as List<SettingsStackListViewTitle>)[3].BorderColor = (Brush)new BrushConverter().ConvertFromString(Resources.classReplacement.bq);
+                    (SettingsStackListView.ItemsSource as List<SettingsStackListViewTitle>)[3].BorderColor = (Brush)new BrushConverter().ConvertFromString(Properties.Resources.classReplacement.bq);
                 }
                 if (_movingPage.TaskSettings.Lookup.PermissionMappingTemplate != string.Empty)
                 {
@@ -165,7 +163,7 @@ namespace SPUIManagement.Wizards.Views
                 }
                 else
                 {
-                    (SettingsStackListView.ItemsSource as List<SettingsStackListViewTitle>)[4].BorderColor = (Brush)new BrushConverter().ConvertFromString(Resources.classReplacement.bq);
+                    (SettingsStackListView.ItemsSource as List<SettingsStackListViewTitle>)[4].BorderColor = (Brush)new BrushConverter().ConvertFromString(Properties.Resources.classReplacement.bq);
                 }
                 // The filter entry counts as configured when a migration condition is applied at
                 // any of the web, list or folder levels.
@@ -176,16 +174,16 @@ namespace SPUIManagement.Wizards.Views
 
                 else
                 {
-                    (SettingsStackListView.ItemsSource as List<SettingsStackListViewTitle>)[6].BorderColor = (Brush)new BrushConverter().ConvertFromString(Resources.classReplacement.bq);
+                    (SettingsStackListView.ItemsSource as List<SettingsStackListViewTitle>)[6].BorderColor = (Brush)new BrushConverter().ConvertFromString(Properties.Resources.classReplacement.bq);
                 }
                 
-                if (_movingPage.TaskSettings.BatchOptions.MigrationOption == Resources.classReplacement.vx)
+                if (_movingPage.TaskSettings.BatchOptions.MigrationOption == Properties.Resources.classReplacement.vx)
                 {
                     (SettingsStackListView.ItemsSource as List<SettingsStackListViewTitle>)[7].BorderColor = Brushes.Orange;
                 }
                 else
                 {
-                    (SettingsStackListView.ItemsSource as List<SettingsStackListViewTitle>)[7].BorderColor = (Brush)new BrushConverter().ConvertFromString(Resources.classReplacement.bq);
+                    (SettingsStackListView.ItemsSource as List<SettingsStackListViewTitle>)[7].BorderColor = (Brush)new BrushConverter().ConvertFromString(Properties.Resources.classReplacement.bq);
                 }
             }
         }
@@ -198,27 +196,27 @@ namespace SPUIManagement.Wizards.Views
         {
             ButtonsPanel.Visibility = Visibility.Collapsed;
             List<SettingsStackListViewTitle> listTitles = new List<SettingsStackListViewTitle>();
-            if (_movingPage.TaskSettings.TaskType == Resources.classReplacement.vs)
+            if (_movingPage.TaskSettings.TaskType == Properties.Resources.classReplacement.vs)
             {
-                listTitles.Add(new SettingsStackListViewTitle() { Title = Resources.classReplacement.bk, Image = Resources.classReplacement.bs, SettingsDescription = Resources.classReplacement.bt, ImageWidth = 60, ListImageWidth = 40 });
-                listTitles.Add(new SettingsStackListViewTitle() { Title = Resources.classReplacement.bl, Image = Resources.classReplacement.bu, SettingsDescription = Resources.classReplacement.bv, ImageWidth = 30, ListImageWidth = 20 });
-                listTitles.Add(new SettingsStackListViewTitle() { Title = Resources.classReplacement.bm, Image = Resources.classReplacement.bw, SettingsDescription = Resources.classReplacement.bx });
-                listTitles.Add(new SettingsStackListViewTitle() { Title = Resources.classReplacement.bn, Image = Resources.classReplacement.by, SettingsDescription = Resources.classReplacement.bz });
-                listTitles.Add(new SettingsStackListViewTitle() { Title = Resources.classReplacement.bo, Image = Resources.classReplacement.ca, SettingsDescription = Resources.classReplacement.cb });
-                listTitles.Add(new SettingsStackListViewTitle() { Title = Resources.classReplacement.bp, Image = Resources.classReplacement.cc, SettingsDescription = Resources.classReplacement.cd });
+                listTitles.Add(new SettingsStackListViewTitle() { Title = Properties.Resources.classReplacement.bk, Image = Properties.Resources.classReplacement.bs, SettingsDescription = Properties.Resources.classReplacement.bt, ImageWidth = 60, ListImageWidth = 40 });
+                listTitles.Add(new SettingsStackListViewTitle() { Title = Properties.Resources.classReplacement.bl, Image = Properties.Resources.classReplacement.bu, SettingsDescription = Properties.Resources.classReplacement.bv, ImageWidth = 30, ListImageWidth = 20 });
+                listTitles.Add(new SettingsStackListViewTitle() { Title = Properties.Resources.classReplacement.bm, Image = Properties.Resources.classReplacement.bw, SettingsDescription = Properties.Resources.classReplacement.bx });
+                listTitles.Add(new SettingsStackListViewTitle() { Title = Properties.Resources.classReplacement.bn, Image = Properties.Resources.classReplacement.by, SettingsDescription = Properties.Resources.classReplacement.bz });
+                listTitles.Add(new SettingsStackListViewTitle() { Title = Properties.Resources.classReplacement.bo, Image = Properties.Resources.classReplacement.ca, SettingsDescription = Properties.Resources.classReplacement.cb });
+                listTitles.Add(new SettingsStackListViewTitle() { Title = Properties.Resources.classReplacement.bp, Image = Properties.Resources.classReplacement.cc, SettingsDescription = Properties.Resources.classReplacement.cd });
             }
-            else if (_movingPage.TaskSettings.TaskType == Resources.classReplacement.vu)
+            else if (_movingPage.TaskSettings.TaskType == Properties.Resources.classReplacement.vu)
             {
-                listTitles.Add(new SettingsStackListViewTitle() { Title = Resources.classReplacement.ru, Image = Resources.classReplacement.ce, SettingsDescription = Resources.classReplacement.cf, ListImageWidth = 35, ListImageHeight = 35 });
+                listTitles.Add(new SettingsStackListViewTitle() { Title = Properties.Resources.classReplacement.ru, Image = Properties.Resources.classReplacement.ce, SettingsDescription = Properties.Resources.classReplacement.cf, ListImageWidth = 35, ListImageHeight = 35 });
                 // The width values are set only on some entries; the others keep the defaults of
                 // SettingsStackListViewTitle.
-                listTitles.Add(new SettingsStackListViewTitle() { Title = Resources.classReplacement.bk, Image = Resources.classReplacement.bs, SettingsDescription = Resources.classReplacement.bt, ImageWidth = 60, ListImageWidth = 40 });
-                listTitles.Add(new SettingsStackListViewTitle() { Title = Resources.classReplacement.bl, Image = Resources.classReplacement.bu, SettingsDescription = Resources.classReplacement.bv, ImageWidth = 30, ListImageWidth = 20 });
-                listTitles.Add(new SettingsStackListViewTitle() { Title = Resources.classReplacement.bm, Image = Resources.classReplacement.bw, SettingsDescription = Resources.classReplacement.bx });
-                listTitles.Add(new SettingsStackListViewTitle() { Title = Resources.classReplacement.bn, Image = Resources.classReplacement.by, SettingsDescription = Resources.classReplacement.bz });
-                listTitles.Add(new SettingsStackListViewTitle() { Title = Resources.classReplacement.bo, Image = Resources.classReplacement.ca, SettingsDescription = Resources.classReplacement.cb });
-                listTitles.Add(new SettingsStackListViewTitle() { Title = Resources.classReplacement.bq, Image = Resources.classReplacement.cg, SettingsDescription = Resources.classReplacement.ch, ListImageWidth = 25 });
-                listTitles.Add(new SettingsStackListViewTitle() { Title = Resources.classReplacement.bp, Image = Resources.classReplacement.cc, SettingsDescription = Resources.classReplacement.cd });
+                listTitles.Add(new SettingsStackListViewTitle() { Title = Properties.Resources.classReplacement.bk, Image = Properties.Resources.classReplacement.bs, SettingsDescription = Properties.Resources.classReplacement.bt, ImageWidth = 60, ListImageWidth = 40 });
+                listTitles.Add(new SettingsStackListViewTitle() { Title = Properties.Resources.classReplacement.bl, Image = Properties.Resources.classReplacement.bu, SettingsDescription = Properties.Resources.classReplacement.bv, ImageWidth = 30, ListImageWidth = 20 });
+                listTitles.Add(new SettingsStackListViewTitle() { Title = Properties.Resources.classReplacement.bm, Image = Properties.Resources.classReplacement.bw, SettingsDescription = Properties.Resources.classReplacement.bx });
+                listTitles.Add(new SettingsStackListViewTitle() { Title = Properties.Resources.classReplacement.bn, Image = Properties.Resources.classReplacement.by, SettingsDescription = Properties.Resources.classReplacement.bz });
+                listTitles.Add(new SettingsStackListViewTitle() { Title = Properties.Resources.classReplacement.bo, Image = Properties.Resources.classReplacement.ca, SettingsDescription = Properties.Resources.classReplacement.cb });
+                listTitles.Add(new SettingsStackListViewTitle() { Title = Properties.Resources.classReplacement.bq, Image = Properties.Resources.classReplacement.cg, SettingsDescription = Properties.Resources.classReplacement.ch, ListImageWidth = 25 });
+                listTitles.Add(new SettingsStackListViewTitle() { Title = Properties.Resources.classReplacement.bp, Image = Properties.Resources.classReplacement.cc, SettingsDescription = Properties.Resources.classReplacement.cd });
             }
 
             // Both lists share one list instance, so a border colour set through either is seen by
@@ -301,7 +299,7 @@ namespace SPUIManagement.Wizards.Views
 
                 switch (selecteditemTitle)
                 {
-                    case Resources.classReplacement.ru:
+                    case Properties.Resources.classReplacement.ru:
                         {
                             ButtonsPanel.Visibility = Visibility.Collapsed;
                             // The stack list is the editor picker: selecting an entry first
@@ -311,42 +309,42 @@ namespace SPUIManagement.Wizards.Views
                             SettingsListViewFrame.Navigate(spDragDrop);
                         }
                         break;
-                    case Resources.classReplacement.bk:
+                    case Properties.Resources.classReplacement.bk:
                         {
                             ButtonsPanel.Visibility = Visibility.Visible;
                             SettingsListViewFrame.Navigate(columnMappingPage);
 
                         }
                         break;
-                    case Resources.classReplacement.bl:
+                    case Properties.Resources.classReplacement.bl:
                         {
                             ButtonsPanel.Visibility = Visibility.Visible;
                             SettingsListViewFrame.Navigate(domainMappingPage);
                         }
                         break;
-                    case Resources.classReplacement.bm:
+                    case Properties.Resources.classReplacement.bm:
                         {
                             ButtonsPanel.Visibility = Visibility.Visible;
                             SettingsListViewFrame.Navigate(userMappingPage);
                         }
                         break;
-                    case Resources.classReplacement.bn:
+                    case Properties.Resources.classReplacement.bn:
                         {
                             ButtonsPanel.Visibility = Visibility.Visible;
                             SettingsListViewFrame.Navigate(permissionMappingPage);
                         }
                         break;
-                    case Resources.classReplacement.bo:
+                    case Properties.Resources.classReplacement.bo:
                         {
                             ButtonsPanel.Visibility = Visibility.Visible;
                             SettingsListViewFrame.Navigate(siteandListTemplatePage);
                         }
                         break;
-                    case Resources.classReplacement.bq:
+                    case Properties.Resources.classReplacement.bq:
                         ButtonsPanel.Visibility = Visibility.Collapsed;
                         SettingsListViewFrame.Navigate(filterPage);
                         break;
-                    case Resources.classReplacement.bp:
+                    case Properties.Resources.classReplacement.bp:
                         {
                             ButtonsPanel.Visibility = Visibility.Collapsed;
 
@@ -389,7 +387,7 @@ namespace SPUIManagement.Wizards.Views
             string page;
             // The tile selection index is compared as text against a resource value; when it
             // matches, the tile view stays up and no editor is opened.
-            if (selectedindex.ToString() == Resources.classReplacement.wq)
+            if (selectedindex.ToString() == Properties.Resources.classReplacement.wq)
             {
                 SettingsListView.Visibility = Visibility.Visible;
                 SettingsListViewFrame.Visibility = Visibility.Collapsed;
@@ -405,44 +403,44 @@ namespace SPUIManagement.Wizards.Views
                 SettingsListViewFrame.Visibility = Visibility.Visible;
                 SettingsStackListView.Visibility = Visibility.Visible;
 
-                if (_movingPage.TaskSettings.TaskType == Resources.classReplacement.vs)
+                if (_movingPage.TaskSettings.TaskType == Properties.Resources.classReplacement.vs)
                 {
                     // These indices must match the order in which LoadItemsView adds entries for
                     // this task type: six entries, with the performance entry last at index 5.
                     switch (page)
                     {
-                        case Resources.classReplacement.bk:
+                        case Properties.Resources.classReplacement.bk:
                             {
 
 
                                 SettingsStackListView.SelectedIndex = 0;
                             }
                             break;
-                        case Resources.classReplacement.bl:
+                        case Properties.Resources.classReplacement.bl:
                             {
 
                                 SettingsStackListView.SelectedIndex = 1;
                             }
                             break;
-                        case Resources.classReplacement.bm:
+                        case Properties.Resources.classReplacement.bm:
                             {
 
                                 SettingsStackListView.SelectedIndex = 2;
                             }
                             break;
-                        case Resources.classReplacement.bn:
+                        case Properties.Resources.classReplacement.bn:
                             {
 
                                 SettingsStackListView.SelectedIndex = 3;
                             }
                             break;
-                        case Resources.classReplacement.bo:
+                        case Properties.Resources.classReplacement.bo:
                             {
 
                                 SettingsStackListView.SelectedIndex = 4;
                             }
                             break;
-                        case Resources.classReplacement.bp:
+                        case Properties.Resources.classReplacement.bp:
                             {
 
                                 SettingsStackListView.SelectedIndex = 5;
@@ -461,51 +459,51 @@ namespace SPUIManagement.Wizards.Views
                     // type for every shared entry.
                     switch (page)
                     {
-                        case Resources.classReplacement.ru:
+                        case Properties.Resources.classReplacement.ru:
                             {
 
 
                                 SettingsStackListView.SelectedIndex = 0;
                             }
                             break;
-                        case Resources.classReplacement.bk:
+                        case Properties.Resources.classReplacement.bk:
                             {
 
 
                                 SettingsStackListView.SelectedIndex = 1;
                             }
                             break;
-                        case Resources.classReplacement.bl:
+                        case Properties.Resources.classReplacement.bl:
                             {
 
                                 SettingsStackListView.SelectedIndex = 2;
                             }
                             break;
-                        case Resources.classReplacement.bm:
+                        case Properties.Resources.classReplacement.bm:
                             {
 
                                 SettingsStackListView.SelectedIndex = 3;
                             }
                             break;
-                        case Resources.classReplacement.bn:
+                        case Properties.Resources.classReplacement.bn:
                             {
 
                                 SettingsStackListView.SelectedIndex = 4;
                             }
                             break;
-                        case Resources.classReplacement.bo:
+                        case Properties.Resources.classReplacement.bo:
                             {
 
                                 SettingsStackListView.SelectedIndex = 5;
                             }
                             break;
-                        case Resources.classReplacement.bq:
+                        case Properties.Resources.classReplacement.bq:
                             {
                                
                                 SettingsStackListView.SelectedIndex = 6;
                             }
                             break;
-                        case Resources.classReplacement.bp:
+                        case Properties.Resources.classReplacement.bp:
                             {
 
                                 SettingsStackListView.SelectedIndex = 7;
@@ -552,7 +550,7 @@ namespace SPUIManagement.Wizards.Views
                         // Index 0 is the drag-and-drop entry for these task types, so it has no
                         // template buttons; in other task types index 0 is a mapping editor and
                         // shows them.
-                        if (_movingPage.TaskSettings.TaskType == Resources.classReplacement.vu || _movingPage.TaskSettings.TaskType == Resources.classReplacement.uf)
+                        if (_movingPage.TaskSettings.TaskType == Properties.Resources.classReplacement.vu || _movingPage.TaskSettings.TaskType == Properties.Resources.classReplacement.uf)
                         {
                             ButtonsPanel.Visibility = Visibility.Collapsed;
                         }
@@ -598,7 +596,7 @@ namespace SPUIManagement.Wizards.Views
                     // at height 0 and slides up to 120 on hover.
                     Border border = grid.Children[1] as Border;
                     BrushConverter brushConverter = new BrushConverter();
-                    border.Background = (Brush)brushConverter.ConvertFrom(Resources.classReplacement.uh);
+                    border.Background = (Brush)brushConverter.ConvertFrom(Properties.Resources.classReplacement.uh);
                     if (border != null)
                     {
                         DoubleAnimation anim1 = new DoubleAnimation();
@@ -647,7 +645,7 @@ namespace SPUIManagement.Wizards.Views
                     // The background is set before the null check on border, so a second child
                     // that is not a Border throws here.
                     BrushConverter brushConverter = new BrushConverter();
-                    border.Background = (Brush)brushConverter.ConvertFrom(Resources.classReplacement.uh);
+                    border.Background = (Brush)brushConverter.ConvertFrom(Properties.Resources.classReplacement.uh);
                     if (border != null)
                     {
                         DoubleAnimation anim1 = new DoubleAnimation();

@@ -106,7 +106,7 @@ namespace SPUIManagement.Wizards.Views
                     {
                         // When no name was saved, the typed user defaults to the current domain
                         // and user name joined by the separator.
-                        UserTextBox.Text = Environment.UserDomainName + Language.DOUBLEBACKSLASH + Environment.UserName;
+                        UserTextBox.Text = Environment.UserDomainName + Local.Language.DOUBLEBACKSLASH + Environment.UserName;
                     }
                     else
                     {
@@ -142,7 +142,7 @@ namespace SPUIManagement.Wizards.Views
                 {
                     if (_taskSettings.IsColumnMappingYes == true)
                     {
-                        index = columnMappingCombo.Items.IndexOf(Language.defaultColumnMappingSettingsValue);
+                        index = columnMappingCombo.Items.IndexOf(Local.Language.defaultColumnMappingSettingsValue);
                         MapUsingGrid.IsEnabled = false;
 
                         // When the default template cannot be found, the page falls back to No
@@ -181,7 +181,7 @@ namespace SPUIManagement.Wizards.Views
 
                     // The two default templates, compared case-insensitively, turn off the
                     // display/internal name choice. Any other saved template turns it on.
-                    if (string.Equals(Language.defaultColumnMappingSettingsValue, _taskSettings.Lookup.ColumnMappingTemplate, StringComparison.InvariantCultureIgnoreCase) || string.Equals(Language.defaultBookmarksValue, _taskSettings.Lookup.ColumnMappingTemplate, StringComparison.InvariantCultureIgnoreCase))
+                    if (string.Equals(Local.Language.defaultColumnMappingSettingsValue, _taskSettings.Lookup.ColumnMappingTemplate, StringComparison.InvariantCultureIgnoreCase) || string.Equals(Local.Language.defaultBookmarksValue, _taskSettings.Lookup.ColumnMappingTemplate, StringComparison.InvariantCultureIgnoreCase))
                     {
                         MapUsingGrid.IsEnabled = false;
                     }
@@ -248,15 +248,15 @@ namespace SPUIManagement.Wizards.Views
             // A name made only of spaces counts as empty.
             if (NoToUserOption.IsChecked == true && string.IsNullOrEmpty(UserTextBox.Text.Trim()))
             {
-                MessageBox.Show(Language.validateUserName, Language.dockIt, MessageBoxButton.OK, MessageBoxImage.Exclamation);
+                MessageBox.Show(Local.Language.validateUserName, Local.Language.dockIt, MessageBoxButton.OK, MessageBoxImage.Exclamation);
                 return false;
             }
 
             // This rejects the NONE placeholder, which exists only when there are no user
             // templates to choose.
-            if (YesToUserOption.IsChecked == true && string.Equals(cboUserMapping.SelectedItem.ToString(), Language.NONE, StringComparison.InvariantCultureIgnoreCase))
+            if (YesToUserOption.IsChecked == true && string.Equals(cboUserMapping.SelectedItem.ToString(), Local.Language.NONE, StringComparison.InvariantCultureIgnoreCase))
             {
-                MessageBox.Show(Language.validateUserMapping, Language.dockIt, MessageBoxButton.OK, MessageBoxImage.Exclamation);
+                MessageBox.Show(Local.Language.validateUserMapping, Local.Language.dockIt, MessageBoxButton.OK, MessageBoxImage.Exclamation);
                 return false;
             }
            
@@ -376,7 +376,7 @@ namespace SPUIManagement.Wizards.Views
             {
                 // The error is only logged. Values written before the failure stay in the
                 // settings, and the caller is not told.
-                ErrorLog.ActiveErrorLogWriter.WriteToLog(Language.INFORMATION, Language.MAPPING, ex.Message);
+                ErrorLog.ActiveErrorLogWriter.WriteToLog(Local.Language.INFORMATION, Local.Language.MAPPING, ex.Message);
             }
         }
 
@@ -402,7 +402,7 @@ namespace SPUIManagement.Wizards.Views
 
                     // NONE goes in first so that index 0 stands for "no template". Save depends on
                     // this.
-                    columnMappingCombo.Items.Add(Language.NONE);
+                    columnMappingCombo.Items.Add(Local.Language.NONE);
 
                     if (paths.Length != 0)
                     {
@@ -413,101 +413,101 @@ namespace SPUIManagement.Wizards.Views
                             // Replace removes every occurrence of the marker, not only a trailing
                             // one, so a name that contains the marker in the middle is shortened
                             // too.
-                            data = data.Replace(Language.XMLFILEEXTENTION, "");
+                            data = data.Replace(Local.Language.XMLFILEEXTENTION, "");
 
-                            data = data.Replace(Language.VMO, "");
+                            data = data.Replace(Local.Language.VMO, "");
                             columnMappingCombo.Items.Add(data);
                         }
-                        columnMappingCombo.SelectedIndex = columnMappingCombo.Items.IndexOf(Language.defaultColumnMappingSettingsValue);
+                        columnMappingCombo.SelectedIndex = columnMappingCombo.Items.IndexOf(Local.Language.defaultColumnMappingSettingsValue);
                     }
                 }
                 // When the folder does not exist, the combo is neither cleared nor given a NONE
                 // entry by the block above. The default entry is then added to whatever the combo
                 // already holds.
-                if (!Directory.Exists(TaskManagerBase.ColumnMappingFolderPath) || !columnMappingCombo.Items.Contains(Language.defaultColumnMappingSettingsValue))
+                if (!Directory.Exists(TaskManagerBase.ColumnMappingFolderPath) || !columnMappingCombo.Items.Contains(Local.Language.defaultColumnMappingSettingsValue))
                 {
                     try
                     {
 
                         // The default template is built only when no file with its name was
                         // listed, so an existing default file is never overwritten here.
-                        if (!columnMappingCombo.Items.Contains(Language.defaultColumnMappingSettingsValue))
+                        if (!columnMappingCombo.Items.Contains(Local.Language.defaultColumnMappingSettingsValue))
                         {
 
                             // Every date, user and content type field reads from a named field,
                             // and each one has ALTERNATEFIELD as its fallback.
-                            _mappingSettings = MappingSettings.CreateInstance(Language.defaultColumnMappingSettingsValue, false);
+                            _mappingSettings = MappingSettings.CreateInstance(Local.Language.defaultColumnMappingSettingsValue, false);
                             _mappingSettings.MetadataSettings.ImportFileCreatedDate = true;
                             _mappingSettings.MetadataSettings.FileCreatedDateOptions = SystemDateUpdateOptions.UsingDockitFieldRule;
-                            _mappingSettings.MetadataSettings.FileCreatedDate = Language.CREATED;
-                            _mappingSettings.MetadataSettings.AlternateFileCreatedDate = Language.ALTERNATEFIELD;
+                            _mappingSettings.MetadataSettings.FileCreatedDate = Local.Language.CREATED;
+                            _mappingSettings.MetadataSettings.AlternateFileCreatedDate = Local.Language.ALTERNATEFIELD;
 
                             _mappingSettings.MetadataSettings.ImportFileModifiedDate = true;
                             _mappingSettings.MetadataSettings.FileModifiedDateOptions = SystemDateUpdateOptions.UsingDockitFieldRule;
-                            _mappingSettings.MetadataSettings.FileModifiedDate = Language.MFILEModified;
-                            _mappingSettings.MetadataSettings.AlternateFileModifiedDate = Language.ALTERNATEFIELD;
+                            _mappingSettings.MetadataSettings.FileModifiedDate = Local.Language.MFILEModified;
+                            _mappingSettings.MetadataSettings.AlternateFileModifiedDate = Local.Language.ALTERNATEFIELD;
 
                             _mappingSettings.MetadataSettings.ImportFolderCreatedDate = true;
                             _mappingSettings.MetadataSettings.FolderCreatedDateOptions = SystemDateUpdateOptions.UsingDockitFieldRule;
-                            _mappingSettings.MetadataSettings.FolderCreatedDate = Language.CREATED;
-                            _mappingSettings.MetadataSettings.AlternateFolderCreatedDate = Language.ALTERNATEFIELD;
+                            _mappingSettings.MetadataSettings.FolderCreatedDate = Local.Language.CREATED;
+                            _mappingSettings.MetadataSettings.AlternateFolderCreatedDate = Local.Language.ALTERNATEFIELD;
 
                             _mappingSettings.MetadataSettings.ImportFolderModifiedDate = true;
                             _mappingSettings.MetadataSettings.FolderModifiedDateOptions = SystemDateUpdateOptions.UsingDockitFieldRule;
-                            _mappingSettings.MetadataSettings.FolderModifiedDate = Language.MFILEModified;
-                            _mappingSettings.MetadataSettings.AlternateFolderModifiedDate = Language.ALTERNATEFIELD;
+                            _mappingSettings.MetadataSettings.FolderModifiedDate = Local.Language.MFILEModified;
+                            _mappingSettings.MetadataSettings.AlternateFolderModifiedDate = Local.Language.ALTERNATEFIELD;
 
                             _mappingSettings.MetadataSettings.ImportFileCreatedBy = true;
-                            _mappingSettings.MetadataSettings.FileCreatedBy = Language.MFILECREATEDBY;
+                            _mappingSettings.MetadataSettings.FileCreatedBy = Local.Language.MFILECREATEDBY;
                             _mappingSettings.MetadataSettings.FileCreatedByOptions = SystemUserUpdateOptions.UsingDockitFieldRule;
-                            _mappingSettings.MetadataSettings.AlternateFileCreatedBy = Language.ALTERNATEFIELD;
+                            _mappingSettings.MetadataSettings.AlternateFileCreatedBy = Local.Language.ALTERNATEFIELD;
 
                             _mappingSettings.MetadataSettings.ImportFolderCreatedBy = true;
-                            _mappingSettings.MetadataSettings.FolderCreatedBy = Language.MFILECREATEDBY;
+                            _mappingSettings.MetadataSettings.FolderCreatedBy = Local.Language.MFILECREATEDBY;
                             _mappingSettings.MetadataSettings.FolderCreatedByOptions = SystemUserUpdateOptions.UsingDockitFieldRule;
-                            _mappingSettings.MetadataSettings.AlternateFolderCreatedBy = Language.ALTERNATEFIELD;
+                            _mappingSettings.MetadataSettings.AlternateFolderCreatedBy = Local.Language.ALTERNATEFIELD;
 
                             _mappingSettings.MetadataSettings.ImportFileModifiedBy = true;
-                            _mappingSettings.MetadataSettings.FileModifiedBy = Language.MFILEMODIFIEDBY;
+                            _mappingSettings.MetadataSettings.FileModifiedBy = Local.Language.MFILEMODIFIEDBY;
                             _mappingSettings.MetadataSettings.FileModifiedByOptions = SystemUserUpdateOptions.UsingDockitFieldRule;
-                            _mappingSettings.MetadataSettings.AlternateFileModifiedBy = Language.ALTERNATEFIELD;
+                            _mappingSettings.MetadataSettings.AlternateFileModifiedBy = Local.Language.ALTERNATEFIELD;
 
                             _mappingSettings.MetadataSettings.ImportFolderModifiedBy = true;
-                            _mappingSettings.MetadataSettings.FolderModifiedBy = Language.MFILEMODIFIEDBY;
+                            _mappingSettings.MetadataSettings.FolderModifiedBy = Local.Language.MFILEMODIFIEDBY;
                             _mappingSettings.MetadataSettings.FolderModifiedByOptions = SystemUserUpdateOptions.UsingDockitFieldRule;
-                            _mappingSettings.MetadataSettings.AlternateFolderModifiedBy = Language.ALTERNATEFIELD;
+                            _mappingSettings.MetadataSettings.AlternateFolderModifiedBy = Local.Language.ALTERNATEFIELD;
 
-                            _mappingSettings.MetadataSettings.FileContentType = Language.CONTENTTYPE;
+                            _mappingSettings.MetadataSettings.FileContentType = Local.Language.CONTENTTYPE;
                             _mappingSettings.MetadataSettings.FileContentTypeOption = ContentTypeOptions.UsingDefaultValue;
-                            _mappingSettings.MetadataSettings.AlternateFileContentType = Language.ALTERNATEFIELD;
+                            _mappingSettings.MetadataSettings.AlternateFileContentType = Local.Language.ALTERNATEFIELD;
 
-                            _mappingSettings.MetadataSettings.FolderContentType = Language.CONTENTTYPE;
+                            _mappingSettings.MetadataSettings.FolderContentType = Local.Language.CONTENTTYPE;
                             _mappingSettings.MetadataSettings.FolderContentTypeOption = ContentTypeOptions.UsingDefaultValue;
-                            _mappingSettings.MetadataSettings.AlternateFolderContentType = Language.ALTERNATEFIELD;
+                            _mappingSettings.MetadataSettings.AlternateFolderContentType = Local.Language.ALTERNATEFIELD;
 
                             // Check-in comments stay empty and use the default value option.
                             _mappingSettings.MetadataSettings.CheckInComments = "";
                             _mappingSettings.MetadataSettings.CheckInCommentOption = CheckInCommentOptions.UsingDefaultValue;
-                            _mappingSettings.MetadataSettings.AlternateCheckInComments = Language.ALTERNATEFIELD;
-                            _mappingSettings.MetadataSettings.DiscussionBoardLastUpdatedDate = Language.DISCUSSIONBYLASTUPDATEDDATE;
+                            _mappingSettings.MetadataSettings.AlternateCheckInComments = Local.Language.ALTERNATEFIELD;
+                            _mappingSettings.MetadataSettings.DiscussionBoardLastUpdatedDate = Local.Language.DISCUSSIONBYLASTUPDATEDDATE;
                             _mappingSettings.MetadataSettings.DiscussionBoardLastUpdatedDateOptions = SystemDateUpdateOptions.UsingDockitFieldRule;
                             _mappingSettings.MetadataSettings.ImportDiscussionBoardLastUpdatedDate = true;
-                            _mappingSettings.MetadataSettings.AlternateDiscussionBoardLastUpdatedDate = Language.ALTERNATEFIELD;
+                            _mappingSettings.MetadataSettings.AlternateDiscussionBoardLastUpdatedDate = Local.Language.ALTERNATEFIELD;
                             
                             _mappingSettings.Save();
 
-                            columnMappingCombo.Items.Add(Language.defaultColumnMappingSettingsValue);
+                            columnMappingCombo.Items.Add(Local.Language.defaultColumnMappingSettingsValue);
                         }
 
                         // The default template becomes the initial column selection, whether it
                         // was just created or found on disk.
-                        columnMappingCombo.SelectedIndex = columnMappingCombo.Items.IndexOf(Language.defaultColumnMappingSettingsValue);
+                        columnMappingCombo.SelectedIndex = columnMappingCombo.Items.IndexOf(Local.Language.defaultColumnMappingSettingsValue);
                     }
                     catch (Exception ex)
                     {
                         // A failure here is logged, and the bookmarks and permission steps below
                         // still run.
-                        ErrorLog.ActiveErrorLogWriter.WriteToLog(Language.FILENOTFOUND, Language.LOADMAPPINGFILE, ex.Message);
+                        ErrorLog.ActiveErrorLogWriter.WriteToLog(Local.Language.FILENOTFOUND, Local.Language.LOADMAPPINGFILE, ex.Message);
                     }
                 }
 
@@ -518,111 +518,111 @@ namespace SPUIManagement.Wizards.Views
 
                     // The bookmarks entry is removed and added back after the rebuild, so it
                     // appears once and always last in the combo.
-                    if (columnMappingCombo.Items.Contains(Language.defaultBookmarksValue))
+                    if (columnMappingCombo.Items.Contains(Local.Language.defaultBookmarksValue))
                     {
-                        columnMappingCombo.Items.Remove(Language.defaultBookmarksValue);
+                        columnMappingCombo.Items.Remove(Local.Language.defaultBookmarksValue);
                     }
 
                     // Unlike the default template, this one is rebuilt and saved on every call, so
                     // any edits made to its file are replaced. It differs from the default only in
                     // the file modified fields: the modified date uses the system date and
                     // modified-by uses the current user, and neither is imported.
-                    _mappingSettings = MappingSettings.CreateInstance(Language.defaultBookmarksValue, false);
+                    _mappingSettings = MappingSettings.CreateInstance(Local.Language.defaultBookmarksValue, false);
                     _mappingSettings.MetadataSettings.ImportFileCreatedDate = true;
                     _mappingSettings.MetadataSettings.FileCreatedDateOptions = SystemDateUpdateOptions.UsingDockitFieldRule;
-                    _mappingSettings.MetadataSettings.FileCreatedDate = Language.CREATED;
-                    _mappingSettings.MetadataSettings.AlternateFileCreatedDate = Language.ALTERNATEFIELD;
+                    _mappingSettings.MetadataSettings.FileCreatedDate = Local.Language.CREATED;
+                    _mappingSettings.MetadataSettings.AlternateFileCreatedDate = Local.Language.ALTERNATEFIELD;
 
                     _mappingSettings.MetadataSettings.ImportFileModifiedDate = false;
                     _mappingSettings.MetadataSettings.FileModifiedDateOptions = SystemDateUpdateOptions.UseSystemDate;
-                    _mappingSettings.MetadataSettings.FileModifiedDate = Language.MFILEModified;
-                    _mappingSettings.MetadataSettings.AlternateFileModifiedDate = Language.ALTERNATEFIELD;
+                    _mappingSettings.MetadataSettings.FileModifiedDate = Local.Language.MFILEModified;
+                    _mappingSettings.MetadataSettings.AlternateFileModifiedDate = Local.Language.ALTERNATEFIELD;
 
                     _mappingSettings.MetadataSettings.ImportFolderCreatedDate = true;
                     _mappingSettings.MetadataSettings.FolderCreatedDateOptions = SystemDateUpdateOptions.UsingDockitFieldRule;
-                    _mappingSettings.MetadataSettings.FolderCreatedDate = Language.CREATED;
-                    _mappingSettings.MetadataSettings.AlternateFolderCreatedDate = Language.ALTERNATEFIELD;
+                    _mappingSettings.MetadataSettings.FolderCreatedDate = Local.Language.CREATED;
+                    _mappingSettings.MetadataSettings.AlternateFolderCreatedDate = Local.Language.ALTERNATEFIELD;
 
                     _mappingSettings.MetadataSettings.ImportFolderModifiedDate = true;
                     _mappingSettings.MetadataSettings.FolderModifiedDateOptions = SystemDateUpdateOptions.UsingDockitFieldRule;
-                    _mappingSettings.MetadataSettings.FolderModifiedDate = Language.MFILEModified;
-                    _mappingSettings.MetadataSettings.AlternateFolderModifiedDate = Language.ALTERNATEFIELD;
+                    _mappingSettings.MetadataSettings.FolderModifiedDate = Local.Language.MFILEModified;
+                    _mappingSettings.MetadataSettings.AlternateFolderModifiedDate = Local.Language.ALTERNATEFIELD;
 
                     _mappingSettings.MetadataSettings.ImportFileCreatedBy = true;
-                    _mappingSettings.MetadataSettings.FileCreatedBy = Language.MFILECREATEDBY;
+                    _mappingSettings.MetadataSettings.FileCreatedBy = Local.Language.MFILECREATEDBY;
                     _mappingSettings.MetadataSettings.FileCreatedByOptions = SystemUserUpdateOptions.UsingDockitFieldRule;
-                    _mappingSettings.MetadataSettings.AlternateFileCreatedBy = Language.ALTERNATEFIELD;
+                    _mappingSettings.MetadataSettings.AlternateFileCreatedBy = Local.Language.ALTERNATEFIELD;
 
                     _mappingSettings.MetadataSettings.ImportFolderCreatedBy = true;
-                    _mappingSettings.MetadataSettings.FolderCreatedBy = Language.MFILECREATEDBY;
+                    _mappingSettings.MetadataSettings.FolderCreatedBy = Local.Language.MFILECREATEDBY;
                     _mappingSettings.MetadataSettings.FolderCreatedByOptions = SystemUserUpdateOptions.UsingDockitFieldRule;
-                    _mappingSettings.MetadataSettings.AlternateFolderCreatedBy = Language.ALTERNATEFIELD;
+                    _mappingSettings.MetadataSettings.AlternateFolderCreatedBy = Local.Language.ALTERNATEFIELD;
 
                     _mappingSettings.MetadataSettings.ImportFileModifiedBy = false;
-                    _mappingSettings.MetadataSettings.FileModifiedBy = Language.MFILEMODIFIEDBY;
+                    _mappingSettings.MetadataSettings.FileModifiedBy = Local.Language.MFILEMODIFIEDBY;
                     _mappingSettings.MetadataSettings.FileModifiedByOptions = SystemUserUpdateOptions.UseCurrentUser;
-                    _mappingSettings.MetadataSettings.AlternateFileModifiedBy = Language.ALTERNATEFIELD;
+                    _mappingSettings.MetadataSettings.AlternateFileModifiedBy = Local.Language.ALTERNATEFIELD;
 
                     _mappingSettings.MetadataSettings.ImportFolderModifiedBy = true;
-                    _mappingSettings.MetadataSettings.FolderModifiedBy = Language.MFILEMODIFIEDBY;
+                    _mappingSettings.MetadataSettings.FolderModifiedBy = Local.Language.MFILEMODIFIEDBY;
                     _mappingSettings.MetadataSettings.FolderModifiedByOptions = SystemUserUpdateOptions.UsingDockitFieldRule;
-                    _mappingSettings.MetadataSettings.AlternateFolderModifiedBy = Language.ALTERNATEFIELD;
+                    _mappingSettings.MetadataSettings.AlternateFolderModifiedBy = Local.Language.ALTERNATEFIELD;
 
-                    _mappingSettings.MetadataSettings.FileContentType = Language.CONTENTTYPE;
+                    _mappingSettings.MetadataSettings.FileContentType = Local.Language.CONTENTTYPE;
                     _mappingSettings.MetadataSettings.FileContentTypeOption = ContentTypeOptions.UsingDefaultValue;
-                    _mappingSettings.MetadataSettings.AlternateFileContentType = Language.ALTERNATEFIELD;
+                    _mappingSettings.MetadataSettings.AlternateFileContentType = Local.Language.ALTERNATEFIELD;
 
-                    _mappingSettings.MetadataSettings.FolderContentType = Language.CONTENTTYPE;
+                    _mappingSettings.MetadataSettings.FolderContentType = Local.Language.CONTENTTYPE;
                     _mappingSettings.MetadataSettings.FolderContentTypeOption = ContentTypeOptions.UsingDefaultValue;
-                    _mappingSettings.MetadataSettings.AlternateFolderContentType = Language.ALTERNATEFIELD;
+                    _mappingSettings.MetadataSettings.AlternateFolderContentType = Local.Language.ALTERNATEFIELD;
 
                     _mappingSettings.MetadataSettings.CheckInComments = "";
                     _mappingSettings.MetadataSettings.CheckInCommentOption = CheckInCommentOptions.UsingDefaultValue;
-                    _mappingSettings.MetadataSettings.AlternateCheckInComments = Language.ALTERNATEFIELD;
-                    _mappingSettings.MetadataSettings.DiscussionBoardLastUpdatedDate = Language.DISCUSSIONBYLASTUPDATEDDATE;
+                    _mappingSettings.MetadataSettings.AlternateCheckInComments = Local.Language.ALTERNATEFIELD;
+                    _mappingSettings.MetadataSettings.DiscussionBoardLastUpdatedDate = Local.Language.DISCUSSIONBYLASTUPDATEDDATE;
                     _mappingSettings.MetadataSettings.DiscussionBoardLastUpdatedDateOptions = SystemDateUpdateOptions.UsingDockitFieldRule;
                     _mappingSettings.MetadataSettings.ImportDiscussionBoardLastUpdatedDate = true;
-                    _mappingSettings.MetadataSettings.AlternateDiscussionBoardLastUpdatedDate = Language.ALTERNATEFIELD;
+                    _mappingSettings.MetadataSettings.AlternateDiscussionBoardLastUpdatedDate = Local.Language.ALTERNATEFIELD;
                     
                     _mappingSettings.Save();
 
                     // The entry is added only when Save did not throw. On failure the combo is
                     // left without a bookmarks entry.
-                    columnMappingCombo.Items.Add(Language.defaultBookmarksValue);
+                    columnMappingCombo.Items.Add(Local.Language.defaultBookmarksValue);
                 }
                 catch (Exception ex)
                 {
-                    ErrorLog.ActiveErrorLogWriter.WriteToLog(Language.FILENOTFOUND, Language.LOADMAPPINGFILE, Language.INFORMATION_Message, ex.Message);
+                    ErrorLog.ActiveErrorLogWriter.WriteToLog(Local.Language.FILENOTFOUND, Local.Language.LOADMAPPINGFILE, Local.Language.INFORMATION_Message, ex.Message);
                 }
 
                 // Add user mapping
-                if (!Directory.Exists(TaskManagerBase.PermissionMappingFolderPath) || !permissionMappingCombo.Items.Contains(Language.defaultColumnMappingSettingsValue))
+                if (!Directory.Exists(TaskManagerBase.PermissionMappingFolderPath) || !permissionMappingCombo.Items.Contains(Local.Language.defaultColumnMappingSettingsValue))
                 {
-                    if (!permissionMappingCombo.Items.Contains(Language.defaultColumnMappingSettingsValue))
+                    if (!permissionMappingCombo.Items.Contains(Local.Language.defaultColumnMappingSettingsValue))
                     {
                         // LoadTemplates clears the permission combo right after this method, so
                         // the entry added here stays only if the file shows up again in that
                         // method's folder scan.
-                        _usermappingSettings = UserMappingSettings.CreateInstance(Language.defaultColumnMappingSettingsValue, false, false, true, false);
+                        _usermappingSettings = UserMappingSettings.CreateInstance(Local.Language.defaultColumnMappingSettingsValue, false, false, true, false);
 
                         // User add One-By-One permission in _usermappingSettings.PermissionsMapping.PermissionsList
-                        _usermappingSettings.PermissionsMapping.PermissionsList.Add(new MappingPermissions(Language.ReadSite, Language.Read));
-                        _usermappingSettings.PermissionsMapping.PermissionsList.Add(new MappingPermissions(Language.ReadListName, Language.Owner));
-                        _usermappingSettings.PermissionsMapping.PermissionsList.Add(new MappingPermissions(Language.Contribute, Language.NONE));
-                        _usermappingSettings.PermissionsMapping.PermissionsList.Add(new MappingPermissions(Language.FullControl, Language.Write));
+                        _usermappingSettings.PermissionsMapping.PermissionsList.Add(new MappingPermissions(Local.Language.ReadSite, Local.Language.Read));
+                        _usermappingSettings.PermissionsMapping.PermissionsList.Add(new MappingPermissions(Local.Language.ReadListName, Local.Language.Owner));
+                        _usermappingSettings.PermissionsMapping.PermissionsList.Add(new MappingPermissions(Local.Language.Contribute, Local.Language.NONE));
+                        _usermappingSettings.PermissionsMapping.PermissionsList.Add(new MappingPermissions(Local.Language.FullControl, Local.Language.Write));
                         // Each entry pairs a source permission with a target. The four pairs are
                         // written in this fixed order.
                         _usermappingSettings.Save(false, false, true);
 
-                        permissionMappingCombo.Items.Add(Language.defaultColumnMappingSettingsValue);
+                        permissionMappingCombo.Items.Add(Local.Language.defaultColumnMappingSettingsValue);
                     }
-                    permissionMappingCombo.SelectedIndex = permissionMappingCombo.Items.IndexOf(Language.defaultColumnMappingSettingsValue);
+                    permissionMappingCombo.SelectedIndex = permissionMappingCombo.Items.IndexOf(Local.Language.defaultColumnMappingSettingsValue);
                 }
                 #endregion
             }
             catch (Exception ex)
             {
-                ErrorLog.ActiveErrorLogWriter.WriteToLog(Language.FILENOTFOUND, Language.LOAD_MAPPING_TEMPLATE, ex.Message);
+                ErrorLog.ActiveErrorLogWriter.WriteToLog(Local.Language.FILENOTFOUND, Local.Language.LOAD_MAPPING_TEMPLATE, ex.Message);
             }
         }
 
@@ -643,7 +643,7 @@ namespace SPUIManagement.Wizards.Views
 
                 // NONE is at index 0 for domain, list creation and permission, and Save treats
                 // index 0 as "no template" for these.
-                this.cboDomainMapping.Items.Add(Language.NONE);
+                this.cboDomainMapping.Items.Add(Local.Language.NONE);
 
                 // The user combo gets NONE only when its folder is missing or empty. Otherwise
                 // index 0 is a real template, and Validate accepts it.
@@ -651,11 +651,11 @@ namespace SPUIManagement.Wizards.Views
 
                 this.listCreationCombo.Items.Clear();
 
-                listCreationCombo.Items.Add(Language.NONE);
+                listCreationCombo.Items.Add(Local.Language.NONE);
 
                 this.permissionMappingCombo.Items.Clear();
 
-                permissionMappingCombo.Items.Add(Language.NONE);
+                permissionMappingCombo.Items.Add(Local.Language.NONE);
                 if (Directory.Exists(TaskManagerBase.DomainMappingFolderPath))
                 {
                     paths = Directory.GetFiles(TaskManagerBase.DomainMappingFolderPath);
@@ -664,7 +664,7 @@ namespace SPUIManagement.Wizards.Views
                         foreach (string path in paths)
                         {
                             string data = new FileInfo(path).Name;
-                            data = data.Replace(Language.XMLFILEEXTENTION, "");
+                            data = data.Replace(Local.Language.XMLFILEEXTENTION, "");
                             cboDomainMapping.Items.Add(data);
                         }
                     }
@@ -714,23 +714,23 @@ namespace SPUIManagement.Wizards.Views
                         foreach (string path in userPaths)
                         {
                             string data = new FileInfo(path).Name;
-                            data = data.Replace(Language.XMLFILEEXTENTION, "");
+                            data = data.Replace(Local.Language.XMLFILEEXTENTION, "");
                             cboUserMapping.Items.Add(data);
                         }
                     }
                     else
                     {
-                        cboUserMapping.Items.Add(Language.NONE);
+                        cboUserMapping.Items.Add(Local.Language.NONE);
                     }
                 }
                 else
                 {
-                    cboUserMapping.Items.Add(Language.NONE);
+                    cboUserMapping.Items.Add(Local.Language.NONE);
                 }
             }
             catch (Exception ex)
             {
-                ErrorLog.ActiveErrorLogWriter.WriteToLog(Language.FILENOTFOUND, Language.LOADMAPPINGFILE, ex.Message);
+                ErrorLog.ActiveErrorLogWriter.WriteToLog(Local.Language.FILENOTFOUND, Local.Language.LOADMAPPINGFILE, ex.Message);
             }
             finally
             {
@@ -756,7 +756,7 @@ namespace SPUIManagement.Wizards.Views
             string name = e.ProcessName;
 
             // Any other process name is ignored.
-            if (name == Language.LOAD_COLUMN_MAPPING_TEMPLATES)
+            if (name == Local.Language.LOAD_COLUMN_MAPPING_TEMPLATES)
             {
                 try
                 {
@@ -767,7 +767,7 @@ namespace SPUIManagement.Wizards.Views
 
                         this.columnMappingCombo.Items.Clear();
 
-                        columnMappingCombo.Items.Add(Language.NONE);
+                        columnMappingCombo.Items.Add(Local.Language.NONE);
 
                         if (paths.Length != 0)
                         {
@@ -775,90 +775,90 @@ namespace SPUIManagement.Wizards.Views
                             {
                                 string data = new FileInfo(path.ToString()).Name;
 
-                                data = data.Replace(Language.XMLFILEEXTENTION, "");
+                                data = data.Replace(Local.Language.XMLFILEEXTENTION, "");
 
-                                data = data.Replace(Language.VMO, "");
+                                data = data.Replace(Local.Language.VMO, "");
                                 columnMappingCombo.Items.Add(data);
                             }
-                            columnMappingCombo.SelectedIndex = columnMappingCombo.Items.IndexOf(Language.defaultColumnMappingSettingsValue);
+                            columnMappingCombo.SelectedIndex = columnMappingCombo.Items.IndexOf(Local.Language.defaultColumnMappingSettingsValue);
                         }
                     }
-                    if (!Directory.Exists(TaskManagerBase.ColumnMappingFolderPath) || !columnMappingCombo.Items.Contains(Language.defaultColumnMappingSettingsValue))
+                    if (!Directory.Exists(TaskManagerBase.ColumnMappingFolderPath) || !columnMappingCombo.Items.Contains(Local.Language.defaultColumnMappingSettingsValue))
                     {
                         try
                         {
 
-                            if (!columnMappingCombo.Items.Contains(Language.defaultColumnMappingSettingsValue))
+                            if (!columnMappingCombo.Items.Contains(Local.Language.defaultColumnMappingSettingsValue))
                             {
 
-                                _mappingSettings = MappingSettings.CreateInstance(Language.defaultColumnMappingSettingsValue, false);
+                                _mappingSettings = MappingSettings.CreateInstance(Local.Language.defaultColumnMappingSettingsValue, false);
                                 _mappingSettings.MetadataSettings.ImportFileCreatedDate = true;
                                 _mappingSettings.MetadataSettings.FileCreatedDateOptions = SystemDateUpdateOptions.UsingDockitFieldRule;
-                                _mappingSettings.MetadataSettings.FileCreatedDate = Language.CREATED;
-                                _mappingSettings.MetadataSettings.AlternateFileCreatedDate = Language.ALTERNATEFIELD;
+                                _mappingSettings.MetadataSettings.FileCreatedDate = Local.Language.CREATED;
+                                _mappingSettings.MetadataSettings.AlternateFileCreatedDate = Local.Language.ALTERNATEFIELD;
 
                                 _mappingSettings.MetadataSettings.ImportFileModifiedDate = true;
                                 _mappingSettings.MetadataSettings.FileModifiedDateOptions = SystemDateUpdateOptions.UsingDockitFieldRule;
-                                _mappingSettings.MetadataSettings.FileModifiedDate = Language.MFILEModified;
-                                _mappingSettings.MetadataSettings.AlternateFileModifiedDate = Language.ALTERNATEFIELD;
+                                _mappingSettings.MetadataSettings.FileModifiedDate = Local.Language.MFILEModified;
+                                _mappingSettings.MetadataSettings.AlternateFileModifiedDate = Local.Language.ALTERNATEFIELD;
 
                                 _mappingSettings.MetadataSettings.ImportFolderCreatedDate = true;
                                 _mappingSettings.MetadataSettings.FolderCreatedDateOptions = SystemDateUpdateOptions.UsingDockitFieldRule;
-                                _mappingSettings.MetadataSettings.FolderCreatedDate = Language.CREATED;
-                                _mappingSettings.MetadataSettings.AlternateFolderCreatedDate = Language.ALTERNATEFIELD;
+                                _mappingSettings.MetadataSettings.FolderCreatedDate = Local.Language.CREATED;
+                                _mappingSettings.MetadataSettings.AlternateFolderCreatedDate = Local.Language.ALTERNATEFIELD;
 
                                 _mappingSettings.MetadataSettings.ImportFolderModifiedDate = true;
                                 _mappingSettings.MetadataSettings.FolderModifiedDateOptions = SystemDateUpdateOptions.UsingDockitFieldRule;
-                                _mappingSettings.MetadataSettings.FolderModifiedDate = Language.MFILEModified;
-                                _mappingSettings.MetadataSettings.AlternateFolderModifiedDate = Language.ALTERNATEFIELD;
+                                _mappingSettings.MetadataSettings.FolderModifiedDate = Local.Language.MFILEModified;
+                                _mappingSettings.MetadataSettings.AlternateFolderModifiedDate = Local.Language.ALTERNATEFIELD;
 
                                 _mappingSettings.MetadataSettings.ImportFileCreatedBy = true;
-                                _mappingSettings.MetadataSettings.FileCreatedBy = Language.MFILECREATEDBY;
+                                _mappingSettings.MetadataSettings.FileCreatedBy = Local.Language.MFILECREATEDBY;
                                 _mappingSettings.MetadataSettings.FileCreatedByOptions = SystemUserUpdateOptions.UsingDockitFieldRule;
-                                _mappingSettings.MetadataSettings.AlternateFileCreatedBy = Language.ALTERNATEFIELD;
+                                _mappingSettings.MetadataSettings.AlternateFileCreatedBy = Local.Language.ALTERNATEFIELD;
 
                                 _mappingSettings.MetadataSettings.ImportFolderCreatedBy = true;
-                                _mappingSettings.MetadataSettings.FolderCreatedBy = Language.MFILECREATEDBY;
+                                _mappingSettings.MetadataSettings.FolderCreatedBy = Local.Language.MFILECREATEDBY;
                                 _mappingSettings.MetadataSettings.FolderCreatedByOptions = SystemUserUpdateOptions.UsingDockitFieldRule;
-                                _mappingSettings.MetadataSettings.AlternateFolderCreatedBy = Language.ALTERNATEFIELD;
+                                _mappingSettings.MetadataSettings.AlternateFolderCreatedBy = Local.Language.ALTERNATEFIELD;
 
                                 _mappingSettings.MetadataSettings.ImportFileModifiedBy = true;
-                                _mappingSettings.MetadataSettings.FileModifiedBy = Language.MFILEMODIFIEDBY;
+                                _mappingSettings.MetadataSettings.FileModifiedBy = Local.Language.MFILEMODIFIEDBY;
                                 _mappingSettings.MetadataSettings.FileModifiedByOptions = SystemUserUpdateOptions.UsingDockitFieldRule;
-                                _mappingSettings.MetadataSettings.AlternateFileModifiedBy = Language.ALTERNATEFIELD;
+                                _mappingSettings.MetadataSettings.AlternateFileModifiedBy = Local.Language.ALTERNATEFIELD;
 
                                 _mappingSettings.MetadataSettings.ImportFolderModifiedBy = true;
-                                _mappingSettings.MetadataSettings.FolderModifiedBy = Language.MFILEMODIFIEDBY;
+                                _mappingSettings.MetadataSettings.FolderModifiedBy = Local.Language.MFILEMODIFIEDBY;
                                 _mappingSettings.MetadataSettings.FolderModifiedByOptions = SystemUserUpdateOptions.UsingDockitFieldRule;
-                                _mappingSettings.MetadataSettings.AlternateFolderModifiedBy = Language.ALTERNATEFIELD;
+                                _mappingSettings.MetadataSettings.AlternateFolderModifiedBy = Local.Language.ALTERNATEFIELD;
 
-                                _mappingSettings.MetadataSettings.FileContentType = Language.CONTENTTYPE;
+                                _mappingSettings.MetadataSettings.FileContentType = Local.Language.CONTENTTYPE;
                                 _mappingSettings.MetadataSettings.FileContentTypeOption = ContentTypeOptions.UsingDefaultValue;
-                                _mappingSettings.MetadataSettings.AlternateFileContentType = Language.ALTERNATEFIELD;
+                                _mappingSettings.MetadataSettings.AlternateFileContentType = Local.Language.ALTERNATEFIELD;
 
-                                _mappingSettings.MetadataSettings.FolderContentType = Language.CONTENTTYPE;
+                                _mappingSettings.MetadataSettings.FolderContentType = Local.Language.CONTENTTYPE;
                                 _mappingSettings.MetadataSettings.FolderContentTypeOption = ContentTypeOptions.UsingDefaultValue;
-                                _mappingSettings.MetadataSettings.AlternateFolderContentType = Language.ALTERNATEFIELD;
+                                _mappingSettings.MetadataSettings.AlternateFolderContentType = Local.Language.ALTERNATEFIELD;
 
                                 _mappingSettings.MetadataSettings.CheckInComments = "";
                                 _mappingSettings.MetadataSettings.CheckInCommentOption = CheckInCommentOptions.UsingDefaultValue;
-                                _mappingSettings.MetadataSettings.AlternateCheckInComments = Language.ALTERNATEFIELD;
+                                _mappingSettings.MetadataSettings.AlternateCheckInComments = Local.Language.ALTERNATEFIELD;
 
-                                _mappingSettings.MetadataSettings.DiscussionBoardLastUpdatedDate = Language.DISCUSSIONBYLASTUPDATEDDATE;
+                                _mappingSettings.MetadataSettings.DiscussionBoardLastUpdatedDate = Local.Language.DISCUSSIONBYLASTUPDATEDDATE;
                                 _mappingSettings.MetadataSettings.DiscussionBoardLastUpdatedDateOptions = SystemDateUpdateOptions.UsingDockitFieldRule;
                                 _mappingSettings.MetadataSettings.ImportDiscussionBoardLastUpdatedDate = true;
-                                _mappingSettings.MetadataSettings.AlternateDiscussionBoardLastUpdatedDate = Language.ALTERNATEFIELD;
+                                _mappingSettings.MetadataSettings.AlternateDiscussionBoardLastUpdatedDate = Local.Language.ALTERNATEFIELD;
                                 
                                 _mappingSettings.Save();
 
-                                columnMappingCombo.Items.Add(Language.defaultColumnMappingSettingsValue);
+                                columnMappingCombo.Items.Add(Local.Language.defaultColumnMappingSettingsValue);
                             }
 
-                            columnMappingCombo.SelectedIndex = columnMappingCombo.Items.IndexOf(Language.defaultColumnMappingSettingsValue);
+                            columnMappingCombo.SelectedIndex = columnMappingCombo.Items.IndexOf(Local.Language.defaultColumnMappingSettingsValue);
                         }
                         catch (Exception ex)
                         {
-                            ErrorLog.ActiveErrorLogWriter.WriteToLog(Language.FILENOTFOUND, Language.LOADMAPPINGFILE, ex.Message);
+                            ErrorLog.ActiveErrorLogWriter.WriteToLog(Local.Language.FILENOTFOUND, Local.Language.LOADMAPPINGFILE, ex.Message);
                         }
                     }
 
@@ -867,104 +867,104 @@ namespace SPUIManagement.Wizards.Views
                     try
                     {
 
-                        if (columnMappingCombo.Items.Contains(Language.defaultBookmarksValue))
+                        if (columnMappingCombo.Items.Contains(Local.Language.defaultBookmarksValue))
                         {
-                            columnMappingCombo.Items.Remove(Language.defaultBookmarksValue);
+                            columnMappingCombo.Items.Remove(Local.Language.defaultBookmarksValue);
                         }
 
-                        _mappingSettings = MappingSettings.CreateInstance(Language.defaultBookmarksValue, false);
+                        _mappingSettings = MappingSettings.CreateInstance(Local.Language.defaultBookmarksValue, false);
                         _mappingSettings.MetadataSettings.ImportFileCreatedDate = true;
                         _mappingSettings.MetadataSettings.FileCreatedDateOptions = SystemDateUpdateOptions.UsingDockitFieldRule;
-                        _mappingSettings.MetadataSettings.FileCreatedDate = Language.CREATED;
-                        _mappingSettings.MetadataSettings.AlternateFileCreatedDate = Language.ALTERNATEFIELD;
+                        _mappingSettings.MetadataSettings.FileCreatedDate = Local.Language.CREATED;
+                        _mappingSettings.MetadataSettings.AlternateFileCreatedDate = Local.Language.ALTERNATEFIELD;
 
                         _mappingSettings.MetadataSettings.ImportFileModifiedDate = false;
                         _mappingSettings.MetadataSettings.FileModifiedDateOptions = SystemDateUpdateOptions.UseSystemDate;
-                        _mappingSettings.MetadataSettings.FileModifiedDate = Language.MFILEModified;
-                        _mappingSettings.MetadataSettings.AlternateFileModifiedDate = Language.ALTERNATEFIELD;
+                        _mappingSettings.MetadataSettings.FileModifiedDate = Local.Language.MFILEModified;
+                        _mappingSettings.MetadataSettings.AlternateFileModifiedDate = Local.Language.ALTERNATEFIELD;
 
                         _mappingSettings.MetadataSettings.ImportFolderCreatedDate = true;
                         _mappingSettings.MetadataSettings.FolderCreatedDateOptions = SystemDateUpdateOptions.UsingDockitFieldRule;
-                        _mappingSettings.MetadataSettings.FolderCreatedDate = Language.CREATED;
-                        _mappingSettings.MetadataSettings.AlternateFolderCreatedDate = Language.ALTERNATEFIELD;
+                        _mappingSettings.MetadataSettings.FolderCreatedDate = Local.Language.CREATED;
+                        _mappingSettings.MetadataSettings.AlternateFolderCreatedDate = Local.Language.ALTERNATEFIELD;
 
                         _mappingSettings.MetadataSettings.ImportFolderModifiedDate = true;
                         _mappingSettings.MetadataSettings.FolderModifiedDateOptions = SystemDateUpdateOptions.UsingDockitFieldRule;
-                        _mappingSettings.MetadataSettings.FolderModifiedDate = Language.MFILEModified;
-                        _mappingSettings.MetadataSettings.AlternateFolderModifiedDate = Language.ALTERNATEFIELD;
+                        _mappingSettings.MetadataSettings.FolderModifiedDate = Local.Language.MFILEModified;
+                        _mappingSettings.MetadataSettings.AlternateFolderModifiedDate = Local.Language.ALTERNATEFIELD;
 
                         _mappingSettings.MetadataSettings.ImportFileCreatedBy = true;
-                        _mappingSettings.MetadataSettings.FileCreatedBy = Language.MFILECREATEDBY;
+                        _mappingSettings.MetadataSettings.FileCreatedBy = Local.Language.MFILECREATEDBY;
                         _mappingSettings.MetadataSettings.FileCreatedByOptions = SystemUserUpdateOptions.UsingDockitFieldRule;
-                        _mappingSettings.MetadataSettings.AlternateFileCreatedBy = Language.ALTERNATEFIELD;
+                        _mappingSettings.MetadataSettings.AlternateFileCreatedBy = Local.Language.ALTERNATEFIELD;
 
                         _mappingSettings.MetadataSettings.ImportFolderCreatedBy = true;
-                        _mappingSettings.MetadataSettings.FolderCreatedBy = Language.MFILECREATEDBY;
+                        _mappingSettings.MetadataSettings.FolderCreatedBy = Local.Language.MFILECREATEDBY;
                         _mappingSettings.MetadataSettings.FolderCreatedByOptions = SystemUserUpdateOptions.UsingDockitFieldRule;
-                        _mappingSettings.MetadataSettings.AlternateFolderCreatedBy = Language.ALTERNATEFIELD;
+                        _mappingSettings.MetadataSettings.AlternateFolderCreatedBy = Local.Language.ALTERNATEFIELD;
 
                         _mappingSettings.MetadataSettings.ImportFileModifiedBy = false;
-                        _mappingSettings.MetadataSettings.FileModifiedBy = Language.MFILEMODIFIEDBY;
+                        _mappingSettings.MetadataSettings.FileModifiedBy = Local.Language.MFILEMODIFIEDBY;
                         _mappingSettings.MetadataSettings.FileModifiedByOptions = SystemUserUpdateOptions.UseCurrentUser;
-                        _mappingSettings.MetadataSettings.AlternateFileModifiedBy = Language.ALTERNATEFIELD;
+                        _mappingSettings.MetadataSettings.AlternateFileModifiedBy = Local.Language.ALTERNATEFIELD;
 
                         _mappingSettings.MetadataSettings.ImportFolderModifiedBy = true;
-                        _mappingSettings.MetadataSettings.FolderModifiedBy = Language.MFILEMODIFIEDBY;
+                        _mappingSettings.MetadataSettings.FolderModifiedBy = Local.Language.MFILEMODIFIEDBY;
                         _mappingSettings.MetadataSettings.FolderModifiedByOptions = SystemUserUpdateOptions.UsingDockitFieldRule;
-                        _mappingSettings.MetadataSettings.AlternateFolderModifiedBy = Language.ALTERNATEFIELD;
+                        _mappingSettings.MetadataSettings.AlternateFolderModifiedBy = Local.Language.ALTERNATEFIELD;
 
-                        _mappingSettings.MetadataSettings.FileContentType = Language.CONTENTTYPE;
+                        _mappingSettings.MetadataSettings.FileContentType = Local.Language.CONTENTTYPE;
                         _mappingSettings.MetadataSettings.FileContentTypeOption = ContentTypeOptions.UsingDefaultValue;
-                        _mappingSettings.MetadataSettings.AlternateFileContentType = Language.ALTERNATEFIELD;
+                        _mappingSettings.MetadataSettings.AlternateFileContentType = Local.Language.ALTERNATEFIELD;
 
-                        _mappingSettings.MetadataSettings.FolderContentType = Language.CONTENTTYPE;
+                        _mappingSettings.MetadataSettings.FolderContentType = Local.Language.CONTENTTYPE;
                         _mappingSettings.MetadataSettings.FolderContentTypeOption = ContentTypeOptions.UsingDefaultValue;
-                        _mappingSettings.MetadataSettings.AlternateFolderContentType = Language.ALTERNATEFIELD;
+                        _mappingSettings.MetadataSettings.AlternateFolderContentType = Local.Language.ALTERNATEFIELD;
 
                         _mappingSettings.MetadataSettings.CheckInComments = "";
                         _mappingSettings.MetadataSettings.CheckInCommentOption = CheckInCommentOptions.UsingDefaultValue;
-                        _mappingSettings.MetadataSettings.AlternateCheckInComments = Language.ALTERNATEFIELD;
+                        _mappingSettings.MetadataSettings.AlternateCheckInComments = Local.Language.ALTERNATEFIELD;
 
-                        _mappingSettings.MetadataSettings.DiscussionBoardLastUpdatedDate = Language.DISCUSSIONBYLASTUPDATEDDATE;
+                        _mappingSettings.MetadataSettings.DiscussionBoardLastUpdatedDate = Local.Language.DISCUSSIONBYLASTUPDATEDDATE;
                         _mappingSettings.MetadataSettings.DiscussionBoardLastUpdatedDateOptions = SystemDateUpdateOptions.UsingDockitFieldRule;
                         _mappingSettings.MetadataSettings.ImportDiscussionBoardLastUpdatedDate = true;
-                        _mappingSettings.MetadataSettings.AlternateDiscussionBoardLastUpdatedDate = Language.ALTERNATEFIELD;
+                        _mappingSettings.MetadataSettings.AlternateDiscussionBoardLastUpdatedDate = Local.Language.ALTERNATEFIELD;
                         
                         _mappingSettings.Save();
 
-                        columnMappingCombo.Items.Add(Language.defaultBookmarksValue);
+                        columnMappingCombo.Items.Add(Local.Language.defaultBookmarksValue);
                     }
                     catch (Exception ex)
                     {
-                        ErrorLog.ActiveErrorLogWriter.WriteToLog(Language.FILENOTFOUND, Language.LOADMAPPINGFILE, Language.INFORMATION_Message, ex.Message);
+                        ErrorLog.ActiveErrorLogWriter.WriteToLog(Local.Language.FILENOTFOUND, Local.Language.LOADMAPPINGFILE, Local.Language.INFORMATION_Message, ex.Message);
                     }
 
                     // Add user mapping
-                    if (!Directory.Exists(TaskManagerBase.PermissionMappingFolderPath) || !permissionMappingCombo.Items.Contains(Language.defaultColumnMappingSettingsValue))
+                    if (!Directory.Exists(TaskManagerBase.PermissionMappingFolderPath) || !permissionMappingCombo.Items.Contains(Local.Language.defaultColumnMappingSettingsValue))
                     {
-                        if (!permissionMappingCombo.Items.Contains(Language.defaultColumnMappingSettingsValue))
+                        if (!permissionMappingCombo.Items.Contains(Local.Language.defaultColumnMappingSettingsValue))
                         {
-                            _usermappingSettings = UserMappingSettings.CreateInstance(Language.defaultColumnMappingSettingsValue, false, false, true, false);
+                            _usermappingSettings = UserMappingSettings.CreateInstance(Local.Language.defaultColumnMappingSettingsValue, false, false, true, false);
 
                             // User add One-By-One permission in _usermappingSettings.PermissionsMapping.PermissionsList
-                            _usermappingSettings.PermissionsMapping.PermissionsList.Add(new MappingPermissions(Language.ReadSite, Language.Read));
-                            _usermappingSettings.PermissionsMapping.PermissionsList.Add(new MappingPermissions(Language.ReadListName, Language.Owner));
-                            _usermappingSettings.PermissionsMapping.PermissionsList.Add(new MappingPermissions(Language.Contribute, Language.NONE));
-                            _usermappingSettings.PermissionsMapping.PermissionsList.Add(new MappingPermissions(Language.FullControl, Language.Write));
+                            _usermappingSettings.PermissionsMapping.PermissionsList.Add(new MappingPermissions(Local.Language.ReadSite, Local.Language.Read));
+                            _usermappingSettings.PermissionsMapping.PermissionsList.Add(new MappingPermissions(Local.Language.ReadListName, Local.Language.Owner));
+                            _usermappingSettings.PermissionsMapping.PermissionsList.Add(new MappingPermissions(Local.Language.Contribute, Local.Language.NONE));
+                            _usermappingSettings.PermissionsMapping.PermissionsList.Add(new MappingPermissions(Local.Language.FullControl, Local.Language.Write));
                             _usermappingSettings.Save(false, false, true);
 
-                            permissionMappingCombo.Items.Add(Language.defaultColumnMappingSettingsValue);
+                            permissionMappingCombo.Items.Add(Local.Language.defaultColumnMappingSettingsValue);
                         }
-                        permissionMappingCombo.SelectedIndex = permissionMappingCombo.Items.IndexOf(Language.defaultColumnMappingSettingsValue);
+                        permissionMappingCombo.SelectedIndex = permissionMappingCombo.Items.IndexOf(Local.Language.defaultColumnMappingSettingsValue);
                     }
                     #endregion
                 }
                 catch (Exception ex)
                 {
-                    ErrorLog.ActiveErrorLogWriter.WriteToLog(Language.FILENOTFOUND, Language.LOAD_MAPPING_TEMPLATE, ex.Message);
+                    ErrorLog.ActiveErrorLogWriter.WriteToLog(Local.Language.FILENOTFOUND, Local.Language.LOAD_MAPPING_TEMPLATE, ex.Message);
                 }
             }
-            else if (name == Language.LOAD_TEMPLATES)
+            else if (name == Local.Language.LOAD_TEMPLATES)
             {
                 try
                 {
@@ -975,17 +975,17 @@ namespace SPUIManagement.Wizards.Views
                     string[] userMappingPaths = new string[] { };
                     this.cboDomainMapping.Items.Clear();
 
-                    this.cboDomainMapping.Items.Add(Language.NONE);
+                    this.cboDomainMapping.Items.Add(Local.Language.NONE);
 
                     this.cboUserMapping.Items.Clear();
 
                     this.listCreationCombo.Items.Clear();
 
-                    listCreationCombo.Items.Add(Language.NONE);
+                    listCreationCombo.Items.Add(Local.Language.NONE);
 
                     this.permissionMappingCombo.Items.Clear();
 
-                    permissionMappingCombo.Items.Add(Language.NONE);
+                    permissionMappingCombo.Items.Add(Local.Language.NONE);
                     if (Directory.Exists(TaskManagerBase.DomainMappingFolderPath))
                     {
                         paths = Directory.GetFiles(TaskManagerBase.DomainMappingFolderPath);
@@ -994,7 +994,7 @@ namespace SPUIManagement.Wizards.Views
                             foreach (string path in paths)
                             {
                                 string data = new FileInfo(path).Name;
-                                data = data.Replace(Language.XMLFILEEXTENTION, "");
+                                data = data.Replace(Local.Language.XMLFILEEXTENTION, "");
                                 cboDomainMapping.Items.Add(data);
                             }
                         }
@@ -1040,23 +1040,23 @@ namespace SPUIManagement.Wizards.Views
                             foreach (string path in userPaths)
                             {
                                 string data = new FileInfo(path).Name;
-                                data = data.Replace(Language.XMLFILEEXTENTION, "");
+                                data = data.Replace(Local.Language.XMLFILEEXTENTION, "");
                                 cboUserMapping.Items.Add(data);
                             }
                         }
                         else
                         {
-                            cboUserMapping.Items.Add(Language.NONE);
+                            cboUserMapping.Items.Add(Local.Language.NONE);
                         }
                     }
                     else
                     {
-                        cboUserMapping.Items.Add(Language.NONE);
+                        cboUserMapping.Items.Add(Local.Language.NONE);
                     }
                 }
                 catch (Exception ex)
                 {
-                    ErrorLog.ActiveErrorLogWriter.WriteToLog(Language.FILENOTFOUND, Language.LOADMAPPINGFILE, ex.Message);
+                    ErrorLog.ActiveErrorLogWriter.WriteToLog(Local.Language.FILENOTFOUND, Local.Language.LOADMAPPINGFILE, ex.Message);
                 }
                 finally
                 {
@@ -1129,7 +1129,7 @@ namespace SPUIManagement.Wizards.Views
         {
             // The two default templates, compared case-insensitively, disable the display/internal
             // name choice.
-            if (string.Equals(columnMappingCombo.Text, Language.defaultColumnMappingSettingsValue, StringComparison.InvariantCultureIgnoreCase) || string.Equals(columnMappingCombo.Text, Language.defaultBookmarksValue, StringComparison.InvariantCultureIgnoreCase))
+            if (string.Equals(columnMappingCombo.Text, Local.Language.defaultColumnMappingSettingsValue, StringComparison.InvariantCultureIgnoreCase) || string.Equals(columnMappingCombo.Text, Local.Language.defaultBookmarksValue, StringComparison.InvariantCultureIgnoreCase))
             {
                 MapUsingGrid.IsEnabled = false;
             }
@@ -1138,11 +1138,11 @@ namespace SPUIManagement.Wizards.Views
 
             // The selected index is compared as text with the NONE label, so this pair of checks
             // sets MapUsingGrid again after the name test above.
-            if ((columnMappingCombo.SelectedIndex).ToString() == Language.NONE)
+            if ((columnMappingCombo.SelectedIndex).ToString() == Local.Language.NONE)
             {
                 MapUsingGrid.IsEnabled = true;
             }
-            if ((columnMappingCombo.SelectedIndex).ToString() != Language.NONE)
+            if ((columnMappingCombo.SelectedIndex).ToString() != Local.Language.NONE)
             {
                 MapUsingGrid.IsEnabled = false;
             }
@@ -1171,7 +1171,7 @@ namespace SPUIManagement.Wizards.Views
                         {
                             // Selects NONE when the combo has items. If NONE is not listed, index
                             // is -1 and the selection is cleared.
-                            index = cboDomainMapping.Items.IndexOf(Language.NONE);
+                            index = cboDomainMapping.Items.IndexOf(Local.Language.NONE);
                             if (cboDomainMapping.Items.Count > 0)
                             {
                                 cboDomainMapping.SelectedIndex = index;
@@ -1215,7 +1215,7 @@ namespace SPUIManagement.Wizards.Views
                         {
                             
                             // Same reset as domain: select NONE, then disable the panel.
-                            index = permissionMappingCombo.Items.IndexOf(Language.NONE);
+                            index = permissionMappingCombo.Items.IndexOf(Local.Language.NONE);
                             if (permissionMappingCombo.Items.Count > 0)
                             {
                                 permissionMappingCombo.SelectedIndex = index;
@@ -1235,7 +1235,7 @@ namespace SPUIManagement.Wizards.Views
                         if (NoToColumnOption.IsChecked == true)
                         {
                             // Selecting NONE here also disables the display/internal name choice.
-                            index = columnMappingCombo.Items.IndexOf(Language.NONE); MapUsingGrid.IsEnabled = false;
+                            index = columnMappingCombo.Items.IndexOf(Local.Language.NONE); MapUsingGrid.IsEnabled = false;
                             if (columnMappingCombo.Items.Count > 0)
                             {
                                 columnMappingCombo.SelectedIndex = index;
@@ -1255,7 +1255,7 @@ namespace SPUIManagement.Wizards.Views
                     {
                         if (NoToSiteAndListOption.IsChecked == true)
                         {
-                            index = listCreationCombo.Items.IndexOf(Language.NONE);
+                            index = listCreationCombo.Items.IndexOf(Local.Language.NONE);
                             if (listCreationCombo.Items.Count > 0)
                             {
                                 listCreationCombo.SelectedIndex = index;
@@ -1273,7 +1273,7 @@ namespace SPUIManagement.Wizards.Views
                 }
                 catch (Exception ex)
                 {
-                    ErrorLog.ActiveErrorLogWriter.WriteToLog(Language.EXCLAMATION, Language.userInfo, ex.Message);
+                    ErrorLog.ActiveErrorLogWriter.WriteToLog(Local.Language.EXCLAMATION, Local.Language.userInfo, ex.Message);
                 }
             }
             else if (NoToDomainOption.IsChecked == false)

@@ -10,7 +10,6 @@ using SPUIManagement.SPUIPage;
 using Pelvera.DocKIT.UX.ViewModel;
 using Pelvera.DocKIT.UX.View;
 using Pelvera.DocKIT.UX;
-using System.Windows.Interactivity;
 using System.Windows.Threading;
 using System.Collections.ObjectModel;
 using Pelvera.DocKIT.UX.Model;
