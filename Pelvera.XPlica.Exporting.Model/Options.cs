@@ -48,10 +48,10 @@ namespace Pelvera.XPlica.Exporting.Model
         public DataTable ContentTable { get; private set; }
 
         /// <summary>Reads the metadata file; true when it holds a header row, with the record count.</summary>
-        public bool IsValidMetadataTable(string fileName, string sheetName, out int recordCount)
+        public bool IsValidMetadataTable(string fileName, string sheetName, ref long recordCount)
         {
             recordCount = CsvPageReader.CountRecords(fileName);
-            ContentTable = CsvPageReader.ReadPage(fileName, 0, recordCount);
+            ContentTable = CsvPageReader.ReadPage(fileName, 0, (int)recordCount);
             return ContentTable.Columns.Count > 0;
         }
     }

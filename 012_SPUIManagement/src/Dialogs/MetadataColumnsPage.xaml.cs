@@ -130,7 +130,7 @@ namespace SPUIManagement.Dialogs
             {
                 // The path is passed lowercased. With no sheet selected, SelectedItem.ToString
                 // throws, and the catch turns that into the error text.
-                _extractionCompleted = this._taskSettings.Lookup.IsValidMetadataTable(this.txtFileName.Text.ToLower(), this.cmbSheetList.SelectedItem.ToString(), out _totalRecordCount);
+                _extractionCompleted = this._taskSettings.Lookup.IsValidMetadataTable(this.txtFileName.Text.ToLower(), this.cmbSheetList.SelectedItem.ToString(), ref _totalRecordCount);
             }
             catch (Exception ex)
             {

@@ -9,8 +9,10 @@ using System.Windows.Media;
 using System.Windows.Media.Animation;
 using System.Windows.Interop;
 using Pelvera.Dockit.AllList;
+using Pelvera.DMS;
 using Pelvera.Windows.Application.UI;
 using static Pelvera.Windows.Application.Logging.ErrorLog;
+using Pelvera.Windows.Application.Logging;
 using SPUIManagement.Properties;
 using SPUIManagement.SPUIPage;
 

@@ -2,6 +2,7 @@ using System;
 using System.Windows;
 using System.Windows.Controls;
 using static Pelvera.Windows.Application.Logging.ErrorLog;
+using Pelvera.Windows.Application.Logging;
 using Pelvera.DMS;
 using System.Windows.Media.Effects;
 using SPUIManagement.Properties;

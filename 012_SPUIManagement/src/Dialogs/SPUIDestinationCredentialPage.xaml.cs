@@ -53,7 +53,7 @@ namespace SPUIManagement.Dialogs
         {
             get
             {
-                if (string.Compare(Environment.UserDomainName + @"\" + Environment.UserName, this.UserName, StringComparison.InvariantCultureIgnoreCase) == 0 && string.Compare(PasswordTextBox.Tag.ToString(), Pelvera.XPlica.ProfileManagerBase.ProfileNameAsPassword, StringComparison.InvariantCultureIgnoreCase) == 0)
+                if (string.Compare(Environment.UserDomainName + @"\" + Environment.UserName, this.UserName, StringComparison.InvariantCultureIgnoreCase) == 0 && string.Compare(PasswordTextBox.Tag.ToString(), Pelvera.DMS.ProfileManagerBase.ProfileNameAsPassword, StringComparison.InvariantCultureIgnoreCase) == 0)
                     return true;
                 return false;
             }
@@ -64,7 +64,7 @@ namespace SPUIManagement.Dialogs
                     // The masked text only fills the box so Validate passes; the Tag marker tells
                     // Credentials to read the stored profile password.
                     PasswordTextBox.Password = "***************";
-                    PasswordTextBox.Tag = Pelvera.XPlica.ProfileManagerBase.ProfileNameAsPassword;
+                    PasswordTextBox.Tag = Pelvera.DMS.ProfileManagerBase.ProfileNameAsPassword;
                 }
                 else
                 {
@@ -119,9 +119,9 @@ namespace SPUIManagement.Dialogs
                 string UserName = string.Empty;
                 string Password = PasswordTextBox.Password;
 
-                if (string.Compare(PasswordTextBox.Tag.ToString(), Pelvera.XPlica.ProfileManagerBase.ProfileNameAsPassword, StringComparison.InvariantCultureIgnoreCase) == 0)
+                if (string.Compare(PasswordTextBox.Tag.ToString(), Pelvera.DMS.ProfileManagerBase.ProfileNameAsPassword, StringComparison.InvariantCultureIgnoreCase) == 0)
                 {
-                    return Pelvera.XPlica.ProfileManagerBase.GetNetworkCredential(ProfileList.Text);
+                    return Pelvera.DMS.ProfileManagerBase.GetNetworkCredential(ProfileList.Text);
                 }
                 else if (Pelvera.XPlica.TaskManagerBase.GetUserAndDomainName(ProfileList.Text, ref UserName, ref UserDomainName))
                 {
@@ -308,11 +308,11 @@ namespace SPUIManagement.Dialogs
             else
             {
                 UseCurrentUserContext = false;
-                if (Pelvera.XPlica.ProfileManagerBase.IsProfileExists(ProfileList.Text))
+                if (Pelvera.DMS.ProfileManagerBase.IsProfileExists(ProfileList.Text))
                 {
                     FindAndSelectProfile(ProfileList, UserName);
                     PasswordTextBox.Password = "***************";
-                    PasswordTextBox.Tag = Pelvera.XPlica.ProfileManagerBase.ProfileNameAsPassword;
+                    PasswordTextBox.Tag = Pelvera.DMS.ProfileManagerBase.ProfileNameAsPassword;
                 }
                 else
                 {
