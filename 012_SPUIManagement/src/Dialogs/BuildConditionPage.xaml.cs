@@ -8,6 +8,7 @@ namespace SPUIManagement.Dialogs
     using Pelvera.XPlica.Exporting.Model;
     using Pelvera.XPlica.Exporting;
 
+    using FSUIManagement.Dialogs;
     public partial class BuildConditionPage : Page
     {
         #region Variable

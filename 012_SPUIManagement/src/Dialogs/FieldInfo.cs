@@ -1,3 +1,4 @@
+using FSUIManagement.Dialogs;
 namespace SPUIManagement.Dialogs
 {
     ///**************************************************************************************************

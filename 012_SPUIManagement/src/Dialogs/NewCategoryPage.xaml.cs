@@ -3,6 +3,7 @@ using System.Windows.Controls;
 using System.Windows.Input;
 using System.Windows.Media;
 
+using FSUIManagement.Dialogs;
 namespace SPUIManagement.Dialogs
 {
     /// <summary>

@@ -3,6 +3,7 @@ using System.Windows.Controls;
 using Pelvera.XPlica.Exporting.Model;
 using SPUIManagement.Wizards.Views;
 
+using FSUIManagement;
 namespace SPUIManagement.SPUIPage
 {
     /// <summary>

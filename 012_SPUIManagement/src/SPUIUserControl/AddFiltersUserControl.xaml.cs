@@ -5,6 +5,8 @@ using System.Collections.Generic;
 using System.Linq;
 using SPUIManagement.Wizards.Views;
 
+using FSUIManagement;
+using FSUIManagement.Dialogs;
 namespace SPUIManagement.SPUIUserControl
 {
     /// <summary>Page where User select Filters for interact.</summary>

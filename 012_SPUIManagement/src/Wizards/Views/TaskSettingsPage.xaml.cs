@@ -13,6 +13,7 @@ using Pelvera.Windows.Application.Logging;
 using SPUIManagement.Dialogs;
 using System.IO;
 
+using FSUIManagement;
 namespace SPUIManagement.Wizards.Views
 {
     /// <summary>
