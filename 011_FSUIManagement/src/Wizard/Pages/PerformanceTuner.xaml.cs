@@ -210,7 +210,7 @@ namespace FSUIManagement.Wizard.Pages
                         string url = HttpString + serverName + Colon + portNumber;
                         // Uses a BasicHttpBinding with default settings; a server needing another
                         // binding or security mode will fail here.
-                        ChannelFactory<ISharePointAgent> factory = new ChannelFactory<ISharePointAgent>(new BasicHttpBinding(), new EndpointAddress(url + Slash));
+                        ChannelFactory<ISharePointAgent> factory = new ChannelFactory<ISharePointAgent>(new BasicHttpBinding(), new EndpointAddress(url + Slash + "SPHost"));
                         ISharePointAgent client = factory.CreateChannel();
                         if (client != null)
                         {

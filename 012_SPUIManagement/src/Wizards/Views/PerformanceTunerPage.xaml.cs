@@ -234,7 +234,7 @@ namespace SPUIManagement.Wizards.Views
                     string endPointAddress = "http://" + serverName.Trim() + ":" + portNumber;
                     System.ServiceModel.ChannelFactory<Pelvera.XPlica.Client.ISharePointAgent> clientFactory =
                     new System.ServiceModel.ChannelFactory<Pelvera.XPlica.Client.ISharePointAgent>(
-                    new System.ServiceModel.BasicHttpBinding(), new System.ServiceModel.EndpointAddress(endPointAddress + "/Agent/SharePointAgentService.svc"));
+                    new System.ServiceModel.BasicHttpBinding(), new System.ServiceModel.EndpointAddress(endPointAddress + "/SPHost"));
                     // CreateChannel does not contact the server. The UpdateUserNameAndPassword
                     // call below is the first request that goes over the wire, so success is
                     // reported only after it returns.
@@ -287,7 +287,7 @@ namespace SPUIManagement.Wizards.Views
                     string endPointAddress = "http://" + targetServerName.Trim() + ":" + targetPortNumber;
                     System.ServiceModel.ChannelFactory<Pelvera.XPlica.Client.ISharePointAgent> clientFactory =
                      new System.ServiceModel.ChannelFactory<Pelvera.XPlica.Client.ISharePointAgent>(
-                     new System.ServiceModel.BasicHttpBinding(), new System.ServiceModel.EndpointAddress(endPointAddress + "/Agent/SharePointAgentService.svc"));
+                     new System.ServiceModel.BasicHttpBinding(), new System.ServiceModel.EndpointAddress(endPointAddress + "/SPHost"));
                     Pelvera.XPlica.Client.ISharePointAgent clientChannel = clientFactory.CreateChannel();
 
                     if (clientChannel != null)
