@@ -16,6 +16,7 @@ using FSUIManagement.NavigatePage;
 using DMSHome.Pages;
 using Pelvera.Dockit.Importing.Model;
 using Pelvera.Dockit.AllList.Updating.Model;
+using SPUIManagement.Wizards.Views;
 
 namespace FSUIManagement.Wizard.Pages
 {
