@@ -108,8 +108,8 @@ namespace FSUIManagement.Dialogs
                 // TaskSettings. The else-if condition is always true when reached.
                 if (_navigationPages._taskType == "ALLLT")
                 {
-                    ((Pelvera.Dockit.AllList.TaskBase)(_navigationPages.ListTaskSettings)).ScheduleSettings.HasPasswordChanged = true;
-                    ((Pelvera.Dockit.AllList.TaskBase)(_navigationPages.ListTaskSettings)).ScheduleSettings.Password = this.pwdbxPassword.Password;
+                    ((Pelvera.DMS.TaskBase)(_navigationPages.ListTaskSettings)).ScheduleSettings.HasPasswordChanged = true;
+                    ((Pelvera.DMS.TaskBase)(_navigationPages.ListTaskSettings)).ScheduleSettings.Password = this.pwdbxPassword.Password;
                 }
                 else if (_navigationPages._taskType != "ALLLT")
                 {
