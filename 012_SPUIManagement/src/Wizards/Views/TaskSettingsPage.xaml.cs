@@ -366,7 +366,7 @@ namespace SPUIManagement.Wizards.Views
         }
         private void cmdPassword_Click(object sender, System.Windows.RoutedEventArgs e)
         {
-            var setpasswordpage = new FSUIManagement.Dialogs.SchedulePasswordDialog();
+            var setpasswordpage = new SetPasswordPage();
             setpasswordpage.ShowDialog();
         }
         private void cmdAdvanced_Click(object sender, System.Windows.RoutedEventArgs e)
