@@ -63,7 +63,10 @@ namespace Pelvera.Dockit.Importing.Model
                 if (property == null || row[ValueColumn] == DBNull.Value) { continue; }
                 using (StringReader reader = new StringReader((string)row[ValueColumn]))
                 {
-                    property.SetValue(task, new XmlSerializer(property.PropertyType).Deserialize(reader), null);
+                    // The job list opens a task with each model's reader in turn, so an option
+                    // saved by another model's class of the same name may not fit; it keeps its default.
+                    try { property.SetValue(task, new XmlSerializer(property.PropertyType).Deserialize(reader), null); }
+                    catch (InvalidOperationException) { }
                 }
             }
         }

@@ -42,6 +42,22 @@ namespace SPUIManagement.Tests
             Assert.Equal("<Eq>Title A</Eq>", Assert.Single(read.ListMetadataRules).InternalRule);
         }
 
+        // The job list reads every task with each model in turn: a file-share job read by the
+        // SharePoint model still gives its name, type and description.
+        [Fact]
+        public void FileShareJobIsReadByTheSharePointModel()
+        {
+            var fileShareJob = new Pelvera.Dockit.Importing.Model.TaskSettings("Shares D", "Import");
+            fileShareJob.Description = "Share";
+            fileShareJob.FileOptions.Option = Pelvera.Dockit.Importing.Model.FileOptions.ExistingFileSettingsOptions.AppendText;
+            fileShareJob.Save(false);
+
+            var read = TaskSettings.CreateInstance("Shares D", "Import");
+
+            Assert.Equal("Import", read.TaskType);
+            Assert.Equal("Share", read.Description);
+        }
+
         // J012-4: the traversal dialogs keep one row per source and target; updating it again
         // changes that row, and the rows are saved with the job.
         [Fact]
