@@ -58,19 +58,6 @@ namespace SharePointStandIn
                     }
                 case "web.ResetRoleInheritance": case "list.ResetRoleInheritance": case "item.ResetRoleInheritance":
                     { var t = Securable(n); if (!(n.Kind == "web" && S.ParentOf(n.Web) == null)) { t.HasUniqueRoleAssignments = false; t.RoleAssignments.Clear(); } Changed = true; return null; }
-                case "web.SaveBinary":
-                    {
-                        var url = Str(a[0]); var (w, l, it) = S.FindByUrl(url.Substring(0, url.LastIndexOf('/')));
-                        l = l ?? n.Web.Lists.FirstOrDefault(x => url.StartsWith(x.RootFolderUrl + "/", StringComparison.OrdinalIgnoreCase)) ?? throw new InvalidOperationException("No library for " + url);
-                        C.SaveFile(l, url, Convert.FromBase64String(Str(a[1]) ?? ""), Bool(a[2]), User.Id); Changed = true; return null;
-                    }
-                case "web.ResolvePrincipal":
-                    {
-                        var input = Str(a[0]); var u = S.FindUser(n.Site, input); var g = n.Site.Groups.FirstOrDefault(x => string.Equals(x.Title, input, StringComparison.OrdinalIgnoreCase));
-                        value = u != null ? new Dictionary<string, object> { ["PrincipalId"] = u.Id, ["LoginName"] = u.LoginName, ["DisplayName"] = u.Title, ["Email"] = u.Email, ["PrincipalType"] = 1 }
-                              : g != null ? new Dictionary<string, object> { ["PrincipalId"] = g.Id, ["LoginName"] = g.Title, ["DisplayName"] = g.Title, ["PrincipalType"] = 8 } : null;
-                        return null;
-                    }
                 case "webs.Add":
                     {
                         var info = Dict(a[0]);
@@ -307,6 +294,25 @@ namespace SharePointStandIn
                         var url = Str(a[0]); if (url.StartsWith("http")) url = new Uri(url).AbsolutePath;
                         var (s, w) = S.FindWeb(url); if (s == null) throw new InvalidOperationException("No site at " + a[0]);
                         S.EnsureUser(s, Str(a[1])).IsSiteAdmin = Bool(a[2]); Changed = true; return null;
+                    }
+                // --- ratings and likes (Reputation) ---
+                case "reputation.SetRating": case "reputation.SetLike":
+                    {
+                        var list = n.Web.Lists.FirstOrDefault(l => l.Id == Gid(a[0])) ?? throw new InvalidOperationException("List does not exist.");
+                        var it = list.Items.FirstOrDefault(i => i.Id == Int(a[1])) ?? throw new InvalidOperationException("Item does not exist.");
+                        List<int> Ids(string k) => it.Value(k) is System.Collections.IEnumerable e && !(it.Value(k) is string) ? e.Cast<object>().Select(Int).ToList() : new List<int>();
+                        if (name == "SetRating")
+                        {
+                            var by = Ids("RatedBy"); var ratings = (Str(it.Value("Ratings")) ?? "").Split(new[] { ',' }, StringSplitOptions.RemoveEmptyEntries).Select(int.Parse).ToList();
+                            var at = by.IndexOf(User.Id); if (at < 0) { by.Add(User.Id); ratings.Add(Int(a[2])); } else ratings[at] = Int(a[2]);
+                            it.Values["RatedBy"] = by; it.Values["Ratings"] = string.Join(",", ratings) + ","; it.Values["RatingCount"] = ratings.Count; it.Values["AverageRating"] = ratings.Average();
+                        }
+                        else
+                        {
+                            var by = Ids("LikedBy"); if (Bool(a[2])) { if (!by.Contains(User.Id)) by.Add(User.Id); } else by.Remove(User.Id);
+                            it.Values["LikedBy"] = by; it.Values["LikesCount"] = by.Count;
+                        }
+                        Changed = true; return null;
                     }
                 // --- business data ---
                 case "bcsentity.GetIdentifiers": { var e = (BcsEntityData)n.Data; return Coll(n, name, "bcsidentifiers", () => e.Identifiers.Select((id, i) => Sub(n, "bcsidentifier", null, new[] { id, i < e.IdentifierTypes.Count ? e.IdentifierTypes[i] : "System.String" })).ToList()); }

@@ -3,9 +3,10 @@ using System.Windows;
 using System.Windows.Controls;
 using System.Collections.Generic;
 using System.Linq;
-using Pelvera.Dockit.Utilities;
 using SPUIManagement.Wizards.Views;
 
+using FSUIManagement;
+using FSUIManagement.Dialogs;
 namespace SPUIManagement.SPUIUserControl
 {
     /// <summary>Page where User select Filters for interact.</summary>
