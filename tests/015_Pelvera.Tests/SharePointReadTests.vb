@@ -97,4 +97,14 @@ Public Class SharePointReadTests
         End Using
     End Sub
 
+    ' J015-1 online: the sign-in with a user name gives the site's cookie, and the context works as that user.
+    <Fact>
+    Public Sub OnlineSignInActsAsTheGivenUser()
+        Dim helper As New RequestManagement.MsOnlineClaimsHelper(_server.BaseUrl & "/sites/team", "ann@contoso.com", "secret")
+        Using context = SPClaimsContext.CreateContextAsync(_server.BaseUrl & "/sites/team", helper.CookieContainer).Result
+            Dim user = context.GetDocumentAsyncWithRetry("/sites/team/_api/web/currentuser").Result
+            Assert.EndsWith("ann@contoso.com", user.CreateNavigator().SelectSingleNode("//m:properties/d:LoginName", SPClaimsContext.DefaultNamespaces).Value)
+        End Using
+    End Sub
+
 End Class

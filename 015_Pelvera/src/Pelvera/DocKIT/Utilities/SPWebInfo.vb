@@ -431,6 +431,26 @@ Namespace Pelvera.DocKIT.Utilities
                 Return Me._language
             End Get
         End Property
+
+        Private _localeId As Int32 = -1
+        ''' <summary>
+        ''' The web's regional locale (LCID), read once from its regional settings over REST; the
+        ''' web's language where the REST API is not there or the read fails.
+        ''' </summary>
+        Public ReadOnly Property LocaleId() As Int32
+            Get
+                If Me._localeId < 0 Then
+                    Dim locale As Int32 = Me._language
+                    If SPClaimsContext.IsRestApiAvailable(Me) Then
+                        Dim settings As XPath.XPathDocument = Task.Run(Function() Context.GetDocumentAsyncWithRetry(Me.Url.TrimEnd("/"c) & Strings.RegionalSettingsUrl)).Result
+                        Dim node As XPath.XPathNavigator = settings?.CreateNavigator().SelectSingleNode(Strings.LocaleIdXPath, SPClaimsContext.DefaultNamespaces)
+                        If node IsNot Nothing Then Int32.TryParse(node.Value, locale)
+                    End If
+                    Me._localeId = locale
+                End If
+                Return Me._localeId
+            End Get
+        End Property
         Private ReadOnly _context As SPClaimsContext
         Public ReadOnly Property Context() As SPClaimsContext
             Get

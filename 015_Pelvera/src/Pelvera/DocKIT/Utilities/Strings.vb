@@ -51,6 +51,8 @@ Namespace Pelvera.DocKIT.Utilities
         Friend Const WebUrlAttribute As String = "Url"
         Friend Const WebDescriptionAttribute As String = "Description"
         Friend Const WebLanguageAttribute As String = "Language"
+        Friend Const RegionalSettingsUrl As String = "/_api/web/RegionalSettings"
+        Friend Const LocaleIdXPath As String = "//d:LocaleId"
         Friend Const WebIdAttribute As String = "ID"
         Friend Const SiteIdAttribute As String = "SiteId"
         Friend Const SiteConfigUrlFormat As String = "{0}/_api/web?$select=WebTemplate,Configuration"
