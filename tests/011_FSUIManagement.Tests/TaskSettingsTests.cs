@@ -35,6 +35,38 @@ namespace FSUIManagement.Tests
             Assert.Equal("Users1", read.PermissionsMappingOptions.UserTemplateName);
         }
 
+        // J011-3: a job saved with its schedule registers it with the task scheduler; opening
+        // the job again reads the schedule back.
+        [Fact]
+        public void ScheduledJobIsRegisteredAndReadBack()
+        {
+            string schedulerFolder = System.IO.Path.Combine(Folder, "Scheduler");
+            System.Environment.SetEnvironmentVariable("TASK_SCHEDULER_FOLDER", schedulerFolder);
+            var job = new TaskSettings("Nightly", ImportType);
+            job.ScheduleSettings.EnableSchedule = true;
+            job.ScheduleSettings.UserName = "tester";
+            job.ScheduleSettings.Password = "secret";
+            job.ScheduleSettings.Triggers = new System.Collections.Generic.List<QuanoVex.ScheduleTrigger>
+            {
+                new QuanoVex.ScheduleTrigger { ScheduleRunType = QuanoVex.ScheduleTaskRunType.RunDaily, EnableSchedule = true, DaysInterval = 1, StartDateTime = new System.DateTime(2030, 1, 1, 22, 0, 0) }
+            };
+            job.ScheduleSettings.Actions = new System.Collections.Generic.List<QuanoVex.ScheduleTaskAction>
+            {
+                new QuanoVex.ScheduleTaskAction { ActionType = QuanoVex.ScheduleTaskActionType.ExecAction, ScheduleTaskRunnerAbsolutePath = "/bin/true", ScheduleTaskRunnerArguments = "Nightly" }
+            };
+            job.IsScheduleTask = true;
+            var log = Pelvera.Windows.Application.Logging.ErrorLog.CreateErrorLogWriter();
+            log.ErrorLogPath = Folder;
+            job.Save(true);
+
+            var read = new TaskSettings("Nightly", ImportType);
+
+            Assert.True(read.IsScheduleTask);
+            var trigger = Assert.Single(read.ScheduleSettings.Triggers);
+            Assert.Equal(QuanoVex.ScheduleTaskRunType.RunDaily, trigger.ScheduleRunType);
+            Assert.Equal(new System.DateTime(2030, 1, 1, 22, 0, 0), trigger.StartDateTime);
+        }
+
         // A job that was never saved opens with its defaults, not another job's values.
         [Fact]
         public void UnsavedJobOpensEmpty()
