@@ -98,7 +98,7 @@ namespace SPUIManagement.Dialogs
         /// <param name="e"></param>
         private void AddButton_Click(object sender, System.Windows.RoutedEventArgs e)
         {
-            string strAlreadyExist = Common.Resources.AlreadyExist;
+            string strAlreadyExist = Properties.Resources.AlreadyExist;
             try
             {
                 // Trimming makes a whitespace-only name count as empty, so it gets the
@@ -123,7 +123,7 @@ namespace SPUIManagement.Dialogs
                 }
                 else
                 {
-                    MessageBox.Show(Common.Resources.FieldName, ErrorLog.ActiveErrorLogWriter.ProductName, MessageBoxButton.OK, MessageBoxImage.Warning);
+                    MessageBox.Show(Properties.Resources.FieldName, ErrorLog.ActiveErrorLogWriter.ProductName, MessageBoxButton.OK, MessageBoxImage.Warning);
                     // Focus returns to the name box so the user can type the missing name straight
                     // away.
                     FieldNameTextBox.Focus();
@@ -190,7 +190,7 @@ namespace SPUIManagement.Dialogs
         {
             // The type box is reset to the default type text before the stored fields are read,
             // even when reading them fails.
-            FieldTypeComboBox.Text = Common.Resources.RadioText_Str;
+            FieldTypeComboBox.Text = Properties.Resources.RadioText_Str;
             try
             {
                 foreach (FieldNameCollection propType in _taskSettings.FieldNameCollection)

@@ -1,6 +1,7 @@
 namespace SPUIManagement.Dialogs
 {
     using System.Windows.Controls;
+    using Pelvera.Windows.Application.Components.DatePickers;
 
     ///**************************************************************************************************
     /// ClassName: RuleInformation

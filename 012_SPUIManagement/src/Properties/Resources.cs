@@ -53,6 +53,9 @@ namespace SPUIManagement.Properties
         public const string Yellow = "Yellow";
         public const string color = "Color";
         public const string drawItem = "draw Item";
+        public const string AlreadyExist = "The field already exists.";
+        public const string FieldName = "Enter a field name.";
+        public const string RadioText_Str = "Single line of text";
 
         /// <summary>Hidden table of the settings hub: its strings are not in the program's files.</summary>
         public static class classReplacement
