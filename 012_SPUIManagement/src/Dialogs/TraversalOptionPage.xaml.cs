@@ -1,4 +1,5 @@
 using System;
+using Pelvera.XPlica.Client;
 using System.Windows;
 using System.Collections.Generic;
 using Pelvera.XPlica.Exporting.Model;
