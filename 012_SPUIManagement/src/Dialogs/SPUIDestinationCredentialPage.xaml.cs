@@ -4,14 +4,12 @@ using System;
 using System.Net;
 using System.Windows;
 using System.Windows.Controls;
-using Pelvera.DocKIT.Migration.Contexts;
 using Pelvera.DocKIT.UX.ViewModel;
 using Pelvera.SharePoint.Remoting.RequestManagement;
 using Pelvera.DocKIT.Utilities.RequestManagement;
 using Pelvera.Windows.Application;
 using Pelvera.Windows.Application.Logging;
 using Pelvera.XPlica;
-using Pelvera.DocKIT.UX.RequestManagement;
 using System.Runtime.ExceptionServices;
 
 namespace SPUIManagement.Dialogs
@@ -55,7 +53,7 @@ namespace SPUIManagement.Dialogs
         {
             get
             {
-                if (string.Compare(Environment.UserDomainName + @"\" + Environment.UserName, this.UserName, StringComparison.InvariantCultureIgnoreCase) == 0 && string.Compare(PasswordTextBox.Tag.ToString(), Pelvera.XPlica.ProfileManagerBase.ProfileNameAsPassword, StringComparison.InvariantCultureIgnoreCase) == 0)
+                if (string.Compare(Environment.UserDomainName + @"\" + Environment.UserName, this.UserName, StringComparison.InvariantCultureIgnoreCase) == 0 && string.Compare(PasswordTextBox.Tag.ToString(), Pelvera.DMS.ProfileManagerBase.ProfileNameAsPassword, StringComparison.InvariantCultureIgnoreCase) == 0)
                     return true;
                 return false;
             }
@@ -66,7 +64,7 @@ namespace SPUIManagement.Dialogs
                     // The masked text only fills the box so Validate passes; the Tag marker tells
                     // Credentials to read the stored profile password.
                     PasswordTextBox.Password = "***************";
-                    PasswordTextBox.Tag = Pelvera.XPlica.ProfileManagerBase.ProfileNameAsPassword;
+                    PasswordTextBox.Tag = Pelvera.DMS.ProfileManagerBase.ProfileNameAsPassword;
                 }
                 else
                 {
@@ -121,9 +119,9 @@ namespace SPUIManagement.Dialogs
                 string UserName = string.Empty;
                 string Password = PasswordTextBox.Password;
 
-                if (string.Compare(PasswordTextBox.Tag.ToString(), Pelvera.XPlica.ProfileManagerBase.ProfileNameAsPassword, StringComparison.InvariantCultureIgnoreCase) == 0)
+                if (string.Compare(PasswordTextBox.Tag.ToString(), Pelvera.DMS.ProfileManagerBase.ProfileNameAsPassword, StringComparison.InvariantCultureIgnoreCase) == 0)
                 {
-                    return Pelvera.XPlica.ProfileManagerBase.GetNetworkCredential(ProfileList.Text);
+                    return Pelvera.DMS.ProfileManagerBase.GetNetworkCredential(ProfileList.Text);
                 }
                 else if (Pelvera.XPlica.TaskManagerBase.GetUserAndDomainName(ProfileList.Text, ref UserName, ref UserDomainName))
                 {
@@ -310,11 +308,11 @@ namespace SPUIManagement.Dialogs
             else
             {
                 UseCurrentUserContext = false;
-                if (Pelvera.XPlica.ProfileManagerBase.IsProfileExists(ProfileList.Text))
+                if (Pelvera.DMS.ProfileManagerBase.IsProfileExists(ProfileList.Text))
                 {
                     FindAndSelectProfile(ProfileList, UserName);
                     PasswordTextBox.Password = "***************";
-                    PasswordTextBox.Tag = Pelvera.XPlica.ProfileManagerBase.ProfileNameAsPassword;
+                    PasswordTextBox.Tag = Pelvera.DMS.ProfileManagerBase.ProfileNameAsPassword;
                 }
                 else
                 {
