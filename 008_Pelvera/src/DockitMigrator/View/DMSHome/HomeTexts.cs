@@ -125,3 +125,15 @@ namespace DockitMigrator.View.DMSHome
         internal static string x2BC0 => string.Empty;
     }
 }
+
+namespace DockitMigrator.View.DMSHome
+{
+    internal static class Util
+    {
+        /// <summary>The program's version, as the product information holds it.</summary>
+        internal static string GetCurrentVersion()
+        {
+            return Pelvera.Windows.Application.Usage.Product.Version;
+        }
+    }
+}

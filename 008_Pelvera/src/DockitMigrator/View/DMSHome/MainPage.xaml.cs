@@ -661,14 +661,14 @@ namespace DockitMigrator.View.DMSHome
                         }
                         else
                         {
-                            TaskManager.Dialogs.SettingsCopierConfirmationDialog dialog = new TaskManager.Dialogs.SettingsCopierConfirmationDialog();
+                            global::TaskManager.Dialogs.SettingsCopierConfirmationDialog dialog = new global::TaskManager.Dialogs.SettingsCopierConfirmationDialog();
                             if (dialog.ShowDialog() == System.Windows.Forms.DialogResult.OK)
                             {
-                                TaskManager.Dialogs.SettingsCopierConfirmationType result = dialog.SettingsCopierConfirmationDialogResult;
+                                global::TaskManager.Dialogs.SettingsCopierConfirmationType result = dialog.SettingsCopierConfirmationDialogResult;
 
                                 // Only the MoveSettings answer moves the data. Every other OK answer
                                 // from the dialog copies it.
-                                bool isMoveData = (result == TaskManager.Dialogs.SettingsCopierConfirmationType.MoveSettings);
+                                bool isMoveData = (result == global::TaskManager.Dialogs.SettingsCopierConfirmationType.MoveSettings);
                                 oldCommonDataPath = new DirectoryInfo(currentCommonDataPath).FullName;
                                 MoveFileAndDirectory(new DirectoryInfo(currentCommonDataPath), new DirectoryInfo(TaskManagerBase.CommonUserDataPath), isMoveData);
                             }
