@@ -11,6 +11,8 @@ Imports System.Globalization
 Public Class TaskManager
     Implements ITaskManager
 
+    Private Const ComponentName As String = "TaskManager"
+
 #Region "Public Methods Implementation"
 
     ''' <summary>
