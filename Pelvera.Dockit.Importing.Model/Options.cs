@@ -39,7 +39,7 @@ namespace Pelvera.Dockit.Importing.Model
     public class FileOptions
     {
         public enum ExistingFileSettingsOptions { UseExistingSettings, Overwrite, DoNothing, Append, AppendText, NewVersion, CreateNewVersion, AddNewVersion, DeleteAndAddNew, Replace, Skip, IgnoreAdd, FileRelativePath }
-        public enum CheckedOutUserOptions { Ignore, CheckIn, Checkin, Discard, LeaveCheckedOut, Overwrite, OverwriteExisting, CreateDraftVersion, PublishWithoutVersioning }
+        public enum CheckedOutUserOptions { Ignore, Checkin, Discard, LeaveCheckedOut, Overwrite, OverwriteExisting, CreateDraftVersion, PublishWithoutVersioning }
         public enum DocumentStatusOptions { Published, Draft }
 
         public ExistingFileSettingsOptions Option { get; set; }
