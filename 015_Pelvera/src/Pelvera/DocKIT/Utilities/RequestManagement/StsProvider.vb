@@ -12,5 +12,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
 		Office365
 		SharePointOnPremises = [Default]
 		SharePointOnline = Office365
+		''' <summary>The task summary's name for a site signed in through an ADFS 2012 federation server.</summary>
+		ADFS2012 = Federated
 	End Enum
 End Namespace
