@@ -109,13 +109,26 @@ namespace SharePointStandIn
             return v;
         }
 
-        private static void Set(Model model, Node n, string name, object value)
+        internal static void Set(Model model, Node n, string name, object value)
         {
             object target = n.Kind == "web" ? n.Web : n.Kind == "list" ? n.List : n.Data;
             if (n.Kind == "field" && (name == "SchemaXml"))
             {
                 var f = (FieldData)n.Data; var nf = FieldData.FromSchema((string)value);
                 f.SchemaXml = (string)value; f.Title = nf.Title; f.Hidden = nf.Hidden; f.Required = nf.Required; f.ReadOnlyField = nf.ReadOnlyField; f.Group = nf.Group;
+                model.Changed = true; return;
+            }
+            if (n.Kind == "field" && (name == "Choices" || name == "FieldTypeKind"))
+            {
+                var f = (FieldData)n.Data;
+                if (name == "Choices" && value is System.Collections.IEnumerable list)
+                {
+                    var x = System.Xml.Linq.XElement.Parse(f.Schema());
+                    System.Xml.Linq.Extensions.Remove(x.Elements("CHOICES"));
+                    x.Add(new System.Xml.Linq.XElement("CHOICES", list.Cast<object>().Select(c => new System.Xml.Linq.XElement("CHOICE", c))));
+                    f.SchemaXml = x.ToString(System.Xml.Linq.SaveOptions.DisableFormatting);
+                }
+                else if (name == "FieldTypeKind" && Convert.ToInt32(value) == 15 && f.TypeAsString == "Choice") f.TypeAsString = "MultiChoice";
                 model.Changed = true; return;
             }
             if (n.Kind == "view" && name == "ViewQuery") name = "Query";

@@ -1,7 +1,6 @@
 namespace SPUIManagement.Dialogs
 {
     using System.Windows.Controls;
-    using Pelvera.Windows.Application.Components;
     using Pelvera.Windows.Application.Components.DatePickers;
 
     ///**************************************************************************************************
