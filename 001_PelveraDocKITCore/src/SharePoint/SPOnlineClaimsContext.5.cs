@@ -43,7 +43,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             // cookies gathered earlier for the login page.
             if (parentContext == default(SPOnlineClaimsContext))
             {
-                var authSession = new ClaimsAuthenticationSession(url, siteInfo.LoginPageUrl);
+                var authSession = new CookieEnumerator(url, siteInfo.LoginPageUrl);
                 var cookies = showLoginDialog ? await authSession.AuthenticateAsync() : authSession.GetCookies(siteInfo.LoginPageUrl);
 
                 // A failed sign-in is logged only. The context is still built with an empty cookie
@@ -250,7 +250,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             var cookieContainer = new CookieContainer();
 
 
-            var authSession = new ClaimsAuthenticationSession(unescapedUrl, siteInfo.LoginPageUrl);
+            var authSession = new CookieEnumerator(unescapedUrl, siteInfo.LoginPageUrl);
             var cookies = showLoginDialog ? await authSession.AuthenticateAsync() : authSession.GetCookies(siteInfo.LoginPageUrl);
 
             // Stores the session's cookie header under the original, still escaped url, while the

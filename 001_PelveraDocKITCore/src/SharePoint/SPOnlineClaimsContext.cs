@@ -28,7 +28,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
         private string _fullVersion = string.Empty;
 
-        private SPVersionFamily _version = SPVersionFamily.Modern;
+        private SPVersionFamily _version = SPVersionFamily.SharePointOnline;
 
         private readonly ConcurrentDictionary<Guid, string> _filenameCache;
 
@@ -353,31 +353,31 @@ namespace Pelvera.DocKIT.Core.SharePoint
             // field's initial value.
             if (fullVersion.StartsWith(Globals.DockitN160) || fullVersion.StartsWith(Globals.DockitModernVersion))
             {
-                spcontext._version = SPVersionFamily.Modern;
+                spcontext._version = SPVersionFamily.SharePointOnline;
             }
             else if (fullVersion.StartsWith(Globals.DockitN150))
             {
-                spcontext._version = SPVersionFamily.Online;
+                spcontext._version = SPVersionFamily.SharePointOnline;
             }
             else if (fullVersion.StartsWith(Globals.DockitN140))
             {
-                spcontext._version = SPVersionFamily.SP2013;
+                spcontext._version = SPVersionFamily.SharePoint2013;
             }
             else if (fullVersion.StartsWith(Globals.DockitN120))
             {
-                spcontext._version = SPVersionFamily.SP2010;
+                spcontext._version = SPVersionFamily.SharePoint2010;
             }
             else if (fullVersion.StartsWith(Globals.DockitN110))
             {
-                spcontext._version = SPVersionFamily.SP2007;
+                spcontext._version = SPVersionFamily.SharePoint2007;
             }
             else if (fullVersion.StartsWith(Globals.DockitN100))
             {
-                spcontext._version = SPVersionFamily.SP2003;
+                spcontext._version = SPVersionFamily.SharePoint2003;
             }
             else
             {
-                spcontext._version = SPVersionFamily.Modern;
+                spcontext._version = SPVersionFamily.SharePointOnline;
             }
         }
 
