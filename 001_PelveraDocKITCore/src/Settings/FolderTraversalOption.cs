@@ -9,6 +9,9 @@ namespace Pelvera.DocKIT.Core.Settings
         FilesOnly,
         TopLevelFilesOnly,
         FoldersOnly,
-        None
+        None,
+        // The traversal's short name of the first; files keep the first name.
+        [System.Xml.Serialization.XmlIgnore]
+        All = AllFilesAndFolders
     }
 }
