@@ -34,6 +34,14 @@ namespace Pelvera.XPlica.Exporting.Model
             set { CategoryName = value; }
         }
 
+        /// <summary>The name a copied task is saved under; the same value as <see cref="TaskBase.TaskName"/>.</summary>
+        [XmlIgnore]
+        public string DestinationTaskName
+        {
+            get { return TaskName; }
+            set { TaskName = value; }
+        }
+
         public Lookup Lookup { get; set; } = new Lookup();
         public Metadata Metadata { get; set; } = new Metadata();
         public BatchOptions BatchOptions { get; set; } = new BatchOptions();
