@@ -464,7 +464,7 @@ Namespace My.Resources
         Friend Shared ReadOnly Property QUERYTYPEPICTUREBOX As String = "QUERYTYPEPICTUREBOX"
         Friend Shared ReadOnly Property SETTINGSCOPIERCONFIRMATIONDIALOG As String = "SETTINGSCOPIERCONFIRMATIONDIALOG"
         Friend Shared ReadOnly Property ThreeDots As String = "Three dots"
-        Friend Shared ReadOnly Property XPlica As String = "X plica"
+        Friend Shared ReadOnly Property XPlica As String = "XPlica"
     End Class
 
     Friend NotInheritable Class ComponentImportStringConstants
