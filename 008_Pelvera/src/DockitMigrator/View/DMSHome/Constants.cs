@@ -17,5 +17,33 @@ namespace DockitMigrator.View.DMSHome
         internal static string level5StringFour() { return string.Empty; }
         internal static string level5StringFive() { return string.Empty; }
         internal static string level7StringOne() { return string.Empty; }
+
+        // Plain texts of the job instance page (log headings and chart settings).
+        internal const string IMPORTMETADATA = "Import Metadata";
+        internal const string JOBINSTANCERESULTHEADER = "FSJobInstancePage.JobInstanceResult";
+        internal const string TABHEADING_ACTIVITYLOG = "Activity Log";
+        internal const string CATCH_HEADING_FAILED = "FSJobInstancePage.Heading - Failed";
+        internal const string CATCH_GENERATE_ACTIVITYLOG = "FSJobInstancePage.GenerateActivityLog - Failed";
+        internal const string CATCH_LOADSTATS = "FSJobInstancePage.LoadStats - Failed";
+        internal const string CATCH_GETCHART = "FSJobInstancePage.GetChart - Failed";
+        internal const string CATCH_BUILD_TITLE = "FSJobInstancePage.BuildTitle - Failed";
+        internal const string CATCH_GETCHART_LEGEND = "FSJobInstancePage.GetChartLegend - Failed";
+        internal const string CATCH_GETCHART_AREA = "FSJobInstancePage.GetChartArea - Failed";
+        internal const string CATCH_ADDSERIES = "FSJobInstancePage.AddSeries - Failed";
+        internal const string IGNORED = "Ignored";
+        internal const string ERROR = "Error";
+        internal const string ERRORS = "Errors";
+        internal const string SOURCE = "Source";
+        internal const string COUNT = "Count";
+        internal const string UPLOADSIZE = "Upload Size";
+        internal const string TARGETLIBRARY = "Target Library";
+        internal const string HELMET = "Helvetica";
+        internal const string CHARTWINDOW = "ChartArea";
+        internal const string CHARTDATEFORMAT = "dd/MM/yyyy";
+        internal const string PERCENTAGE = "#PERCENT";
+        internal const string CHARTLABEL = "{0} ({1})";
+        internal const string POINTEVAL = "DrawSideBySide";
+        internal const string FALSE = "False";
+        internal const string PIXELPOINTDEPTH = "PixelPointDepth";
     }
 }

@@ -21,6 +21,7 @@ using System.Web.UI.DataVisualization.Charting;
 using System.Windows.Media.Imaging;
 using System.Windows.Media;
 using Color = System.Drawing.Color;
+using GridView = System.Windows.Controls.GridView;
 using System.Windows.Data;
 using System.Text;
 

@@ -46,6 +46,31 @@ namespace DockitMigrator.View.DMSHome
         internal const string Version_VersionInfo = " version: day ";
         internal const string EnterLicenseKey = "Please enter a licence key.";
         internal const string TrialActivationSuccess = "The licence was activated.";
+
+        // Accessors of the site summary's hidden resource table (tile texts, glyph paths): the
+        // table is not among the sources, so each answers an empty string.
+        internal static string x00D0 => string.Empty;
+        internal static string x00D1 => string.Empty;
+        internal static string x00D2 => string.Empty;
+        internal static string x00D3 => string.Empty;
+        internal static string x00D5 => string.Empty;
+        internal static string x00D6 => string.Empty;
+        internal static string x00D7 => string.Empty;
+        internal static string x00D8 => string.Empty;
+        internal static string x00D9 => string.Empty;
+        internal static string x00DB => string.Empty;
+        internal static string x00DC => string.Empty;
+        internal static string x00DD => string.Empty;
+        internal static string x00DE => string.Empty;
+        internal static string x00E0 => string.Empty;
+        internal static string x00E1 => string.Empty;
+        internal static string x00E2 => string.Empty;
+        internal static string x00E3 => string.Empty;
+        internal static string x00E4 => string.Empty;
+        internal static string x00E5 => string.Empty;
+        internal static string x00E6 => string.Empty;
+        internal static string x00E7 => string.Empty;
+        internal static string x00E8 => string.Empty;
     }
 
     /// <summary>Error log sources of the home page.</summary>
@@ -74,6 +99,33 @@ namespace DockitMigrator.View.DMSHome
         internal const string DeleteCachePath = "Help.html";
         /// <summary>The purchase page: no address is among the sources.</summary>
         internal const string BuyNowURL = "";
+
+        // Texts of the list summary tiles.
+        internal const string ValueFormat = "N0";
+        internal const string GenericList = "GenericList";
+        internal const string ItemsFolders = "{0} {1}, {2} {3}, {4} {5}";
+        internal const string ItemsFolderHeader = "Items and Folders";
+        internal const string Folders = "Folders";
+        internal const string Items = "Items";
+        internal const string Attachments = "Attachments";
+        internal const string Document = "Documents";
+        internal const string VersionsText = "Versions";
+        internal const string ColumnsHeader = "Columns";
+        internal const string ViewsHeader = "Views";
+        internal const string ContentTypesHeader = "Content Types";
+        internal const string PermissionsHeader = "Permissions";
+        internal const string RolesText = "Roles";
+        internal const string UsersText = "Users";
+        internal const string GroupsText = "Groups";
+        // The tiles' images and glyph paths: no image or path data is among the sources.
+        internal const string ListsLibrariesSummaryDetails2 = "";
+        internal const string ListsLibrariesSummaryDetails6 = "";
+        internal const string ListsLibrariesSummaryDetails12 = "";
+        internal const string ImageFill = "";
+        internal const string ImageFill1 = "";
+        internal const string ImageFill2 = "";
+        internal const string ImageFill3 = "";
+        internal const string ImageStroke = "";
     }
 
     internal static class MetroMenuItemStr

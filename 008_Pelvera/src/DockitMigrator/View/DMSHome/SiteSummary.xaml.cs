@@ -7,8 +7,6 @@ using Pelvera.Windows.Application.Logging;
 
 namespace DockitMigrator.View.DMSHome
 {
-    using StringResources = Resources;
-
     /// <summary>
     /// Interaction logic for SiteSummary.xaml
     /// </summary>
