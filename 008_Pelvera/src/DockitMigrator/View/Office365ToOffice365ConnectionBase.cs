@@ -13,7 +13,6 @@ using System.IO.Ports;
 using System.IO;
 using System.Xml.Serialization;
 using Pelvera.DocKIT.Core.Settings;
-using DocKIT365 = Pelvera.DocKIT.Core.Transport;
 using System.IO.Compression;
 using DocKitUpdate = Pelvera.Dockit.AllList.Updating;
 using Pelvera.Windows;

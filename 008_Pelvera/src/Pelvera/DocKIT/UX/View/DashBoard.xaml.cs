@@ -13,7 +13,6 @@ using Pelvera.DocKIT.UX.Model;
 using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core;
-using DMSJob = Pelvera.DocKIT.Core.DMS.Job;
 using MainApp;
 using Pelvera.DocKIT.Core.SharePoint;
 using System.Windows.Interop;

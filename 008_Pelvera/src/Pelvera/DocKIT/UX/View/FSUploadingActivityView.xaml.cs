@@ -12,7 +12,6 @@ using DockitMigrator;
 using Pelvera.DocKIT.Core;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.UX.ViewModel;
-using static Pelvera.DocKIT.UX.Utilities.FormattedString;
 
 namespace Pelvera.DocKIT.UX.View
 {

@@ -4,7 +4,6 @@ using System.Linq;
 using System.Threading.Tasks;
 using System.Windows;
 using System.Xml.Linq;
-using static Pelvera.DocKIT.Utilities.AppErrorPopUp;
 using Path = System.IO.Path;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.UX.Model;

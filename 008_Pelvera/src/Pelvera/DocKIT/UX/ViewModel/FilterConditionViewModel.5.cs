@@ -8,7 +8,6 @@ using System.Windows.Forms;
 using Pelvera.DocKIT.UX.Model;
 using Pelvera.DocKIT.UX.View;
 using SPUIManagement.Wizards.Views;
-using static Dockit.DockitEnums;
 using Application = System.Windows.Application;
 using MessageBox = System.Windows.MessageBox;
 using OpenFileDialog = Microsoft.Win32.OpenFileDialog;

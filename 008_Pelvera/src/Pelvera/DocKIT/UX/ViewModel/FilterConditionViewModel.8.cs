@@ -5,7 +5,6 @@ using Pelvera.DocKIT.UX.Model;
 using Pelvera.DocKIT.UX.ViewModel;
 using SPUIManagement.Wizards.Views;
 using static c.awx;
-using static zc;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {

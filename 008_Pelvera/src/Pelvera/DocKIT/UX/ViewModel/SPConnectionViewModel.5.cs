@@ -9,7 +9,6 @@ using Pelvera.DocKIT.UX.Model;
 using Pelvera.DocKIT.UX.View;
 using SPUIManagement.Wizards.Views;
 using Application = System.Windows.Forms.Application;
-using vdoc = Pelvera.DocKIT.UX.R.Resources.Documents;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {

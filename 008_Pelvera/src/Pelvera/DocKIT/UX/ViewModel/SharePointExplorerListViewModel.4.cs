@@ -15,7 +15,6 @@ namespace Pelvera.DocKIT.UX.ViewModel
     using Pelvera.DocKIT.Core.SharePoint;
     using Pelvera.DocKIT.UX.View;
 using SPUIManagement.Wizards.Views;
-    using static Pelvera.DocKIT.UX.Cache.FolderContansSubFolderCache;
     using CheckBox = System.Windows.Controls.CheckBox;
     using DataTable = System.Data.DataTable;
     using Point = System.Windows.Point;
