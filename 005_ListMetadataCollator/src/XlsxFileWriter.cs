@@ -7,6 +7,7 @@ using System.IO;
 using System.Xml;
 using DocumentFormat.OpenXml.Packaging;
 using DocumentFormat.OpenXml.Spreadsheet;
+using Pelvera.SharePoint.Core;
 
 namespace ListMetadataCollator
 {
@@ -16,7 +17,7 @@ namespace ListMetadataCollator
     /// then CloseWriter. Rows are numbered from _rowIndex, which only ever increases within a
     /// sheet.
     /// </summary>
-    class XlsxFileWriter
+    class XlsxFileWriter : IMetadataWriter
     {
         OpenXmlWriter _writer;
         List<string> _fields;
@@ -271,6 +272,31 @@ namespace ListMetadataCollator
             {
                 LogService.ActiveLogWriter.WriteLine(Guid.NewGuid(), Properties.Resources.List_Methodname_GetListData, ex.Message);
             }
+        }
+
+        /// <summary>
+        /// The legacy export's calls: a new workbook with one sheet and its header, rows, then the
+        /// sheet and the workbook closed.
+        /// </summary>
+        void IMetadataWriter.Open(string sheetName, List<string> fields, List<string> displayFields)
+        {
+            _workSheetName = sheetName;
+            _fields = fields;
+            _displayfields = displayFields;
+            _metadataExtractor.CreateDocument();
+            CreateNewWorkSheetPartForLibrary();
+            WriteColumnsInSheet();
+        }
+
+        void IMetadataWriter.WriteRows(Dictionary<string, Dictionary<string, string>> rows)
+        {
+            WriteRowsInSheet(rows);
+        }
+
+        void IMetadataWriter.Close()
+        {
+            CloseWriter();
+            _metadataExtractor.CloseDocument();
         }
 
         /// <summary>
