@@ -3,6 +3,7 @@ using System.Xml;
 using System;
 using System.IO;
 using Pelvera.DocKIT.Core.Logging;
+using Pelvera.SharePoint.Core;
 
 namespace ListMetadataCollator
 {
@@ -10,7 +11,7 @@ namespace ListMetadataCollator
     /// Writes one CSV file: a header row from the display fields, then one row per item in field
     /// order.
     /// </summary>
-    public class CsvFileWriter : IDisposable
+    public class CsvFileWriter : IDisposable, IMetadataWriter
     {
         #region Private Variables
         
@@ -58,6 +59,23 @@ namespace ListMetadataCollator
                 _writer.Close();
             }
         }
+        /// <summary>The legacy export's calls: the file and its header, rows, then the file closed.</summary>
+        void IMetadataWriter.Open(string sheetName, List<string> fields, List<string> displayFields)
+        {
+            CreateDocument(_path, fields, displayFields);
+            WriteColumnsInSheet();
+        }
+
+        void IMetadataWriter.WriteRows(Dictionary<string, Dictionary<string, string>> rows)
+        {
+            WriteRowsInSheet(rows);
+        }
+
+        void IMetadataWriter.Close()
+        {
+            Closewriter();
+        }
+
         #region InternalMethods
 
         /// <summary>

@@ -582,7 +582,11 @@ namespace ListMetadataCollator.View
                         Task.Factory.StartNew(() =>
                         {
                             (_spConnectionPage._organizer.Data()).OutputCultureInfo = CultureInfo.CurrentCulture;
-                            (_spConnectionPage._organizer.Data()).writer = new XlsxFileWriter((_spConnectionPage._organizer.Data()).filepath);
+                            string legacyPath = (_spConnectionPage._organizer.Data()).filepath;
+                            // The writer follows the chosen file type, as the file name does.
+                            (_spConnectionPage._organizer.Data()).writer = fileExtensionLegacy == Constants.CsvExt
+                                ? (IMetadataWriter)new CsvFileWriter(Path.GetFileNameWithoutExtension(legacyPath), new CsvMetadataExtractor(), new List<string>(), new List<string>(), legacyPath)
+                                : new XlsxFileWriter(legacyPath);
                             (_spConnectionPage._organizer.Data()).overwrite();
                             // The version selected in the UI is not passed here; the current
                             // version is always requested on this call, and alldetails is what
