@@ -22,41 +22,29 @@ namespace Pelvera.SharePoint.Remoting
 namespace Pelvera.SharePoint.Remoting.RequestManagement
 {
     /// <summary>
-    /// The sign-in modes under the remoting names. The names the SharePoint utilities also know carry
-    /// their values there; the planner's four online and legacy choices are told apart, so AzureAD
-    /// takes the next free value.
+    /// The sign-in modes under the remoting names, each with the value of the SharePoint utilities'
+    /// mode it is; the planner's four online and legacy choices are told apart, so AzureAD, which the
+    /// utilities lack, takes the next free value.
     /// </summary>
     public enum SPAuthenticationMode
     {
         Windows = Requests.SPAuthenticationMode.Windows,
         Forms = Requests.SPAuthenticationMode.Forms,
-        CloudIdentity = Requests.SPAuthenticationMode.CloudIdentity,
-        Federated = Requests.SPAuthenticationMode.Federated,
         None = Requests.SPAuthenticationMode.None,
-        ForAccessToken = Requests.SPAuthenticationMode.ForAccessToken,
-        MsOnlineWithCredentials = Requests.SPAuthenticationMode.MsOnlineWithCredentials,
-        Browser = Requests.SPAuthenticationMode.Browser,
-        SharedCookie = Requests.SPAuthenticationMode.SharedCookie,
         Saml = Requests.SPAuthenticationMode.Saml,
         Default = Windows,
-        /// <summary>The collator's third sign-in choice (user name and password online).</summary>
-        MSOnlineClaims = CloudIdentity,
-        /// <summary>The collator's fourth sign-in choice.</summary>
-        MSOnlineFederated = Federated,
-        Claims = Federated,
-        ClaimsBased = CloudIdentity,
-        WindowsIntegrated = Windows,
-        NTLM = Windows,
-        WebSso = Federated,
+        Claims = Requests.SPAuthenticationMode.Claims,
+        NTLM = Requests.SPAuthenticationMode.Ntlm,
+        WebSso = Requests.SPAuthenticationMode.WebSso,
         ActiveDirectory = Windows,
         FBA = Forms,
-        ADFS = Federated,
-        OAuth = ForAccessToken,
-        O365Claims = CloudIdentity,
+        ADFS = Requests.SPAuthenticationMode.Federated,
+        OAuth = Requests.SPAuthenticationMode.ForAccessToken,
+        O365Claims = Requests.SPAuthenticationMode.CloudIdentity,
         /// <summary>Online sign-in with a user name and password.</summary>
-        MsOnline = CloudIdentity,
+        MsOnline = Requests.SPAuthenticationMode.CloudIdentity,
         /// <summary>Online sign-in through the browser window's cookies.</summary>
-        SpolClaims = Browser,
+        SpolClaims = Requests.SPAuthenticationMode.Browser,
         /// <summary>Online sign-in through an Azure AD account's user name and password.</summary>
         AzureAD = Saml + 1,
         /// <summary>An on-premises server signed in with the Windows account.</summary>
@@ -66,26 +54,28 @@ namespace Pelvera.SharePoint.Remoting.RequestManagement
     /// <summary>The sign-in providers under the remoting names, with the SharePoint utilities' values.</summary>
     public enum StsProvider
     {
-        Default = Requests.StsProvider.Default,
-        Federated = Requests.StsProvider.Federated,
-        Office365 = Requests.StsProvider.Office365,
-        SharePointOnPremises = Default,
-        SharePointOnline = Office365,
-        ADFS2012 = Federated,
-        ADFS = Federated,
+        SharePointOnPremises = Requests.StsProvider.SharePointOnPremises,
+        SharePointOnline = Requests.StsProvider.SharePointOnline,
+        ADFS2012 = Requests.StsProvider.ADFS2012,
+        ADFS = Requests.StsProvider.Federated,
         /// <summary>A SharePoint 2007 or 2010 server on premises, read through its web services.</summary>
-        Sts2007 = Default
+        Sts2007 = SharePointOnPremises
     }
 
     /// <summary>How a user column's value finds its user, with the SharePoint utilities' values.</summary>
     public enum UserIDQueryType
     {
-        LoginName = Requests.UserIDQueryType.LoginName,
-        DisplayName = Requests.UserIDQueryType.DisplayName,
-        Email = Requests.UserIDQueryType.Email,
-        Automatic = Requests.UserIDQueryType.Automatic,
-        ID = Requests.UserIDQueryType.ID,
-        /// <summary>The value is taken as it stands, pasted from the lookup file.</summary>
-        Paste
+        /// <summary>The value is taken as it stands, pasted from the lookup file; the next value after the utilities' last (ID).</summary>
+        Paste = Requests.UserIDQueryType.ID + 1
+    }
+}
+
+namespace Pelvera.SharePoint.Remoting.RequestManagement
+{
+    /// <summary>The request kinds under the remoting names, with the SharePoint utilities' values.</summary>
+    public enum RequestType
+    {
+        /// <summary>The target site's role definitions, collected for the permission mapping.</summary>
+        ProcessTargetRoleDefinitions = Requests.RequestType.CollectRoleDefinitions
     }
 }
