@@ -59,7 +59,9 @@ namespace Pelvera.SharePoint.Remoting.RequestManagement
         ADFS2012 = Requests.StsProvider.ADFS2012,
         ADFS = Requests.StsProvider.Federated,
         /// <summary>A SharePoint 2007 or 2010 server on premises, read through its web services.</summary>
-        Sts2007 = SharePointOnPremises
+        Sts2007 = SharePointOnPremises,
+        MOSS2007 = SharePointOnPremises,
+        WSS = SharePointOnPremises
     }
 
     /// <summary>How a user column's value finds its user, with the SharePoint utilities' values.</summary>
