@@ -45,5 +45,17 @@ namespace DockitMigrator.View.DMSHome
         internal const string POINTEVAL = "DrawSideBySide";
         internal const string FALSE = "False";
         internal const string PIXELPOINTDEPTH = "PixelPointDepth";
+
+        // Names the SharePoint job instance page logs under and the resources it looks up.
+        internal const string SPJobActivityLogPage = "SPJobInstancePage";
+        internal const string SPActivityLogPage = "SPActivityLogPage";
+        internal const string WriteToLogAsync = "WriteToLogAsync";
+        internal const string FillActivityData = "FillActivityData";
+        internal const string FillActivityDataInTreeView = "FillActivityDataInTreeView";
+        internal const string CollectionViewSourceRefresh = "CollectionViewSourceRefresh";
+        internal const string TreeViewData_Filter_1 = "TreeViewData_Filter_1";
+        internal const string TreeViewGrid = "TreeViewGrid";
+        internal const string DarkThemeListView_Style = "DarkThemeListView_Style";
+        internal const string ActivityLogItemsViewSource = "ActivityLogItemsViewSource";
     }
 }

@@ -87,4 +87,13 @@ namespace DockitMigrator.View.DMSHome
 
         public string ListType { get; set; }
     }
+
+    /// <summary>
+    /// Leading words of an activity log row's Status that mark a SharePoint item as done.
+    /// </summary>
+    public enum SPActivityLogStatus
+    {
+        Uploaded,
+        AlreadyExits
+    }
 }

@@ -507,7 +507,7 @@ using SPUIManagement.Wizards.Views;
                          }
                          catch (Exception ex)
                          {
-                             ErrorLog.ActiveErrorLogWriter.WriteToLog(Constants.Constants.SPJobActivityLogPage, Constants.Constants.WriteToLogAsync, ex.Message);
+                             ErrorLog.ActiveErrorLogWriter.WriteToLog(Constants.SPJobActivityLogPage, Constants.WriteToLogAsync, ex.Message);
                          }
                      }
                  }));
@@ -522,8 +522,8 @@ using SPUIManagement.Wizards.Views;
 
         private void Page_Loaded(object sender, RoutedEventArgs e)
         {
-            this.TreeViewData.View = this.FindResource(Constants.Constants.TreeViewGrid) as GridView;
-            TreeViewData.Style = this.FindResource(Constants.Constants.DarkThemeListView_Style) as System.Windows.Style;
+            this.TreeViewData.View = this.FindResource(Constants.TreeViewGrid) as GridView;
+            TreeViewData.Style = this.FindResource(Constants.DarkThemeListView_Style) as System.Windows.Style;
             // Ends unchecked. Setting true first means the change to false raises Unchecked even
             // when the button was already unchecked.
             this.ToggleViews.IsChecked = true; this.ToggleViews.IsChecked = false;
@@ -606,7 +606,7 @@ using SPUIManagement.Wizards.Views;
             }
             catch (Exception ex)
             {
-                ErrorLog.ActiveErrorLogWriter.WriteToLog(Constants.Constants.SPActivityLogPage, Constants.Constants.FillActivityData, ex.Message);
+                ErrorLog.ActiveErrorLogWriter.WriteToLog(Constants.SPActivityLogPage, Constants.FillActivityData, ex.Message);
             }
         }
 
@@ -641,7 +641,7 @@ using SPUIManagement.Wizards.Views;
             {
                 // The database file is expected inside the run's log folder, next to the report
                 // file.
-                string connectTring = FileInfoFetcher.GenerateConnectionString(this._previousActivityLogItem.ActivityLogPath + "\\UploadHistory.accdb", ref sourceType);
+                string connectTring = Pelvera.DMS.FileInfoFetcher.GenerateConnectionString(this._previousActivityLogItem.ActivityLogPath + "\\UploadHistory.accdb", ref sourceType);
                 StringBuilder conn = new StringBuilder(connectTring);
                 sqlCon = new OleDbConnection(conn.ToString());
                 sqlCon.Open();
@@ -851,7 +851,7 @@ using SPUIManagement.Wizards.Views;
             catch (Exception ex)
             {
                 // The logged text holds the literal "Query=" followed by the exception message.
-                ErrorLog.ActiveErrorLogWriter.WriteToLog(Constants.Constants.SPActivityLogPage, Constants.Constants.FillActivityDataInTreeView, new object[] { "Query=", ex.Message });
+                ErrorLog.ActiveErrorLogWriter.WriteToLog(Constants.SPActivityLogPage, Constants.FillActivityDataInTreeView, new object[] { "Query=", ex.Message });
             }
             finally
             {
@@ -955,7 +955,7 @@ using SPUIManagement.Wizards.Views;
             try
             {
                 this.ResetCount();
-                CollectionViewSource resource = this.FindResource(Constants.Constants.ActivityLogItemsViewSource) as CollectionViewSource;
+                CollectionViewSource resource = this.FindResource(Constants.ActivityLogItemsViewSource) as CollectionViewSource;
 
                 if (resource != null)
                 {
@@ -968,7 +968,7 @@ using SPUIManagement.Wizards.Views;
             }
             catch (Exception ex)
             {
-                ErrorLog.ActiveErrorLogWriter.WriteToLog(Constants.Constants.SPActivityLogPage, Constants.Constants.CollectionViewSourceRefresh, ex.Message);
+                ErrorLog.ActiveErrorLogWriter.WriteToLog(Constants.SPActivityLogPage, Constants.CollectionViewSourceRefresh, ex.Message);
             }
         }
 
@@ -1144,7 +1144,7 @@ using SPUIManagement.Wizards.Views;
         /// </summary>
         private void BreadCrumbListItem_Click(object sender, MouseButtonEventArgs e)
         {
-            var listBoxItem = ((ListBoxItem)Pelvera.DocKIT.UX.ViewModel.VisualTree.GetParent(e.OriginalSource, typeof(ListBoxItem)));
+            var listBoxItem = ((ListBoxItem)VisualTree.GetParent(e.OriginalSource, typeof(ListBoxItem)));
             var siteInfo = listBoxItem.Content as SPLogItem;
             int indexOfSelectedItem = SiteInfoItems.IndexOf(siteInfo);
             int count = SiteInfoItems.Count;
@@ -1599,7 +1599,7 @@ using SPUIManagement.Wizards.Views;
                 // Any failure, for example a null Source, Status, Index or SourceBaseURL, hides
                 // the row and is only logged. The filter keeps running for the other rows.
                 e.Accepted = false;
-                ErrorLog.ActiveErrorLogWriter.WriteToLog(Constants.Constants.SPActivityLogPage, Constants.Constants.TreeViewData_Filter_1, ex.Message);
+                ErrorLog.ActiveErrorLogWriter.WriteToLog(Constants.SPActivityLogPage, Constants.TreeViewData_Filter_1, ex.Message);
             }
         }
 
