@@ -105,6 +105,13 @@ namespace DockitMigrator.View.DMSHome
                 ErrorLog.ActiveErrorLogWriter.WriteToLog(MetroMenuItemStr.MetroMenuItem, MetroMenuItemStr.MenuItemPublic, ex.Message);
             }
         }
+        /// <summary>
+        /// Creates an item whose indicator is given as path data; an empty text means no indicator.
+        /// </summary>
+        public MetroMenuItem(string title, Geometry image, string indicator)
+            : this(title, image, string.IsNullOrEmpty(indicator) ? null : Geometry.Parse(indicator))
+        {
+        }
         public event PropertyChangedEventHandler PropertyChanged;
         private void NotifyPropertyChanged(String propertyName)
         {
