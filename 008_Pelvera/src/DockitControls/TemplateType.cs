@@ -8,6 +8,10 @@ namespace DockitControls
     /// The values follow declaration order, starting at 0.
     /// </summary>
     FileShare,
-    SharePoint
+    SharePoint,
+    // A job's own mappings (kept with the job's permission mapping settings) and the advanced
+    // file share templates (kept in the config folder).
+    Job,
+    NTFSAdvance
   }
 }

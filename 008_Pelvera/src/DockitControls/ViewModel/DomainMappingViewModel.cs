@@ -11,6 +11,8 @@ using Pelvera.XPlica;
 using System.Threading;
 using System.Collections.Generic;
 using SPUIManagement.Wizards.Views;
+using Pelvera.Dockit.UIManagement.Dialogs;
+using UserMappingSettings = Pelvera.XPlica.UserMappingSettings;
 
 namespace DockitControls.ViewModel
 {
@@ -912,7 +914,7 @@ namespace DockitControls.ViewModel
                     // whitespace is therefore kept here.
                     foreach (var item in DomainMappingItems.Where(i => !string.IsNullOrEmpty(i.SourceDomainName) && !string.IsNullOrEmpty(i.TargetDomainName)))
                     {
-                        _xplicapermissions.PermissionsMapping.DomainsList.Add(new Pelvera.XPlica.MappingDomains(item.TargetDomainName, item.SourceDomainName));
+                        _xplicapermissions.PermissionsMapping.DomainsList.Add(new Pelvera.DMS.Controls.MappingDomains(item.TargetDomainName, item.SourceDomainName));
                     }
                     _xplicapermissions.Save(false,true,false);
                 }
