@@ -19,8 +19,6 @@ using Pelvera.Windows;
 using Pelvera.Dockit;
 using Pelvera.DocKIT.UX.View;
 using System.Diagnostics.Contracts;
-using CandidateLibrary = Pelvera.DocKIT.Service.ViewModel.CandidateLibrary;
-using DestinationLibrary = Pelvera.DocKIT.Service.ViewModel.DestinationLibrary;
 using System.Security.Principal;
 using Pelvera.SharePoint.Remoting;
 using System.Diagnostics.Contracts;

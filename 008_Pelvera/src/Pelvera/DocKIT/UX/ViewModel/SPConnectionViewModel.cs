@@ -13,7 +13,6 @@ using Pelvera.DocKIT.Core.Logging;
 using Microsoft.Win32;
 using System.Security.Principal;
 using System.Threading.Tasks;
-using Pelvera.DocKIT.Core.Resources;
 using System.Data;
 using System.ServiceModel;
 using Pelvera.DocKIT.Core.SharePoint;

@@ -8,7 +8,6 @@ using System.Windows;
 using System.Threading.Tasks;
 using System.Xml;
 
-using Pelvera.DocKIT.Core.Data;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.UX.Model;
 using Pelvera.DocKIT.Utilities;

@@ -16,17 +16,9 @@ using Pelvera.DocKIT.UX.Model;
 using Pelvera.DocKIT.UX.View;
 using SPUIManagement.Wizards.Views;
 using Clientcontext = Microsoft.SharePoint.Client.ClientContext;
-using DataProviderFactory = Pelvera.DocKIT.Core.DataAccess.DataProviderFactory;
-using FileEntity = Pelvera.DocKIT.Core.DataAccess.FileEntity;
-using HyperlinkCommand = Pelvera.DocKIT.UX.Utilities.HyperlinkCommand;
-using ListEntity = Pelvera.DocKIT.Core.DataAccess.ListEntity;
-using ProcessParams = Pelvera.DocKIT.Core.Utilities.ProcessParams;
 using Product = Pelvera.DocKIT.Core.Product;
 using SPFileCollection = Microsoft.SharePoint.Client.FileCollection;
 using SPListCollection = Microsoft.SharePoint.Client.ListCollection;
-using SPTaskHelper = Pelvera.DocKIT.UX.Utilities.SPTaskHelper;
-using SXDBEngine = Pelvera.DocKIT.Core.DataAccess.SX.SXDBEngine;
-using TypePersistenceContext = Pelvera.DocKIT.Core.DataAccess.TypePersistenceContext;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {

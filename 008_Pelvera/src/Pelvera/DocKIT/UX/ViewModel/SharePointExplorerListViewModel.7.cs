@@ -7,7 +7,6 @@ using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.SharePoint;
 using Pelvera.DocKIT.UX.Model;
 using Pelvera.DocKIT.Utilities;
-using LogServicesClient = Pelvera.SharePoint.Remoting.Client.LogServicesClient;
 using Tasks = System.Threading.Tasks;
 using System.Security;
 using Newtonsoft.Json;

@@ -6,7 +6,6 @@ using System.Linq;
 using System.ComponentModel;
 using Pelvera.DocKIT.UX.Model;
 using Pelvera.DocKIT.Core.SharePoint;
-using Pelvera.DocKIT.Core.Constants;
 using System.ServiceModel;
 using System.Windows.Media.Imaging;
 using System.Windows.Threading;

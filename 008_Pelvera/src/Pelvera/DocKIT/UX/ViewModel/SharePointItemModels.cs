@@ -16,7 +16,6 @@ using System.Threading.Tasks;
 using System.Windows;
 using System.Windows.Media.Imaging;
 using Pelvera.SharePoint.Remoting;
-using OneDriveService = Pelvera.DocKIT.Core.OneDriveService;
 using OneDriveUserAccess = Pelvera.DocKIT.UX.Model.OneDriveUserAccess;
 using System.Security;
 using SPUIManagement.Wizards.Views;

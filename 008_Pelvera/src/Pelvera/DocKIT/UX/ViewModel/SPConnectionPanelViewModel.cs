@@ -1,0 +1,17 @@
+using System;
+using System.Collections.ObjectModel;
+using System.Threading.Tasks;
+using System.Windows;
+using System.Windows.Input;
+using Pelvera.DocKIT.Core;
+using Pelvera.DocKIT.Core.Settings;
+using Pelvera.DocKIT.UX.Model;
+using SPUIManagement.Wizards.Views;
+
+namespace Pelvera.DocKIT.UX.ViewModel
+{
+    /// <summary>The connection panel of a new job: source and target addresses and sign-in.</summary>
+    public class SPConnectionPanelViewModel : ViewModelBase
+    {
+    }
+}
