@@ -127,4 +127,17 @@ namespace Pelvera.DocKIT.UX.Model
         internal const string Yes = "Yes";
         internal const string No = "No";
     }
+
+    /// <summary>Starting texts of a dashboard row: its state before any run and its job category.</summary>
+    internal static class Dockit365UxProperties
+    {
+        internal const string StatusUnstarted = "Unstarted";
+        internal const string DealingProviderName = "Migration";
+    }
+
+    /// <summary>Column header texts of the dashboard.</summary>
+    internal static class UXProperties
+    {
+        internal const string FolderNameText = "Folder Name";
+    }
 }
