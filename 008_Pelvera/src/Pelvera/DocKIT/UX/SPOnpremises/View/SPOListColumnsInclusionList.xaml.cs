@@ -19,7 +19,7 @@ namespace Pelvera.DocKIT.UX.SPOnpremises.View
         private void InclusionListKeywordTextBox_TextChanged(object sender, System.Windows.Controls.TextChangedEventArgs e)
         {
             // Without an SPElementsListViewModel as DataContext the handlers here change nothing.
-            ViewModel.SPElementsListViewModel spreadSheetListViewModel = this.DataContext as ViewModel.SPElementsListViewModel;
+            Pelvera.DocKIT.UX.ViewModel.SPElementsListViewModel spreadSheetListViewModel = this.DataContext as Pelvera.DocKIT.UX.ViewModel.SPElementsListViewModel;
             if (spreadSheetListViewModel != null)
             {
                 spreadSheetListViewModel.InclusionExclusionList.ListColumnsInclusionListContent = string.Empty;
@@ -32,7 +32,7 @@ namespace Pelvera.DocKIT.UX.SPOnpremises.View
         /// </summary>
         private void excludeListRadioButton_Click(object sender, System.Windows.RoutedEventArgs e)
         {
-            ViewModel.SPElementsListViewModel spreadSheetListViewModel = this.DataContext as ViewModel.SPElementsListViewModel;
+            Pelvera.DocKIT.UX.ViewModel.SPElementsListViewModel spreadSheetListViewModel = this.DataContext as Pelvera.DocKIT.UX.ViewModel.SPElementsListViewModel;
             if (spreadSheetListViewModel != null)
             {
                 spreadSheetListViewModel.IncludeListColumns = false;
@@ -41,7 +41,7 @@ namespace Pelvera.DocKIT.UX.SPOnpremises.View
 
         private void includeListRadioButton_Click(object sender, System.Windows.RoutedEventArgs e)
         {
-            ViewModel.SPElementsListViewModel spreadSheetListViewModel = this.DataContext as ViewModel.SPElementsListViewModel;
+            Pelvera.DocKIT.UX.ViewModel.SPElementsListViewModel spreadSheetListViewModel = this.DataContext as Pelvera.DocKIT.UX.ViewModel.SPElementsListViewModel;
             if (spreadSheetListViewModel != null)
             {
                 spreadSheetListViewModel.IncludeListColumns = true;

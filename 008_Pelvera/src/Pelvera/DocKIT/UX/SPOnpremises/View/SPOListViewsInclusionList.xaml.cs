@@ -19,7 +19,7 @@ namespace Pelvera.DocKIT.UX.SPOnpremises.View
         private void InclusionListKeywordTextBox_TextChanged(object sender, System.Windows.Controls.TextChangedEventArgs e)
         {
             // The handlers do nothing until DataContext is an SPElementsListViewModel.
-            ViewModel.SPElementsListViewModel spreadSheetListViewModel = this.DataContext as ViewModel.SPElementsListViewModel;
+            Pelvera.DocKIT.UX.ViewModel.SPElementsListViewModel spreadSheetListViewModel = this.DataContext as Pelvera.DocKIT.UX.ViewModel.SPElementsListViewModel;
             if (spreadSheetListViewModel != null)
             {
                 spreadSheetListViewModel.InclusionExclusionList.ListViewsInclusionListContent = string.Empty;
@@ -33,7 +33,7 @@ namespace Pelvera.DocKIT.UX.SPOnpremises.View
         /// </summary>
         private void excludeListRadioButton_Click(object sender, System.Windows.RoutedEventArgs e)
         {
-            ViewModel.SPElementsListViewModel spreadSheetListViewModel = this.DataContext as ViewModel.SPElementsListViewModel;
+            Pelvera.DocKIT.UX.ViewModel.SPElementsListViewModel spreadSheetListViewModel = this.DataContext as Pelvera.DocKIT.UX.ViewModel.SPElementsListViewModel;
             if (spreadSheetListViewModel != null)
             {
                 spreadSheetListViewModel.includeListViews = false;
@@ -42,7 +42,7 @@ namespace Pelvera.DocKIT.UX.SPOnpremises.View
 
         private void includeListRadioButton_Click(object sender, System.Windows.RoutedEventArgs e)
         {
-            ViewModel.SPElementsListViewModel spreadSheetListViewModel = this.DataContext as ViewModel.SPElementsListViewModel;
+            Pelvera.DocKIT.UX.ViewModel.SPElementsListViewModel spreadSheetListViewModel = this.DataContext as Pelvera.DocKIT.UX.ViewModel.SPElementsListViewModel;
             if (spreadSheetListViewModel != null)
             {
                 spreadSheetListViewModel.includeListViews = true;
