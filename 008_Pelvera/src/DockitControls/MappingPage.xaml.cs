@@ -11,6 +11,7 @@ namespace DockitControls
   using Pelvera.DMS;
   using Pelvera.XPlica;
   using static Pelvera.XPlica.TaskManagerBase;
+  using MappingSettings = Pelvera.DMS.Controls.MappingSettings;
 
   /// <summary>
   /// Interaction logic for MappingPage.xaml
