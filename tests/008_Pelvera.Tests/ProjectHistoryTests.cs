@@ -9,6 +9,7 @@ namespace DockitMigrator.Tests
 {
     // J008-13: the project history screen lists a project's runs from the time-stamped folders
     // its runs leave under the histories folder.
+    [Collection("user data folder")]
     public class ProjectHistoryTests : IDisposable
     {
         private readonly string _data = Path.Combine(Path.GetTempPath(), "hist008-" + Guid.NewGuid().ToString("N"));

@@ -1,0 +1,43 @@
+using System;
+using System.IO;
+using System.Linq;
+using System.Threading;
+using Pelvera.DocKIT.Core;
+using Pelvera.DocKIT.Core.Settings;
+using Pelvera.DocKIT.UX.ViewModel;
+using Xunit;
+
+namespace DockitMigrator.Tests
+{
+    // J008-8: a project's settings, saved as the job screens save them, are read back as the
+    // dashboard's rows; a folder without settings is no project.
+    [Collection("user data folder")]
+    public class DashBoardTests : IDisposable
+    {
+        private readonly string _data = Path.Combine(Path.GetTempPath(), "dash008-" + Guid.NewGuid().ToString("N"));
+        private readonly string _saved = Product.CommonUserDataFolderPath;
+
+        public DashBoardTests() { Product.CommonUserDataFolderPath = _data; }
+
+        public void Dispose()
+        {
+            Product.CommonUserDataFolderPath = _saved;
+            if (Directory.Exists(_data)) Directory.Delete(_data, true);
+        }
+
+        [Fact]
+        public void SavedProjectsAreListedAndTheirSettingsReadBack()
+        {
+            new ProjectSettings { Name = "Beta", Description = "second", Url = "http://127.0.0.1/sites/b", SiteName = "B", MigrationJobType = JobType.OneDrive }.SaveAsync().Wait();
+            new ProjectSettings { Name = "Alpha", Description = "first", Url = "http://127.0.0.1/sites/a", SiteName = "A", MigrationJobType = JobType.SPOnPremises }.SaveAsync().Wait();
+            Directory.CreateDirectory(Path.Combine(Product.ProjectsFolderPath, "NoSettings"));
+
+            var rows = SavedProjects.Read(CancellationToken.None);
+
+            Assert.Equal(new[] { "Alpha", "Beta" }, rows.Select(p => p.ProjectName));
+            Assert.Equal(new[] { "http://127.0.0.1/sites/a", "http://127.0.0.1/sites/b" }, rows.Select(p => p.TargetURL));
+            Assert.Equal(JobType.SPOnPremises, rows[0].JobType);
+            Assert.Equal("second", ProjectSettings.LoadProjectAsync(rows[1].ProjectName).Result.Description);
+        }
+    }
+}
