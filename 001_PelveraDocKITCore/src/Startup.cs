@@ -114,16 +114,25 @@ namespace Pelvera.DocKIT.Core
                 // Run blocks until the dispatcher shuts down. All job work happens in
                 // OnApplicationStartup, so the lines after Run execute only once the job has
                 // finished or failed.
-                _guiThreadDispatcher = new Application();
-                _guiThreadDispatcher.Startup += OnApplicationStartup;
-                _guiThreadDispatcher.DispatcherUnhandledException += OnDispatcherUnhandledException;
-                _guiThreadDispatcher.Run(new CoreMainWindow());
+                RunDispatcher();
 
                 LogService.ActiveLogWriter.WriteLine(Guid.Empty, Resources.Redist, Resources.Error_EmptyField, new[] { Resources.Core_Information_CoreProcessExited });
                 EvalRestrictor.Close();
                 LogService.CloseLogWriter();
             }
             catch { }
+        }
+
+        /// <summary>
+        /// The WPF dispatcher is started in its own method, so the checks in Main run where WPF
+        /// cannot be loaded.
+        /// </summary>
+        private static void RunDispatcher()
+        {
+            _guiThreadDispatcher = new Application();
+            _guiThreadDispatcher.Startup += OnApplicationStartup;
+            _guiThreadDispatcher.DispatcherUnhandledException += OnDispatcherUnhandledException;
+            _guiThreadDispatcher.Run(new CoreMainWindow());
         }
 
         /// <summary>

@@ -256,7 +256,7 @@ namespace Pelvera.DocKIT.Core.Azure
                         return;
                     }
 
-                    if (!Pelvera.DocKIT.Native.FileSystemHelper.Exists(m_Path))
+                    if (!FileSystemHelper.Exists(m_Path))
                     {
                         LogService.ActiveLogWriter.WriteWarning(m_StorageClientPool.m_CorrelationID, Strings.FolderTraverserClassName,
                             Strings.FolderTraverserMethodTraverse, m_Path, Strings.SourcePathNotFound);

@@ -77,6 +77,12 @@ namespace Pelvera.DocKIT.Core.Utilities
             return result;
         }
 
+        /// <summary>Whether a file or a folder stands at the path.</summary>
+        public static bool Exists(string path)
+        {
+            return File.Exists(path) || Directory.Exists(path);
+        }
+
         /// <summary>Determines whether the file is a system file.</summary>
         /// <param name="info">The FileSystemCacheInfo instance.</param>
         /// <returns>True if the file is a system file; otherwise, false.</returns>

@@ -1,0 +1,363 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Threading;
+using System.Threading.Tasks;
+using Microsoft.WindowsAzure.Storage;
+using Microsoft.WindowsAzure.Storage.Auth;
+using Microsoft.WindowsAzure.Storage.Blob;
+using Pelvera.DocKIT.Core.Azure.Validation;
+using Pelvera.DocKIT.Core.Logging;
+using Pelvera.DocKIT.Core.Orchestration;
+using Pelvera.DocKIT.Core.Settings;
+using Pelvera.DocKIT.Core.SharePoint;
+using Pelvera.DocKIT.Core.Utilities;
+using Pelvera.DocKIT.Utilities;
+
+namespace Pelvera.DocKIT.Core.Azure
+{
+    /// <summary>
+    /// Moves the entities of one project's batch file to one target site: it reads the batch file,
+    /// uploads each source's files as package blobs to the project's Azure storage and reports
+    /// progress and statistics until the job completes, is cancelled or faults.
+    /// </summary>
+    public partial class CMPackageCloudStorageClient : ICancellable, IDisposable, IValidator
+    {
+        private readonly SPOnlineClaimsContext _context;
+        private readonly SPClaimsContext _sourceContext;
+        private readonly ProjectSettings _project;
+        private readonly CMPackageCloudStorageClientPool _pool;
+        private readonly Guid _correlationId = Guid.NewGuid();
+        private readonly CancellationTokenSource _tokenSource = new CancellationTokenSource();
+        private readonly List<CMPackageCloudImportEntity> _entities = new List<CMPackageCloudImportEntity>();
+        private readonly CMPackageCloudUploadStatisticsReport _statistics;
+        private Timer _broadcaster;
+        private long _broadcasterActive;
+        private ExecutionResult _executionResult = ExecutionResult.NotStarted;
+        internal long totalBytesUploaded;
+        internal long itemsCount;
+        internal readonly ReplicatorAudit _replicatorAudit;
+        public ValidatorActivityTracker _Validationtracker;
+
+        public CMPackageCloudStorageClient(SPOnlineClaimsContext context, ProjectSettings project)
+        {
+            _context = context;
+            _project = project;
+            _statistics = new CMPackageCloudUploadStatisticsReport { ProjectName = project.Name, PersonalSiteUserID = project.PersonalSiteUserID, CurrentStage = CMPackageCloudUploadStages.PreparationStage };
+            _replicatorAudit = new ReplicatorAudit(this);
+        }
+
+        public CMPackageCloudStorageClient(SPOnlineClaimsContext target, SPClaimsContext source, ProjectSettings project) : this(target, project)
+        {
+            _sourceContext = source;
+        }
+
+        public CMPackageCloudStorageClient(SPOnlineClaimsContext context, ProjectSettings project, CMPackageCloudStorageClientPool pool) : this(context, project)
+        {
+            _pool = pool;
+        }
+
+        public Guid CorrelationID => _correlationId;
+
+        public ProjectSettings Project => _project;
+
+        public CancellationToken Token => _tokenSource.Token;
+
+        public IList<CMPackageCloudImportEntity> Entities => _entities;
+
+        public IProgress<CMPackageCloudUploadProgressReport> ProgressReporter { get; set; }
+
+        public IProgress<CMPackageCloudUploadStatisticsReport> StatisticsReporter { get; set; }
+
+        public bool CanProceed => !_tokenSource.IsCancellationRequested && (_pool == null || _pool.CanProceed);
+
+        public IValidator ValidationID { get; set; }
+
+        public IProgress<double> ValidationReport { get; set; }
+
+        public bool IsFixRun { get; set; }
+
+        public ValidatorType ValidatorType => ValidationID?.ValidatorType ?? ValidatorType.ValidNames;
+
+        public ValidatorActivityTracker Activitytracker => _Validationtracker;
+
+        /// <summary>
+        /// Reads the batch file; a client of a pool keeps only the entities whose target lies under
+        /// its own site.
+        /// </summary>
+        public async Task LoadEntitiesAsync()
+        {
+            _entities.Clear();
+            using (var batchFile = new BatchFile(_project.BatchFile))
+            {
+                if (!await batchFile.PrepareAsync().ConfigureAwait(false) || !batchFile.BeginReading())
+                {
+                    LogService.ActiveLogWriter.WriteError(_correlationId, nameof(CMPackageCloudStorageClient), nameof(LoadEntitiesAsync), batchFile.ValidationMessage ?? _project.BatchFile);
+                    return;
+                }
+
+                while (CanProceed && batchFile.FetchNextEntity())
+                {
+                    var entity = batchFile.CurrentEntity;
+                    if (_pool == null || entity.TargetPath.StartsWith(_context.Web.Url, StringComparison.InvariantCultureIgnoreCase))
+                        _entities.Add(entity);
+                }
+
+                batchFile.EndReading();
+            }
+
+            _statistics._entities = _entities.Count;
+        }
+
+        /// <summary>
+        /// Uploads every source file of every entity into the job's package container; each blob
+        /// is named by its path below the entity's source and carries its target path.
+        /// </summary>
+        public async Task ExecuteAsync()
+        {
+            _executionResult = ExecutionResult.Incomplete;
+            _statistics.StartTime = DateTime.UtcNow;
+            _statistics._currentStage = CMPackageCloudUploadStages.UploadFilesStage;
+            try
+            {
+                var container = CreateBlobClient().GetContainerReference(("pkg-" + _correlationId.ToString("N")).ToLowerInvariant());
+                await container.CreateIfNotExistsAsync(BlobContainerPublicAccessType.Off, null, null, Token).ConfigureAwait(false);
+
+                for (int index = 0; index < _entities.Count && CanProceed; index++)
+                    await UploadEntityAsync(container, index, _entities[index]).ConfigureAwait(false);
+
+                _statistics._currentStage = CanProceed ? CMPackageCloudUploadStages.CompletedStage : CMPackageCloudUploadStages.CancellationStage;
+            }
+            catch (Exception ex) when (!(ex is OperationCanceledException))
+            {
+                Interlocked.Increment(ref _statistics._totalErrors);
+                LogService.ActiveLogWriter.WriteError(_correlationId, nameof(CMPackageCloudStorageClient), nameof(ExecuteAsync), ex.Message);
+                _executionResult = ExecutionResult.Faulted;
+            }
+            catch (OperationCanceledException)
+            {
+                _statistics._currentStage = CMPackageCloudUploadStages.CancellationStage;
+            }
+
+            StatisticsReporter?.Report(_statistics);
+        }
+
+        private async Task UploadEntityAsync(CloudBlobContainer container, int index, CMPackageCloudImportEntity entity)
+        {
+            var root = entity.SourcePath;
+            var files = File.Exists(root) ? new[] { root } : Directory.EnumerateFiles(root, "*", SearchOption.AllDirectories);
+            if (Directory.Exists(root))
+                _statistics._totalFolders += Directory.EnumerateDirectories(root, "*", SearchOption.AllDirectories).Count();
+
+            foreach (var path in files)
+            {
+                if (!CanProceed)
+                    return;
+
+                var relative = File.Exists(root) ? Path.GetFileName(path) : path.Substring(root.Length).TrimStart(Path.DirectorySeparatorChar, '\\', '/');
+                var size = new FileInfo(path).Length;
+                var report = new CMPackageCloudUploadProgressReport
+                {
+                    SourceIndex = index,
+                    ProjectName = _project.Name,
+                    Path = path,
+                    Size = size,
+                    ObjectType = FileSystemObjectType.File,
+                    BlobName = relative.Replace('\\', '/'),
+                    TargetPath = entity.TargetPath.TrimEnd('/') + "/" + relative.Replace('\\', '/'),
+                    UploadState = CMPackageCloudUploadState.InProgress,
+                    UploadFileType = CMPackageUploadFileType.Content,
+                };
+                Interlocked.Increment(ref _statistics._totalFiles);
+                Interlocked.Add(ref _statistics._totalSize, size);
+                try
+                {
+                    var blob = container.GetBlockBlobReference(index + "/" + report.BlobName);
+                    blob.Metadata["TargetPath"] = Uri.EscapeDataString(report.TargetPath);
+                    await blob.UploadFromFileAsync(path, null, null, null, Token).ConfigureAwait(false);
+                    report.BlobUrl = blob.Uri.ToString();
+                    report.UploadState = CMPackageCloudUploadState.Completed;
+                    report.PercentageCompleted = 100;
+                    Interlocked.Increment(ref _statistics._totalFilesUploaded);
+                    Interlocked.Add(ref _statistics._totalBytesUploaded, size);
+                    Interlocked.Add(ref totalBytesUploaded, size);
+                }
+                catch (Exception ex) when (!(ex is OperationCanceledException))
+                {
+                    report.UploadState = CMPackageCloudUploadState.Faulted;
+                    report.Remarks = ex.Message;
+                    Interlocked.Increment(ref _statistics._totalFilesUploadFailed);
+                    Interlocked.Increment(ref _statistics._totalErrors);
+                }
+
+                Interlocked.Increment(ref _statistics._totalFilesProcessed);
+                Interlocked.Increment(ref itemsCount);
+                ProgressReporter?.Report(report);
+                StatisticsReporter?.Report(_statistics);
+            }
+        }
+
+        /// <summary>
+        /// The project's own storage account; a storage name that holds a whole connection string
+        /// (such as a local emulator's) is used as it stands.
+        /// </summary>
+        private CloudBlobClient CreateBlobClient()
+        {
+            var storage = _project.AzureStorage;
+            var account = storage.StorageName != null && storage.StorageName.Contains("=")
+                ? CloudStorageAccount.Parse(storage.StorageName)
+                : new CloudStorageAccount(new StorageCredentials(storage.StorageName, storage.AccountKey), true);
+            return account.CreateCloudBlobClient();
+        }
+
+        /// <summary>Settles the job's result, saves the statistics beside its logs and stops the broadcast.</summary>
+        public async Task<ExecutionResult> CompleteExecutionAsync()
+        {
+            if (_executionResult != ExecutionResult.Faulted)
+            {
+                if (!CanProceed)
+                    _executionResult = ExecutionResult.Cancelled;
+                else if (_statistics._totalFilesUploadFailed > 0)
+                    _executionResult = ExecutionResult.Incomplete;
+                else
+                    _executionResult = ExecutionResult.Completed;
+            }
+
+            _statistics._isJobCancelled = _executionResult == ExecutionResult.Cancelled;
+            _statistics.EndTime = DateTime.UtcNow;
+            Interlocked.Exchange(ref _broadcasterActive, 0);
+            _broadcaster?.Change(Timeout.Infinite, Timeout.Infinite);
+            StatisticsReporter?.Report(_statistics);
+            try
+            {
+                if (!string.IsNullOrEmpty(_project.TimestampLogsFolder))
+                    await _statistics.SaveAsync(_project.TimestampLogsFolder).ConfigureAwait(false);
+            }
+            catch (Exception ex)
+            {
+                LogService.ActiveLogWriter.WriteError(_correlationId, nameof(CMPackageCloudStorageClient), nameof(CompleteExecutionAsync), ex.Message);
+            }
+
+            return _executionResult;
+        }
+
+        /// <summary>Starts sending the statistics to the executive every two seconds; only the first call starts it.</summary>
+        public bool TryActivateStatisticsReportBroadcaster()
+        {
+            if (Interlocked.CompareExchange(ref _broadcasterActive, 1, 0) != 0)
+                return false;
+
+            _broadcaster = new Timer(async state => { if (Executive.Current != null) await Executive.Current.SendReport(_statistics); }, null, TimeSpan.FromSeconds(1), TimeSpan.FromSeconds(2));
+            return true;
+        }
+
+        /// <summary>Checks that every entity's source exists; reports the share of entities checked.</summary>
+        public Task<bool> ValidateAsync()
+        {
+            bool valid = true;
+            for (int i = 0; i < _entities.Count && CanProceed; i++)
+            {
+                var source = _entities[i].SourcePath;
+                if (!Directory.Exists(source) && !File.Exists(source))
+                {
+                    valid = false;
+                    LogService.ActiveLogWriter.WriteWarning(_correlationId, nameof(CMPackageCloudStorageClient), nameof(ValidateAsync), source);
+                }
+
+                ValidationReport?.Report((i + 1) * 100.0 / _entities.Count);
+            }
+
+            return Task.FromResult(valid);
+        }
+
+        public int Cancel()
+        {
+            _tokenSource.Cancel();
+            _statistics._currentStage = CMPackageCloudUploadStages.CancellationStage;
+            return 0;
+        }
+
+        public void Cancel(Guid uniqueID, string sourceFilePath)
+        {
+            LogService.ActiveLogWriter.WriteWarning(_correlationId, nameof(CMPackageCloudStorageClient), nameof(Cancel), sourceFilePath);
+        }
+
+        /// <summary>Writes the users a replicator mapped from source to target to the job's audit.</summary>
+        internal Task WriteTargetUsersAsync(MappedUsers users) => _replicatorAudit.WriteAsync("MappedUsers.csv", users.WebId, users.ListId, users.SourceId, users.SourceName, users.TargetId, users.TargetName);
+
+        public void Dispose()
+        {
+            _broadcaster?.Dispose();
+            _tokenSource.Dispose();
+        }
+
+        /// <summary>Lists a folder's entries as the traversals read them.</summary>
+        public static class NativeDirectoryHelper
+        {
+            public static IEnumerable<FileSystemInfoCache> EnumerateFiles(string path, string searchPattern)
+            {
+                return Directory.EnumerateFiles(path, searchPattern).Select(f => new FileSystemInfoCache(f, FileAttributes.Normal));
+            }
+
+            public static IEnumerable<FileSystemInfoCache> EnumerateDirectories(string path, string searchPattern)
+            {
+                return Directory.EnumerateDirectories(path, searchPattern).Select(d => new FileSystemInfoCache(d, FileAttributes.Directory));
+            }
+        }
+
+        /// <summary>One line of the replicators' audit report.</summary>
+        public sealed class AuditInformation
+        {
+            public Guid WebId { get; set; }
+            public Guid ListId { get; set; }
+            public string SourceUrl { get; set; } = string.Empty;
+            public string TargetUrl { get; set; } = string.Empty;
+            public string Action { get; set; } = string.Empty;
+            public string Object { get; set; } = string.Empty;
+            public string Status { get; set; } = string.Empty;
+            public string Remarks { get; set; } = string.Empty;
+            public string Category { get; set; } = string.Empty;
+        }
+
+        /// <summary>A source principal and the target principal it was mapped to.</summary>
+        public sealed class MappedUsers
+        {
+            public Guid WebId { get; set; }
+            public Guid ListId { get; set; }
+            public int SourceId { get; set; }
+            public string SourceName { get; set; }
+            public int TargetId { get; set; }
+            public string TargetName { get; set; }
+        }
+
+        /// <summary>Appends the replicators' audit lines to CSV files in the job's log folder.</summary>
+        internal sealed class ReplicatorAudit
+        {
+            private readonly CMPackageCloudStorageClient _client;
+            private readonly SemaphoreSlim _lock = new SemaphoreSlim(1);
+
+            public ReplicatorAudit(CMPackageCloudStorageClient client)
+            {
+                _client = client;
+            }
+
+            public Task RegisterAsync(AuditInformation info) => WriteAsync("ReplicationAudit.csv", info.WebId, info.ListId, info.SourceUrl, info.TargetUrl, info.Action, info.Object, info.Status, info.Remarks, info.Category);
+
+            internal async Task WriteAsync(string fileName, params object[] values)
+            {
+                var line = string.Join(",", values.Select(v => "\"" + Convert.ToString(v)?.Replace("\"", "\"\"") + "\"")) + Environment.NewLine;
+                await _lock.WaitAsync().ConfigureAwait(false);
+                try
+                {
+                    Directory.CreateDirectory(_client._project.TimestampLogsFolder);
+                    File.AppendAllText(Path.Combine(_client._project.TimestampLogsFolder, fileName), line);
+                }
+                finally
+                {
+                    _lock.Release();
+                }
+            }
+        }
+    }
+}
