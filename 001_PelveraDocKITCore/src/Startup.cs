@@ -28,7 +28,10 @@ namespace Pelvera.DocKIT.Core
 {
     public class Startup
     {
-        private static Application _guiThreadDispatcher;
+        /// <summary>
+        /// The WPF application, held by its WindowsBase type so the class loads where WPF cannot.
+        /// </summary>
+        private static System.Windows.Threading.DispatcherObject _guiThreadDispatcher;
 
         /// <summary>
         /// WPF requires the thread that creates the Application and windows to be single-threaded
@@ -129,10 +132,11 @@ namespace Pelvera.DocKIT.Core
         /// </summary>
         private static void RunDispatcher()
         {
-            _guiThreadDispatcher = new Application();
-            _guiThreadDispatcher.Startup += OnApplicationStartup;
-            _guiThreadDispatcher.DispatcherUnhandledException += OnDispatcherUnhandledException;
-            _guiThreadDispatcher.Run(new CoreMainWindow());
+            var application = new Application();
+            _guiThreadDispatcher = application;
+            application.Startup += OnApplicationStartup;
+            application.DispatcherUnhandledException += OnDispatcherUnhandledException;
+            application.Run(new CoreMainWindow());
         }
 
         /// <summary>
@@ -225,7 +229,7 @@ namespace Pelvera.DocKIT.Core
             catch (Exception ex)
             {
                 LogService.ActiveLogWriter.WriteError(Product.JobId, Resources.Redist, Resources.Redist_Job_CreatingExecutivesSuccess, new[] { ex.Message });
-                _guiThreadDispatcher.Shutdown(-1);
+                ((Application)_guiThreadDispatcher).Shutdown(-1);
             }
             finally
             {
