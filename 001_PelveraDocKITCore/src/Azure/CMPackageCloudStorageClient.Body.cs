@@ -4,12 +4,14 @@ using System.IO;
 using System.Linq;
 using System.Threading;
 using System.Threading.Tasks;
+using System.Xml.Serialization;
 using Microsoft.WindowsAzure.Storage;
 using Microsoft.WindowsAzure.Storage.Auth;
 using Microsoft.WindowsAzure.Storage.Blob;
 using Pelvera.DocKIT.Core.Azure.Validation;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.Orchestration;
+using Pelvera.DocKIT.Core.Schemas.DeploymentManifest;
 using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.Core.SharePoint;
 using Pelvera.DocKIT.Core.Utilities;
@@ -111,8 +113,9 @@ namespace Pelvera.DocKIT.Core.Azure
         }
 
         /// <summary>
-        /// Uploads every source file of every entity into the job's package container; each blob
-        /// is named by its path below the entity's source and carries its target path.
+        /// Uploads every source file of every entity into the job's content container, then the
+        /// package's manifest (one SPObject a file, naming its blob and its target URL) into the
+        /// manifest container.
         /// </summary>
         public async Task ExecuteAsync()
         {
@@ -121,11 +124,31 @@ namespace Pelvera.DocKIT.Core.Azure
             _statistics._currentStage = CMPackageCloudUploadStages.UploadFilesStage;
             try
             {
-                var container = CreateBlobClient().GetContainerReference(("pkg-" + _correlationId.ToString("N")).ToLowerInvariant());
-                await container.CreateIfNotExistsAsync(BlobContainerPublicAccessType.Off, null, null, Token).ConfigureAwait(false);
+                var blobClient = CreateBlobClient();
+                StorageInformation.SourceContainerName = _correlationId.ToString("N") + "-content";
+                StorageInformation.ManifestContainerName = _correlationId.ToString("N") + "-manifest";
+                var content = blobClient.GetContainerReference(StorageInformation.SourceContainerName);
+                var manifest = blobClient.GetContainerReference(StorageInformation.ManifestContainerName);
+                await content.CreateIfNotExistsAsync(BlobContainerPublicAccessType.Off, null, null, Token).ConfigureAwait(false);
+                await manifest.CreateIfNotExistsAsync(BlobContainerPublicAccessType.Off, null, null, Token).ConfigureAwait(false);
 
+                var objects = new List<SPGenericObject>();
                 for (int index = 0; index < _entities.Count && CanProceed; index++)
-                    await UploadEntityAsync(container, index, _entities[index]).ConfigureAwait(false);
+                    await UploadEntityAsync(content, index, _entities[index], objects).ConfigureAwait(false);
+
+                if (CanProceed)
+                {
+                    Interlocked.Increment(ref _statistics._migrationPackagesCreated);
+                    var serializer = new XmlSerializer(typeof(SPGenericObject[]), new XmlRootAttribute("SPObjects") { Namespace = "urn:deployment-manifest-schema" });
+                    using (var stream = new MemoryStream())
+                    {
+                        serializer.Serialize(stream, objects.ToArray());
+                        stream.Position = 0;
+                        await manifest.GetBlockBlobReference("Manifest.xml").UploadFromStreamAsync(stream, null, null, null, Token).ConfigureAwait(false);
+                    }
+
+                    Interlocked.Increment(ref _statistics._migrationPackagesUploaded);
+                }
 
                 _statistics._currentStage = CanProceed ? CMPackageCloudUploadStages.CompletedStage : CMPackageCloudUploadStages.CancellationStage;
             }
@@ -143,7 +166,10 @@ namespace Pelvera.DocKIT.Core.Azure
             StatisticsReporter?.Report(_statistics);
         }
 
-        private async Task UploadEntityAsync(CloudBlobContainer container, int index, CMPackageCloudImportEntity entity)
+        /// <summary>The containers of the job's package.</summary>
+        public CMPackageCloudStorageInformation StorageInformation { get; } = new CMPackageCloudStorageInformation(1);
+
+        private async Task UploadEntityAsync(CloudBlobContainer container, int index, CMPackageCloudImportEntity entity, List<SPGenericObject> objects)
         {
             var root = entity.SourcePath;
             var files = File.Exists(root) ? new[] { root } : Directory.EnumerateFiles(root, "*", SearchOption.AllDirectories);
@@ -177,6 +203,24 @@ namespace Pelvera.DocKIT.Core.Azure
                     blob.Metadata["TargetPath"] = Uri.EscapeDataString(report.TargetPath);
                     await blob.UploadFromFileAsync(path, null, null, null, Token).ConfigureAwait(false);
                     report.BlobUrl = blob.Uri.ToString();
+                    var file = new FileInfo(path);
+                    objects.Add(new SPGenericObject
+                    {
+                        Id = Guid.NewGuid().ToString(),
+                        ObjectType = SPObjectType.SPFile,
+                        ObjectTypeSpecified = true,
+                        Url = report.TargetPath,
+                        Item = new SPFile
+                        {
+                            Name = file.Name,
+                            Url = report.TargetPath,
+                            FileValue = blob.Name,
+                            TimeCreated = file.CreationTimeUtc.ToString("s"),
+                            TimeCreatedSpecified = true,
+                            TimeLastModified = file.LastWriteTimeUtc.ToString("s"),
+                            TimeLastModifiedSpecified = true,
+                        }
+                    });
                     report.UploadState = CMPackageCloudUploadState.Completed;
                     report.PercentageCompleted = 100;
                     Interlocked.Increment(ref _statistics._totalFilesUploaded);
