@@ -28,7 +28,10 @@ namespace Pelvera.DocKIT.Core
 {
     public class Startup
     {
-        private static Application _guiThreadDispatcher;
+        /// <summary>
+        /// The WPF application, held by its WindowsBase type so the class loads where WPF cannot.
+        /// </summary>
+        private static System.Windows.Threading.DispatcherObject _guiThreadDispatcher;
 
         /// <summary>
         /// WPF requires the thread that creates the Application and windows to be single-threaded
@@ -114,16 +117,26 @@ namespace Pelvera.DocKIT.Core
                 // Run blocks until the dispatcher shuts down. All job work happens in
                 // OnApplicationStartup, so the lines after Run execute only once the job has
                 // finished or failed.
-                _guiThreadDispatcher = new Application();
-                _guiThreadDispatcher.Startup += OnApplicationStartup;
-                _guiThreadDispatcher.DispatcherUnhandledException += OnDispatcherUnhandledException;
-                _guiThreadDispatcher.Run(new CoreMainWindow());
+                RunDispatcher();
 
                 LogService.ActiveLogWriter.WriteLine(Guid.Empty, Resources.Redist, Resources.Error_EmptyField, new[] { Resources.Core_Information_CoreProcessExited });
                 EvalRestrictor.Close();
                 LogService.CloseLogWriter();
             }
             catch { }
+        }
+
+        /// <summary>
+        /// The WPF dispatcher is started in its own method, so the checks in Main run where WPF
+        /// cannot be loaded.
+        /// </summary>
+        private static void RunDispatcher()
+        {
+            var application = new Application();
+            _guiThreadDispatcher = application;
+            application.Startup += OnApplicationStartup;
+            application.DispatcherUnhandledException += OnDispatcherUnhandledException;
+            application.Run(new CoreMainWindow());
         }
 
         /// <summary>
@@ -216,7 +229,7 @@ namespace Pelvera.DocKIT.Core
             catch (Exception ex)
             {
                 LogService.ActiveLogWriter.WriteError(Product.JobId, Resources.Redist, Resources.Redist_Job_CreatingExecutivesSuccess, new[] { ex.Message });
-                _guiThreadDispatcher.Shutdown(-1);
+                ((Application)_guiThreadDispatcher).Shutdown(-1);
             }
             finally
             {
