@@ -11,7 +11,6 @@ using Pelvera.DocKIT.Utilities.ListManagement;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Utilities.SiteDataManagement;
 using Pelvera.Dockit.Planner.Core.Utilities;
-using Pelvera.DocKIT.Core.Utilities;
 using ISoapWebRequestConfigurator = Pelvera.DocKIT.Utilities.SoapServiceHandlers.ISoapWebRequestConfigurator;
 using SPClaimsContext = Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext;
 
@@ -20,7 +19,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
     public partial class SPSiteCache
     {
         private const string LogSource = nameof(SPSiteCache);
-        private readonly AsyncLazy<List<SPFieldCache>> _siteFieldInitializer;
+        private readonly Pelvera.DocKIT.Core.Utilities.AsyncLazy<List<SPFieldCache>> _siteFieldInitializer;
         public List<SPFieldCache> _siteFieldCache;
         private readonly SPClaimsContext _context;
        
@@ -29,7 +28,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
             _context = context;
             // PublicationOnly means concurrent first readers may each run GetSiteFieldCache, and
             // only one result is published. Each run also replaces _siteFieldCache.
-            _siteFieldInitializer = new AsyncLazy<List<SPFieldCache>>(() => GetSiteFieldCache(), LazyThreadSafetyMode.PublicationOnly);
+            _siteFieldInitializer = new Pelvera.DocKIT.Core.Utilities.AsyncLazy<List<SPFieldCache>>(() => GetSiteFieldCache(), LazyThreadSafetyMode.PublicationOnly);
         }      
         /// <summary>
         /// Fetches the site's field definitions. A field that fails to parse is logged and skipped,

@@ -12,6 +12,8 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
     using SPClaimsContext = Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext;
     using SPWebCache = Pelvera.DocKIT.Core.SharePoint.SPWebCache;
     using SPListCache = Pelvera.DocKIT.Core.SharePoint.SPListCache;
+    using WebTemplateInfo = Pelvera.DocKIT.Core.SharePoint.WebTemplateInfo;
+    using ListTemplateInfo = Pelvera.DocKIT.Core.SharePoint.ListTemplateInfo;
 
     /// <summary>
     /// Checks a source site's and its lists' templates against what the target site offers. Each
@@ -111,11 +113,11 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                 // the end of a completed check. Early returns on cancellation skip the second
                 // mount.
                 await _sourceHandler._validatorAudit.MountAsync();
-                List<SPWebCache.ListTemplateInfo> templates = new List<SPWebCache.ListTemplateInfo>();
+                List<ListTemplateInfo> templates = new List<ListTemplateInfo>();
                 templates = await targetWeb.ListTemplates;
                 string webUrl = targetWeb.Url;
                 List<SharePointListTemplate> targetListTemplates = new List<SharePointListTemplate>();
-                foreach (SPWebCache.ListTemplateInfo template in templates)
+                foreach (ListTemplateInfo template in templates)
                 {
                     // Cancellation is checked once per template. A cancelled run ends with no
                     // result recorded either way.
@@ -143,7 +145,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                     return;
 
                 SharePointListTemplate sourceitem = new SharePointListTemplate();
-                sourceitem.TemplateId = list.BaseTemplate;
+                sourceitem.TemplateId = Convert.ToInt32(list.BaseTemplate);
                 // Both ids are ints, so this string comparison behaves as plain numeric equality.
                 // One match is enough. An empty target list always fails.
                 if (targetListTemplates.Where(e => String.Equals(e.TemplateId.ToString(), sourceitem.TemplateId.ToString(), StringComparison.InvariantCultureIgnoreCase)).Select(e => e.Name).Count() > 0)
@@ -232,11 +234,11 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                 SiteMigrationOption.SelectedTemplateName = Resources.Core.SharePoint.Resources.CP0070;
                 SourceSiteTemplateName = sourceWeb.WebTemplate;
                 _targetWebTemplates = new List<SharePointSiteTemplate>();
-                List<SPWebCache.WebTemplateInfo> templates = await targetWeb.GetWebTemplatesAsync();
+                List<WebTemplateInfo> templates = await targetWeb.GetWebTemplatesAsync();
                 // This is the source web URL. It is also reported as SourceUrl in the audit and in
                 // the validation report.
                 string webUrl = sourceWeb.Url;
-                foreach (SPWebCache.WebTemplateInfo template in templates)
+                foreach (WebTemplateInfo template in templates)
                 {
                     if (_sourceHandler._token.IsCancellationRequested)
                         return;
@@ -372,9 +374,9 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         /// throws. A bad entry is logged and skipped, and a failed request is logged and returns
         /// whatever was collected before it, which may be an empty list.
         /// </summary>
-        private async Task<List<SPWebCache.WebTemplateInfo>> GetWebTemplatesAsync(SPClaimsContext context)
+        private async Task<List<WebTemplateInfo>> GetWebTemplatesAsync(SPClaimsContext context)
         {
-            List<SPWebCache.WebTemplateInfo> webTemplates = new List<SPWebCache.WebTemplateInfo>();
+            List<WebTemplateInfo> webTemplates = new List<WebTemplateInfo>();
             try
             {
                 // The trailing slash is trimmed because the format string adds its own separator.
@@ -388,7 +390,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                 {
                     try
                     {
-                        webTemplates.Add(new SPWebCache.WebTemplateInfo(result));
+                        webTemplates.Add(new WebTemplateInfo(result));
                     }
                     catch (Exception ex)
                     {
@@ -413,9 +415,9 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         /// Reads the list templates from the web's XML feed, with the same handling as above:
         /// per-entry failures are skipped, and a request failure yields an empty or partial list.
         /// </summary>
-        private async Task<List<SPWebCache.ListTemplateInfo>> GetListTemplatesAsync(SPClaimsContext context)
+        private async Task<List<ListTemplateInfo>> GetListTemplatesAsync(SPClaimsContext context)
         {
-            List<SPWebCache.ListTemplateInfo> listTemplates = new List<SPWebCache.ListTemplateInfo>();
+            List<ListTemplateInfo> listTemplates = new List<ListTemplateInfo>();
             try
             {
                 string address = String.Format(Resources.Core.SharePoint.Resources.CP0076, context.Web.Url.TrimEnd('/'));
@@ -424,7 +426,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                 {
                     try
                     {
-                        listTemplates.Add(new SPWebCache.ListTemplateInfo(result));
+                        listTemplates.Add(new ListTemplateInfo(result));
                     }
                     catch (Exception ex)
                     {
