@@ -255,7 +255,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         /// status or on an exception. Because of the iterator constructor, when the reply holds
         /// several principal nodes only the last one is kept.
         /// </summary>
-        internal async static System.Threading.Tasks.Task<SPPrincipalCache> EnsureUserAsync(string loginName, SPWebCache web)
+        internal async static System.Threading.Tasks.Task<Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.SPPrincipalCache> EnsureUserAsync(string loginName, SPWebCache web)
         {
             try
             {
@@ -269,7 +269,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                         Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.CurrentContext.CacheFormDigestIfAvailable(response);
                         var responseStream = await response.Content.ReadAsStreamAsync();
                         XPathDocument responseDocumentDoc = new XPathDocument(responseStream);
-                        return new SPPrincipalCache(responseDocumentDoc.CreateNavigator().Select(ku.bjt(), Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.DefaultNamespaces));
+                        return new Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.SPPrincipalCache(responseDocumentDoc.CreateNavigator().Select(ku.bjt(), Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.DefaultNamespaces));
                     }
                 }
             }

@@ -96,7 +96,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
     /// </summary>
     internal class MappedPrincipalCache
     {
-        internal SPPrincipalCache PrincipalCache;
+        internal Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.SPPrincipalCache PrincipalCache;
         internal MappedPrincipalCacheState State;
         internal string MappedUserTitleOrName = string.Empty;
     }

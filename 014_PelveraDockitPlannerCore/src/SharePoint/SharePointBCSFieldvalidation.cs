@@ -27,7 +27,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         /// failure can be followed by true; false is also returned when the list holds no such
         /// column or cancellation stops the loop first.
         /// </summary>
-        public static async Task<bool> ValidateBCSFieldAsync(SharePointSourceHandler sourceHandler, SPListCache list, List<SPFieldCache> listFieldCollection, SPWebCache targetWeb, Func<SharePointStatisticsReport, Task> status)
+        public static async Task<bool> ValidateBCSFieldAsync(SharePointSourceHandler sourceHandler, SPListCache list, List<Pelvera.DocKIT.Core.SharePoint.SPFieldCache> listFieldCollection, SPWebCache targetWeb, Func<SharePointStatisticsReport, Task> status)
         {
             var result = false;
 
@@ -52,7 +52,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                             // A new client context is opened per column with the target web's
                             // credentials and disposed after the single entity query.
                             using (var targetcontext =
-                                SPClaimsContext.CurrentContext.CreateClientContext(targetWeb.Url, targetWeb.Context._credentials))
+                                targetWeb.Context.CreateClientContext(targetWeb.Url))
                             {
                                 var lobName = field.LobEntityName;
                                 var nameSpace = field.LobEntityNamespace;
@@ -144,7 +144,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         /// Site-level form of the list check: the report entries carry an empty list title and the
         /// site validation action.
         /// </summary>
-        public static async Task<bool> ValidateWebBCSFieldAsync(SharePointSourceHandler sourcehandler,SPWebCache sourceWeb, List<SPFieldCache> webFieldCollection, SPWebCache targetWeb, Func<SharePointStatisticsReport, Task> status)
+        public static async Task<bool> ValidateWebBCSFieldAsync(SharePointSourceHandler sourcehandler,SPWebCache sourceWeb, List<Pelvera.DocKIT.Core.SharePoint.SPFieldCache> webFieldCollection, SPWebCache targetWeb, Func<SharePointStatisticsReport, Task> status)
         {
             var result = false;
             var _sourceHandler = sourcehandler;

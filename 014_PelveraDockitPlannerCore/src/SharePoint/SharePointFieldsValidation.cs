@@ -19,7 +19,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
 
         public async Task GetListFieldsAsync(SPListCache list, SPWebCache sourceWeb, SPWebCache targetWeb, Func<SharePointStatisticsReport, Task> status)
         {
-            List<SPFieldCache> sourceListFields = list.CachedFields;
+            List<Pelvera.DocKIT.Core.SharePoint.SPFieldCache> sourceListFields = list.CachedFields;
 
             try
             {
@@ -54,7 +54,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
             }
         }
 
-        private async Task ValidateListLookupFields(SPWebCache sourceWeb, SPWebCache targetWeb, SharePointSourceHandler sourceHandler, SPListCache list, List<SPFieldCache> listFieldCollection, Func<SharePointStatisticsReport, Task> status)
+        private async Task ValidateListLookupFields(SPWebCache sourceWeb, SPWebCache targetWeb, SharePointSourceHandler sourceHandler, SPListCache list, List<Pelvera.DocKIT.Core.SharePoint.SPFieldCache> listFieldCollection, Func<SharePointStatisticsReport, Task> status)
         {
             // A new lookup validator is created for each call. Nothing from one list's validation
             // carries over to the next.
@@ -62,14 +62,14 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
             await sharePointLookUpFieldValidation.ValidateListLookUpFieldAsync(sourceWeb, targetWeb, sourceHandler, list, listFieldCollection, status);
         }
 
-        private async Task ValidateWebLookupFields(SPWebCache sourceWeb, List<SPFieldCache> webFieldCollection, SPWebCache targetWeb, Func<SharePointStatisticsReport, Task> status)
+        private async Task ValidateWebLookupFields(SPWebCache sourceWeb, List<Pelvera.DocKIT.Core.SharePoint.SPFieldCache> webFieldCollection, SPWebCache targetWeb, Func<SharePointStatisticsReport, Task> status)
         {
             SharePointLookUpFieldValidation sharePointLookUpFieldValidation = new SharePointLookUpFieldValidation(this._sourceHandler);
             await sharePointLookUpFieldValidation.ValidateWebLookUpFieldAsync(sourceWeb, webFieldCollection, targetWeb, status);
         }
 
 
-        public async Task ValidateWebFieldsAsync(SPWebCache sourceWeb, List<SPFieldCache> sourceWebFields, SPWebCache targetWeb, Func<SharePointStatisticsReport, Task> status)
+        public async Task ValidateWebFieldsAsync(SPWebCache sourceWeb, List<Pelvera.DocKIT.Core.SharePoint.SPFieldCache> sourceWebFields, SPWebCache targetWeb, Func<SharePointStatisticsReport, Task> status)
         {
             try
             {

@@ -23,10 +23,10 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         {
             _sourceHandler = sourceHandler;
         }
-        public async Task<bool> ValidateListLookUpFieldAsync(SPWebCache sourceWeb, SPWebCache targetWeb, SharePointSourceHandler sourceHandler, SPListCache list, List<SPFieldCache> listFieldCollection, Func<SharePointStatisticsReport, Task> status)
+        public async Task<bool> ValidateListLookUpFieldAsync(SPWebCache sourceWeb, SPWebCache targetWeb, SharePointSourceHandler sourceHandler, SPListCache list, List<Pelvera.DocKIT.Core.SharePoint.SPFieldCache> listFieldCollection, Func<SharePointStatisticsReport, Task> status)
         {
             bool flag = false;
-            foreach (SPFieldCache field in listFieldCollection)
+            foreach (Pelvera.DocKIT.Core.SharePoint.SPFieldCache field in listFieldCollection)
             {
                 if (_sourceHandler._token.IsCancellationRequested)
                 {
@@ -118,10 +118,10 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
             return flag;
         }
 
-        public async Task<bool> ValidateWebLookUpFieldAsync(SPWebCache sourceWeb, List<SPFieldCache> webFieldCollection, SPWebCache targetWeb, Func<SharePointStatisticsReport, Task> status)
+        public async Task<bool> ValidateWebLookUpFieldAsync(SPWebCache sourceWeb, List<Pelvera.DocKIT.Core.SharePoint.SPFieldCache> webFieldCollection, SPWebCache targetWeb, Func<SharePointStatisticsReport, Task> status)
         {
             bool flag = false;
-            foreach (SPFieldCache field in webFieldCollection)
+            foreach (Pelvera.DocKIT.Core.SharePoint.SPFieldCache field in webFieldCollection)
             {
                 if (_sourceHandler._token.IsCancellationRequested)
                 {

@@ -38,7 +38,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         /// It is looked up once and reused for every later unresolved principal handled by this
         /// instance.
         /// </summary>
-        internal SPPrincipalCache _unresolvedPrincipalItem = null;
+        internal Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.SPPrincipalCache _unresolvedPrincipalItem = null;
 
         #endregion
 
@@ -69,8 +69,8 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                 {
                     // The whole principal cache of the source web is checked, not only principals
                     // holding roles on this list.
-                    ConcurrentDictionary<int, SPPrincipalCache> _allPrincipalsCache = sourceWeb.Context._allPrincipalsCache;
-                    ConcurrentDictionary<int, SPPrincipalCache> targetUsercache = targetWeb.Context._allPrincipalsCache;
+                    ConcurrentDictionary<int, Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.SPPrincipalCache> _allPrincipalsCache = sourceWeb.Context._allPrincipalsCache;
+                    ConcurrentDictionary<int, Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.SPPrincipalCache> targetUsercache = targetWeb.Context._allPrincipalsCache;
                     foreach (var user in _allPrincipalsCache)
                     {
                         var scope = MappingScope.EnableUserMapping;
@@ -152,8 +152,8 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                 bool hasUniquePermission = await sourceWeb.HasUniquePermission;
                 if (hasUniquePermission)
                 {
-                    ConcurrentDictionary<int, SPPrincipalCache> _allPrincipalsCache = sourceWeb.Context._allPrincipalsCache;
-                    ConcurrentDictionary<int, SPPrincipalCache> targetUserInfoCache = targetWeb.Context._allPrincipalsCache;
+                    ConcurrentDictionary<int, Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.SPPrincipalCache> _allPrincipalsCache = sourceWeb.Context._allPrincipalsCache;
+                    ConcurrentDictionary<int, Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.SPPrincipalCache> targetUserInfoCache = targetWeb.Context._allPrincipalsCache;
                     foreach (var user in _allPrincipalsCache)
                     {
                         if (_sourceHandler._token.IsCancellationRequested) return;
@@ -269,7 +269,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         /// target principal ends up attached. If an exception is thrown, the partly filled result
         /// is still returned.
         /// </summary>
-        internal async Task<MappedPrincipalCache> MappedPrincipal(string id, string principalLoginName, string principalName, string principalType, SPWebCache sourceWeb, SPWebCache targetWeb, MappingScope scope, ConcurrentDictionary<int, SPPrincipalCache> targetPrincipalCache)
+        internal async Task<MappedPrincipalCache> MappedPrincipal(string id, string principalLoginName, string principalName, string principalType, SPWebCache sourceWeb, SPWebCache targetWeb, MappingScope scope, ConcurrentDictionary<int, Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.SPPrincipalCache> targetPrincipalCache)
         {
             MappedPrincipalCache principalCache = new MappedPrincipalCache();
             try
@@ -386,7 +386,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                         // Builds the principal from the user properties selected in the response.
                         // The null check cannot fail after a constructor call, so any returned
                         // document counts as Found.
-                        principalCache.PrincipalCache = new SPPrincipalCache(navigator.Select(SPResources.XPath_UserProperties, SPClaimsContext.DefaultNamespaces));
+                        principalCache.PrincipalCache = new Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.SPPrincipalCache(navigator.Select(SPResources.XPath_UserProperties, SPClaimsContext.DefaultNamespaces));
                         if (principalCache.PrincipalCache != null)
                             principalCache.State = MappedPrincipalCacheState.Found;
                         document = null;
@@ -406,7 +406,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                                 // The fallback account is ensured on the source web first. If that
                                 // returns nothing, it is searched for in the source principal
                                 // cache.
-                                SPPrincipalCache sPPrincipal = await RestApiHelper.EnsureUserAsync(unresolvedUser.Target, sourceWeb);
+                                Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.SPPrincipalCache sPPrincipal = await RestApiHelper.EnsureUserAsync(unresolvedUser.Target, sourceWeb);
                                 if (sPPrincipal != null)
                                 {
                                     _unresolvedPrincipalItem = sPPrincipal;

@@ -21,7 +21,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         /// The returned value is set by the last visible managed-metadata column only; false when
         /// there is none.
         /// </summary>
-        internal static async Task<bool> ValidateListTaxonomyFieldAsync(SharePointSourceHandler sourceHandler,SPListCache list, List<SPFieldCache> listFieldCollection,SPWebCache targetWeb, Func<SharePointStatisticsReport, Task> status)
+        internal static async Task<bool> ValidateListTaxonomyFieldAsync(SharePointSourceHandler sourceHandler,SPListCache list, List<Pelvera.DocKIT.Core.SharePoint.SPFieldCache> listFieldCollection,SPWebCache targetWeb, Func<SharePointStatisticsReport, Task> status)
         {
             var result = false;
             await sourceHandler._validatorAudit.MountAsync();
@@ -41,7 +41,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                         // Term sets are matched by display name, ignoring case, not by any id.
                         var termSet =
                             targetTermSet.FirstOrDefault(
-                                i => string.Equals(field.DisplayName, i.TermSetName, StringComparison.InvariantCultureIgnoreCase));
+                                i => string.Equals(field.DisplayName, i.Name, StringComparison.InvariantCultureIgnoreCase));
 
                         if (termSet != null)
                             result = true;
@@ -101,7 +101,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         /// <summary>
         /// Site-level form of the list term-set check, with an empty list title in the report.
         /// </summary>
-        internal static async Task<bool> ValidateWebTaxonomyFieldAsync(SharePointSourceHandler sourceHandler, SPWebCache sourceWeb, List<SPFieldCache> webFieldCollection, SPWebCache targetWeb, Func<SharePointStatisticsReport, Task> status)
+        internal static async Task<bool> ValidateWebTaxonomyFieldAsync(SharePointSourceHandler sourceHandler, SPWebCache sourceWeb, List<Pelvera.DocKIT.Core.SharePoint.SPFieldCache> webFieldCollection, SPWebCache targetWeb, Func<SharePointStatisticsReport, Task> status)
         {
             var result = false;
             await sourceHandler._validatorAudit.MountAsync();
@@ -119,7 +119,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                     {
                         var termSet =
                             targetTermSet.FirstOrDefault(
-                                i => string.Equals(field.DisplayName, i.TermSetName, StringComparison.InvariantCultureIgnoreCase));
+                                i => string.Equals(field.DisplayName, i.Name, StringComparison.InvariantCultureIgnoreCase));
 
                         if (termSet != null)
                             result = true;

@@ -63,10 +63,10 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                                         // A missing attribute yields an empty string, which then
                                         // matches no cached field.
                                         string fieldName = GetAttributeValueAsString(Core.Utilities.Constants.DisplayName, fieldItemName);
-                                        SPFieldCache spField = list.CachedFields.Where(i => string.Equals(i.InternalName, fieldName, StringComparison.InvariantCultureIgnoreCase)).FirstOrDefault();
+                                        Pelvera.DocKIT.Core.SharePoint.SPFieldCache spField = list.CachedFields.Where(i => string.Equals(i.InternalName, fieldName, StringComparison.InvariantCultureIgnoreCase)).FirstOrDefault();
                                         if (spField != null)
                                         {
-                                            SPFieldCache targetField = null;
+                                            Pelvera.DocKIT.Core.SharePoint.SPFieldCache targetField = null;
                                             // The target lookup compares the target InternalName
                                             // with the source DisplayName, not the source
                                             // InternalName. A field whose internal and display
@@ -116,7 +116,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         /// because several validations can run at the same time. ListTitle is left empty in the
         /// report item but is filled in the audit record.
         /// </summary>
-        public async void ShareViewValidationStatus(SPListCache list, SPWebCache targetWeb, SPFieldCache sourceField, SPFieldCache targetField)
+        public async void ShareViewValidationStatus(SPListCache list, SPWebCache targetWeb, Pelvera.DocKIT.Core.SharePoint.SPFieldCache sourceField, Pelvera.DocKIT.Core.SharePoint.SPFieldCache targetField)
         {
             // MountAsync is awaited both before and after RegisterAsync, so the audit store is
             // mounted around each write.

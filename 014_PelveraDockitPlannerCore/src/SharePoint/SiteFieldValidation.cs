@@ -18,7 +18,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         /// <summary>
         /// Checks if a field is a site field in source site
         /// </summary>
-        public static bool IsSiteField(SPListCache list,SPFieldCache field)
+        public static bool IsSiteField(SPListCache list,Pelvera.DocKIT.Core.SharePoint.SPFieldCache field)
         {
             try
             {
@@ -53,13 +53,13 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         /// <summary>
         /// Finds equivalent site field from target site
         /// </summary>
-        public static bool TryGetEquivalentSiteFieldFromTargetSite(SPListCache list, SPWebCache sourceWeb, SPFieldCache sourceField, List<SPFieldCache> sourceSiteFields
+        public static bool TryGetEquivalentSiteFieldFromTargetSite(SPListCache list, SPWebCache sourceWeb, Pelvera.DocKIT.Core.SharePoint.SPFieldCache sourceField, List<Pelvera.DocKIT.Core.SharePoint.SPFieldCache> sourceSiteFields
             )
         {
             var result = false;
 
             // Calculated columns are never reported as having a site-column equivalent.
-            if (sourceField.FieldTypeKind == SPFieldExtensions.CalculatedType())
+            if (sourceField.FieldTypeKind.ToString() == SPFieldExtensions.CalculatedType())
                 return false;
 
             if (IsSiteField(list, sourceField))

@@ -50,7 +50,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
 
         #region Constructor
 
-        internal TaxonomyService(Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext context, SPFieldCache field)
+        internal TaxonomyService(Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext context, Pelvera.DocKIT.Core.SharePoint.SPFieldCache field)
         {
             _context = context;
             _parentWeb = field.ParentList.ParentWeb;
