@@ -41,7 +41,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                         // Term sets are matched by display name, ignoring case, not by any id.
                         var termSet =
                             targetTermSet.FirstOrDefault(
-                                i => string.Equals(field.DisplayName, i.Name, StringComparison.InvariantCultureIgnoreCase));
+                                i => string.Equals(field.DisplayName, i.TermSetName, StringComparison.InvariantCultureIgnoreCase));
 
                         if (termSet != null)
                             result = true;
@@ -119,7 +119,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                     {
                         var termSet =
                             targetTermSet.FirstOrDefault(
-                                i => string.Equals(field.DisplayName, i.Name, StringComparison.InvariantCultureIgnoreCase));
+                                i => string.Equals(field.DisplayName, i.TermSetName, StringComparison.InvariantCultureIgnoreCase));
 
                         if (termSet != null)
                             result = true;
