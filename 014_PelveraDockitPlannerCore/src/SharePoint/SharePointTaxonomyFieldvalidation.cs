@@ -21,7 +21,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         /// The returned value is set by the last visible managed-metadata column only; false when
         /// there is none.
         /// </summary>
-        internal static async Task<bool> ValidateListTaxonomyFieldAsync(SharePointSourceHandler sourceHandler,SPListCache list, List<SPFieldCache> listFieldCollection,SPWebCache targetWeb, Func<SharePointStatisticsReport, Task> status)
+        internal static async Task<bool> ValidateListTaxonomyFieldAsync(SharePointSourceHandler sourceHandler,SPListCache list, List<Pelvera.DocKIT.Core.SharePoint.SPFieldCache> listFieldCollection,SPWebCache targetWeb, Func<SharePointStatisticsReport, Task> status)
         {
             var result = false;
             await sourceHandler._validatorAudit.MountAsync();
@@ -101,7 +101,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         /// <summary>
         /// Site-level form of the list term-set check, with an empty list title in the report.
         /// </summary>
-        internal static async Task<bool> ValidateWebTaxonomyFieldAsync(SharePointSourceHandler sourceHandler, SPWebCache sourceWeb, List<SPFieldCache> webFieldCollection, SPWebCache targetWeb, Func<SharePointStatisticsReport, Task> status)
+        internal static async Task<bool> ValidateWebTaxonomyFieldAsync(SharePointSourceHandler sourceHandler, SPWebCache sourceWeb, List<Pelvera.DocKIT.Core.SharePoint.SPFieldCache> webFieldCollection, SPWebCache targetWeb, Func<SharePointStatisticsReport, Task> status)
         {
             var result = false;
             await sourceHandler._validatorAudit.MountAsync();
