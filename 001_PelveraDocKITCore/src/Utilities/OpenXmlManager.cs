@@ -23,6 +23,37 @@ namespace Pelvera.DocKIT.Core.Utilities
         private static Regex _regex = new Regex(@"[A-Za-z]+");
 
         /// <summary>
+        /// Writes the table as a sheet of that name, its column names in the first row: the
+        /// workbook is created when the file does not exist, else the sheet is added to it.
+        /// </summary>
+        public static void Write(string filePath, string sheetName, DataTable table)
+        {
+            using (SpreadsheetDocument document = File.Exists(filePath)
+                ? SpreadsheetDocument.Open(filePath, true)
+                : SpreadsheetDocument.Create(filePath, SpreadsheetDocumentType.Workbook))
+            {
+                WorkbookPart workbookPart = document.WorkbookPart ?? document.AddWorkbookPart();
+                if (workbookPart.Workbook == null)
+                    workbookPart.Workbook = new Workbook(new Sheets());
+                WorksheetPart sheetPart = workbookPart.AddNewPart<WorksheetPart>();
+                SheetData data = new SheetData();
+                data.AppendChild(TextRow(table.Columns.Cast<DataColumn>().Select(c => c.ColumnName)));
+                foreach (DataRow row in table.Rows)
+                    data.AppendChild(TextRow(row.ItemArray.Select(v => Convert.ToString(v, CultureInfo.InvariantCulture))));
+                sheetPart.Worksheet = new Worksheet(data);
+                Sheets sheets = workbookPart.Workbook.Sheets ?? workbookPart.Workbook.AppendChild(new Sheets());
+                uint sheetId = sheets.Elements<Sheet>().Select(x => x.SheetId.Value).DefaultIfEmpty(0u).Max() + 1;
+                sheets.AppendChild(new Sheet { Id = workbookPart.GetIdOfPart(sheetPart), SheetId = sheetId, Name = sheetName });
+                workbookPart.Workbook.Save();
+            }
+        }
+
+        private static Row TextRow(IEnumerable<string> values)
+        {
+            return new Row(values.Select(v => new Cell { DataType = CellValues.InlineString, InlineString = new InlineString(new Text(v ?? string.Empty)) }));
+        }
+
+        /// <summary>
         /// Returns sheet names in workbook order. Sheet entries without a name are skipped, and the
         /// workbook is only read.
         /// </summary>
