@@ -93,6 +93,12 @@ namespace Pelvera.Dockit.Importing.Model
             return File.Exists(MetadataFileName);
         }
 
+        /// <summary>All rows of a batch file; the sheet name is for workbook batch files.</summary>
+        public DataTable LoadBatchTable(string fileName, string sheetName)
+        {
+            return CsvPageReader.ReadPage(fileName, 0, int.MaxValue);
+        }
+
         public void ReadAsPage(int startIndex, int count)
         {
             ContentTable = CsvPageReader.ReadPage(ContentFileName, startIndex, count);

@@ -28,6 +28,26 @@ namespace Pelvera.Dockit.Importing.Model.IO
             return files;
         }
 
+        public static IEnumerable<string> GetFiles(string path, SearchOption searchOption, ref long totalSize)
+        {
+            return GetFiles(path, searchOption, false, ref totalSize);
+        }
+
+        public static bool Exists(string path)
+        {
+            return System.IO.File.Exists(path);
+        }
+
+        /// <summary>A size as bytes, KB, MB, GB or TB, for example "1.5 KB".</summary>
+        public static string StrFormatByteSize(long size)
+        {
+            string[] units = { "bytes", "KB", "MB", "GB", "TB" };
+            double value = size;
+            int unit = 0;
+            while (value >= 1024 && unit < units.Length - 1) { value /= 1024; unit++; }
+            return value.ToString(unit == 0 ? "#,##0" : "#,##0.##") + " " + units[unit];
+        }
+
         public static long GetFileLength(string path)
         {
             return new FileInfo(path).Length;
@@ -37,6 +57,11 @@ namespace Pelvera.Dockit.Importing.Model.IO
     /// <summary>The folders below a source folder.</summary>
     public static class Directory
     {
+        public static bool Exists(string path)
+        {
+            return System.IO.Directory.Exists(path);
+        }
+
         public static IEnumerable<string> GetFolders(string path, SearchOption searchOption)
         {
             return GetFolders(path, searchOption, false);
