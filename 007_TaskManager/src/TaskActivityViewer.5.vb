@@ -344,7 +344,7 @@ Partial Public Class TaskActivityViewer
     ''' Builds a bold, light-gray row. Its selection colors equal its normal colors, so selecting it
     ''' changes nothing visible. CreateCells builds the cells to fit this grid's columns.
     ''' </summary>
-    Private Sub AddFirstRow(ByVal contentGridView As DataGridView, ByVal values() As Object)
+    Private Sub AddFirstRow(ByVal contentGridView As DataGridView, ByVal ParamArray values() As Object)
 
         Dim firstRow As New DataGridViewRow()
         firstRow.CreateCells(contentGridView, values)
@@ -361,7 +361,7 @@ Partial Public Class TaskActivityViewer
     ''' Builds a plain white row whose selection colors also match its normal colors. It is added
     ''' through Invoke like the first row.
     ''' </summary>
-    Private Sub AddWhiteRow(ByVal contentGridView As DataGridView, ByVal values() As Object)
+    Private Sub AddWhiteRow(ByVal contentGridView As DataGridView, ByVal ParamArray values() As Object)
 
         Dim whiteRow As New DataGridViewRow()
         whiteRow.CreateCells(contentGridView, values)

@@ -1,0 +1,63 @@
+Imports Pelvera.DMS.Controls
+Imports Pelvera.Dockit.AllList.Controls
+
+' The viewer's pages: the constructor builds them, and Initialize, Load and Serialize hand a page's
+' name to the routine that fills or saves it.
+Partial Public Class TaskActivityViewer
+
+    Public Const StatisticsPageName As String = "Statistics"
+    Public Const SummaryPageName As String = "Summary"
+    Public Const ErrorsPageName As String = "Errors"
+    Public Const DetailedLogPageName As String = "Detailed Log"
+
+    Public Sub New(taskName As String, taskType As String)
+        Me.TaskName = taskName
+        Me.TaskType = taskType
+        CanSerialize = True
+        CanOpenLogFolder = True
+
+        _taskStatisticsView = New AdvancedActivityPageView(StatisticsPageName)
+        _summaryActivityView = New AdvancedActivityPageView(SummaryPageName)
+
+        Dim errorView As New FilterableActivityPageView(ErrorsPageName)
+        _errorActivityView = errorView
+        _erroredActivityFilterCheckbox = CType(CType(errorView, IFilterableActivityPageView).ErrorControl, ToolStripButton)
+        _erroredWarningActivityFilterCheckbox = CType(CType(errorView, IFilterableActivityPageView).WarningControl, ToolStripButton)
+        _erroredIgnoredActivityFilterCheckbox = CType(CType(errorView, IFilterableActivityPageView).IgnoredControl, ToolStripButton)
+        _erroredSuccessActivityFilterCheckbox = CType(CType(errorView, IFilterableActivityPageView).SuccessControl, ToolStripButton)
+        AddHandler _erroredActivityFilterCheckbox.Click, Sub() LoadErrorsActivityLog(_erroredWarningActivityFilterCheckbox.Checked, _erroredActivityFilterCheckbox.Checked)
+
+        Dim detailedView As New FilterableActivityPageView(DetailedLogPageName)
+        _detailedActivityView = detailedView
+        _detailedErrorActivityFilterCheckbox = CType(CType(detailedView, IFilterableActivityPageView).ErrorControl, ToolStripButton)
+        _detailedWarningActivityFilterCheckbox = CType(CType(detailedView, IFilterableActivityPageView).WarningControl, ToolStripButton)
+        _detailedIgnoredActivityFilterCheckbox = CType(CType(detailedView, IFilterableActivityPageView).IgnoredControl, ToolStripButton)
+        _detailedSuccessActivityFilterCheckbox = CType(CType(detailedView, IFilterableActivityPageView).SuccessControl, ToolStripButton)
+        For Each filterButton In {_detailedErrorActivityFilterCheckbox, _detailedWarningActivityFilterCheckbox, _detailedIgnoredActivityFilterCheckbox, _detailedSuccessActivityFilterCheckbox}
+            AddHandler filterButton.Click, Sub() LoadDetailedActivityLog(_detailedErrorActivityFilterCheckbox.Checked, _detailedWarningActivityFilterCheckbox.Checked, _detailedIgnoredActivityFilterCheckbox.Checked, _detailedSuccessActivityFilterCheckbox.Checked)
+        Next
+
+        TaskActivityPages = New List(Of IActivityPageView) From {_taskStatisticsView, _summaryActivityView, _errorActivityView, _detailedActivityView}
+    End Sub
+
+    Public Overrides Sub Initialize(pageViewName As String)
+        _cancelLoad = False
+    End Sub
+
+    Public Overrides Sub Load(pageViewName As String)
+        Select Case pageViewName
+            Case StatisticsPageName : LoadTaskStatistics()
+            Case SummaryPageName
+                ' SharePoint migration runs leave a results file; import runs leave import and
+                ' metadata activity logs.
+                If TaskType IsNot Nothing AndAlso TaskType.Contains("XPlica") Then LoadTaskResults() Else LoadSummaryActivityLog()
+            Case ErrorsPageName : LoadErrorsActivityLog()
+            Case DetailedLogPageName : LoadDetailedActivityLog()
+        End Select
+    End Sub
+
+    ''' <summary>Every page saves the whole activity log as one workbook.</summary>
+    Public Overrides Sub Serialize(pageViewName As String, fileName As String)
+        SaveResult(fileName)
+    End Sub
+End Class
