@@ -14,8 +14,28 @@ namespace Pelvera.DMS
     /// </summary>
     public static class GridView
     {
-        [DllImport("user32.dll")]
-        public static extern bool LockWindowUpdate(IntPtr hWndLock);
+        private static Control _lockedControl;
+
+        /// <summary>
+        /// Holds back the layout of one window while it is filled; IntPtr.Zero lets it lay out
+        /// again. One window at a time, as with the window-update lock of Windows, which is not
+        /// to be had here.
+        /// </summary>
+        public static bool LockWindowUpdate(IntPtr hWndLock)
+        {
+            if (_lockedControl != null)
+            {
+                _lockedControl.ResumeLayout(true);
+                _lockedControl = null;
+            }
+            if (hWndLock == IntPtr.Zero)
+                return true;
+            _lockedControl = Control.FromHandle(hWndLock);
+            if (_lockedControl == null)
+                return false;
+            _lockedControl.SuspendLayout();
+            return true;
+        }
 
         public delegate int AddGridViewRowCallBack(DataGridViewRow row);
 
