@@ -40,8 +40,22 @@ Partial Public Class TaskActivityViewer
         TaskActivityPages = New List(Of IActivityPageView) From {_taskStatisticsView, _summaryActivityView, _errorActivityView, _detailedActivityView}
     End Sub
 
+    ''' <summary>Gives a grid page its columns the first time it is shown.</summary>
     Public Overrides Sub Initialize(pageViewName As String)
         _cancelLoad = False
+        Select Case pageViewName
+            Case StatisticsPageName
+                AddColumns(CType(_taskStatisticsView.ContentView, DataGridView), "Library", "Items", "Attachments", "Failed", "Succeeded", "")
+            Case SummaryPageName
+                AddColumns(CType(_summaryActivityView.ContentView, DataGridView), "Name", "Value", "Details")
+        End Select
+    End Sub
+
+    Private Sub AddColumns(grid As DataGridView, ParamArray captions() As String)
+        If grid.Columns.Count > 0 Then Return
+        For Each caption In captions
+            AddColumn(grid, If(caption = "", "Count", caption), caption, GetType(String))
+        Next
     End Sub
 
     Public Overrides Sub Load(pageViewName As String)
