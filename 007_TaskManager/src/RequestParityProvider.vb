@@ -17,7 +17,7 @@ Public Class RequestParityProvider
     ''' size, so changing any constant here changes every token produced.
     ''' </summary>
     Public Shared Function GetRequestParity() As String
-        Return Cryptographer.AesEncrypt(PASSPHRASE, SALTVALUE, INITVECTOR, PARITY_ITERATIONS, parity, KEYSIZE)
+        Return Cryptographer.AesEncrypt(parity, PASSPHRASE, SALTVALUE, PARITY_ITERATIONS, INITVECTOR, KEYSIZE)
     End Function
 
 End Class
