@@ -7,3 +7,11 @@ Public NotInheritable Class ConstantDefinitions
     Public Const TASK_TYPE_PERMISSION As String = "Permission"
     Public Const TASK_TYPE_METADATA As String = "Metadata"
 End Class
+
+''' <summary>
+''' The task type the new-task dialog starts from; while it is unchanged the dialog gives the type
+''' of the option the user checks.
+''' </summary>
+Public NotInheritable Class TaskTypes
+    Public Const BulkImportInternal As String = "BulkImportInternal"
+End Class
