@@ -489,6 +489,7 @@ namespace Microsoft.SharePoint.Client
             if (t == typeof(DateTime)) return DateTime.Parse(v.ToString(), null, System.Globalization.DateTimeStyles.RoundtripKind);
             if (t.IsEnum) return v is string s ? Enum.Parse(t, s, true) : Enum.ToObject(t, System.Convert.ToInt64(v));
             if (t == typeof(string)) return v.ToString();
+            if (t == typeof(Uri)) return new Uri(v.ToString());
             if (t == typeof(object)) return FromWire(v);
             if (t == typeof(byte[])) return System.Convert.FromBase64String(v.ToString());
             if (t.IsArray && v is ArrayList al)

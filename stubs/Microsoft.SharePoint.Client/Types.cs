@@ -17,6 +17,40 @@ namespace Microsoft.SharePoint.Client
         public string ServerRelativeUrl => Get<string>("ServerRelativeUrl");
         public Guid Id => Get<Guid>("Id");
         public Web OpenWeb(string strUrl) => PathTo<Web>("OpenWeb", strUrl);
+        // Migration API: containers and queues are provisioned in the stand-in server's Azure Storage; a job imports a package.
+        public ClientResult<ProvisionedMigrationContainersInfo> ProvisionMigrationContainers() => CallValue<ProvisionedMigrationContainersInfo>("ProvisionMigrationContainers");
+        public ClientResult<ProvisionedMigrationQueueInfo> ProvisionMigrationQueue() => CallValue<ProvisionedMigrationQueueInfo>("ProvisionMigrationQueue");
+        public ClientResult<ProvisionedTemporaryAzureContainerInfo> ProvisionTemporaryAzureContainer() => CallValue<ProvisionedTemporaryAzureContainerInfo>("ProvisionTemporaryAzureContainer");
+        public ClientResult<Guid> CreateMigrationJob(Guid gWebId, string azureContainerSourceUri, string azureContainerManifestUri, string azureQueueReportUri)
+            => CallValue<Guid>("CreateMigrationJob", gWebId, azureContainerSourceUri, azureContainerManifestUri, azureQueueReportUri);
+        public ClientResult<Guid> CreateMigrationJobEncrypted(Guid gWebId, string azureContainerSourceUri, string azureContainerManifestUri, string azureQueueReportUri, EncryptionOption options)
+            => CallValue<Guid>("CreateMigrationJobEncrypted", gWebId, azureContainerSourceUri, azureContainerManifestUri, azureQueueReportUri, options);
+        public ClientResult<MigrationJobState> GetMigrationJobStatus(Guid id) => CallValue<MigrationJobState>("GetMigrationJobStatus", id);
+        public ClientResult<bool> DeleteMigrationJob(Guid id) => CallValue<bool>("DeleteMigrationJob", id);
+    }
+
+    public enum MigrationJobState { None = 0, Queued = 2, Processing = 4 }
+
+    public class EncryptionOption : ClientValueObject
+    {
+        public byte[] AES256CBCKey { get; set; }
+    }
+
+    public class ProvisionedMigrationContainersInfo : ClientValueObject
+    {
+        public Uri DataContainerUri { get; set; }
+        public Uri MetadataContainerUri { get; set; }
+        public byte[] EncryptionKey { get; set; }
+    }
+
+    public class ProvisionedMigrationQueueInfo : ClientValueObject
+    {
+        public Uri JobQueueUri { get; set; }
+    }
+
+    public class ProvisionedTemporaryAzureContainerInfo : ClientValueObject
+    {
+        public Uri Uri { get; set; }
     }
 
     public class SecurableObject : ClientObject
