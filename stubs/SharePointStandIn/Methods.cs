@@ -28,6 +28,17 @@ namespace SharePointStandIn
             {
                 // --- site / web ---
                 case "site.OpenWeb": { var (s, w) = S.FindWeb(Str(a[0]).StartsWith("/") ? Str(a[0]) : Store.Combine(n.Site.Url, Str(a[0]))); return w == null ? Null("web") : WebNode(s, w); }
+                case "site.ProvisionMigrationContainers": value = _server.Migration.ProvisionContainers(); return null;
+                case "site.ProvisionMigrationQueue": value = _server.Migration.ProvisionQueue(); return null;
+                case "site.ProvisionTemporaryAzureContainer": value = _server.Migration.ProvisionTemporaryContainer(); return null;
+                case "site.CreateMigrationJob":
+                case "site.CreateMigrationJobEncrypted":
+                    {
+                        var key = a.Length > 4 && Get(Dict(a[4]), "AES256CBCKey") is string k ? Convert.FromBase64String(k) : null;
+                        value = _server.Migration.Create(n.Site, string.IsNullOrEmpty(Str(a[0])) ? Guid.Empty : Gid(a[0]), Str(a[1]), Str(a[2]), Str(a[3]), key, User.Id); return null;
+                    }
+                case "site.GetMigrationJobStatus": value = _server.Migration.Status(Gid(a[0])); return null;
+                case "site.DeleteMigrationJob": value = _server.Migration.Delete(Gid(a[0])); return null;
                 case "site.OpenWebById": { var x = S.AllWebs().FirstOrDefault(y => y.web.Id == Gid(a[0])); return x.web == null ? Null("web") : WebNode(x.site, x.web); }
                 case "web.EnsureUser": Changed = true; return UserNode(n, S.EnsureUser(n.Site, Str(a[0])));
                 case "web.GetList": { var url = Str(a[0]); if (url.StartsWith("http")) url = new Uri(url).AbsolutePath; var l = n.Web.Lists.FirstOrDefault(x => string.Equals(x.RootFolderUrl, url.TrimEnd('/'), StringComparison.OrdinalIgnoreCase) || url.StartsWith(x.RootFolderUrl + "/", StringComparison.OrdinalIgnoreCase)); return ListNode(n.Site, n.Web, l); }

@@ -20,12 +20,14 @@ namespace SharePointStandIn
         internal readonly Store Store;
         internal readonly Content Content;
         internal readonly object Sync = new object();
+        internal readonly MigrationJobs Migration;
 
         public StandInServer(string dataFolder, int port)
         {
             Port = port;
             Store = new Store(dataFolder);
             Content = new Content(Store);
+            Migration = new MigrationJobs(this);
             _listener.Prefixes.Add("http://127.0.0.1:" + port + "/");
         }
 
