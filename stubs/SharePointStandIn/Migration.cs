@@ -226,7 +226,8 @@ namespace SharePointStandIn
             if (DateTime.TryParse(A("TimeLastModified"), null, System.Globalization.DateTimeStyles.AdjustToUniversal | System.Globalization.DateTimeStyles.AssumeUniversal, out var modified)) values["Modified"] = modified;
             if (job.Logins.TryGetValue(A("Author") ?? "", out var author) && author != null) values["Author"] = s.EnsureUser(job.Site, author).Id;
             if (job.Logins.TryGetValue(A("ModifiedBy") ?? "", out var editor) && editor != null) values["Editor"] = s.EnsureUser(job.Site, editor).Id;
-            if (values.Count > 0) c.Update(list, item, values, job.UserId, false);
+            foreach (var keep in new[] { "Modified", "Editor" }) if (!values.ContainsKey(keep) && item.Values.TryGetValue(keep, out var v)) values[keep] = v;
+            c.Update(list, item, values, job.UserId, false);
         }
 
         private static Dictionary<string, object> Counters(Job job) => new Dictionary<string, object>
