@@ -277,6 +277,21 @@ namespace SharePointStandIn
                 case "defaultview": return _m.Prop(n, "DefaultView");
                 case "parentweb": return _m.Prop(n, "ParentWeb");
                 case "recycle": case "deleteobject": Delete(n); return null;
+                case "provisionmigrationcontainers": case "provisionmigrationqueue": case "provisiontemporaryazurecontainer":
+                case "createmigrationjob": case "createmigrationjobencrypted": case "getmigrationjobstatus": case "deletemigrationjob":
+                    if (n.Kind == "site")
+                    {
+                        var method = new[] { "ProvisionMigrationContainers", "ProvisionMigrationQueue", "ProvisionTemporaryAzureContainer", "CreateMigrationJob", "CreateMigrationJobEncrypted", "GetMigrationJobStatus", "DeleteMigrationJob" }
+                            .First(x => x.ToLowerInvariant() == name);
+                        var b = BodyJson(); var options = b["options"] as JObject;
+                        var callArgs = name.StartsWith("provision") ? new object[0] : name.StartsWith("create")
+                            ? new object[] { (string)b["gWebId"], (string)b["azureContainerSourceUri"], (string)b["azureContainerManifestUri"], (string)b["azureQueueReportUri"], options == null ? null : new Dictionary<string, object> { ["AES256CBCKey"] = (string)options["AES256CBCKey"] } }
+                            : new object[] { (string)b["id"] ?? arg };
+                        _m.Call(n, method, callArgs, out var value);
+                        if (value is Dictionary<string, object> info) { info["__name"] = method; info["__type"] = "SP." + (method == "ProvisionMigrationQueue" ? "ProvisionedMigrationQueueInfo" : method == "ProvisionMigrationContainers" ? "ProvisionedMigrationContainersInfo" : "ProvisionedTemporaryAzureContainerInfo"); return info; }
+                        return new Dictionary<string, object> { ["__name"] = method, [method] = value is Guid g ? g.ToString() : value };
+                    }
+                    break;
             }
             // a child object, else a scalar property
             var prop = n.Kind == "item" ? null : _m.Prop(n, Pascal(n, rawName));
