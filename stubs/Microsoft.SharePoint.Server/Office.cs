@@ -2,7 +2,8 @@
 // user profiles and audiences (Microsoft.Office.Server.UserProfiles/Audience), document ids and
 // document sets (Microsoft.Office.DocumentManagement), the content organizer
 // (Microsoft.Office.RecordsManagement.RecordsRepository) and meeting workspaces
-// (Microsoft.SharePoint.Meetings). Their data lives in memory in the farm and its lists.
+// (Microsoft.SharePoint.Meetings). Profiles and audiences live in memory in the farm; the rest in
+// the lists of the SharePoint stand-in server's data.
 namespace Microsoft.Office.Server.UserProfiles
 {
     using System;
@@ -79,15 +80,16 @@ namespace Microsoft.Office.DocumentManagement
     using System;
     using System.Linq;
     using Microsoft.SharePoint;
+    using SharePointStandIn;
 
     public static class DocumentId
     {
         /// <summary>Absolute URLs of the items of the site collection that carry the document id.</summary>
         public static String[] FindUrlsById(SPSite site, String documentId)
         {
-            return site.Data.AllWebs().SelectMany(w => w.Lists.Cast<SPList>().SelectMany(l => l.Records.Select(r => new { Web = w, Record = r })))
-                .Where(x => x.Record.Values.TryGetValue("_dlc_DocId", out Object id) && String.Equals(Convert.ToString(id), documentId, StringComparison.OrdinalIgnoreCase))
-                .Select(x => x.Web.Url + "/" + x.Record.Url).ToArray();
+            return Store.Walk(site.Data.RootWeb).SelectMany(w => w.Lists).SelectMany(l => l.Items)
+                .Where(i => String.Equals(Convert.ToString(i.Value("_dlc_DocId")), documentId, StringComparison.OrdinalIgnoreCase))
+                .Select(i => site.Authority + i.FileRef).ToArray();
         }
     }
 }

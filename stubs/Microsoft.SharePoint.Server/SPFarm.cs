@@ -1,8 +1,8 @@
 // Stand-in for the SharePoint farm object model: the farm and its web applications, site
 // collections, solutions, features and alerts (Microsoft.SharePoint.Administration SPFarm,
-// SPWebApplication, SPSolution …; Microsoft.SharePoint SPFeature, SPAlert …). The farm is held in
-// memory by the process that hosts the web service; a web application is made, with a root site
-// collection, the first time a request reaches its address.
+// SPWebApplication, SPSolution …; Microsoft.SharePoint SPFeature, SPAlert …). Site collections and
+// active features are the SharePoint stand-in server's (FarmData.cs); solutions, installed features,
+// alerts and web application settings are held in memory by the process that hosts the web service.
 namespace Microsoft.SharePoint.Administration
 {
     using System;
@@ -12,11 +12,12 @@ namespace Microsoft.SharePoint.Administration
     using System.Globalization;
     using System.IO;
     using System.Linq;
+    using SharePointStandIn;
 
     public sealed class SPFarm
     {
         private static readonly SPFarm local = new SPFarm();
-        private readonly List<SPWebApplication> webApplications = new List<SPWebApplication>();
+        private readonly Dictionary<String, SPWebApplication> webApplications = new Dictionary<String, SPWebApplication>(StringComparer.OrdinalIgnoreCase);
 
         private SPFarm()
         {
@@ -30,27 +31,17 @@ namespace Microsoft.SharePoint.Administration
         public SPSolutionCollection Solutions { get; private set; }
         public SPFeatureDefinitionCollection FeatureDefinitions { get; private set; }
         public SPServiceCollection Services { get; private set; }
+        /// <summary>The alerts of every site, kept by the farm host (the stand-in server's data holds none).</summary>
+        internal readonly List<SPAlert> Alerts = new List<SPAlert>();
 
-        /// <summary>The web whose URL is the longest start of the given URL.</summary>
-        internal SPWeb FindWeb(String url, Boolean provision)
+        /// <summary>The web application at an address: its settings; its sites are the stand-in server's.</summary>
+        internal SPWebApplication WebApplication(String authority)
         {
-            Uri uri = new Uri(url);
-            String authority = uri.GetLeftPart(UriPartial.Authority);
             lock (this.webApplications)
             {
-                SPWebApplication application = this.webApplications.FirstOrDefault(a => String.Equals(a.Url, authority, StringComparison.OrdinalIgnoreCase));
-                if (application == null && provision)
-                {
-                    application = new SPWebApplication(this, authority);
-                    this.webApplications.Add(application);
-                    application.Sites.Add("/", String.Empty, String.Empty, 1033, "STS#0", Environment.UserName, Environment.UserName, String.Empty);
-                }
-                if (application == null)
-                    return null;
-                String target = Uri.UnescapeDataString(uri.AbsolutePath).TrimEnd('/') + "/";
-                return application.AllSites.SelectMany(s => s.AllWebs())
-                    .Where(w => target.StartsWith(w.ServerRelativeUrl.TrimEnd('/') + "/", StringComparison.OrdinalIgnoreCase))
-                    .OrderByDescending(w => w.ServerRelativeUrl.Length).FirstOrDefault();
+                if (!this.webApplications.TryGetValue(authority, out SPWebApplication application))
+                    this.webApplications.Add(authority, application = new SPWebApplication(this, authority));
+                return application;
             }
         }
     }
@@ -77,8 +68,6 @@ namespace Microsoft.SharePoint.Administration
 
     public sealed class SPWebApplication
     {
-        private readonly List<SiteData> sites = new List<SiteData>();
-
         internal SPWebApplication(SPFarm farm, String url)
         {
             this.Farm = farm;
@@ -96,16 +85,8 @@ namespace Microsoft.SharePoint.Administration
         public Collection<String> BlockedFileExtensions { get; private set; }
         /// <summary>The largest upload, in megabytes.</summary>
         public Int32 MaximumFileSize { get; set; }
-        internal IEnumerable<SiteData> AllSites { get { return this.sites; } }
 
         public void Update() { }
-
-        internal void AddSite(SiteData site)
-        {
-            if (this.sites.Any(s => String.Equals(s.Url, site.Url, StringComparison.OrdinalIgnoreCase)))
-                throw new SPException("A site collection already exists at " + site.Url);
-            this.sites.Add(site);
-        }
     }
 
     public sealed class SPSiteCollection
@@ -114,16 +95,23 @@ namespace Microsoft.SharePoint.Administration
 
         internal SPSiteCollection(SPWebApplication application) { this.application = application; }
 
+        /// <summary>Adds a site collection to the stand-in server's data; the server gives it its default lists, groups and fields.</summary>
         public SPSite Add(String siteUrl, String title, String description, UInt32 nLCID, String webTemplate, String ownerLogin, String ownerName, String ownerEmail)
         {
-            String url = Uri.IsWellFormedUriString(siteUrl, UriKind.Absolute) ? siteUrl : this.application.Url + "/" + siteUrl.TrimStart('/');
-            var site = new SiteData { WebApplication = this.application, Url = url.TrimEnd('/') };
-            site.Owner = site.EnsureUser(ownerLogin);
-            site.Owner.Name = ownerName;
-            site.Owner.Email = ownerEmail;
-            site.RootWeb = new SPWeb(site, site.Url, title, description, webTemplate, nLCID);
-            this.application.AddSite(site);
-            return new SPSite(site, site.Url);
+            String path = "/" + (Uri.IsWellFormedUriString(siteUrl, UriKind.Absolute) ? new Uri(siteUrl).AbsolutePath : siteUrl).Trim('/');
+            Store store = FarmData.Store;
+            if (store.Farm.Sites.Any(s => String.Equals(s.RootWeb.ServerRelativeUrl.TrimEnd('/'), path.TrimEnd('/'), StringComparison.OrdinalIgnoreCase)))
+                throw new SPException("A site collection already exists at " + path);
+            String[] template = (webTemplate ?? "STS#0").Split('#');
+            var site = new SiteData { RootWeb = new WebData { Title = title, Description = description, ServerRelativeUrl = path, WebTemplate = template[0], Configuration = template.Length > 1 ? Int16.Parse(template[1]) : (Int16)0, Language = (Int32)nLCID } };
+            UserData owner = store.EnsureUser(site, ownerLogin);
+            owner.Title = ownerName;
+            owner.Email = ownerEmail;
+            owner.IsSiteAdmin = true;
+            store.Farm.Sites.Add(site);
+            FarmData.Save();
+            FarmData.Refresh();
+            return new SPSite(this.application.Url + path);
         }
     }
 
@@ -239,15 +227,22 @@ namespace Microsoft.SharePoint
         internal SPFeatureDefinition Definition { get; private set; }
     }
 
-    /// <summary>The features active on a site collection or web.</summary>
+    /// <summary>The features active on a site collection (its root web's) or web.</summary>
     public sealed class SPFeatureCollection
     {
         private readonly SPFeatureScope scope;
-        private readonly List<SPFeature> features = new List<SPFeature>();
+        private readonly List<Guid> features;
 
-        internal SPFeatureCollection(SPFeatureScope scope) { this.scope = scope; }
+        internal SPFeatureCollection(SPFeatureScope scope, List<Guid> features)
+        {
+            this.scope = scope;
+            this.features = features;
+        }
 
-        public SPFeature this[Guid featureId] { get { return this.features.FirstOrDefault(f => f.Definition.Id == featureId); } }
+        public SPFeature this[Guid featureId]
+        {
+            get { return this.features.Contains(featureId) ? new SPFeature(SPFarm.Local.FeatureDefinitions[featureId] ?? new SPFeatureDefinition(featureId, String.Empty, this.scope, false)) : null; }
+        }
 
         /// <summary>Activates an installed feature of this scope.</summary>
         public SPFeature Add(Guid featureId)
@@ -257,9 +252,9 @@ namespace Microsoft.SharePoint
                 throw new InvalidOperationException("Feature with Id '" + featureId + "' is not installed in this farm.");
             if (definition.Scope != this.scope)
                 throw new InvalidOperationException("Feature '" + featureId + "' is not scoped at " + this.scope + ".");
-            var feature = new SPFeature(definition);
-            this.features.Add(feature);
-            return feature;
+            this.features.Add(featureId);
+            FarmData.Save();
+            return new SPFeature(definition);
         }
     }
 
@@ -301,8 +296,9 @@ namespace Microsoft.SharePoint
         {
             if (this.User == null)
                 throw new SPException("An alert needs a user.");
-            if (!this.Web.SiteData.Alerts.Contains(this))
-                this.Web.SiteData.Alerts.Add(this);
+            lock (SPFarm.Local.Alerts)
+                if (!SPFarm.Local.Alerts.Contains(this))
+                    SPFarm.Local.Alerts.Add(this);
         }
     }
 
@@ -314,9 +310,9 @@ namespace Microsoft.SharePoint
 
         public SPAlert Add() { return new SPAlert(this.web); }
 
-        public void Delete(Guid idAlert) { this.web.SiteData.Alerts.RemoveAll(a => a.ID == idAlert); }
+        public void Delete(Guid idAlert) { lock (SPFarm.Local.Alerts) SPFarm.Local.Alerts.RemoveAll(a => a.ID == idAlert); }
 
-        public IEnumerator GetEnumerator() { return this.web.SiteData.Alerts.Where(a => a.Web == this.web).ToArray().GetEnumerator(); }
+        public IEnumerator GetEnumerator() { lock (SPFarm.Local.Alerts) return SPFarm.Local.Alerts.Where(a => a.Web.Data.Id == this.web.Data.Id).ToArray().GetEnumerator(); }
     }
 
     public sealed class SPAlertTemplate

@@ -1,7 +1,7 @@
 // Stand-in for the SharePoint farm object model: lists, fields, list items with their versions,
-// moderation and attachments, files and folders (Microsoft.SharePoint SPList, SPListItem, SPFile …).
-// Items keep committed values and one snapshot per version; a handle holds its changes until an
-// Update, SystemUpdate or UpdateOverwriteVersion commits them.
+// moderation and attachments, files and folders (Microsoft.SharePoint SPList, SPListItem, SPFile …)
+// over the SharePoint stand-in server's lists and items (FarmData.cs). A handle holds its changes
+// until an Update, SystemUpdate or UpdateOverwriteVersion commits them and hands the data back.
 namespace Microsoft.SharePoint
 {
     using System;
@@ -10,6 +10,8 @@ namespace Microsoft.SharePoint
     using System.Linq;
     using System.Text;
     using System.Text.RegularExpressions;
+    using System.Xml.Linq;
+    using SharePointStandIn;
 
     public enum SPModerationStatusType { Approved, Denied, Pending, Draft, Scheduled }
     public enum SPListTemplateType { GenericList = 100, DocumentLibrary = 101, DiscussionBoard = 108 }
@@ -19,24 +21,18 @@ namespace Microsoft.SharePoint
 
     public static class SPBuiltInFieldId
     {
-        public static readonly Guid ID = new Guid("b3a7f0c2-5d1e-4c8a-9e61-0a1d2c3b4e01");
-        internal static readonly Guid Title = new Guid("b3a7f0c2-5d1e-4c8a-9e61-0a1d2c3b4e02");
-        internal static readonly Guid Created = new Guid("b3a7f0c2-5d1e-4c8a-9e61-0a1d2c3b4e03");
-        internal static readonly Guid Modified = new Guid("b3a7f0c2-5d1e-4c8a-9e61-0a1d2c3b4e04");
-        internal static readonly Guid Author = new Guid("b3a7f0c2-5d1e-4c8a-9e61-0a1d2c3b4e05");
-        internal static readonly Guid Editor = new Guid("b3a7f0c2-5d1e-4c8a-9e61-0a1d2c3b4e06");
+        public static readonly Guid ID = new Guid("1d22ea11-1e32-424e-89ab-9fedbadb6ce1");
     }
 
     public sealed class SPListCollection : IEnumerable
     {
         private readonly SPWeb web;
-        private readonly List<SPList> lists = new List<SPList>();
 
         internal SPListCollection(SPWeb web) { this.web = web; }
 
         public SPList this[Guid id]
         {
-            get { return this.lists.FirstOrDefault(l => l.ID == id) ?? throw new SPException("List does not exist."); }
+            get { return this.Wrap(this.web.Data.Lists.FirstOrDefault(l => l.Id == id)) ?? throw new SPException("List does not exist."); }
         }
 
         public SPList this[String title]
@@ -46,62 +42,47 @@ namespace Microsoft.SharePoint
 
         public SPList TryGetList(String listTitle)
         {
-            return this.lists.FirstOrDefault(l => String.Equals(l.Title, listTitle, StringComparison.OrdinalIgnoreCase));
+            return this.Wrap(this.web.Data.Lists.FirstOrDefault(l => String.Equals(l.Title, listTitle, StringComparison.OrdinalIgnoreCase)));
         }
 
         public Guid Add(String title, String description, SPListTemplateType templateType)
         {
             if (this.TryGetList(title) != null)
                 throw new SPException("A list named '" + title + "' already exists.");
-            var list = new SPList(this.web, title, templateType);
-            this.lists.Add(list);
-            return list.ID;
+            ListData list = FarmData.Store.AddList(this.web.Data, title, null, (Int32)templateType);
+            list.Description = description;
+            FarmData.Save();
+            return list.Id;
         }
 
-        public IEnumerator GetEnumerator() { return this.lists.ToArray().GetEnumerator(); }
-    }
+        private SPList Wrap(ListData list) { return list == null ? null : new SPList(this.web, list); }
 
-    /// <summary>The stored state of one item (or file, or folder).</summary>
-    internal sealed class ItemRecord
-    {
-        internal Int32 Id;
-        internal String Url;
-        internal SPFileSystemObjectType Type;
-        internal Dictionary<String, Object> Values = new Dictionary<String, Object>(StringComparer.OrdinalIgnoreCase);
-        internal readonly List<KeyValuePair<String, Dictionary<String, Object>>> Versions = new List<KeyValuePair<String, Dictionary<String, Object>>>();
-        internal readonly Dictionary<String, Byte[]> Attachments = new Dictionary<String, Byte[]>(StringComparer.OrdinalIgnoreCase);
-        internal Byte[] Content;
-        internal String CheckedOutBy;
+        public IEnumerator GetEnumerator() { return this.web.Data.Lists.Select(l => new SPList(this.web, l)).ToArray().GetEnumerator(); }
     }
 
     public sealed class SPList
     {
-        private readonly List<ItemRecord> records = new List<ItemRecord>();
-        private Int32 lastId;
+        internal readonly ListData Data;
 
-        internal SPList(SPWeb web, String title, SPListTemplateType template)
+        internal SPList(SPWeb web, ListData data)
         {
             this.ParentWeb = web;
-            this.ID = Guid.NewGuid();
-            this.Title = title;
-            this.BaseTemplate = template;
-            this.RootFolderUrl = template == SPListTemplateType.DocumentLibrary ? title : "Lists/" + title;
-            this.Fields = new SPFieldCollection(this);
+            this.Data = data;
         }
 
-        public Guid ID { get; private set; }
-        public String Title { get; set; }
+        public Guid ID { get { return this.Data.Id; } }
+        public String Title { get { return this.Data.Title; } set { this.Data.Title = value; } }
         internal SPWeb ParentWeb { get; private set; }
-        public SPListTemplateType BaseTemplate { get; private set; }
-        public Boolean EnableModeration { get; set; }
-        public Boolean EnableVersioning { get; set; }
-        public Boolean EnableMinorVersions { get; set; }
-        public SPFieldCollection Fields { get; private set; }
-        public SPListItemCollection Items { get { return new SPListItemCollection(this, this.records.ToList()); } }
-        internal String RootFolderUrl { get; private set; }
-        internal IEnumerable<ItemRecord> Records { get { return this.records; } }
+        public SPListTemplateType BaseTemplate { get { return (SPListTemplateType)this.Data.BaseTemplate; } }
+        public Boolean EnableModeration { get { return this.Data.EnableModeration; } set { this.Data.EnableModeration = value; } }
+        public Boolean EnableVersioning { get { return this.Data.EnableVersioning; } set { this.Data.EnableVersioning = value; } }
+        public Boolean EnableMinorVersions { get { return this.Data.EnableMinorVersions; } set { this.Data.EnableMinorVersions = value; } }
+        public SPFieldCollection Fields { get { return new SPFieldCollection(this); } }
+        public SPListItemCollection Items { get { return new SPListItemCollection(this, this.Data.Items.ToList()); } }
+        /// <summary>The list's folder, relative to its web.</summary>
+        internal String RootFolderUrl { get { return this.ParentWeb.ToWebRelative(this.Data.RootFolderUrl); } }
 
-        public void Update() { }
+        public void Update() { FarmData.Save(); }
 
         public SPListItem AddItem(String folderUrl, SPFileSystemObjectType underlyingObjectType)
         {
@@ -110,68 +91,53 @@ namespace Microsoft.SharePoint
 
         public SPListItem GetItemById(Int32 id)
         {
-            ItemRecord record = this.records.FirstOrDefault(r => r.Id == id);
-            if (record == null)
+            ItemData item = this.Data.Items.FirstOrDefault(r => r.Id == id);
+            if (item == null)
                 throw new ArgumentException("Item does not exist. It may have been deleted by another user.");
-            return new SPListItem(this, record);
+            return new SPListItem(this, item);
         }
 
         public SPListItemCollection GetItems(SPQuery query)
         {
-            IEnumerable<ItemRecord> found = this.records;
+            IEnumerable<ItemData> found = this.Data.Items;
             if (query != null && query.MeetingInstanceId >= 0)
-                found = found.Where(r => r.Values.TryGetValue("InstanceID", out Object v) && Convert.ToInt32(v) == query.MeetingInstanceId);
+                found = found.Where(r => r.Value("InstanceID") != null && Convert.ToInt32(r.Value("InstanceID")) == query.MeetingInstanceId);
             return new SPListItemCollection(this, found.ToList());
         }
 
-        /// <summary>A new item, not stored until it is updated; a file takes its name, an item its id.</summary>
+        /// <summary>A new item, not stored until it is updated; a file or folder takes its name, an item its id.</summary>
         internal SPListItem NewItem(String folderUrl, SPFileSystemObjectType type, String leafName)
         {
-            String folder = String.IsNullOrEmpty(folderUrl) ? this.RootFolderUrl : this.ParentWeb.ToWebRelative(folderUrl);
-            var record = new ItemRecord { Id = ++this.lastId, Type = type };
-            record.Url = folder + "/" + (leafName ?? record.Id + "_.000");
-            var item = new SPListItem(this, record);
-            item[SPBuiltInFieldId.ID] = record.Id;
-            return item;
+            var item = new ItemData();
+            item.Values["FileDirRef"] = String.IsNullOrEmpty(folderUrl) ? this.Data.RootFolderUrl : this.ParentWeb.ToServerRelative(folderUrl);
+            item.Values["FSObjType"] = type == SPFileSystemObjectType.Folder ? 1 : 0;
+            if (leafName != null)
+                item.Values["FileLeafRef"] = leafName;
+            return new SPListItem(this, item);
         }
-
-        internal SPListItem FindByUrl(String webRelativeUrl)
-        {
-            ItemRecord record = this.records.FirstOrDefault(r => String.Equals(r.Url, webRelativeUrl, StringComparison.OrdinalIgnoreCase));
-            return record == null ? null : new SPListItem(this, record);
-        }
-
-        internal void Store(ItemRecord record)
-        {
-            if (!this.records.Contains(record))
-                this.records.Add(record);
-        }
-
-        internal void Remove(ItemRecord record) { this.records.Remove(record); }
     }
 
     public class SPField
     {
-        internal SPField(SPList list, Guid id, String internalName, SPFieldType type)
+        internal SPField(SPList list, FieldData data)
         {
             this.ParentList = list;
-            this.Id = id;
-            this.InternalName = internalName;
-            this.Type = type;
+            this.Data = data;
         }
 
         internal SPList ParentList { get; private set; }
-        public Guid Id { get; private set; }
-        public String InternalName { get; private set; }
-        public SPFieldType Type { get; private set; }
-        public Boolean ReadOnlyField { get; set; }
+        internal FieldData Data { get; private set; }
+        public Guid Id { get { return this.Data.Id; } }
+        public String InternalName { get { return this.Data.InternalName; } }
+        public SPFieldType Type { get { return (SPFieldType)this.Data.Kind(); } }
+        public Boolean ReadOnlyField { get { return this.Data.ReadOnlyField; } set { this.Data.ReadOnlyField = value; } }
 
         public virtual Object GetFieldValue(String value) { return value; }
     }
 
     public class SPFieldUser : SPField
     {
-        internal SPFieldUser(SPList list, Guid id, String internalName) : base(list, id, internalName, SPFieldType.User) { }
+        internal SPFieldUser(SPList list, FieldData data) : base(list, data) { }
 
         public override Object GetFieldValue(String value) { return new SPFieldUserValue(this.ParentList.ParentWeb, value); }
     }
@@ -192,18 +158,25 @@ namespace Microsoft.SharePoint
         public SPUser User { get { return this.web.AllUsers.GetByID(this.lookupId); } }
     }
 
+    /// <summary>The list's fields; a field's type picks its class.</summary>
     public sealed class SPFieldCollection : IEnumerable
     {
-        private readonly List<SPField> fields = new List<SPField>();
+        private readonly List<SPField> fields;
 
         internal SPFieldCollection(SPList list)
         {
-            this.fields.Add(new SPField(list, SPBuiltInFieldId.ID, "ID", SPFieldType.Lookup) { ReadOnlyField = true });
-            this.fields.Add(new SPField(list, SPBuiltInFieldId.Title, "Title", SPFieldType.Text));
-            this.fields.Add(new SPField(list, SPBuiltInFieldId.Created, "Created", SPFieldType.DateTime) { ReadOnlyField = true });
-            this.fields.Add(new SPField(list, SPBuiltInFieldId.Modified, "Modified", SPFieldType.DateTime) { ReadOnlyField = true });
-            this.fields.Add(new SPFieldUser(list, SPBuiltInFieldId.Author, "Author") { ReadOnlyField = true });
-            this.fields.Add(new SPFieldUser(list, SPBuiltInFieldId.Editor, "Editor") { ReadOnlyField = true });
+            this.fields = list.Data.Fields.Select(f => Make(list, f)).ToList();
+        }
+
+        private static SPField Make(SPList list, FieldData f)
+        {
+            if (f.Kind() == (Int32)SPFieldType.User)
+                return new SPFieldUser(list, f);
+            if (f.TypeAsString == "BusinessData")
+                return new SPBusinessDataField(list, f);
+            if (f.TypeAsString.StartsWith("TaxonomyFieldType", StringComparison.Ordinal))
+                return new Microsoft.SharePoint.Taxonomy.TaxonomyField(list, f);
+            return new SPField(list, f);
         }
 
         public SPField this[Guid id]
@@ -217,27 +190,25 @@ namespace Microsoft.SharePoint
                 ?? throw new ArgumentException("Field '" + strName + "' does not exist.");
         }
 
-        internal void Add(SPField field) { this.fields.Add(field); }
-
         public IEnumerator GetEnumerator() { return this.fields.ToArray().GetEnumerator(); }
     }
 
     public sealed class SPListItem
     {
-        private readonly ItemRecord record;
         private readonly Dictionary<String, Object> changes = new Dictionary<String, Object>(StringComparer.OrdinalIgnoreCase);
 
-        internal SPListItem(SPList list, ItemRecord record)
+        internal SPListItem(SPList list, ItemData data)
         {
             this.ParentList = list;
-            this.record = record;
+            this.Data = data;
         }
 
         public SPList ParentList { get; private set; }
-        internal Int32 ID { get { return this.record.Id; } }
-        public String Url { get { return this.record.Url; } }
-        internal ItemRecord Record { get { return this.record; } }
-        public SPAttachmentCollection Attachments { get { return new SPAttachmentCollection(this.record); } }
+        internal ItemData Data { get; private set; }
+        internal Int32 ID { get { return this.Data.Id; } }
+        /// <summary>The item's URL relative to its web.</summary>
+        public String Url { get { return this.Data.FileRef == null ? null : this.ParentList.ParentWeb.ToWebRelative(this.Data.FileRef); } }
+        public SPAttachmentCollection Attachments { get { return new SPAttachmentCollection(this.Data); } }
 
         public SPModerationInformation ModerationInformation
         {
@@ -246,23 +217,14 @@ namespace Microsoft.SharePoint
 
         public IEnumerable<SPListItemVersion> Versions
         {
-            get
-            {
-                return this.record.Versions.AsEnumerable().Reverse()
-                    .Select(v => new SPListItemVersion(this.ParentList, v.Key, v.Value)).ToArray();
-            }
+            get { return this.Data.Versions.AsEnumerable().Reverse().Select(v => new SPListItemVersion(this.ParentList, v.Label, v.Values)).ToArray(); }
         }
 
-        /// <summary>A field's value by internal name; a user is kept as "id;#name".</summary>
+        /// <summary>A field's value by internal name; a user is shown as "id;#name".</summary>
         public Object this[String fieldName]
         {
-            get
-            {
-                if (this.changes.TryGetValue(fieldName, out Object value) || this.record.Values.TryGetValue(fieldName, out value))
-                    return value;
-                return null;
-            }
-            set { this.changes[fieldName] = value is SPUser ? value.ToString() : value; }
+            get { return this.changes.TryGetValue(fieldName, out Object value) ? value : Show(this.ParentList, fieldName, this.Data.Value(fieldName)); }
+            set { this.changes[fieldName] = value; }
         }
 
         public Object this[Guid fieldId]
@@ -271,53 +233,93 @@ namespace Microsoft.SharePoint
             set { this[this.ParentList.Fields[fieldId].InternalName] = value; }
         }
 
-        /// <summary>Saves the changes as a new version, stamped with now and the current user unless they were set.</summary>
-        public void Update() { this.Commit(true, this.ParentList.EnableVersioning || this.record.Versions.Count == 0); }
+        /// <summary>A stored value as the object model gives it: users as "id;#name", dates in the web's time.</summary>
+        internal static Object Show(SPList list, String fieldName, Object value)
+        {
+            if (value == null)
+                return null;
+            FieldData field = list.Data.Fields.FirstOrDefault(f => String.Equals(f.InternalName, fieldName, StringComparison.OrdinalIgnoreCase));
+            if (field != null && field.Kind() == (Int32)SPFieldType.User && !(value is String))
+            {
+                Int32 id = Convert.ToInt32(value);
+                return id + ";#" + list.ParentWeb.SiteData.Users.FirstOrDefault(u => u.Id == id)?.Title;
+            }
+            if (value is DateTime date)
+                return list.ParentWeb.RegionalSettings.TimeZone.UTCToLocalTime(date.ToUniversalTime());
+            return value is Int64 number ? (Object)(Int32)number : value;
+        }
+
+        /// <summary>A value set on the object model as the stand-in keeps it: users by id, dates in UTC.</summary>
+        private static Object Keep(Object value, Boolean isUser)
+        {
+            if (value is SPUser user)
+                return user.ID;
+            if (value is Enum)
+                return Convert.ToInt32(value);
+            if (value is DateTime date)
+                return date.Kind == DateTimeKind.Unspecified ? DateTime.SpecifyKind(date, DateTimeKind.Utc) : date.ToUniversalTime();
+            if (isUser && value is String text && Regex.IsMatch(text, "^\\d+;#"))
+                return Int32.Parse(text.Substring(0, text.IndexOf(';')));
+            return value;
+        }
+
+        /// <summary>Saves the changes as a new version (where the list keeps versions), stamped with now and the current user unless they were set.</summary>
+        public void Update() { this.Commit(true, true); }
 
         /// <summary>Saves the changes into the current version, stamped like Update.</summary>
-        public void UpdateOverwriteVersion() { this.Commit(true, this.record.Versions.Count == 0); }
+        public void UpdateOverwriteVersion() { this.Commit(true, false); }
 
         /// <summary>Saves the changes into the current version without touching Modified or Editor.</summary>
-        public void SystemUpdate() { this.Commit(false, this.record.Versions.Count == 0); }
+        public void SystemUpdate() { this.Commit(false, false); }
 
         private void Commit(Boolean stamp, Boolean newVersion)
         {
-            Boolean isNew = this.record.Versions.Count == 0;
-            if (stamp || isNew)
-            {
-                DateTime now = this.ParentList.ParentWeb.RegionalSettings.TimeZone.UTCToLocalTime(DateTime.UtcNow);
-                String user = this.ParentList.ParentWeb.CurrentUser.ToString();
-                if (isNew && !this.changes.ContainsKey("Created")) this.changes["Created"] = now;
-                if (isNew && !this.changes.ContainsKey("Author")) this.changes["Author"] = user;
-                if (!this.changes.ContainsKey("Modified")) this.changes["Modified"] = now;
-                if (!this.changes.ContainsKey("Editor")) this.changes["Editor"] = user;
-            }
-            foreach (var change in this.changes)
-                this.record.Values[change.Key] = change.Value;
+            ListData list = this.ParentList.Data;
+            Int32 user = this.ParentList.ParentWeb.CurrentUser.ID;
+            var values = this.changes.ToDictionary(c => c.Key, c => Keep(c.Value, this.ParentList.Fields.Cast<SPField>().Any(f => f.InternalName == c.Key && f.Type == SPFieldType.User)));
             this.changes.Clear();
-            var snapshot = new Dictionary<String, Object>(this.record.Values, StringComparer.OrdinalIgnoreCase);
-            if (newVersion)
-                this.record.Versions.Add(new KeyValuePair<String, Dictionary<String, Object>>((this.record.Versions.Count + 1) + ".0", snapshot));
+            values.TryGetValue("ID", out Object id);
+            values.Remove("ID");
+            if (!list.Items.Contains(this.Data))
+            {
+                this.Data.Id = id == null ? list.NextItemId++ : Convert.ToInt32(id);
+                this.Data.Values["Author"] = this.Data.Values["Editor"] = user;
+                this.Data.Values["Created"] = this.Data.Values["Modified"] = DateTime.UtcNow;
+                foreach (var value in values)
+                    this.Data.Values[value.Key] = value.Value;
+                if (this.Data.IsFolder && !values.ContainsKey("FileLeafRef") && values.TryGetValue("Title", out Object title))
+                    this.Data.Values["FileLeafRef"] = title;
+                FarmData.Store.CompleteItem(list, this.Data);
+                list.Items.Add(this.Data);
+                list.NextItemId = Math.Max(list.NextItemId, this.Data.Id + 1);
+            }
             else
-                this.record.Versions[this.record.Versions.Count - 1] = new KeyValuePair<String, Dictionary<String, Object>>(this.record.Versions[this.record.Versions.Count - 1].Key, snapshot);
-            this.ParentList.Store(this.record);
+            {
+                if (!stamp)
+                {
+                    if (!values.ContainsKey("Modified")) values["Modified"] = this.Data.Value("Modified");
+                    if (!values.ContainsKey("Editor")) values["Editor"] = this.Data.Value("Editor");
+                }
+                FarmData.Content.Update(list, this.Data, values, user, newVersion, Convert.ToString(this.Data.Value("_CheckinComment")));
+            }
+            FarmData.Save();
         }
     }
 
     public sealed class SPListItemCollection : IEnumerable
     {
         private readonly SPList list;
-        private readonly List<ItemRecord> records;
+        private readonly List<ItemData> items;
 
-        internal SPListItemCollection(SPList list, List<ItemRecord> records)
+        internal SPListItemCollection(SPList list, List<ItemData> items)
         {
             this.list = list;
-            this.records = records;
+            this.items = items;
         }
 
-        public Int32 Count { get { return this.records.Count; } }
+        public Int32 Count { get { return this.items.Count; } }
 
-        public SPListItem this[Int32 index] { get { return new SPListItem(this.list, this.records[index]); } }
+        public SPListItem this[Int32 index] { get { return new SPListItem(this.list, this.items[index]); } }
 
         public SPListItem Add(String folderUrl, SPFileSystemObjectType underlyingObjectType)
         {
@@ -327,30 +329,32 @@ namespace Microsoft.SharePoint
         /// <summary>Deletes the item at the index from the list.</summary>
         public void Delete(Int32 index)
         {
-            this.list.Remove(this.records[index]);
-            this.records.RemoveAt(index);
+            FarmData.Content.Delete(this.list.Data, this.items[index]);
+            this.items.RemoveAt(index);
+            FarmData.Save();
         }
 
-        public IEnumerator GetEnumerator() { return this.records.Select(r => new SPListItem(this.list, r)).ToArray().GetEnumerator(); }
+        public IEnumerator GetEnumerator() { return this.items.Select(r => new SPListItem(this.list, r)).ToArray().GetEnumerator(); }
     }
 
     public sealed class SPListItemVersion
     {
+        private readonly SPList list;
         private readonly Dictionary<String, Object> values;
 
         internal SPListItemVersion(SPList list, String label, Dictionary<String, Object> values)
         {
-            this.Fields = list.Fields;
+            this.list = list;
             this.VersionLabel = label;
             this.values = values;
         }
 
-        public SPFieldCollection Fields { get; private set; }
+        public SPFieldCollection Fields { get { return this.list.Fields; } }
         public String VersionLabel { get; private set; }
 
         public Object this[String fieldName]
         {
-            get { return this.values.TryGetValue(fieldName, out Object value) ? value : null; }
+            get { return this.values.TryGetValue(fieldName, out Object value) ? SPListItem.Show(this.list, fieldName, value) : null; }
         }
     }
 
@@ -375,15 +379,21 @@ namespace Microsoft.SharePoint
 
     public sealed class SPAttachmentCollection
     {
-        private readonly ItemRecord record;
+        private readonly ItemData item;
 
-        internal SPAttachmentCollection(ItemRecord record) { this.record = record; }
+        internal SPAttachmentCollection(ItemData item) { this.item = item; }
 
-        public void Add(String leafName, Byte[] data) { this.record.Attachments.Add(leafName, data); }
+        /// <summary>Adds the attachment's name to the item; the stand-in's data keeps attachments by name.</summary>
+        public void Add(String leafName, Byte[] data)
+        {
+            if (this.item.Attachments.Contains(leafName, StringComparer.OrdinalIgnoreCase))
+                throw new SPException("An attachment named '" + leafName + "' already exists.");
+            this.item.Attachments.Add(leafName);
+        }
 
         public void Delete(String leafName)
         {
-            if (!this.record.Attachments.Remove(leafName))
+            if (this.item.Attachments.RemoveAll(a => String.Equals(a, leafName, StringComparison.OrdinalIgnoreCase)) == 0)
                 throw new ArgumentException("No attachment named '" + leafName + "'.");
         }
     }
@@ -414,23 +424,16 @@ namespace Microsoft.SharePoint
         /// <summary>Stores a file in the library its URL names, with the given authors and times (UTC).</summary>
         public SPFile Add(String urlOfFile, Byte[] file, SPUser createdBy, SPUser modifiedBy, DateTime timeCreated, DateTime timeLastModified)
         {
-            String path = this.web.ToWebRelative(urlOfFile);
-            SPList library = this.web.Lists.Cast<SPList>().FirstOrDefault(l => path.StartsWith(l.RootFolderUrl + "/", StringComparison.OrdinalIgnoreCase));
+            String path = this.web.ToServerRelative(urlOfFile);
+            ListData library = this.web.Data.Lists.FirstOrDefault(l => path.StartsWith(l.RootFolderUrl + "/", StringComparison.OrdinalIgnoreCase));
             if (library == null)
                 throw new SPException("No document library holds " + urlOfFile);
-            SPListItem item = library.FindByUrl(path);
-            if (item == null)
-            {
-                Int32 slash = path.LastIndexOf('/');
-                item = library.NewItem(path.Substring(0, slash), SPFileSystemObjectType.File, path.Substring(slash + 1));
-            }
-            SPTimeZone zone = this.web.RegionalSettings.TimeZone;
+            var item = new SPListItem(new SPList(this.web, library), FarmData.Content.SaveFile(library, path, file, true, modifiedBy.ID));
             item["Author"] = createdBy;
             item["Editor"] = modifiedBy;
-            item["Created"] = zone.UTCToLocalTime(timeCreated);
-            item["Modified"] = zone.UTCToLocalTime(timeLastModified);
-            item.Record.Content = file;
-            item.Update();
+            item["Created"] = DateTime.SpecifyKind(timeCreated, DateTimeKind.Utc);
+            item["Modified"] = DateTime.SpecifyKind(timeLastModified, DateTimeKind.Utc);
+            item.SystemUpdate();
             return new SPFile(this.web, path);
         }
     }
@@ -439,24 +442,24 @@ namespace Microsoft.SharePoint
     {
         private readonly String path;
 
-        internal SPFile(SPWeb web, String webRelativePath)
+        internal SPFile(SPWeb web, String serverRelativeUrl)
         {
             this.Web = web;
-            this.path = webRelativePath;
+            this.path = serverRelativeUrl;
         }
 
         public enum SPCheckOutType { Online, Offline, None }
 
         public SPWeb Web { get; private set; }
         public SPListItem Item { get { return this.Web.GetListItem(this.path); } }
-        public SPCheckOutType CheckOutType { get { return this.Item.Record.CheckedOutBy == null ? SPCheckOutType.None : SPCheckOutType.Online; } }
+        public SPCheckOutType CheckOutType { get { return this.Item.Data.CheckedOutBy == null ? SPCheckOutType.None : SPCheckOutType.Online; } }
 
         /// <summary>Links in the file's text (href and src attributes).</summary>
         public IEnumerable<SPLink> ForwardLinks
         {
             get
             {
-                Byte[] content = this.Item.Record.Content ?? new Byte[0];
+                Byte[] content = FarmData.Store.ReadContent(this.Item.Data.ContentFile);
                 return Regex.Matches(Encoding.UTF8.GetString(content), "(?:href|src)\\s*=\\s*[\"']([^\"']+)[\"']", RegexOptions.IgnoreCase)
                     .Cast<Match>().Select(m => new SPLink(m.Groups[1].Value)).ToArray();
             }
@@ -465,21 +468,28 @@ namespace Microsoft.SharePoint
         public void CheckIn(String comment, SPCheckinType checkinType)
         {
             SPListItem item = this.Item;
-            if (item.Record.CheckedOutBy == null)
+            if (item.Data.CheckedOutBy == null)
                 throw new SPException("The file is not checked out.");
-            item.Record.CheckedOutBy = null;
+            item.Data.CheckedOutBy = null;
             item["_CheckinComment"] = comment;
             if (checkinType == SPCheckinType.OverwriteCheckIn)
+            {
                 item.UpdateOverwriteVersion();
+                item.Data.Versions.Last().Comment = comment;
+                FarmData.Save();
+            }
             else
                 item.Update();
         }
 
         public void ReplaceLink(String oldUrl, String newUrl)
         {
-            ItemRecord record = this.Item.Record;
-            String text = Encoding.UTF8.GetString(record.Content ?? new Byte[0]);
-            record.Content = Encoding.UTF8.GetBytes(Regex.Replace(text, "((?:href|src)\\s*=\\s*[\"'])" + Regex.Escape(oldUrl) + "([\"'])", "${1}" + newUrl.Replace("$", "$$") + "$2", RegexOptions.IgnoreCase));
+            ItemData item = this.Item.Data;
+            String text = Encoding.UTF8.GetString(FarmData.Store.ReadContent(item.ContentFile));
+            Byte[] content = Encoding.UTF8.GetBytes(Regex.Replace(text, "((?:href|src)\\s*=\\s*[\"'])" + Regex.Escape(oldUrl) + "([\"'])", "${1}" + newUrl.Replace("$", "$$") + "$2", RegexOptions.IgnoreCase));
+            item.ContentFile = item.Versions.Last().ContentFile = FarmData.Store.WriteContent(content);
+            item.Size = item.Versions.Last().Size = content.LongLength;
+            FarmData.Save();
         }
     }
 
@@ -493,29 +503,28 @@ namespace Microsoft.SharePoint
     public sealed class SPFolder
     {
         private readonly SPWeb web;
+        private readonly String path;
 
-        internal SPFolder(SPWeb web, String webRelativePath)
+        internal SPFolder(SPWeb web, String serverRelativeUrl)
         {
             this.web = web;
-            this.Url = webRelativePath;
+            this.path = serverRelativeUrl;
         }
 
-        public String Url { get; private set; }
+        /// <summary>The folder's URL relative to its web.</summary>
+        public String Url { get { return this.web.ToWebRelative(this.path); } }
 
         /// <summary>The folder's item; null for a list's root folder.</summary>
         public SPListItem Item
         {
             get
             {
-                foreach (SPList list in this.web.Lists)
-                {
-                    if (String.Equals(list.RootFolderUrl, this.Url, StringComparison.OrdinalIgnoreCase))
-                        return null;
-                    SPListItem item = list.FindByUrl(this.Url);
-                    if (item != null)
-                        return item;
-                }
-                throw new System.IO.FileNotFoundException("No folder at " + this.Url);
+                var found = FarmData.Store.FindByUrl(this.path);
+                if (found.list != null && found.item == null)
+                    return null;
+                if (found.item == null || !found.item.IsFolder)
+                    throw new System.IO.FileNotFoundException("No folder at " + this.path);
+                return new SPListItem(new SPList(this.web, found.list), found.item);
             }
         }
 
@@ -523,24 +532,21 @@ namespace Microsoft.SharePoint
         {
             get
             {
-                return this.web.Lists.Cast<SPList>().FirstOrDefault(l => String.Equals(l.RootFolderUrl, this.Url, StringComparison.OrdinalIgnoreCase)
-                    || this.Url.StartsWith(l.RootFolderUrl + "/", StringComparison.OrdinalIgnoreCase));
+                ListData list = this.web.Data.Lists.FirstOrDefault(l => String.Equals(l.RootFolderUrl, this.path, StringComparison.OrdinalIgnoreCase)
+                    || this.path.StartsWith(l.RootFolderUrl + "/", StringComparison.OrdinalIgnoreCase));
+                return list == null ? null : new SPList(this.web, list);
             }
         }
 
         internal SPWeb ParentWeb { get { return this.web; } }
     }
 
+    /// <summary>A field that shows a record of an external system (its schema names the system instance and entity).</summary>
     public class SPBusinessDataField : SPField
     {
-        internal SPBusinessDataField(SPList list, String internalName, String systemInstanceName, String entityName)
-            : base(list, Guid.NewGuid(), internalName, SPFieldType.Text)
-        {
-            this.SystemInstanceName = systemInstanceName;
-            this.EntityName = entityName;
-        }
+        internal SPBusinessDataField(SPList list, FieldData data) : base(list, data) { }
 
-        public String SystemInstanceName { get; private set; }
-        public String EntityName { get; private set; }
+        public String SystemInstanceName { get { return this.Data.Attr("SystemInstance"); } }
+        public String EntityName { get { return this.Data.Attr("EntityName"); } }
     }
 }

@@ -1,6 +1,6 @@
 // Stand-in for the SharePoint farm object model: request context, site collections, webs and
-// users (Microsoft.SharePoint SPContext, SPSite, SPWeb, SPUser …). Everything lives in memory in
-// SPFarm.Local; a request finds its web by the longest web URL its own URL starts with.
+// users (Microsoft.SharePoint SPContext, SPSite, SPWeb, SPUser …) over the SharePoint stand-in
+// server's data (FarmData.cs); a request finds its web by the longest web URL its own URL starts with.
 namespace Microsoft.SharePoint
 {
     using System;
@@ -9,13 +9,14 @@ namespace Microsoft.SharePoint
     using System.Linq;
     using System.Web;
     using Microsoft.SharePoint.Administration;
+    using SharePointStandIn;
 
     public sealed class SPContext
     {
         private SPContext(SPWeb web) { this.Web = web; }
 
         public SPWeb Web { get; private set; }
-        public SPSite Site { get { return this.Web == null ? null : new SPSite(this.Web.SiteData, this.Web.Url); } }
+        public SPSite Site { get { return this.Web == null ? null : this.Web.Site; } }
 
         /// <summary>The context of the current HTTP request, or null outside one.</summary>
         public static SPContext Current
@@ -28,8 +29,9 @@ namespace Microsoft.SharePoint
                 SPContext context = http.Items[typeof(SPContext)] as SPContext;
                 if (context == null)
                 {
-                    String url = (http.Items[SPRequestModule.OriginalUrlKey] as String) ?? http.Request.Url.AbsoluteUri;
-                    context = new SPContext(SPFarm.Local.FindWeb(url, true));
+                    var url = new Uri((http.Items[SPRequestModule.OriginalUrlKey] as String) ?? http.Request.Url.AbsoluteUri);
+                    var found = FarmData.Refresh().FindWeb(Uri.UnescapeDataString(url.AbsolutePath));
+                    context = new SPContext(found.web == null ? null : new SPWeb(found.site, found.web, url.GetLeftPart(UriPartial.Authority)));
                     http.Items[typeof(SPContext)] = context;
                 }
                 return context;
@@ -67,170 +69,133 @@ namespace Microsoft.SharePoint
         public static void RunWithElevatedPrivileges(CodeToRunElevated secureCode) { secureCode(); }
     }
 
-    /// <summary>The stored state of one site collection.</summary>
-    internal sealed class SiteData
-    {
-        internal SPWebApplication WebApplication;
-        internal String Url;
-        internal SPWeb RootWeb;
-        internal SPUser Owner;
-        internal readonly List<SPUser> Users = new List<SPUser>();
-        internal readonly List<SPAlert> Alerts = new List<SPAlert>();
-        internal readonly Dictionary<Guid, Int32> TaxonomyHiddenList = new Dictionary<Guid, Int32>();
-        internal readonly SPFeatureCollection Features = new SPFeatureCollection(SPFeatureScope.Site);
-
-        internal IEnumerable<SPWeb> AllWebs()
-        {
-            var pending = new Stack<SPWeb>();
-            pending.Push(this.RootWeb);
-            while (pending.Count > 0)
-            {
-                SPWeb web = pending.Pop();
-                yield return web;
-                foreach (SPWeb child in web.ChildWebs)
-                    pending.Push(child);
-            }
-        }
-
-        internal SPUser EnsureUser(String loginName)
-        {
-            SPUser user = this.Users.FirstOrDefault(u => String.Equals(u.LoginName, loginName, StringComparison.OrdinalIgnoreCase));
-            if (user == null)
-            {
-                user = new SPUser(this, this.Users.Count + 1, loginName, loginName, String.Empty);
-                this.Users.Add(user);
-            }
-            return user;
-        }
-    }
-
     public sealed class SPSite : IDisposable
     {
         internal readonly SiteData Data;
+        internal readonly String Authority;
         private readonly String requestedUrl;
 
         /// <summary>Opens the site collection that holds the given URL.</summary>
         public SPSite(String requestUrl)
         {
-            SPWeb web = SPFarm.Local.FindWeb(requestUrl, false);
+            var uri = new Uri(requestUrl);
+            WebData web = FarmData.Store.FindWeb(Uri.UnescapeDataString(uri.AbsolutePath)).web;
             if (web == null)
                 throw new System.IO.FileNotFoundException("No site collection at " + requestUrl);
-            this.Data = web.SiteData;
+            this.Data = FarmData.Store.SiteOf(web);
+            this.Authority = uri.GetLeftPart(UriPartial.Authority);
             this.requestedUrl = requestUrl;
         }
 
-        internal SPSite(SiteData data, String requestedUrl)
+        internal SPSite(SiteData data, String authority, String requestedUrl)
         {
             this.Data = data;
+            this.Authority = authority;
             this.requestedUrl = requestedUrl;
         }
 
-        public String Url { get { return this.Data.Url; } }
-        public String ServerRelativeUrl { get { return new Uri(this.Data.Url).AbsolutePath; } }
-        public SPUser Owner { get { return this.Data.Owner; } }
-        public SPWebApplication WebApplication { get { return this.Data.WebApplication; } }
-        public SPFeatureCollection Features { get { return this.Data.Features; } }
+        public String Url { get { return this.Authority + this.ServerRelativeUrl.TrimEnd('/'); } }
+        public String ServerRelativeUrl { get { return this.Data.RootWeb.ServerRelativeUrl; } }
+        public SPUser Owner { get { UserData owner = this.Data.Users.FirstOrDefault(u => u.IsSiteAdmin); return owner == null ? null : new SPUser(owner); } }
+        public SPWebApplication WebApplication { get { return SPFarm.Local.WebApplication(this.Authority); } }
+        public SPFeatureCollection Features { get { return new SPFeatureCollection(SPFeatureScope.Site, this.Data.RootWeb.Features); } }
         public Boolean AllowUnsafeUpdates { get; set; }
 
         /// <summary>Opens the web the site was opened with (its root web when opened by the site URL).</summary>
         public SPWeb OpenWeb()
         {
-            SPWeb web = SPFarm.Local.FindWeb(this.requestedUrl, false);
-            return (web != null && web.SiteData == this.Data) ? web : this.Data.RootWeb;
+            var found = FarmData.Store.FindWeb(Uri.UnescapeDataString(new Uri(this.requestedUrl).AbsolutePath));
+            return new SPWeb(this.Data, found.site == this.Data ? found.web : this.Data.RootWeb, this.Authority);
         }
 
         public void Dispose() { }
     }
 
+    /// <summary>A web of the stand-in server's data.</summary>
     public sealed class SPWeb : IDisposable
     {
         internal readonly SiteData SiteData;
-        internal readonly List<SPWeb> ChildWebs = new List<SPWeb>();
+        internal readonly WebData Data;
+        internal readonly String Authority;
 
-        internal SPWeb(SiteData site, String url, String title, String description, String webTemplate, UInt32 language)
+        internal SPWeb(SiteData site, WebData web, String authority)
         {
             this.SiteData = site;
-            this.Url = url.TrimEnd('/');
-            this.Title = title;
-            this.Description = description;
-            this.WebTemplate = webTemplate;
-            this.Language = language;
-            this.Lists = new SPListCollection(this);
-            this.Files = new SPFileCollection(this);
-            this.Alerts = new SPAlertCollection(this);
-            this.RegionalSettings = new SPRegionalSettings();
-            this.Features = new SPFeatureCollection(SPFeatureScope.Web);
+            this.Data = web;
+            this.Authority = authority;
         }
 
-        public String Url { get; private set; }
-        public String ServerRelativeUrl { get { return new Uri(this.Url).AbsolutePath; } }
-        public String Title { get; set; }
-        public String Description { get; set; }
-        public String WebTemplate { get; private set; }
-        public UInt32 Language { get; private set; }
-        public SPSite Site { get { return new SPSite(this.SiteData, this.Url); } }
-        public IEnumerable<SPWeb> Webs { get { return this.ChildWebs.ToArray(); } }
-        public SPListCollection Lists { get; private set; }
-        public SPFileCollection Files { get; private set; }
-        public SPAlertCollection Alerts { get; private set; }
-        public SPRegionalSettings RegionalSettings { get; private set; }
-        public SPFeatureCollection Features { get; private set; }
+        public String Url { get { return this.Authority + this.ServerRelativeUrl.TrimEnd('/'); } }
+        public String ServerRelativeUrl { get { return this.Data.ServerRelativeUrl; } }
+        public String Title { get { return this.Data.Title; } set { this.Data.Title = value; } }
+        public String Description { get { return this.Data.Description; } set { this.Data.Description = value; } }
+        public String WebTemplate { get { return this.Data.WebTemplate; } }
+        public UInt32 Language { get { return (UInt32)this.Data.Language; } }
+        public SPSite Site { get { return new SPSite(this.SiteData, this.Authority, this.Url); } }
+        public IEnumerable<SPWeb> Webs { get { return this.Data.Webs.Select(w => new SPWeb(this.SiteData, w, this.Authority)).ToArray(); } }
+        public SPListCollection Lists { get { return new SPListCollection(this); } }
+        public SPFileCollection Files { get { return new SPFileCollection(this); } }
+        public SPAlertCollection Alerts { get { return new SPAlertCollection(this); } }
+        public SPRegionalSettings RegionalSettings { get { return new SPRegionalSettings(); } }
+        public SPFeatureCollection Features { get { return new SPFeatureCollection(SPFeatureScope.Web, this.Data.Features); } }
         public SPUserCollection AllUsers { get { return new SPUserCollection(this.SiteData); } }
 
-        /// <summary>The signed-in user of the request; the process user outside a request.</summary>
+        /// <summary>The signed-in user of the request; the site's administrator when the request names none.</summary>
         public SPUser CurrentUser
         {
             get
             {
                 HttpContext http = HttpContext.Current;
-                String name = (http != null && http.User != null && http.User.Identity.IsAuthenticated) ? http.User.Identity.Name : Environment.UserName;
-                return this.SiteData.EnsureUser(name);
+                String name = (http != null && http.User != null && http.User.Identity.IsAuthenticated) ? http.User.Identity.Name : null;
+                UserData user = String.IsNullOrEmpty(name) ? (this.SiteData.Users.FirstOrDefault(u => u.IsSiteAdmin) ?? this.SiteData.Users.First())
+                    : (FarmData.Store.FindUser(this.SiteData, name) ?? FarmData.Store.EnsureUser(this.SiteData, name));
+                return new SPUser(user);
             }
         }
 
         public SPList GetList(String strUrl)
         {
-            String path = this.ToWebRelative(strUrl);
-            SPList list = this.Lists.Cast<SPList>().FirstOrDefault(l => String.Equals(l.RootFolderUrl, path, StringComparison.OrdinalIgnoreCase));
+            String path = this.ToServerRelative(strUrl).TrimEnd('/');
+            ListData list = this.Data.Lists.FirstOrDefault(l => String.Equals(l.RootFolderUrl, path, StringComparison.OrdinalIgnoreCase));
             if (list == null)
                 throw new System.IO.FileNotFoundException("No list at " + strUrl);
-            return list;
+            return new SPList(this, list);
         }
 
         public SPListItem GetListItem(String strUrl)
         {
-            String path = this.ToWebRelative(strUrl);
-            foreach (SPList list in this.Lists)
-            {
-                SPListItem item = list.FindByUrl(path);
-                if (item != null)
-                    return item;
-            }
-            throw new System.IO.FileNotFoundException("No list item at " + strUrl);
+            var found = FarmData.Store.FindByUrl(this.ToServerRelative(strUrl));
+            if (found.item == null)
+                throw new System.IO.FileNotFoundException("No list item at " + strUrl);
+            return new SPListItem(new SPList(new SPWeb(this.SiteData, found.web, this.Authority), found.list), found.item);
         }
 
         public SPFile GetFile(String strUrl)
         {
-            return new SPFile(this, this.ToWebRelative(strUrl));
+            return new SPFile(this, this.ToServerRelative(strUrl));
         }
 
         public SPFolder GetFolder(String strUrl)
         {
-            return new SPFolder(this, this.ToWebRelative(strUrl));
+            return new SPFolder(this, this.ToServerRelative(strUrl));
         }
 
-        /// <summary>Turns an absolute, server-relative or web-relative URL into a web-relative path.</summary>
-        internal String ToWebRelative(String url)
+        /// <summary>Turns an absolute, server-relative or web-relative URL into a server-relative one.</summary>
+        internal String ToServerRelative(String url)
         {
             String path = Uri.UnescapeDataString(url ?? String.Empty);
-            if (path.StartsWith(this.Url, StringComparison.OrdinalIgnoreCase))
-                path = path.Substring(this.Url.Length);
-            else if (Uri.IsWellFormedUriString(path, UriKind.Absolute))
-                path = new Uri(path).AbsolutePath;
+            if (Uri.IsWellFormedUriString(path, UriKind.Absolute))
+                path = Uri.UnescapeDataString(new Uri(path).AbsolutePath);
+            else if (!path.StartsWith("/", StringComparison.Ordinal))
+                path = this.ServerRelativeUrl.TrimEnd('/') + "/" + path;
+            return path.TrimEnd('/');
+        }
+
+        /// <summary>A server-relative URL as the web sees it: relative to the web.</summary>
+        internal String ToWebRelative(String serverRelativeUrl)
+        {
             String webPath = this.ServerRelativeUrl.TrimEnd('/');
-            if (webPath.Length > 0 && path.StartsWith(webPath + "/", StringComparison.OrdinalIgnoreCase))
-                path = path.Substring(webPath.Length);
-            return path.Trim('/');
+            return (serverRelativeUrl.StartsWith(webPath + "/", StringComparison.OrdinalIgnoreCase) ? serverRelativeUrl.Substring(webPath.Length) : serverRelativeUrl).Trim('/');
         }
 
         public void Dispose() { }
@@ -238,22 +203,15 @@ namespace Microsoft.SharePoint
 
     public sealed class SPUser
     {
-        private readonly SiteData site;
+        internal readonly UserData Data;
 
-        internal SPUser(SiteData site, Int32 id, String loginName, String name, String email)
-        {
-            this.site = site;
-            this.ID = id;
-            this.LoginName = loginName;
-            this.Name = name;
-            this.Email = email;
-        }
+        internal SPUser(UserData data) { this.Data = data; }
 
-        public Int32 ID { get; private set; }
-        public String LoginName { get; private set; }
-        public String Name { get; set; }
-        public String Email { get; set; }
-        public IEnumerable<SPAlert> Alerts { get { return this.site.Alerts.Where(a => a.User == this).ToArray(); } }
+        public Int32 ID { get { return this.Data.Id; } }
+        public String LoginName { get { return this.Data.LoginName; } }
+        public String Name { get { return this.Data.Title; } set { this.Data.Title = value; } }
+        public String Email { get { return this.Data.Email; } set { this.Data.Email = value; } }
+        public IEnumerable<SPAlert> Alerts { get { return SPFarm.Local.Alerts.Where(a => a.User != null && a.User.LoginName == this.LoginName).ToArray(); } }
 
         public override String ToString() { return this.ID + ";#" + this.Name; }
     }
@@ -266,21 +224,12 @@ namespace Microsoft.SharePoint
 
         public SPUser this[String loginName]
         {
-            get
-            {
-                SPUser user = this.site.Users.FirstOrDefault(u => String.Equals(u.LoginName, loginName, StringComparison.OrdinalIgnoreCase));
-                if (user == null)
-                    throw new SPException("User cannot be found.");
-                return user;
-            }
+            get { return new SPUser(FarmData.Store.FindUser(this.site, loginName) ?? throw new SPException("User cannot be found.")); }
         }
 
         public SPUser GetByID(Int32 id)
         {
-            SPUser user = this.site.Users.FirstOrDefault(u => u.ID == id);
-            if (user == null)
-                throw new SPException("User cannot be found.");
-            return user;
+            return new SPUser(this.site.Users.FirstOrDefault(u => u.Id == id) ?? throw new SPException("User cannot be found."));
         }
     }
 

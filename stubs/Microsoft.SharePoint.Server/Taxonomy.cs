@@ -1,6 +1,7 @@
 // Stand-in for the managed metadata service of the SharePoint farm object model
 // (Microsoft.SharePoint.Taxonomy TaxonomySession, TermStore, TermSet, Term, TaxonomyField). Term
-// stores live in memory in the farm; a term gets its site's hidden-list id when it is first used.
+// stores live in memory in the farm; a term gets an item of its site's hidden taxonomy list (in the
+// SharePoint stand-in server's data) when it is first used.
 namespace Microsoft.SharePoint.Taxonomy
 {
     using System;
@@ -8,6 +9,7 @@ namespace Microsoft.SharePoint.Taxonomy
     using System.Collections.Generic;
     using System.Linq;
     using Microsoft.SharePoint.Administration;
+    using SharePointStandIn;
 
     public enum StringMatchOption { StartsWith, ExactMatch }
 
@@ -128,30 +130,38 @@ namespace Microsoft.SharePoint.Taxonomy
 
     public sealed class TaxonomyField : SPField
     {
-        internal TaxonomyField(SPList list, String internalName, Guid sspId, Guid termSetId)
-            : base(list, Guid.NewGuid(), internalName, SPFieldType.Text)
+        internal TaxonomyField(SPList list, FieldData data) : base(list, data) { }
+
+        /// <summary>The term store and term set, from the field schema's customization properties.</summary>
+        public Guid SspId { get { return this.Property("SspId"); } }
+        public Guid TermSetId { get { return this.Property("TermSetId"); } }
+
+        private Guid Property(String name)
         {
-            this.SspId = sspId;
-            this.TermSetId = termSetId;
+            System.Xml.Linq.XElement value = System.Xml.Linq.XElement.Parse(this.Data.SchemaXml).Descendants("Property").FirstOrDefault(p => (String)p.Element("Name") == name);
+            return value == null ? Guid.Empty : new Guid((String)value.Element("Value"));
         }
 
-        public Guid SspId { get; private set; }
-        public Guid TermSetId { get; private set; }
-
-        /// <summary>The term's id in the site's hidden taxonomy list, given on its first use.</summary>
+        /// <summary>The term's item id in the site's hidden taxonomy list, where the term gets an item on its first use.</summary>
         public static Int32[] GetWssIdsOfTerm(SPSite site, Guid termStoreId, Guid termSetId, Guid termId, Boolean includeDescendants, Int32 limit)
         {
-            var ids = site.Data.TaxonomyHiddenList;
-            lock (ids)
+            WebData root = site.Data.RootWeb;
+            ListData hidden = root.Lists.FirstOrDefault(l => l.Title == HiddenListTitle);
+            if (hidden == null)
             {
-                if (!ids.TryGetValue(termId, out Int32 id))
-                {
-                    id = ids.Count + 1;
-                    ids.Add(termId, id);
-                }
-                return new[] { id };
+                hidden = FarmData.Store.AddList(root, HiddenListTitle, "Lists/" + HiddenListTitle, (Int32)SPListTemplateType.GenericList);
+                hidden.Hidden = true;
             }
+            ItemData item = hidden.Items.FirstOrDefault(i => Convert.ToString(i.Value("IdForTerm")) == termId.ToString());
+            if (item == null)
+            {
+                item = FarmData.Content.AddItem(hidden, null, new Dictionary<String, Object> { { "IdForTermStore", termStoreId.ToString() }, { "IdForTermSet", termSetId.ToString() }, { "IdForTerm", termId.ToString() } }, site.Owner == null ? 1 : site.Owner.ID);
+                FarmData.Save();
+            }
+            return new[] { item.Id };
         }
+
+        private const String HiddenListTitle = "TaxonomyHiddenList";
     }
 }
 

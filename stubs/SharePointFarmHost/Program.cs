@@ -1,7 +1,10 @@
 // Stand-in for the IIS front end of a SharePoint farm: serves the farm-side web service on
 // 127.0.0.1. An HttpListener takes each request and hands it to the ASP.NET runtime, hosted in an
 // application domain rooted at this program's folder (web.config, _vti_bin/*.asmx, assemblies).
-// Usage: mono SharePointFarmHost.exe [port]   (port: argument, else SPFARM_PORT, else 8780)
+// The farm's content is that of the SharePoint stand-in server (stubs/SharePointStandIn), named by its
+// address and data folder; requests are served one at a time.
+// Usage: mono SharePointFarmHost.exe [port] [standInServerUrl] [standInDataFolder]
+//   (else SPFARM_PORT, SPFARM_STANDIN, SPFARM_DATA; port 8780 when none is given)
 namespace SharePointFarmHost
 {
     using System;
@@ -18,6 +21,11 @@ namespace SharePointFarmHost
         public static int Main(String[] args)
         {
             String port = args.Length > 0 ? args[0] : (Environment.GetEnvironmentVariable("SPFARM_PORT") ?? "8780");
+            if (args.Length > 2)
+            {
+                Environment.SetEnvironmentVariable("SPFARM_STANDIN", args[1]);
+                Environment.SetEnvironmentVariable("SPFARM_DATA", Path.GetFullPath(args[2]));
+            }
             String root = AppDomain.CurrentDomain.BaseDirectory;
             var runtime = (AspNetRuntime)ApplicationHost.CreateApplicationHost(typeof(AspNetRuntime), "/", root);
             var listener = new HttpListener();
@@ -40,7 +48,9 @@ namespace SharePointFarmHost
                 var body = new MemoryStream();
                 request.InputStream.CopyTo(body);
                 String[][] headers = request.Headers.AllKeys.Select(k => new[] { k, request.Headers[k] }).ToArray();
-                ExchangeResult result = runtime.Process(request.HttpMethod, request.Url.AbsolutePath, request.Url.Query.TrimStart('?'),
+                ExchangeResult result;
+                lock (runtime)
+                    result = runtime.Process(request.HttpMethod, request.Url.AbsolutePath, request.Url.Query.TrimStart('?'),
                     request.Url.AbsoluteUri, headers, body.ToArray(), request.RemoteEndPoint.Address.ToString());
                 context.Response.StatusCode = result.Status;
                 foreach (String[] header in result.Headers)

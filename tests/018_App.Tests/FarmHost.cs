@@ -6,7 +6,7 @@ namespace Pelvera.Dockit.Services15.Tests
     using System.Net;
     using System.Net.Sockets;
 
-    /// <summary>Runs the loopback farm host (stubs/SharePointFarmHost) on a free port for one test.</summary>
+    /// <summary>Runs the loopback farm host (stubs/SharePointFarmHost) on a free port for one test, over a SharePoint stand-in server's data.</summary>
     internal sealed class FarmHost : IDisposable
     {
         private readonly Process process;
@@ -14,12 +14,12 @@ namespace Pelvera.Dockit.Services15.Tests
         private FarmHost(Process process, Int32 port)
         {
             this.process = process;
-            this.ServiceUrl = "http://127.0.0.1:" + port + "/_vti_bin/XPlicaListManagement.asmx";
+            this.Url = "http://127.0.0.1:" + port;
         }
 
-        internal String ServiceUrl { get; private set; }
+        internal String Url { get; private set; }
 
-        internal static FarmHost Start()
+        internal static FarmHost Start(StandIn standIn)
         {
             var probe = new TcpListener(IPAddress.Loopback, 0);
             probe.Start();
@@ -29,7 +29,7 @@ namespace Pelvera.Dockit.Services15.Tests
             var output = new DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar));
             String root = output.Parent.Parent.Parent.Parent.Parent.FullName;
             String host = Path.Combine(root, "stubs", "SharePointFarmHost", "bin", output.Parent.Name, output.Name, "SharePointFarmHost.exe");
-            var process = Process.Start(new ProcessStartInfo("mono", "\"" + host + "\" " + port) { UseShellExecute = false, RedirectStandardOutput = true });
+            var process = Process.Start(new ProcessStartInfo("mono", "\"" + host + "\" " + port + " " + standIn.Server.BaseUrl + " \"" + standIn.Folder + "\"") { UseShellExecute = false, RedirectStandardOutput = true });
             process.StandardOutput.ReadLine();
             return new FarmHost(process, port);
         }
@@ -39,6 +39,35 @@ namespace Pelvera.Dockit.Services15.Tests
             if (!this.process.HasExited)
                 this.process.Kill();
             this.process.Dispose();
+        }
+    }
+}
+
+namespace Pelvera.Dockit.Services15.Tests
+{
+    using System;
+    using System.IO;
+    using SharePointStandIn;
+
+    /// <summary>A SharePoint stand-in server on a free port with a data folder of its own, seeded with a root site and a team site.</summary>
+    internal sealed class StandIn : IDisposable
+    {
+        private const String Farm = "{\"Sites\":[{\"RootWeb\":{\"Title\":\"Home\",\"ServerRelativeUrl\":\"/\"}},{\"RootWeb\":{\"Title\":\"Team\",\"ServerRelativeUrl\":\"/sites/team\",\"Lists\":[{\"Title\":\"Tasks\",\"Items\":[{\"Values\":{\"Title\":\"Report\"}}]}]}}]}";
+
+        internal StandIn()
+        {
+            this.Folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "018-standin-" + Guid.NewGuid().ToString("N"))).FullName;
+            this.Server = StandInServer.StartOnFreePort(this.Folder);
+            this.Server.Seed(Farm);
+        }
+
+        internal String Folder { get; private set; }
+        internal StandInServer Server { get; private set; }
+
+        public void Dispose()
+        {
+            this.Server.Dispose();
+            Directory.Delete(this.Folder, true);
         }
     }
 }

@@ -10,23 +10,33 @@ namespace Pelvera.Dockit.Services15.Tests
     using Details = Pelvera.Dockit.Services15.SPMetadataUpdaterService.SPMetadataUpdateDetails;
 
     /// <summary>
-    /// The web methods run as in a request to a web of the farm stand-in; each test uses a web
-    /// application of its own.
+    /// The web methods run as in a request to a web of the farm stand-in; each test has a SharePoint
+    /// stand-in server of its own, whose data the farm stand-in works on.
     /// </summary>
-    public class SPMetadataUpdaterServiceTests
+    public sealed class SPMetadataUpdaterServiceTests : IDisposable
     {
+        private readonly StandIn standIn = new StandIn();
+
+        public SPMetadataUpdaterServiceTests()
+        {
+            Environment.SetEnvironmentVariable("SPFARM_STANDIN", this.standIn.Server.BaseUrl);
+            Environment.SetEnvironmentVariable("SPFARM_DATA", this.standIn.Folder);
+        }
+
+        public void Dispose() { this.standIn.Dispose(); }
+
         private static SPWeb OpenWeb(String webUrl)
         {
             HttpContext.Current = new HttpContext(new HttpRequest(String.Empty, webUrl + "/_vti_bin/XPlicaListManagement.asmx", String.Empty), new HttpResponse(TextWriter.Null));
             return SPContext.Current.Web;
         }
 
-        private static String NewWebApplicationUrl() { return "http://farm-" + Guid.NewGuid().ToString("N") + ".test"; }
+        private String NewWebApplicationUrl() { return this.standIn.Server.BaseUrl + "/sites/team"; }
 
         private static SPListItem AddTask(SPWeb web, Boolean versioning, params String[] titles)
         {
-            web.Lists.Add("Tasks", String.Empty, SPListTemplateType.GenericList);
-            SPList list = web.Lists["Tasks"];
+            web.Lists.Add("Notes", String.Empty, SPListTemplateType.GenericList);
+            SPList list = web.Lists["Notes"];
             list.EnableVersioning = versioning;
             SPListItem item = list.AddItem(null, SPFileSystemObjectType.File);
             foreach (String title in titles)
@@ -89,7 +99,7 @@ namespace Pelvera.Dockit.Services15.Tests
             AddTask(web, false, "Report");
             var alert = new SPMetadataUpdaterService.AlertDetail
             {
-                Title = "Task changes", UserName = web.CurrentUser.LoginName, ListName = "Tasks", AlertTemplate = "GenericList",
+                Title = "Task changes", UserName = web.CurrentUser.LoginName, ListName = "Notes", AlertTemplate = "GenericList",
                 AlertType = (int)SPAlertType.List, EventType = (int)SPEventType.Modify, DeliveryChannel = (int)SPAlertDeliveryChannels.Email,
             };
             var service = new SPMetadataUpdaterService();
@@ -100,14 +110,14 @@ namespace Pelvera.Dockit.Services15.Tests
             Assert.Empty(errors);
             Assert.Equal(String.Empty, logMessage + errorMessage);
             var stored = Assert.Single(alerts);
-            Assert.Equal(new[] { "Task changes", "Tasks", web.CurrentUser.LoginName, "GenericList" }, new[] { stored.Title, stored.ListName, stored.UserName, stored.AlertTemplate });
+            Assert.Equal(new[] { "Task changes", "Notes", web.CurrentUser.LoginName, "GenericList" }, new[] { stored.Title, stored.ListName, stored.UserName, stored.AlertTemplate });
             Assert.Equal((int)SPEventType.Modify, stored.EventType);
         }
 
         [Fact]
         public void CreateSiteCollection_MakesASiteThatGetSiteCollectionDescribes()
         {
-            String webApplicationUrl = NewWebApplicationUrl();
+            String webApplicationUrl = this.standIn.Server.BaseUrl;
             OpenWeb(webApplicationUrl);
 
             String error = new SPMetadataUpdaterService().CreateSiteCollection(webApplicationUrl, "/sites/hr", "HR", "People", 1033, "STS#0", "CONTOSO\\ann", "Ann", "ann@contoso.test");
@@ -117,8 +127,8 @@ namespace Pelvera.Dockit.Services15.Tests
             Assert.Equal(String.Empty, error);
             Assert.Equal("/sites/hr", site.SiteCollectionURL);
             Assert.Equal("HR", site.Title);
-            Assert.Equal("STS#0", site.WebTemplate);
-            Assert.Equal("CONTOSO\\ann", site.OwnerLoginName);
+            Assert.Equal("STS", site.WebTemplate);
+            Assert.Equal("i:0#.w|CONTOSO\\ann", site.OwnerLoginName);
             Assert.NotEqual(String.Empty, new SPMetadataUpdaterService().CreateSiteCollection(webApplicationUrl, "/sites/hr", "HR", "People", 1033, "STS#0", "CONTOSO\\ann", "Ann", "ann@contoso.test"));
         }
     }

@@ -1,0 +1,74 @@
+// Stand-in for the SharePoint farm object model: where its content lives. The sites, webs, lists,
+// items, files, versions and users are those the SharePoint stand-in server (stubs/SharePointStandIn)
+// keeps: the farm object model takes the server's current data from it at the start of each request,
+// works on that data with the server's own model, and hands the changed data back to it; file
+// contents are read and written in the server's data folder (files/). Settings (environment):
+// SPFARM_STANDIN = the stand-in server's address, SPFARM_DATA = its data folder.
+namespace Microsoft.SharePoint
+{
+    using System;
+    using System.Net;
+    using System.Text;
+    using Newtonsoft.Json;
+    using SharePointStandIn;
+
+    internal static class FarmData
+    {
+        private static readonly Object Sync = new Object();
+        private static Store store;
+        private static String storeFolder;
+
+        internal static Store Store { get { return store ?? Refresh(); } }
+        internal static Content Content { get { return new Content(Store); } }
+
+        private static String Server
+        {
+            get
+            {
+                return (Environment.GetEnvironmentVariable("SPFARM_STANDIN") ?? throw new InvalidOperationException("SPFARM_STANDIN names no SharePoint stand-in server.")).TrimEnd('/');
+            }
+        }
+
+        /// <summary>Takes the stand-in server's current data.</summary>
+        internal static Store Refresh()
+        {
+            lock (Sync)
+            {
+                String json = Call(client => client.DownloadString(Server + "/_standin/data"));
+                String folder = Environment.GetEnvironmentVariable("SPFARM_DATA") ?? throw new InvalidOperationException("SPFARM_DATA names no data folder.");
+                if (store == null || storeFolder != folder)
+                {
+                    store = new Store(folder);
+                    storeFolder = folder;
+                }
+                JsonConvert.PopulateObject(json, store.Farm, new JsonSerializerSettings { ObjectCreationHandling = ObjectCreationHandling.Replace });
+                return store;
+            }
+        }
+
+        /// <summary>Hands the changed data back to the stand-in server.</summary>
+        internal static void Save()
+        {
+            lock (Sync)
+            {
+                Call(client => client.UploadString(Server + "/_standin/seed", "POST", JsonConvert.SerializeObject(Store.Farm)));
+            }
+        }
+
+        /// <summary>Calls the stand-in server outside the request's context, whose configuration the web client would read.</summary>
+        private static String Call(Func<WebClient, String> call)
+        {
+            System.Web.HttpContext http = System.Web.HttpContext.Current;
+            System.Web.HttpContext.Current = null;
+            try
+            {
+                using (var client = new WebClient { Encoding = Encoding.UTF8 })
+                    return call(client);
+            }
+            finally
+            {
+                System.Web.HttpContext.Current = http;
+            }
+        }
+    }
+}
