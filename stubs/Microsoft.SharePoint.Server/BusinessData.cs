@@ -1,7 +1,7 @@
 // Stand-in for Business Connectivity Services of the SharePoint farm object model
 // (Microsoft.SharePoint.BusinessData.SharedService BdcService, DatabaseBackedMetadataCatalog;
 // Microsoft.BusinessData.MetadataModel/Runtime IEntity, ILobSystem, IEntityInstance …). The catalog
-// holds external systems, their entities and the entities' records in memory.
+// shows the external content types (entities and their records) of the SharePoint stand-in server's data.
 namespace Microsoft.BusinessData.Runtime
 {
     using System;
@@ -119,9 +119,21 @@ namespace Microsoft.SharePoint.BusinessData.SharedService
         public DatabaseBackedMetadataCatalog GetDatabaseBackedMetadataCatalog(SPServiceContext serviceContext) { return this.catalog; }
     }
 
+    /// <summary>The external content types of the SharePoint stand-in server's data, one system per system instance.</summary>
     public sealed class DatabaseBackedMetadataCatalog
     {
-        internal readonly List<LobSystem> Systems = new List<LobSystem>();
+        internal IEnumerable<LobSystem> Systems
+        {
+            get
+            {
+                return SharePoint.FarmData.Store.Farm.BcsEntities.GroupBy(e => e.LobSystemInstance).Select(g =>
+                {
+                    var system = new LobSystem { Name = g.Key };
+                    system.Entities.AddRange(g.Select(e => new Entity(system, e)));
+                    return system;
+                }).ToArray();
+            }
+        }
 
         public INamedLobSystemDictionary GetLobSystems(String wildcardedName)
         {
@@ -196,14 +208,25 @@ namespace Microsoft.SharePoint.BusinessData.SharedService
     /// <summary>An entity: its identifier fields, display fields, finder filters and records.</summary>
     internal sealed class Entity : IEntity
     {
-        internal LobSystem System;
-        internal readonly List<String> IdentifierNames = new List<String>();
-        internal readonly List<String> FieldNames = new List<String>();
+        internal readonly LobSystem System;
+        internal readonly List<String> IdentifierNames;
+        internal readonly List<String> FieldNames;
         internal readonly List<String> FilterNames = new List<String>();
-        internal readonly List<Dictionary<String, Object>> Records = new List<Dictionary<String, Object>>();
+        internal readonly List<Dictionary<String, Object>> Records;
 
-        public String Name { get; internal set; }
-        public String Namespace { get; internal set; }
+        /// <summary>An entity of the stand-in's data: its fields are those its records hold.</summary>
+        internal Entity(LobSystem system, SharePointStandIn.BcsEntityData data)
+        {
+            this.System = system;
+            this.Name = data.Name;
+            this.Namespace = data.Namespace;
+            this.IdentifierNames = data.Identifiers;
+            this.Records = data.Instances;
+            this.FieldNames = data.Instances.SelectMany(r => r.Keys).Distinct().ToList();
+        }
+
+        public String Name { get; private set; }
+        public String Namespace { get; private set; }
 
         public IFilterCollection GetDefaultFinderFilters()
         {

@@ -1,6 +1,7 @@
 // Stand-in for the SharePoint farm object model: where its content lives. The sites, webs, lists,
 // items, files, versions and users are those the SharePoint stand-in server (stubs/SharePointStandIn)
-// keeps: the farm object model takes the server's current data from it at the start of each request,
+// keeps: the farm object model takes the server's current data from it at the start of each request
+// (the first use of the data in a new HTTP context),
 // works on that data with the server's own model, and hands the changed data back to it; file
 // contents are read and written in the server's data folder (files/). Settings (environment):
 // SPFARM_STANDIN = the stand-in server's address, SPFARM_DATA = its data folder.
@@ -17,8 +18,17 @@ namespace Microsoft.SharePoint
         private static readonly Object Sync = new Object();
         private static Store store;
         private static String storeFolder;
+        private static System.Web.HttpContext refreshedFor;
 
-        internal static Store Store { get { return store ?? Refresh(); } }
+        /// <summary>The server's data as taken at the start of the current request.</summary>
+        internal static Store Store
+        {
+            get
+            {
+                System.Web.HttpContext http = System.Web.HttpContext.Current;
+                return (store == null || (http != null && http != refreshedFor)) ? Refresh() : store;
+            }
+        }
         internal static Content Content { get { return new Content(Store); } }
 
         private static String Server
@@ -42,6 +52,7 @@ namespace Microsoft.SharePoint
                     storeFolder = folder;
                 }
                 JsonConvert.PopulateObject(json, store.Farm, new JsonSerializerSettings { ObjectCreationHandling = ObjectCreationHandling.Replace });
+                refreshedFor = System.Web.HttpContext.Current;
                 return store;
             }
         }
@@ -51,7 +62,8 @@ namespace Microsoft.SharePoint
         {
             lock (Sync)
             {
-                Call(client => client.UploadString(Server + "/_standin/seed", "POST", JsonConvert.SerializeObject(Store.Farm)));
+                String json = JsonConvert.SerializeObject(Store.Farm);
+                Call(client => client.UploadString(Server + "/_standin/seed", "POST", json));
             }
         }
 

@@ -30,7 +30,7 @@ namespace Microsoft.SharePoint
                 if (context == null)
                 {
                     var url = new Uri((http.Items[SPRequestModule.OriginalUrlKey] as String) ?? http.Request.Url.AbsoluteUri);
-                    var found = FarmData.Refresh().FindWeb(Uri.UnescapeDataString(url.AbsolutePath));
+                    var found = FarmData.Store.FindWeb(Uri.UnescapeDataString(url.AbsolutePath));
                     context = new SPContext(found.web == null ? null : new SPWeb(found.site, found.web, url.GetLeftPart(UriPartial.Authority)));
                     http.Items[typeof(SPContext)] = context;
                 }

@@ -1,7 +1,7 @@
 // Stand-in for the managed metadata service of the SharePoint farm object model
-// (Microsoft.SharePoint.Taxonomy TaxonomySession, TermStore, TermSet, Term, TaxonomyField). Term
-// stores live in memory in the farm; a term gets an item of its site's hidden taxonomy list (in the
-// SharePoint stand-in server's data) when it is first used.
+// (Microsoft.SharePoint.Taxonomy TaxonomySession, TermStore, TermSet, Term, TaxonomyField) over the
+// term stores of the SharePoint stand-in server's data; a term gets an item of its site's hidden
+// taxonomy list when it is first used.
 namespace Microsoft.SharePoint.Taxonomy
 {
     using System;
@@ -13,12 +13,6 @@ namespace Microsoft.SharePoint.Taxonomy
 
     public enum StringMatchOption { StartsWith, ExactMatch }
 
-    /// <summary>The farm's term stores.</summary>
-    internal sealed class TermStoreHolder
-    {
-        internal readonly List<TermStore> Stores = new List<TermStore>();
-    }
-
     public sealed class TaxonomySession
     {
         public TaxonomySession(SPSite site) : this(site, false) { }
@@ -28,92 +22,83 @@ namespace Microsoft.SharePoint.Taxonomy
         internal SPSite Site { get; private set; }
     }
 
+    /// <summary>A term store of the SharePoint stand-in server's data; CommitAll hands its new terms back.</summary>
     public sealed class TermStore
     {
-        internal readonly List<TermSet> TermSets = new List<TermSet>();
+        private readonly TermStoreData data;
 
-        internal TermStore(Guid id, Int32 defaultLanguage)
+        internal TermStore(TermStoreData data) { this.data = data; }
+
+        public Guid Id { get { return this.data.Id; } }
+        public Int32 DefaultLanguage { get { return this.data.DefaultLanguage; } }
+
+        public TermSet GetTermSet(Guid termSetId)
         {
-            this.Id = id;
-            this.DefaultLanguage = defaultLanguage;
+            TermSetData set = this.data.Groups.SelectMany(g => g.TermSets).FirstOrDefault(s => s.Id == termSetId);
+            return set == null ? null : new TermSet(set);
         }
 
-        public Guid Id { get; private set; }
-        public Int32 DefaultLanguage { get; private set; }
-
-        public TermSet GetTermSet(Guid termSetId) { return this.TermSets.FirstOrDefault(s => s.Id == termSetId); }
-
-        public void CommitAll() { }
+        public void CommitAll() { FarmData.Save(); }
 
         public void FlushCache() { }
     }
 
     public sealed class TermSet
     {
-        internal readonly List<Term> Children = new List<Term>();
+        internal readonly TermSetData Data;
 
-        internal TermSet(Guid id, String name)
-        {
-            this.Id = id;
-            this.Name = name;
-        }
+        internal TermSet(TermSetData data) { this.Data = data; }
 
-        public Guid Id { get; private set; }
-        public String Name { get; private set; }
-        public TermCollection Terms { get { return new TermCollection(this.Children); } }
+        public Guid Id { get { return this.Data.Id; } }
+        public String Name { get { return this.Data.Name; } }
+        public TermCollection Terms { get { return this.Select(t => t.ParentId == Guid.Empty); } }
 
-        internal IEnumerable<Term> AllTerms { get { return this.Children.SelectMany(t => t.SelfAndDescendants); } }
+        public Term GetTerm(Guid termId) { return this.Select(t => t.Id == termId).Cast<Term>().FirstOrDefault(); }
 
-        public Term GetTerm(Guid termId) { return this.AllTerms.FirstOrDefault(t => t.Id == termId); }
-
+        /// <summary>Terms whose name or a label is the given label (or starts with it).</summary>
         public TermCollection GetTerms(String termLabel, Boolean defaultLabelOnly, StringMatchOption stringMatchOption, Int32 resultCollectionSize, Boolean trimUnavailable)
         {
-            Func<Term, Boolean> match = stringMatchOption == StringMatchOption.ExactMatch
-                ? (Func<Term, Boolean>)(t => String.Equals(t.Name, termLabel, StringComparison.OrdinalIgnoreCase))
-                : (t => t.Name.StartsWith(termLabel, StringComparison.OrdinalIgnoreCase));
-            return new TermCollection(this.AllTerms.Where(match).Take(resultCollectionSize).ToList());
+            Func<String, Boolean> match = stringMatchOption == StringMatchOption.ExactMatch
+                ? (Func<String, Boolean>)(n => String.Equals(n, termLabel, StringComparison.OrdinalIgnoreCase))
+                : (n => n.StartsWith(termLabel, StringComparison.OrdinalIgnoreCase));
+            return new TermCollection(this.Data.Terms.Where(t => match(t.Name) || (!defaultLabelOnly && t.Labels.Any(match))).Take(resultCollectionSize).Select(t => new Term(this.Data, t)).ToList());
         }
 
-        public Term CreateTerm(String name, Int32 lcid)
-        {
-            var term = new Term(this, null, name);
-            this.Children.Add(term);
-            return term;
-        }
+        public Term CreateTerm(String name, Int32 lcid) { return Term.Create(this.Data, Guid.Empty, name); }
+
+        private TermCollection Select(Func<TermData, Boolean> which) { return new TermCollection(this.Data.Terms.Where(which).Select(t => new Term(this.Data, t)).ToList()); }
     }
 
     public sealed class Term
     {
-        private readonly TermSet termSet;
-        private readonly Term parent;
-        private readonly List<Term> children = new List<Term>();
+        private readonly TermSetData termSet;
+        private readonly TermData data;
 
-        internal Term(TermSet termSet, Term parent, String name)
+        internal Term(TermSetData termSet, TermData data)
         {
             this.termSet = termSet;
-            this.parent = parent;
-            this.Id = Guid.NewGuid();
-            this.Name = name;
+            this.data = data;
         }
 
-        public Guid Id { get; private set; }
-        public String Name { get; private set; }
-
-        internal IEnumerable<Term> SelfAndDescendants
-        {
-            get { return new[] { this }.Concat(this.children.SelectMany(c => c.SelfAndDescendants)); }
-        }
+        public Guid Id { get { return this.data.Id; } }
+        public String Name { get { return this.data.Name; } }
 
         /// <summary>The labels from the top term down to this one, joined by ';'.</summary>
-        public String GetPath() { return this.parent == null ? this.Name : this.parent.GetPath() + ";" + this.Name; }
-
-        public Term CreateTerm(String name, Int32 lcid)
+        public String GetPath()
         {
-            if (this.children.Any(c => String.Equals(c.Name, name, StringComparison.OrdinalIgnoreCase)))
+            TermData parent = this.termSet.Terms.FirstOrDefault(t => t.Id == this.data.ParentId);
+            return parent == null ? this.Name : new Term(this.termSet, parent).GetPath() + ";" + this.Name;
+        }
+
+        public Term CreateTerm(String name, Int32 lcid) { return Create(this.termSet, this.Id, name); }
+
+        internal static Term Create(TermSetData termSet, Guid parentId, String name)
+        {
+            if (termSet.Terms.Any(t => t.ParentId == parentId && String.Equals(t.Name, name, StringComparison.OrdinalIgnoreCase)))
                 throw new InvalidOperationException("A term named '" + name + "' already exists at this level.");
-            var term = new Term(this.termSet, this, name);
-            this.children.Add(term);
-            return term;
+            var term = new TermData { Name = name, ParentId = parentId };
+            termSet.Terms.Add(term);
+            return new Term(termSet, term);
         }
     }
 
@@ -169,14 +154,15 @@ namespace Microsoft.SharePoint.Taxonomy.OM.CodeBehind
 {
     using System;
     using System.Linq;
-    using Microsoft.SharePoint.Administration;
+    using SharePointStandIn;
 
     public static class TermStoreManager
     {
         public static TermStore GetTermStore(TaxonomySession session, Guid termStoreId)
         {
-            return SPFarm.Local.Services.GetValue<TermStoreHolder>().Stores.FirstOrDefault(s => s.Id == termStoreId)
+            TermStoreData store = FarmData.Store.Farm.TermStores.FirstOrDefault(s => s.Id == termStoreId)
                 ?? throw new ArgumentException("No term store with id " + termStoreId);
+            return new TermStore(store);
         }
     }
 }
