@@ -1,6 +1,9 @@
 Imports System.Reflection
 Imports System.Windows.Forms
 
+' Both dialogs are Windows Forms; Mono's text layout is not safe across test threads, so the tests run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 Public Class SharePointLoginDialogTests
 
     ' J010-2: OK with a user name, password and sign-in mode stores the profile and closes with OK.
