@@ -133,5 +133,19 @@ internal sealed partial class awx {
   internal static string Β() { return string.Empty; }
   internal static string Џ() { return string.Empty; }
   internal static string л() { return string.Empty; }
+  internal static string mxa() { return string.Empty; }
+  internal static string otk() { return string.Empty; }
+  internal static string pdu() { return string.Empty; }
+  internal static string pdv() { return string.Empty; }
+  internal static string pdx() { return string.Empty; }
+  internal static string pdy() { return string.Empty; }
+  internal static string pkl() { return string.Empty; }
+  internal static string pkm() { return string.Empty; }
+  internal static string pkn() { return string.Empty; }
+  internal static string pko() { return string.Empty; }
+  internal static string pkp() { return string.Empty; }
+  internal static string pkq() { return string.Empty; }
+  internal static string pkr() { return string.Empty; }
+  internal static string pks() { return string.Empty; }
 }
 }

@@ -139,7 +139,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         {
             if (_projectSettings != null)
             {
-                if (_projectSettings.FileSettings.OverwriteOption == FileOverwriteOption.Replace)
+                if (_projectSettings.FileSettings.OverwriteOption == FileOverwriteOption.Overwrite)
                 {
                     IsReplace = true;
                     IsSkip = false;
@@ -147,7 +147,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                     PrependText = string.Empty;
                     AppendText = string.Empty;
                 }
-                else if (_projectSettings.FileSettings.OverwriteOption == FileOverwriteOption.Skip)
+                else if (_projectSettings.FileSettings.OverwriteOption == FileOverwriteOption.DoNotOverwrite)
                 {
                     IsSkip = true;
                     IsReplace = false;
@@ -155,7 +155,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                     PrependText = string.Empty;
                     AppendText = string.Empty;
                 }
-                else if (_projectSettings.FileSettings.OverwriteOption == FileOverwriteOption.CreateNew)
+                else if (_projectSettings.FileSettings.OverwriteOption == FileOverwriteOption.CreateWithDifferentName)
                 {
                     IsCreateNewFile = true;
                     IsSkip = false;

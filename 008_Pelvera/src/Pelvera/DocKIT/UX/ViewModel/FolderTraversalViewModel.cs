@@ -73,7 +73,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                     }
                     // Each branch sets its own flag and clears the other four, so exactly one
                     // traversal flag is true afterwards.
-                    if (_projectSettings.FolderOptions.TraversalOption == FolderTraversalOption.IncludeAllFilesAndFolders)
+                    if (_projectSettings.FolderOptions.TraversalOption == FolderTraversalOption.AllFilesAndFolders)
                     {
                         AllFilesAndFolders = true;
                         FilesOnly = false;
@@ -81,7 +81,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                         FoldersOnly = false;
                         None = false;
                     }
-                    if (_projectSettings.FolderOptions.TraversalOption == FolderTraversalOption.IncludeAllFilesNoFolder)
+                    if (_projectSettings.FolderOptions.TraversalOption == FolderTraversalOption.FilesOnly)
                     {
                         FilesOnly = true;
                         AllFilesAndFolders = false;
@@ -89,7 +89,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                         FoldersOnly = false;
                         None = false;
                     }
-                    if (_projectSettings.FolderOptions.TraversalOption == FolderTraversalOption.IncludeTopLevelFilesNoFolder)
+                    if (_projectSettings.FolderOptions.TraversalOption == FolderTraversalOption.TopLevelFilesOnly)
                     {
                         TopLevelFilesOnly = true;
                         FilesOnly = false;
@@ -97,7 +97,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                         FoldersOnly = false;
                         None = false;
                     }
-                    if (_projectSettings.FolderOptions.TraversalOption == FolderTraversalOption.IncludeFoldersOnly)
+                    if (_projectSettings.FolderOptions.TraversalOption == FolderTraversalOption.FoldersOnly)
                     {
                         TopLevelFilesOnly = false;
                         FilesOnly = false;
