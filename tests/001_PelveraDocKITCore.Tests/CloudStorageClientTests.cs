@@ -13,21 +13,30 @@ namespace Pelvera.DocKIT.Core.Tests
     [Collection("Core")]
     public class CloudStorageClientTests
     {
-        /// <summary>A file share folder goes into a package on the storage the project names (the local emulator here).</summary>
-        [Fact]
-        public async Task AFileShareFolderIsPackagedIntoTheProjectsStorage()
+        private static readonly string Connection = Environment.GetEnvironmentVariable("AZURE_STORAGE_CONNECTION_STRING") ?? "UseDevelopmentStorage=true";
+
+        /// <summary>A project whose batch file sends a file share folder of two files to a library.</summary>
+        private static async Task<ProjectSettings> CreateShareProjectAsync(string name)
         {
-            string connection = Environment.GetEnvironmentVariable("AZURE_STORAGE_CONNECTION_STRING") ?? "UseDevelopmentStorage=true";
-            var project = new ProjectSettings { Name = "Share" };
+            var project = new ProjectSettings { Name = name };
             project.AzureStorage.UseFreeAzureStorage = false;
-            project.AzureStorage.StorageName = connection;
+            project.AzureStorage.StorageName = Connection;
             await project.SaveAsync();
 
-            string share = Path.Combine(Product.HistoriesFolderPath, "Share-source");
+            string share = Path.Combine(Product.HistoriesFolderPath, name + "-source");
             Directory.CreateDirectory(Path.Combine(share, "Reports"));
             File.WriteAllText(Path.Combine(share, "readme.txt"), "hello");
             File.WriteAllText(Path.Combine(share, "Reports", "q1.csv"), "a,b");
             File.WriteAllLines(project.BatchFile, new[] { "SourcePath,TargetPath", share + ",https://tenant.example/sites/t/Shared Documents" });
+            return project;
+        }
+
+        /// <summary>A file share folder goes into a package on the storage the project names (the local emulator here).</summary>
+        [Fact]
+        public async Task AFileShareFolderIsPackagedIntoTheProjectsStorage()
+        {
+            string connection = Connection;
+            var project = await CreateShareProjectAsync("Share");
 
             using (var client = new CMPackageCloudStorageClient(null, project))
             {
@@ -48,6 +57,30 @@ namespace Pelvera.DocKIT.Core.Tests
                 string manifest = blobs.GetContainerReference(client.StorageInformation.ManifestContainerName).GetBlockBlobReference("Manifest.xml").DownloadText();
                 Assert.Contains("Url=\"https://tenant.example/sites/t/Shared Documents/Reports/q1.csv\"", manifest);
                 Assert.Contains("FileValue=\"0/readme.txt\"", manifest);
+            }
+        }
+
+        /// <summary>With the run's data allowance used up, nothing is uploaded and the job ends at the limit.</summary>
+        [Fact]
+        public async Task AnUploadStopsWhenTheDataAllowanceIsUsedUp()
+        {
+            var project = await CreateShareProjectAsync("Limited");
+            EvalRestrictor.Open();
+            try
+            {
+                using (var client = new CMPackageCloudStorageClient(null, project))
+                {
+                    CMPackageCloudUploadStatisticsReport statistics = null;
+                    client.StatisticsReporter = new SynchronousProgress<CMPackageCloudUploadStatisticsReport>(r => statistics = r);
+                    await client.LoadEntitiesAsync();
+                    await client.ExecuteAsync();
+                    Assert.Equal(ExecutionResult.EvalLimitReached, await client.CompleteExecutionAsync());
+                    Assert.Equal(0, statistics.TotalFilesUploaded);
+                }
+            }
+            finally
+            {
+                EvalRestrictor.Close();
             }
         }
 

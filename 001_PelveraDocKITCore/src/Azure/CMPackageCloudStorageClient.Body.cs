@@ -37,6 +37,7 @@ namespace Pelvera.DocKIT.Core.Azure
         private Timer _broadcaster;
         private long _broadcasterActive;
         private ExecutionResult _executionResult = ExecutionResult.NotStarted;
+        private bool _evalLimitReached;
         internal long totalBytesUploaded;
         internal long itemsCount;
         internal readonly ReplicatorAudit _replicatorAudit;
@@ -133,7 +134,7 @@ namespace Pelvera.DocKIT.Core.Azure
                 await manifest.CreateIfNotExistsAsync(BlobContainerPublicAccessType.Off, null, null, Token).ConfigureAwait(false);
 
                 var objects = new List<SPGenericObject>();
-                for (int index = 0; index < _entities.Count && CanProceed; index++)
+                for (int index = 0; index < _entities.Count && CanProceed && !_evalLimitReached; index++)
                     await UploadEntityAsync(content, index, _entities[index], objects).ConfigureAwait(false);
 
                 if (CanProceed)
@@ -181,6 +182,15 @@ namespace Pelvera.DocKIT.Core.Azure
                 if (!CanProceed)
                     return;
 
+                // The run's data allowance (opened by the job runner) is checked before each file.
+                var allowance = EvalRestrictor.Statistics;
+                if (allowance != null && !allowance.CanProceed)
+                {
+                    _evalLimitReached = _statistics._isEvalLimitReached = true;
+                    LogService.ActiveLogWriter.WriteWarning(_correlationId, nameof(CMPackageCloudStorageClient), nameof(ExecuteAsync), path);
+                    return;
+                }
+
                 var relative = File.Exists(root) ? Path.GetFileName(path) : path.Substring(root.Length).TrimStart(Path.DirectorySeparatorChar, '\\', '/');
                 var size = new FileInfo(path).Length;
                 var report = new CMPackageCloudUploadProgressReport
@@ -226,6 +236,8 @@ namespace Pelvera.DocKIT.Core.Azure
                     Interlocked.Increment(ref _statistics._totalFilesUploaded);
                     Interlocked.Add(ref _statistics._totalBytesUploaded, size);
                     Interlocked.Add(ref totalBytesUploaded, size);
+                    allowance?.UpdateBytesConsumed(size);
+                    allowance?.UpdateFileProcessed();
                 }
                 catch (Exception ex) when (!(ex is OperationCanceledException))
                 {
@@ -262,6 +274,8 @@ namespace Pelvera.DocKIT.Core.Azure
             {
                 if (!CanProceed)
                     _executionResult = ExecutionResult.Cancelled;
+                else if (_evalLimitReached)
+                    _executionResult = ExecutionResult.EvalLimitReached;
                 else if (_statistics._totalFilesUploadFailed > 0)
                     _executionResult = ExecutionResult.Incomplete;
                 else
