@@ -15,7 +15,7 @@ using Pelvera.DocKIT.Core.Utilities;
 namespace Pelvera.DocKIT.Core.SharePoint
 {
     //use to fetch content type from server.
-    public class SPContentTypeCache
+    public partial class SPContentTypeCache
     {
         #region Variables
         private readonly Lazy<string> _progIdLazy;

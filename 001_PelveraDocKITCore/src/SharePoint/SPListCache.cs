@@ -19,7 +19,7 @@ using Pelvera.DocKIT;
 
 namespace Pelvera.DocKIT.Core.SharePoint
 {
-    public class SPListCache : IListSettings
+    public partial class SPListCache : IListSettings
     {
         #region [SPList Template cache structure]
 

@@ -156,7 +156,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                                         {
                                                             LogService.ActiveLogWriter.Write(LogLevel.Trace, $"Group: {group.Name} TermSetName: {termSet.Name}");
                                                         });
-                                                        termSets.Add(new TermSet(termSet.Id, store.Id));
+                                                        termSets.Add(new TermSet(termSet.Id, store.Id) { TermSetName = termSet.Name });
                                                     }
                                                     catch (Exception ex3)
                                                     {

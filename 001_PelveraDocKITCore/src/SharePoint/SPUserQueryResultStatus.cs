@@ -7,6 +7,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
     {
         NotFound = 0,
         Found = 1,
-        Multiple = 2
+        Multiple = 2,
+        Undefined = 3
     }
 }

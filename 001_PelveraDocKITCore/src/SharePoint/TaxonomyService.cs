@@ -665,6 +665,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
     {
         public Guid Id { get; private set; }
         public Guid TermStoreId { get; private set; }
+        public string TermSetName { get; internal set; }
         public TermSet(Guid id, Guid termStoreId)
         {
             this.Id = id;

@@ -234,7 +234,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                 SiteMigrationOption.SelectedTemplateName = Resources.Core.SharePoint.Resources.CP0070;
                 SourceSiteTemplateName = sourceWeb.WebTemplate;
                 _targetWebTemplates = new List<SharePointSiteTemplate>();
-                List<WebTemplateInfo> templates = await targetWeb.GetWebTemplatesAsync();
+                List<WebTemplateInfo> templates = await targetWeb.WebTemplates;
                 // This is the source web URL. It is also reported as SourceUrl in the audit and in
                 // the validation report.
                 string webUrl = sourceWeb.Url;
