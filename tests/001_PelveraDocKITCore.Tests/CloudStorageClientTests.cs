@@ -52,11 +52,12 @@ namespace Pelvera.DocKIT.Core.Tests
                 var blobs = CloudStorageAccount.Parse(connection).CreateCloudBlobClient();
                 var content = blobs.GetContainerReference(client.StorageInformation.SourceContainerName)
                     .ListBlobs(null, true).OfType<CloudBlockBlob>().Select(b => b.Name).OrderBy(n => n, StringComparer.Ordinal).ToArray();
-                Assert.Equal(new[] { "0/Reports/q1.csv", "0/readme.txt" }, content);
+                // The folder's own name leads the paths (the project creates the top level folder).
+                Assert.Equal(new[] { "0/Share-source/Reports/q1.csv", "0/Share-source/readme.txt" }, content);
 
                 string manifest = blobs.GetContainerReference(client.StorageInformation.ManifestContainerName).GetBlockBlobReference("Manifest.xml").DownloadText();
-                Assert.Contains("Url=\"https://tenant.example/sites/t/Shared Documents/Reports/q1.csv\"", manifest);
-                Assert.Contains("FileValue=\"0/readme.txt\"", manifest);
+                Assert.Contains("Url=\"https://tenant.example/sites/t/Shared Documents/Share-source/Reports/q1.csv\"", manifest);
+                Assert.Contains("FileValue=\"0/Share-source/readme.txt\"", manifest);
             }
         }
 

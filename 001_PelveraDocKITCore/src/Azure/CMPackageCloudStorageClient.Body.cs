@@ -172,10 +172,18 @@ namespace Pelvera.DocKIT.Core.Azure
 
         private async Task UploadEntityAsync(CloudBlobContainer container, int index, CMPackageCloudImportEntity entity, List<SPGenericObject> objects)
         {
-            var root = entity.SourcePath;
-            var files = File.Exists(root) ? new[] { root } : Directory.EnumerateFiles(root, "*", SearchOption.AllDirectories);
-            if (Directory.Exists(root))
-                _statistics._totalFolders += Directory.EnumerateDirectories(root, "*", SearchOption.AllDirectories).Count();
+            // The project's folder options decide which files of a folder go and whether the
+            // folder's own name leads their target paths; system files stay behind.
+            var root = entity.SourcePath.TrimEnd(Path.DirectorySeparatorChar, '\\', '/');
+            var options = _project.FolderOptions;
+            bool single = File.Exists(root);
+            var files = single ? new[] { root }
+                : options.TraversalOption == FolderTraversalOption.None || options.TraversalOption == FolderTraversalOption.FoldersOnly ? new string[0]
+                : Directory.EnumerateFiles(root, Strings.AllFilesSearchPattern, options.TraversalOption == FolderTraversalOption.TopLevelFilesOnly ? SearchOption.TopDirectoryOnly : SearchOption.AllDirectories);
+            files = files.Where(f => !FileSystemHelper.IsSystemFile(new FileSystemInfoCache(f, FileAttributes.Normal)));
+            string prefix = !single && options.CreateTopLevelFolder ? Path.GetFileName(root) + Strings.PathSeparator : string.Empty;
+            if (!single)
+                _statistics._totalFolders += Directory.EnumerateDirectories(root, Strings.AllFilesSearchPattern, SearchOption.AllDirectories).Count();
 
             foreach (var path in files)
             {
@@ -191,7 +199,7 @@ namespace Pelvera.DocKIT.Core.Azure
                     return;
                 }
 
-                var relative = File.Exists(root) ? Path.GetFileName(path) : path.Substring(root.Length).TrimStart(Path.DirectorySeparatorChar, '\\', '/');
+                var relative = single ? Path.GetFileName(path) : prefix + path.Substring(root.Length).TrimStart(Path.DirectorySeparatorChar, '\\', '/');
                 var size = new FileInfo(path).Length;
                 var report = new CMPackageCloudUploadProgressReport
                 {

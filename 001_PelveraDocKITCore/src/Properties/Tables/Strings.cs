@@ -4,7 +4,7 @@ namespace Pelvera.DocKIT.Core
     internal static partial class Strings
     {
         internal const string AccessUpdatedDuringMigrationJobExecution = "Access updated during migration job execution";
-        internal const string AllFilesSearchPattern = "All files search pattern";
+        internal const string AllFilesSearchPattern = "*";
         internal const string AzureLogFileNotFound = "Azure log file not found";
         internal const string BatchFileRecordCountChecking = "Batch file record count checking";
         internal const string CMPackageCloudMigratorClassName = "Cmpackage cloud migrator class name";
@@ -37,7 +37,7 @@ namespace Pelvera.DocKIT.Core
         internal const string CreateFolderProcess = "Create folder process";
         internal const string CreateItemFolderProcess = "Create item folder process";
         internal const string DebugInformation = "Debug information";
-        internal const string DigestValueText = "Digest value text";
+        internal const string DigestValueText = "X-RequestDigest";
         internal const string ErrorMsgInitialColumnHeader = "The first line of {0} must name the columns.";
         internal const string ErrorMsgInvalidSheetData = "Error msg invalid sheet data";
         internal const string ErrorMsgInvalidSheetDataColHeader = "Error msg invalid sheet data col header";
@@ -58,16 +58,16 @@ namespace Pelvera.DocKIT.Core
         internal const string InitProcess = "Init process";
         internal const string Initializing = "Initializing";
         internal const string ItemTypeColumn = "Item type column";
-        internal const string JsonMediaType = "Json media type";
+        internal const string JsonMediaType = "application/json";
         internal const string ListIdColumn = "List id column";
         internal const string MetadataFile = "Metadata file";
         internal const string MetadataFileFilterCondition = "[File Path] = {0}";
         internal const string NamedFolderCreateText = "Named folder create text";
         internal const string NoIdAssignedText = "No id assigned text";
-        internal const string OdataUrlText = "Odata url text";
+        internal const string OdataUrlText = "odata";
         internal const string PackageIndexColumn = "Package index column";
         internal const string PartiallyCompleted = "Partially completed";
-        internal const string PathSeparator = "Path separator";
+        internal const string PathSeparator = "/";
         internal const string PersonalSiteRetrievalFailed = "Personal site retrieval failed";
         internal const string ProcessPathResolveStatement = "Process path resolve statement";
         internal const string Properties = "Properties";
@@ -78,10 +78,10 @@ namespace Pelvera.DocKIT.Core
         internal const string RecordDumpCount = "Record dump count";
         internal const string RecordDumpException = "Record dump exception";
         internal const string RecordDumpFailure = "Record dump failure";
-        internal const string RelativeAddressFormat = "Relative address format";
-        internal const string RelativeAddressWithTopFolderFormat = "Relative address with top folder format";
+        internal const string RelativeAddressFormat = "{0}{1}{2}";
+        internal const string RelativeAddressWithTopFolderFormat = "{0}{1}{2}";
         internal const string ResultName = "Result name";
-        internal const string Solidus = "Solidus";
+        internal const string Solidus = "/";
         internal const string SourceColumn = "Source column";
         internal const string SourceIndexColumn = "Source index column";
         internal const string SourcePathNotFound = "Source path not found";
@@ -109,7 +109,7 @@ namespace Pelvera.DocKIT.Core
         internal const string Valid = "Valid";
         internal const string ValidateItemProcess = "Validate item process";
         internal const string ValidateProcess = "Validate process";
-        internal const string VerboseText = "Verbose text";
+        internal const string VerboseText = "verbose";
         internal const string WebServerRelativeUrlColumn = "Web server relative url column";
         internal const string WebUrlColumn = "Web url column";
     }
