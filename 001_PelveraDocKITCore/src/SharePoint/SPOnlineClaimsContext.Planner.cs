@@ -30,14 +30,18 @@ namespace Pelvera.DocKIT.Core.SharePoint
         public string CacheFolder { get; private set; }
 
         /// <summary>
-        /// Connects to the site at url with the given (Windows or network) credentials; the new
-        /// context becomes the current one.
+        /// Connects to the site at url with the given (Windows or network) credentials and reads
+        /// its web, site and user as the other factories do; the new context becomes the current one.
         /// </summary>
         public async Task<SPOnlineClaimsContext> GetCreateContextAsync(string url, ICredentials credentials, string cacheFolder, bool isBatch)
         {
             var handler = new HttpClientHandler { Credentials = credentials, CookieContainer = new CookieContainer() };
+            // The REST reads take the server's address from this cookie, which a sign-in would set.
+            var site = new Uri(url);
+            handler.CookieContainer.Add(site, new Cookie(Globals.DockitSPWeburl, site.GetLeftPart(UriPartial.Authority) + "/") { Path = "/" });
             var context = new SPOnlineClaimsContext(new Uri(url), handler) { _credentials = credentials, CacheFolder = cacheFolder };
             await context.GetFullVersion();
+            await context.CompleteInitialization();
             CurrentContext = context;
             return context;
         }
