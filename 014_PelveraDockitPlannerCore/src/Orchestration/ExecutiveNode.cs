@@ -4,7 +4,6 @@ using System;
 using System.Collections.Concurrent;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.Dockit.Planner.Core.SharePoint;
-using IProcessIndicator = Pelvera.DocKIT.Core.Orchestration.IProcessIndicator;
 
 namespace Pelvera.Dockit.Planner.Core.Orchestration
 {
