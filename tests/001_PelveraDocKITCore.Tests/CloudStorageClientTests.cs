@@ -59,6 +59,17 @@ namespace Pelvera.DocKIT.Core.Tests
                 Assert.Contains("Url=\"https://tenant.example/sites/t/Shared Documents/Share-source/Reports/q1.csv\"", manifest);
                 Assert.Contains("FileValue=\"0/Share-source/readme.txt\"", manifest);
             }
+
+            // The uploads stand in the job's activity log, from which the activity report is made;
+            // no migration job has imported them, so each is reported as failed.
+            using (var generator = new ActivityLogGenerator(JobType.Office365, project.TimestampLogsFolder))
+            {
+                Assert.True(await generator.PrepareAsync());
+                await generator.GenerateAsync();
+            }
+            var rows = File.ReadAllLines(Path.Combine(project.TimestampLogsFolder, "DockitActivity.csv"));
+            Assert.Equal(3, rows.Length);
+            Assert.Contains(rows, r => r.Contains("Shared Documents/Share-source/Reports/q1.csv") && r.Contains("\"Failed\""));
         }
 
         /// <summary>With the run's data allowance used up, nothing is uploaded and the job ends at the limit.</summary>

@@ -203,7 +203,9 @@ namespace Pelvera.DocKIT.Core.Azure
                 var size = new FileInfo(path).Length;
                 var report = new CMPackageCloudUploadProgressReport
                 {
-                    SourceIndex = index,
+                    SourceIndex = index + 1,
+                    ContainerIndex = StorageInformation.JobIndex,
+                    UniqueID = Guid.NewGuid(),
                     ProjectName = _project.Name,
                     Path = path,
                     Size = size,
@@ -224,7 +226,7 @@ namespace Pelvera.DocKIT.Core.Azure
                     var file = new FileInfo(path);
                     objects.Add(new SPGenericObject
                     {
-                        Id = Guid.NewGuid().ToString(),
+                        Id = report.UniqueID.ToString(),
                         ObjectType = SPObjectType.SPFile,
                         ObjectTypeSpecified = true,
                         Url = report.TargetPath,
@@ -241,6 +243,7 @@ namespace Pelvera.DocKIT.Core.Azure
                     });
                     report.UploadState = CMPackageCloudUploadState.Completed;
                     report.PercentageCompleted = 100;
+                    report.ActionResult = 1;
                     Interlocked.Increment(ref _statistics._totalFilesUploaded);
                     Interlocked.Add(ref _statistics._totalBytesUploaded, size);
                     Interlocked.Add(ref totalBytesUploaded, size);
@@ -255,6 +258,7 @@ namespace Pelvera.DocKIT.Core.Azure
                     Interlocked.Increment(ref _statistics._totalErrors);
                 }
 
+                await _replicatorAudit.WriteActivityAsync(report).ConfigureAwait(false);
                 Interlocked.Increment(ref _statistics._totalFilesProcessed);
                 Interlocked.Increment(ref itemsCount);
                 ProgressReporter?.Report(report);
@@ -409,6 +413,16 @@ namespace Pelvera.DocKIT.Core.Azure
             }
 
             public Task RegisterAsync(AuditInformation info) => WriteAsync("ReplicationAudit.csv", info.WebId, info.ListId, info.SourceUrl, info.TargetUrl, info.Action, info.Object, info.Status, info.Remarks, info.Category);
+
+            /// <summary>Adds an upload to the job's activity log, which the activity log generator reads.</summary>
+            internal Task WriteActivityAsync(CMPackageCloudUploadProgressReport r)
+            {
+                string log = Path.Combine(_client._project.TimestampLogsFolder, "DockitActivity.log");
+                Directory.CreateDirectory(_client._project.TimestampLogsFolder);
+                if (!File.Exists(log))
+                    File.WriteAllText(log, "ActivityDate,SourceIndex,Container,WebID,UniqueID,Path,Type,Blob,Destination,MD5,Size,Status,Remarks,ActionResult" + Environment.NewLine);
+                return WriteAsync("DockitActivity.log", r.ActivityDate.ToString("s"), r.SourceIndex, r.ContainerIndex, r.WebID, r.UniqueID, r.Path, r.ObjectType, r.BlobName, r.TargetPath, r.ContentMD5, r.Size, r.Status, r.Remarks, r.ActionResult);
+            }
 
             internal async Task WriteAsync(string fileName, params object[] values)
             {
