@@ -96,6 +96,21 @@ namespace Pelvera.DocKIT.Core.Tests
             }
         }
 
+        /// <summary>Validation (names, the default check) finds a file whose name SharePoint refuses.</summary>
+        [Fact]
+        public async Task ValidationFindsANameSharePointRefuses()
+        {
+            var project = await CreateShareProjectAsync("Names");
+            using (var client = new CMPackageCloudStorageClient(null, project))
+            {
+                await client.LoadEntitiesAsync();
+                Assert.True(await client.ValidateAsync());
+
+                File.WriteAllText(Path.Combine(Product.HistoriesFolderPath, "Names-source", "Reports", "q#2.csv"), "a");
+                Assert.False(await client.ValidateAsync());
+            }
+        }
+
         private sealed class SynchronousProgress<T> : IProgress<T>
         {
             private readonly Action<T> _report;

@@ -170,23 +170,34 @@ namespace Pelvera.DocKIT.Core.Azure
         /// <summary>The containers of the job's package.</summary>
         public CMPackageCloudStorageInformation StorageInformation { get; } = new CMPackageCloudStorageInformation(1);
 
-        private async Task UploadEntityAsync(CloudBlobContainer container, int index, CMPackageCloudImportEntity entity, List<SPGenericObject> objects)
+        /// <summary>
+        /// The files of an entity with their paths below the target: the project's folder options
+        /// decide which files of a folder go and whether the folder's own name leads their paths;
+        /// system files stay behind.
+        /// </summary>
+        private IEnumerable<KeyValuePair<string, string>> EnumerateEntityFiles(CMPackageCloudImportEntity entity)
         {
-            // The project's folder options decide which files of a folder go and whether the
-            // folder's own name leads their target paths; system files stay behind.
             var root = entity.SourcePath.TrimEnd(Path.DirectorySeparatorChar, '\\', '/');
             var options = _project.FolderOptions;
-            bool single = File.Exists(root);
-            var files = single ? new[] { root }
-                : options.TraversalOption == FolderTraversalOption.None || options.TraversalOption == FolderTraversalOption.FoldersOnly ? new string[0]
-                : Directory.EnumerateFiles(root, Strings.AllFilesSearchPattern, options.TraversalOption == FolderTraversalOption.TopLevelFilesOnly ? SearchOption.TopDirectoryOnly : SearchOption.AllDirectories);
-            files = files.Where(f => !FileSystemHelper.IsSystemFile(new FileSystemInfoCache(f, FileAttributes.Normal)));
-            string prefix = !single && options.CreateTopLevelFolder ? Path.GetFileName(root) + Strings.PathSeparator : string.Empty;
-            if (!single)
-                _statistics._totalFolders += Directory.EnumerateDirectories(root, Strings.AllFilesSearchPattern, SearchOption.AllDirectories).Count();
+            if (File.Exists(root))
+                return new[] { new KeyValuePair<string, string>(root, Path.GetFileName(root)) };
 
-            foreach (var path in files)
+            var files = options.TraversalOption == FolderTraversalOption.None || options.TraversalOption == FolderTraversalOption.FoldersOnly ? new string[0]
+                : Directory.EnumerateFiles(root, Strings.AllFilesSearchPattern, options.TraversalOption == FolderTraversalOption.TopLevelFilesOnly ? SearchOption.TopDirectoryOnly : SearchOption.AllDirectories);
+            string prefix = options.CreateTopLevelFolder ? Path.GetFileName(root) + Strings.PathSeparator : string.Empty;
+            return files.Where(f => !FileSystemHelper.IsSystemFile(new FileSystemInfoCache(f, FileAttributes.Normal)))
+                .Select(f => new KeyValuePair<string, string>(f, (prefix + f.Substring(root.Length).TrimStart(Path.DirectorySeparatorChar, '\\', '/')).Replace('\\', '/')));
+        }
+
+        private async Task UploadEntityAsync(CloudBlobContainer container, int index, CMPackageCloudImportEntity entity, List<SPGenericObject> objects)
+        {
+            if (Directory.Exists(entity.SourcePath))
+                _statistics._totalFolders += Directory.EnumerateDirectories(entity.SourcePath, Strings.AllFilesSearchPattern, SearchOption.AllDirectories).Count();
+
+            foreach (var entry in EnumerateEntityFiles(entity))
             {
+                var path = entry.Key;
+                var relative = entry.Value;
                 if (!CanProceed)
                     return;
 
@@ -199,7 +210,6 @@ namespace Pelvera.DocKIT.Core.Azure
                     return;
                 }
 
-                var relative = single ? Path.GetFileName(path) : prefix + path.Substring(root.Length).TrimStart(Path.DirectorySeparatorChar, '\\', '/');
                 var size = new FileInfo(path).Length;
                 var report = new CMPackageCloudUploadProgressReport
                 {
@@ -210,8 +220,8 @@ namespace Pelvera.DocKIT.Core.Azure
                     Path = path,
                     Size = size,
                     ObjectType = FileSystemObjectType.File,
-                    BlobName = relative.Replace('\\', '/'),
-                    TargetPath = entity.TargetPath.TrimEnd('/') + "/" + relative.Replace('\\', '/'),
+                    BlobName = relative,
+                    TargetPath = entity.TargetPath.TrimEnd('/') + "/" + relative,
                     UploadState = CMPackageCloudUploadState.InProgress,
                     UploadFileType = CMPackageUploadFileType.Content,
                 };
@@ -322,23 +332,45 @@ namespace Pelvera.DocKIT.Core.Azure
             return true;
         }
 
-        /// <summary>Checks that every entity's source exists; reports the share of entities checked.</summary>
+        /// <summary>
+        /// Runs the check the validator's type names over every entity: its source must exist, and
+        /// for names, URL length and file size each file that goes must pass; reports the share of
+        /// entities checked.
+        /// </summary>
         public Task<bool> ValidateAsync()
         {
             bool valid = true;
             for (int i = 0; i < _entities.Count && CanProceed; i++)
             {
-                var source = _entities[i].SourcePath;
-                if (!Directory.Exists(source) && !File.Exists(source))
+                var entity = _entities[i];
+                var failures = !Directory.Exists(entity.SourcePath) && !File.Exists(entity.SourcePath)
+                    ? new[] { entity.SourcePath }
+                    : EnumerateEntityFiles(entity).Where(f => !Passes(entity, f.Key, f.Value)).Select(f => f.Key).ToArray();
+                foreach (var failure in failures)
                 {
                     valid = false;
-                    LogService.ActiveLogWriter.WriteWarning(_correlationId, nameof(CMPackageCloudStorageClient), nameof(ValidateAsync), source);
+                    LogService.ActiveLogWriter.WriteWarning(_correlationId, nameof(CMPackageCloudStorageClient), nameof(ValidateAsync), ValidatorType.ToString(), failure);
                 }
 
                 ValidationReport?.Report((i + 1) * 100.0 / _entities.Count);
             }
 
             return Task.FromResult(valid);
+        }
+
+        private bool Passes(CMPackageCloudImportEntity entity, string path, string relative)
+        {
+            switch (ValidatorType)
+            {
+                case ValidatorType.ValidNames:
+                    return relative.Split('/').All(SPItemNameValidator.IsValidName);
+                case ValidatorType.UrlLength:
+                    return !SPItemNameValidator.IsUrlLengthExceeded(entity.TargetPath.TrimEnd('/') + "/" + relative);
+                case ValidatorType.FileSizeExceed:
+                    return new FileInfo(path).Length <= 2L * 1024 * 1024 * 1024;
+                default:
+                    return true;
+            }
         }
 
         public int Cancel()
