@@ -13,5 +13,13 @@ namespace Pelvera.DocKIT.UX.ViewModel
     /// <summary>The new job's details: its name and description.</summary>
     public class JobDetailsViewModel : ViewModelBase
     {
+        private string _errorMsg = string.Empty;
+
+        /// <summary>The message shown under the job's name when it cannot be used.</summary>
+        public string ErrorMsg
+        {
+            get { return _errorMsg; }
+            set { _errorMsg = value; OnPropertyChanged(); }
+        }
     }
 }
