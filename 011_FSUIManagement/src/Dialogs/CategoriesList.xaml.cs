@@ -17,6 +17,7 @@ using static Pelvera.Windows.Application.Logging.ErrorLog;
 
 namespace FSUIManagement.Dialogs
 {
+    using TaskManager = Pelvera.DMS.TaskManager;
     /// <summary>
     /// Interaction logic for CategoriesList.xaml
     /// </summary>

@@ -11,6 +11,7 @@ using Pelvera.DMS;
 
 namespace FSUIManagement.Dialogs
 {
+    using TaskManager = Pelvera.DMS.TaskManager;
     /// <summary>
     /// Interaction logic for SaveAsNewTemplete.xaml
     /// </summary>

@@ -10,6 +10,7 @@ using Pelvera.Windows.Application.Logging;
 
 namespace SPUIManagement.Dialogs
 {
+    using TaskManager = Pelvera.DMS.TaskManager;
     /// <summary>
     /// Interaction logic for CategoriesListPage.xaml
     /// </summary>

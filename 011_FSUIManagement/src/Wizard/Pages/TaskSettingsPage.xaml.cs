@@ -32,6 +32,7 @@ using Pelvera.DMS.AllList.Updating;
 
 namespace FSUIManagement.Wizard.Pages
 {
+    using TaskManager = Pelvera.DMS.TaskManager;
     /// <summary>
     /// Interaction logic for TaskSettingsPage.xaml
     /// </summary>
