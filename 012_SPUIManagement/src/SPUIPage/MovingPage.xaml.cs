@@ -3,7 +3,7 @@ using System.Windows.Controls;
 using Pelvera.XPlica.Exporting.Model;
 using SPUIManagement.Wizards.Views;
 
-using FSUIManagement;
+using DMSHome.Pages;
 namespace SPUIManagement.SPUIPage
 {
     /// <summary>
