@@ -92,7 +92,8 @@ namespace Pelvera.DMS
                         m_DataRowInfo[Constants.ID] = i;
 
                         // check double + occurance + beginning + end
-                        string tempFindVal = m_DataRow[Constants.FIND_VAL].ToString();
+                        // The rows come from the profile store, which keeps the find text in its Chars column.
+                        string tempFindVal = m_DataRow["Chars"].ToString();
                         // Stored patterns that begin or end with PLUS or ASTERISK are kept exactly
                         // as stored. All others have their escape sequences removed before
                         // display.

@@ -1,0 +1,30 @@
+Imports Pelvera.DMS
+
+Public Class ProfileDialogTests
+    Inherits DialogTest
+
+    ' J007-8: a profile added through the profile dialog is listed by the profile manager, whose
+    ' OK hands back the chosen name.
+    <Fact>
+    Public Sub AddedProfileIsListedAndChosen()
+        ProfileManagerBase.ProfilesFilePath = Path.Combine(Folder, "Profiles.xml")
+        Using dialog As New Global.TaskManager.Dialogs.ProfileDialog()
+            Field(Of TextBox)(dialog, "txtUserName").Text = "CONTOSO\ann"
+            Field(Of TextBox)(dialog, "txtPassword").Text = "secret"
+            Field(Of TextBox)(dialog, "txtConfirmPassword").Text = "secret"
+            Click(dialog, "cmdOK_Click")
+            Assert.Equal(DialogResult.OK, dialog.DialogResult)
+        End Using
+        Assert.Equal("secret", ProfileManagerBase.GetNetworkCredential("CONTOSO\ann").Password)
+
+        Using manager As New Global.TaskManager.Dialogs.ProfileManagerDialog()
+            manager.Show()
+            Dim list = Field(Of ListBox)(manager, "ProfileList")
+            Assert.Equal({"CONTOSO\ann"}, list.Items.Cast(Of String)())
+            list.SelectedIndex = 0
+            Click(manager, "cmdOK_Click")
+            Assert.Equal("CONTOSO\ann", manager.UserName)
+            manager.Close()
+        End Using
+    End Sub
+End Class

@@ -1,0 +1,20 @@
+Imports ImportTask = Pelvera.Dockit.Importing.Model.TaskSettings
+
+Public Class TaskUsageTests
+    Inherits DialogTest
+
+    ' J007-6: the task list holds only the tasks of the listed types, and a naming rule counts as
+    ' used when a saved task's folder options name it.
+    <Fact>
+    Public Sub TaskListAndNamingRuleUsageReadTheSavedTasks()
+        Dim used As New ImportTask("Shares A", "Import")
+        used.FolderOptions.CharacterMapping = "Rule A"
+        used.Save(False)
+        Call New ImportTask("Export B", "Export").Save(False)
+
+        Dim manager As New Global.TaskManager.TaskManager()
+        Assert.Equal({"Shares A"}, manager.TaskList().Keys)
+        Assert.True(manager.IsNamingRuleBeginUsed("rule a"))
+        Assert.False(manager.IsNamingRuleBeginUsed("Rule B"))
+    End Sub
+End Class
