@@ -4,7 +4,7 @@ Public Class ProfileDialogTests
     Inherits DialogTest
 
     ' J007-8: a profile added through the profile dialog is listed by the profile manager, whose
-    ' OK hands back the chosen name.
+    ' OK hands back the chosen name, and the SharePoint load dialog signs in with its account.
     <Fact>
     Public Sub AddedProfileIsListedAndChosen()
         ProfileManagerBase.ProfilesFilePath = Path.Combine(Folder, "Profiles.xml")
@@ -25,6 +25,17 @@ Public Class ProfileDialogTests
             Click(manager, "cmdOK_Click")
             Assert.Equal("CONTOSO\ann", manager.UserName)
             manager.Close()
+        End Using
+
+        Using load As New Global.TaskManager.Dialogs.LoadFromSPDialog()
+            load.Show()
+            Field(Of ComboBox)(load, "ProfileList").SelectedItem = "CONTOSO\ann"
+            Field(Of TextBox)(load, "SharePointURLTextBox").Text = " http://localhost/sites/docs "
+            Click(load, "cmdOK_Click")
+            Assert.Equal("http://localhost/sites/docs", load.URL)
+            Dim credential = CType(load.Credentials, Net.NetworkCredential)
+            Assert.Equal({"CONTOSO", "ann", "secret"}, {credential.Domain, credential.UserName, credential.Password})
+            load.Close()
         End Using
     End Sub
 End Class
