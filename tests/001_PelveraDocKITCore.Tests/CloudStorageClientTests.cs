@@ -52,12 +52,24 @@ namespace Pelvera.DocKIT.Core.Tests
                 var blobs = CloudStorageAccount.Parse(connection).CreateCloudBlobClient();
                 var content = blobs.GetContainerReference(client.StorageInformation.SourceContainerName)
                     .ListBlobs(null, true).OfType<CloudBlockBlob>().Select(b => b.Name).OrderBy(n => n, StringComparer.Ordinal).ToArray();
-                Assert.Equal(new[] { "0/Reports/q1.csv", "0/readme.txt" }, content);
+                // The folder's own name leads the paths (the project creates the top level folder).
+                Assert.Equal(new[] { "0/Share-source/Reports/q1.csv", "0/Share-source/readme.txt" }, content);
 
                 string manifest = blobs.GetContainerReference(client.StorageInformation.ManifestContainerName).GetBlockBlobReference("Manifest.xml").DownloadText();
-                Assert.Contains("Url=\"https://tenant.example/sites/t/Shared Documents/Reports/q1.csv\"", manifest);
-                Assert.Contains("FileValue=\"0/readme.txt\"", manifest);
+                Assert.Contains("Url=\"https://tenant.example/sites/t/Shared Documents/Share-source/Reports/q1.csv\"", manifest);
+                Assert.Contains("FileValue=\"0/Share-source/readme.txt\"", manifest);
             }
+
+            // The uploads stand in the job's activity log, from which the activity report is made;
+            // no migration job has imported them, so each is reported as failed.
+            using (var generator = new ActivityLogGenerator(JobType.Office365, project.TimestampLogsFolder))
+            {
+                Assert.True(await generator.PrepareAsync());
+                await generator.GenerateAsync();
+            }
+            var rows = File.ReadAllLines(Path.Combine(project.TimestampLogsFolder, "DockitActivity.csv"));
+            Assert.Equal(3, rows.Length);
+            Assert.Contains(rows, r => r.Contains("Shared Documents/Share-source/Reports/q1.csv") && r.Contains("\"Failed\""));
         }
 
         /// <summary>With the run's data allowance used up, nothing is uploaded and the job ends at the limit.</summary>
@@ -81,6 +93,21 @@ namespace Pelvera.DocKIT.Core.Tests
             finally
             {
                 EvalRestrictor.Close();
+            }
+        }
+
+        /// <summary>Validation (names, the default check) finds a file whose name SharePoint refuses.</summary>
+        [Fact]
+        public async Task ValidationFindsANameSharePointRefuses()
+        {
+            var project = await CreateShareProjectAsync("Names");
+            using (var client = new CMPackageCloudStorageClient(null, project))
+            {
+                await client.LoadEntitiesAsync();
+                Assert.True(await client.ValidateAsync());
+
+                File.WriteAllText(Path.Combine(Product.HistoriesFolderPath, "Names-source", "Reports", "q#2.csv"), "a");
+                Assert.False(await client.ValidateAsync());
             }
         }
 

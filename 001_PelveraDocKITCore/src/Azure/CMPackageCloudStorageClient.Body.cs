@@ -170,15 +170,34 @@ namespace Pelvera.DocKIT.Core.Azure
         /// <summary>The containers of the job's package.</summary>
         public CMPackageCloudStorageInformation StorageInformation { get; } = new CMPackageCloudStorageInformation(1);
 
+        /// <summary>
+        /// The files of an entity with their paths below the target: the project's folder options
+        /// decide which files of a folder go and whether the folder's own name leads their paths;
+        /// system files stay behind.
+        /// </summary>
+        private IEnumerable<KeyValuePair<string, string>> EnumerateEntityFiles(CMPackageCloudImportEntity entity)
+        {
+            var root = entity.SourcePath.TrimEnd(Path.DirectorySeparatorChar, '\\', '/');
+            var options = _project.FolderOptions;
+            if (File.Exists(root))
+                return new[] { new KeyValuePair<string, string>(root, Path.GetFileName(root)) };
+
+            var files = options.TraversalOption == FolderTraversalOption.None || options.TraversalOption == FolderTraversalOption.FoldersOnly ? new string[0]
+                : Directory.EnumerateFiles(root, Strings.AllFilesSearchPattern, options.TraversalOption == FolderTraversalOption.TopLevelFilesOnly ? SearchOption.TopDirectoryOnly : SearchOption.AllDirectories);
+            string prefix = options.CreateTopLevelFolder ? Path.GetFileName(root) + Strings.PathSeparator : string.Empty;
+            return files.Where(f => !FileSystemHelper.IsSystemFile(new FileSystemInfoCache(f, FileAttributes.Normal)))
+                .Select(f => new KeyValuePair<string, string>(f, (prefix + f.Substring(root.Length).TrimStart(Path.DirectorySeparatorChar, '\\', '/')).Replace('\\', '/')));
+        }
+
         private async Task UploadEntityAsync(CloudBlobContainer container, int index, CMPackageCloudImportEntity entity, List<SPGenericObject> objects)
         {
-            var root = entity.SourcePath;
-            var files = File.Exists(root) ? new[] { root } : Directory.EnumerateFiles(root, "*", SearchOption.AllDirectories);
-            if (Directory.Exists(root))
-                _statistics._totalFolders += Directory.EnumerateDirectories(root, "*", SearchOption.AllDirectories).Count();
+            if (Directory.Exists(entity.SourcePath))
+                _statistics._totalFolders += Directory.EnumerateDirectories(entity.SourcePath, Strings.AllFilesSearchPattern, SearchOption.AllDirectories).Count();
 
-            foreach (var path in files)
+            foreach (var entry in EnumerateEntityFiles(entity))
             {
+                var path = entry.Key;
+                var relative = entry.Value;
                 if (!CanProceed)
                     return;
 
@@ -191,17 +210,18 @@ namespace Pelvera.DocKIT.Core.Azure
                     return;
                 }
 
-                var relative = File.Exists(root) ? Path.GetFileName(path) : path.Substring(root.Length).TrimStart(Path.DirectorySeparatorChar, '\\', '/');
                 var size = new FileInfo(path).Length;
                 var report = new CMPackageCloudUploadProgressReport
                 {
-                    SourceIndex = index,
+                    SourceIndex = index + 1,
+                    ContainerIndex = StorageInformation.JobIndex,
+                    UniqueID = Guid.NewGuid(),
                     ProjectName = _project.Name,
                     Path = path,
                     Size = size,
                     ObjectType = FileSystemObjectType.File,
-                    BlobName = relative.Replace('\\', '/'),
-                    TargetPath = entity.TargetPath.TrimEnd('/') + "/" + relative.Replace('\\', '/'),
+                    BlobName = relative,
+                    TargetPath = entity.TargetPath.TrimEnd('/') + "/" + relative,
                     UploadState = CMPackageCloudUploadState.InProgress,
                     UploadFileType = CMPackageUploadFileType.Content,
                 };
@@ -216,7 +236,7 @@ namespace Pelvera.DocKIT.Core.Azure
                     var file = new FileInfo(path);
                     objects.Add(new SPGenericObject
                     {
-                        Id = Guid.NewGuid().ToString(),
+                        Id = report.UniqueID.ToString(),
                         ObjectType = SPObjectType.SPFile,
                         ObjectTypeSpecified = true,
                         Url = report.TargetPath,
@@ -233,6 +253,7 @@ namespace Pelvera.DocKIT.Core.Azure
                     });
                     report.UploadState = CMPackageCloudUploadState.Completed;
                     report.PercentageCompleted = 100;
+                    report.ActionResult = 1;
                     Interlocked.Increment(ref _statistics._totalFilesUploaded);
                     Interlocked.Add(ref _statistics._totalBytesUploaded, size);
                     Interlocked.Add(ref totalBytesUploaded, size);
@@ -247,6 +268,7 @@ namespace Pelvera.DocKIT.Core.Azure
                     Interlocked.Increment(ref _statistics._totalErrors);
                 }
 
+                await _replicatorAudit.WriteActivityAsync(report).ConfigureAwait(false);
                 Interlocked.Increment(ref _statistics._totalFilesProcessed);
                 Interlocked.Increment(ref itemsCount);
                 ProgressReporter?.Report(report);
@@ -310,23 +332,45 @@ namespace Pelvera.DocKIT.Core.Azure
             return true;
         }
 
-        /// <summary>Checks that every entity's source exists; reports the share of entities checked.</summary>
+        /// <summary>
+        /// Runs the check the validator's type names over every entity: its source must exist, and
+        /// for names, URL length and file size each file that goes must pass; reports the share of
+        /// entities checked.
+        /// </summary>
         public Task<bool> ValidateAsync()
         {
             bool valid = true;
             for (int i = 0; i < _entities.Count && CanProceed; i++)
             {
-                var source = _entities[i].SourcePath;
-                if (!Directory.Exists(source) && !File.Exists(source))
+                var entity = _entities[i];
+                var failures = !Directory.Exists(entity.SourcePath) && !File.Exists(entity.SourcePath)
+                    ? new[] { entity.SourcePath }
+                    : EnumerateEntityFiles(entity).Where(f => !Passes(entity, f.Key, f.Value)).Select(f => f.Key).ToArray();
+                foreach (var failure in failures)
                 {
                     valid = false;
-                    LogService.ActiveLogWriter.WriteWarning(_correlationId, nameof(CMPackageCloudStorageClient), nameof(ValidateAsync), source);
+                    LogService.ActiveLogWriter.WriteWarning(_correlationId, nameof(CMPackageCloudStorageClient), nameof(ValidateAsync), ValidatorType.ToString(), failure);
                 }
 
                 ValidationReport?.Report((i + 1) * 100.0 / _entities.Count);
             }
 
             return Task.FromResult(valid);
+        }
+
+        private bool Passes(CMPackageCloudImportEntity entity, string path, string relative)
+        {
+            switch (ValidatorType)
+            {
+                case ValidatorType.ValidNames:
+                    return relative.Split('/').All(SPItemNameValidator.IsValidName);
+                case ValidatorType.UrlLength:
+                    return !SPItemNameValidator.IsUrlLengthExceeded(entity.TargetPath.TrimEnd('/') + "/" + relative);
+                case ValidatorType.FileSizeExceed:
+                    return new FileInfo(path).Length <= 2L * 1024 * 1024 * 1024;
+                default:
+                    return true;
+            }
         }
 
         public int Cancel()
@@ -401,6 +445,16 @@ namespace Pelvera.DocKIT.Core.Azure
             }
 
             public Task RegisterAsync(AuditInformation info) => WriteAsync("ReplicationAudit.csv", info.WebId, info.ListId, info.SourceUrl, info.TargetUrl, info.Action, info.Object, info.Status, info.Remarks, info.Category);
+
+            /// <summary>Adds an upload to the job's activity log, which the activity log generator reads.</summary>
+            internal Task WriteActivityAsync(CMPackageCloudUploadProgressReport r)
+            {
+                string log = Path.Combine(_client._project.TimestampLogsFolder, "DockitActivity.log");
+                Directory.CreateDirectory(_client._project.TimestampLogsFolder);
+                if (!File.Exists(log))
+                    File.WriteAllText(log, "ActivityDate,SourceIndex,Container,WebID,UniqueID,Path,Type,Blob,Destination,MD5,Size,Status,Remarks,ActionResult" + Environment.NewLine);
+                return WriteAsync("DockitActivity.log", r.ActivityDate.ToString("s"), r.SourceIndex, r.ContainerIndex, r.WebID, r.UniqueID, r.Path, r.ObjectType, r.BlobName, r.TargetPath, r.ContentMD5, r.Size, r.Status, r.Remarks, r.ActionResult);
+            }
 
             internal async Task WriteAsync(string fileName, params object[] values)
             {
