@@ -1,7 +1,7 @@
 // The program's own string table, which the sources read but do not hold, written from its callers.
 namespace Pelvera.DocKIT.Core
 {
-    internal static partial class Constants
+    public static partial class Constants
     {
         internal static class Actions
         {

@@ -1,7 +1,7 @@
 // The program's own string table, which the sources read but do not hold, written from its callers.
 namespace Pelvera.DocKIT.Core
 {
-    internal static partial class LogSource
+    public static partial class LogSource
     {
         internal const string General = "General";
         internal const string SPAgent_V4 = "Spagent v4";

@@ -2,7 +2,7 @@ using System.Text;
 
 namespace Pelvera.DocKIT.UX.View
 {
-    sealed internal partial class StringTable
+    sealed public partial class StringTable
     {
         /// <summary>
         /// Every accessor here does the same thing. It decodes a fixed run of bytes from Blob

@@ -1,6 +1,6 @@
 namespace Pelvera.DocKIT.UX.View
 {
-    internal sealed partial class StringTable
+    public sealed partial class StringTable
     {
         /// <summary>
         /// Ends at 34194 + 132 = 34326, the first byte of ReadText34326Len20. A longer count here

@@ -2,7 +2,7 @@ using System.Text;
 using System.Runtime.CompilerServices;
 
 namespace Pelvera.DocKIT.UX.View {
-    internal sealed partial class StringTable {
+    public sealed partial class StringTable {
 
         /// <summary>
         /// Each LiteralNNN method calls TextEncoding.GetString on every call with the offset and

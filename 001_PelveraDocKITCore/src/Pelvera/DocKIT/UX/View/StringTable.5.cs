@@ -1,6 +1,6 @@
 namespace Pelvera.DocKIT.UX.View
 {
-internal sealed partial class StringTable
+public sealed partial class StringTable
 {
     /// <summary>
     /// Each entry passes (Blob, offset, count) to Encoding.GetString. The offset is a byte index

@@ -3,7 +3,7 @@
 
 namespace Pelvera.DocKIT.UX.View
 {
-    internal sealed partial class StringTable
+    public sealed partial class StringTable
     {
         private static readonly byte[] Blob = new byte[0];
 
