@@ -8,9 +8,6 @@ namespace Pelvera.DocKIT.UX.View
         /// <summary>The wizard's state, shared by every screen shown in this page.</summary>
         public MainViewModel _mainViewModel;
 
-        /// <summary>The stage list the connection screens load.</summary>
-        public Stages MigrationActionList = new Stages();
-
         /// <summary>The project history list the dashboard opens.</summary>
         public ProjectHistoriesView projectHistoriesView = new ProjectHistoriesView();
 

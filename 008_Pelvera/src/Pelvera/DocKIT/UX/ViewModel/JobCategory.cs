@@ -17,7 +17,8 @@ namespace Pelvera.DocKIT.UX.ViewModel
         Default,
         ByJobs,
         Running,
-        Other
+        Other,
+        LastRun
     }
     #endregion
 }

@@ -40,6 +40,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         public string SPSiteName { get; set; }
         public List<OneDriveUsersModel> OneDriveUsers { get; set; }
         public bool IsNewJob { get; set; }
+        public ProjectHistoriesViewModel ProjectHistoryVModel { get; set; }
         public bool IsScheduled { get; set; }
         public List<string> recentAutocompleteItems { get; set; } = new List<string>();
 
