@@ -41,6 +41,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         public List<OneDriveUsersModel> OneDriveUsers { get; set; }
         public bool IsNewJob { get; set; }
         public ProjectHistoriesViewModel ProjectHistoryVModel { get; set; }
+        public ThresholdSettingsViewModel ThresholdSettingsViewModel { get; set; }
         public bool IsScheduled { get; set; }
         public List<string> recentAutocompleteItems { get; set; } = new List<string>();
 
@@ -57,6 +58,12 @@ namespace Pelvera.DocKIT.UX.ViewModel
         public string TimeZonevalidationErrorMsg { get => _timeZonevalidationErrorMsg; set { _timeZonevalidationErrorMsg = value; OnPropertyChanged(); } }
         public Visibility HistoryRTBVisibility { get => _historyRTBVisibility; set { _historyRTBVisibility = value; OnPropertyChanged(); } }
         public Visibility HistorybdrAzureLogVisibility { get => _historybdrAzureLogVisibility; set { _historybdrAzureLogVisibility = value; OnPropertyChanged(); } }
+        /// <summary>Writes the open project's settings to its folder under the projects folder.</summary>
+        public Task SaveProject()
+        {
+            return _settings.SaveAsync();
+        }
+
         public Visibility HistoryManifestFoldersVisibility { get => _historyManifestFoldersVisibility; set { _historyManifestFoldersVisibility = value; OnPropertyChanged(); } }
     }
 }
