@@ -35,7 +35,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         private Visibility _historyRTBVisibility, _historybdrAzureLogVisibility, _historyManifestFoldersVisibility;
 
         public ExplorerViewModel ExplorerViewModel { get; set; }
-        public ContentControl DeskTopMigrationContentControl { get; set; } = new ContentControl();
+        public ContentControl DeskTopMigrationContentControl { get; set; }
         public SiteUserType UserType { get; set; } = SiteUserType.OTHER;
         public string SPSiteName { get; set; }
         public List<OneDriveUsersModel> OneDriveUsers { get; set; }

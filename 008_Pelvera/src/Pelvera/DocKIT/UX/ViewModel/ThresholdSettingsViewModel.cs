@@ -18,7 +18,12 @@ namespace Pelvera.DocKIT.UX.ViewModel
         }
 
         /// <summary>The action button that the filter screen enables again once a choice is made.</summary>
-        public Button allowToSelectActionBtn { get; set; } = new Button();
+        public Button allowToSelectActionBtn
+        {
+            get { return _allowToSelectActionBtn ?? (_allowToSelectActionBtn = new Button()); }
+            set { _allowToSelectActionBtn = value; }
+        }
+        private Button _allowToSelectActionBtn;
 
         public double uploadFilesPercentageUse
         {
