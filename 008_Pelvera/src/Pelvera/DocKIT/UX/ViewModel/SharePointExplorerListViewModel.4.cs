@@ -20,7 +20,6 @@ using SPUIManagement.Wizards.Views;
     using Point = System.Windows.Point;
     using Rectangle = System.Windows.Shapes.Rectangle;
     using RichTextBox = System.Windows.Controls.RichTextBox;
-    using SearchableTreeViewItem = Pelvera.DocKIT.UX.Core.SearchableTreeViewItem;
 
     public partial class SharePointExplorerListViewModel : ViewModelBase
     {

@@ -16,6 +16,8 @@ using Newtonsoft.Json;
 using System.Net.Http.Headers;
 using Pelvera.Dockit;
 using SPUIManagement.Wizards.Views;
+using ListItem = Microsoft.SharePoint.Client.ListItem;
+using FileSystemObjectType = Microsoft.SharePoint.Client.FileSystemObjectType;
 #endregion NameSpaces
 
 namespace Pelvera.DocKIT.UX.ViewModel
