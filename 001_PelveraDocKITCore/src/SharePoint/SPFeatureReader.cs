@@ -21,7 +21,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
         /// This field is never changed by the constructor, so the error log in SetFamilyGlobalPath
         /// reports this value rather than the family that was requested.
         /// </summary>
-        SPVersionFamily spFamily = SPVersionFamily.OFFICE365;
+        SPVersionFamily spFamily = SPVersionFamily.Office365;
         string spGlobalPath;
         DataTable dtGlobal;
         int iRowCount;
@@ -45,16 +45,16 @@ namespace Pelvera.DocKIT.Core.SharePoint
             {
                 switch (c)
                 {
-                    case SPVersionFamily.OFFICE365:
+                    case SPVersionFamily.Office365:
                         spGlobalPath = System.IO.Path.Combine(Product.SettingsFolderPath, ata.mhz());
                         break;
-                    case SPVersionFamily.SP2019:
+                    case SPVersionFamily.SharePoint2019:
                         spGlobalPath = System.IO.Path.Combine(Product.SettingsFolderPath, ata.mia());
                         break;
-                    case SPVersionFamily.SP2016:
+                    case SPVersionFamily.SharePoint2016:
                         spGlobalPath = System.IO.Path.Combine(Product.SettingsFolderPath, ata.mib());
                         break;
-                    case SPVersionFamily.SP2013:
+                    case SPVersionFamily.SharePoint2013:
                         spGlobalPath = System.IO.Path.Combine(Product.SettingsFolderPath, ata.mic());
                         break;
                 }

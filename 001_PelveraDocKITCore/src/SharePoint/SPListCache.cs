@@ -166,7 +166,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
         {
             // Templates are fetched once per cache through the lazy loader and are shared by every
             // caller.
-            var queryString = string.Format(SPSchemaConstants.ListTemplateQuery, _parentWeb.Url);
+            var queryString = string.Format(SPSchemaConstants.ListTemplateQuery, _parentWeb.ServerRelativeUrl.TrimEnd('/'));
             var templateFragment = await _spOnlineClaimsContext.GetDocumentAsync(queryString, true);
             var templateListNavigator = templateFragment.CreateNavigator().Select(SPSchemaConstants.Row, SPOnlineClaimsContext.DefaultNamespaces);
             var templates = new List<SPListTemplateCache>();
@@ -180,7 +180,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
         private async System.Threading.Tasks.Task<Boolean> UniquePermissionCheck()
         {
             System.Xml.XPath.XPathDocument roleDocument = await _spOnlineClaimsContext.GetDocumentAsync(
-                string.Format(SPSchemaConstants.UniqueRoleCheckQuery, _parentWeb.Url, _id), true);
+                string.Format(SPSchemaConstants.UniqueRoleCheckQuery, _parentWeb.ServerRelativeUrl.TrimEnd('/'), _id), true);
             var roleNavigator = roleDocument.CreateNavigator();
             // The role query returns an Id node that is compared against this list's id. A match
             // means the list holds its own permissions; any other id means the permissions are

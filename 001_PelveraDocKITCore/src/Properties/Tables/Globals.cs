@@ -38,23 +38,23 @@ namespace Pelvera.DocKIT.Core
         internal const string DockitN160 = "16.0";
         internal const string DockitN93recipientsmailcc = "Dockit n93recipientsmailcc";
         internal const string DockitN94 = "Dockit n94";
-        internal const string DockitN95 = "Dockit n95";
-        internal const string DockitN96 = "Dockit n96";
-        internal const string DockitN98 = "Dockit n98";
-        internal const string DockitN99 = "Dockit n99";
-        internal const string DockitNApplicationX = "Dockit napplication x";
+        internal const string DockitN95 = "";
+        internal const string DockitN96 = "X-FORMS_BASED_AUTH_ACCEPTED";
+        internal const string DockitN98 = "X-RequestForceAuthentication";
+        internal const string DockitN99 = "true";
+        internal const string DockitNApplicationX = "application/x-www-form-urlencoded";
         internal const string DockitNPersonalS = "/personal/";
-        internal const string DockitNTextPlainTextHtml = "Dockit ntext plain text html";
+        internal const string DockitNTextPlainTextHtml = "text/plain, text/html, */*";
         internal const string DockitOneDriveUsersError = "Dockit one drive users error";
         internal const string DockitOptions = "Dockit options";
         internal const string DockitPersonalSiteUrl = "Dockit personal site url";
         internal const string DockitProcessContextInfoFailed = "Dockit process context info failed";
         internal const string DockitResponseFormDigest = "X-RequestDigest";
         internal const string DockitRomanI = "Dockit roman i";
-        internal const string DockitSPWeburl = "Dockit spweburl";
+        internal const string DockitSPWeburl = "SPWebUrl";
         internal const string DockitSharePoint = "Dockit share point";
         internal const string DockitSharePointCookieRetrieval = "Dockit share point cookie retrieval";
-        internal const string DockitSin1 = "Dockit sin1";
+        internal const string DockitSin1 = ";#";
         internal const string DockitSin2 = "Dockit sin2";
         internal const string DockitSin3 = "Dockit sin3";
         internal const string DockitSpd = "d";
@@ -68,7 +68,7 @@ namespace Pelvera.DocKIT.Core
         internal const string DockitSspurlspsoap0 = "http://schemas.xmlsoap.org/soap/envelope/";
         internal const string DockitSsst0 = "http://schemas.microsoft.com/ado/2007/08/dataservices/metadata";
         internal const string DockitUnescapeError = "Dockit unescape error";
-        internal const string DockitX502 = "Dockit x502";
+        internal const string DockitX502 = "f";
         internal const string DockitXml = "xml";
         internal static class String
         {

@@ -5,7 +5,7 @@ namespace Pelvera.DocKIT.Core
     {
         internal const string Log_GrantOrRevokeSiteAdminAccess = "Log grant or revoke site admin access";
         internal const string Log_StorageQuotaExceded = "Log storage quota exceded";
-        internal const string RequestString_GetSPSiteQuotaUrl = "Request string get spsite quota url";
-        internal const string RequestString_GetspSiteQuatoReportUrl = "Request string getsp site quato report url";
+        internal const string RequestString_GetSPSiteQuotaUrl = "{0}/_api/site/Usage";
+        internal const string RequestString_GetspSiteQuatoReportUrl = "{0}/_api/site";
     }
 }

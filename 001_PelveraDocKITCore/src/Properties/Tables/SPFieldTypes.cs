@@ -3,7 +3,7 @@ namespace Pelvera.DocKIT.Core
 {
     internal static partial class SPFieldTypes
     {
-        internal const string TaxonomyFieldType = "Taxonomy field type";
-        internal const string TaxonomyFieldTypeMulti = "Taxonomy field type multi";
+        internal const string TaxonomyFieldType = "TaxonomyFieldType";
+        internal const string TaxonomyFieldTypeMulti = "TaxonomyFieldTypeMulti";
     }
 }

@@ -3,9 +3,9 @@ namespace Pelvera.DocKIT.Core
 {
     internal static partial class SPListTemplateIds
     {
-        internal const string DocumentLibrary = "Document library";
-        internal const string Events = "Events";
-        internal const string PictureLibrary = "Picture library";
-        internal const string Survey = "Survey";
+        internal const string DocumentLibrary = "101";
+        internal const string Events = "106";
+        internal const string PictureLibrary = "109";
+        internal const string Survey = "102";
     }
 }

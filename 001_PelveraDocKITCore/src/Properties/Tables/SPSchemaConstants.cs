@@ -3,32 +3,32 @@ namespace Pelvera.DocKIT.Core
 {
     internal static partial class SPSchemaConstants
     {
-        internal const string AllowFolderCreation = "Allow folder creation";
-        internal const string BaseTemplate = "Base template";
-        internal const string BaseType = "Base type";
-        internal const string ContentTypeQuery = "Content type query";
-        internal const string Description = "Description";
-        internal const string EnableMinorVersions = "Enable minor versions";
-        internal const string EnableModeration = "Enable moderation";
-        internal const string EntityTypeName = "Entity type name";
-        internal const string FieldListQuery = "Field list query";
-        internal const string Hidden = "Hidden";
-        internal const string Id = "Id";
-        internal const string ImageUrl = "Image url";
-        internal const string InternalName = "Internal name";
-        internal const string IsCustomTemplate = "Is custom template";
-        internal const string ItemCount = "Item count";
-        internal const string ListQuery = "List query";
-        internal const string ListTemplateQuery = "List template query";
-        internal const string Name = "Name";
-        internal const string NewFieldSchemaQuery = "New field schema query";
-        internal const string OnQuickLaunch = "On quick launch";
-        internal const string ParentWebUrl = "Parent web url";
-        internal const string RootFolder = "Root folder";
-        internal const string Row = "Row";
-        internal const string Title = "Title";
-        internal const string Unique = "Unique";
-        internal const string UniqueRoleCheckQuery = "Unique role check query";
-        internal const string VersioningEnabled = "Versioning enabled";
+        internal const string AllowFolderCreation = "d:AllowsFolderCreation";
+        internal const string BaseTemplate = "d:BaseTemplate";
+        internal const string BaseType = "d:BaseType";
+        internal const string ContentTypeQuery = "{0}/_api/web/lists(guid'{1}')/ContentTypes";
+        internal const string Description = "d:Description";
+        internal const string EnableMinorVersions = "d:EnableMinorVersions";
+        internal const string EnableModeration = "d:EnableModeration";
+        internal const string EntityTypeName = "d:EntityTypeName";
+        internal const string FieldListQuery = "{0}/_api/web/lists(guid'{1}')/Fields";
+        internal const string Hidden = "d:Hidden";
+        internal const string Id = "//m:properties/d:Id";
+        internal const string ImageUrl = "d:ImageUrl";
+        internal const string InternalName = "d:InternalName";
+        internal const string IsCustomTemplate = "d:IsCustomTemplate";
+        internal const string ItemCount = "d:ItemCount";
+        internal const string ListQuery = "{0}/_api/web/lists(guid'{1}')";
+        internal const string ListTemplateQuery = "{0}/_api/web/ListTemplates";
+        internal const string Name = "d:Name";
+        internal const string NewFieldSchemaQuery = "{0}/_api/web/lists(guid'{1}')/RootFolder";
+        internal const string OnQuickLaunch = "d:OnQuickLaunch";
+        internal const string ParentWebUrl = "d:ParentWebUrl";
+        internal const string RootFolder = "d:ServerRelativeUrl";
+        internal const string Row = "//m:properties";
+        internal const string Title = "d:Title";
+        internal const string Unique = "d:Unique";
+        internal const string UniqueRoleCheckQuery = "{0}/_api/web/lists(guid'{1}')/FirstUniqueAncestorSecurableObject";
+        internal const string VersioningEnabled = "d:EnableVersioning";
     }
 }

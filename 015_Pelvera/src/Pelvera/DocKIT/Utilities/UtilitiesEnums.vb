@@ -39,6 +39,8 @@ Public Enum SPVersionFamily
     SharePointOnline
     ''' <summary>The connection screens' name for SharePointOnline.</summary>
     Office365 = SharePointOnline
+    ''' <summary>SharePoint Server 2019, whose feature catalogue SPFeatureReader reads.</summary>
+    SharePoint2019
 
 End Enum
 
