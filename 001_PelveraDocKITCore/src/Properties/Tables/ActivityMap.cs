@@ -4,20 +4,20 @@ namespace Pelvera.DocKIT.Core
     internal static partial class ActivityMap
     {
         internal const string AnnouncementsCachedList = "Announcements cached list";
-        internal const string ComPlus = "Com plus";
+        internal const string ComPlus = "<sspIds><sspId>{0}</sspId></sspIds>";
         internal const string DirectResult = "Direct result";
         internal const string Divider = "Divider";
-        internal const string EscapedDivider = "Escaped divider";
-        internal const string Fp20Url = "Fp20 url";
+        internal const string EscapedDivider = ":";
+        internal const string Fp20Url = "a40";
         internal const string GetTermSets = "Get term sets";
-        internal const string GuidParentheses = "Guid parentheses";
-        internal const string Id = "Id";
-        internal const string SearchTermGuid = "Search term guid";
+        internal const string GuidParentheses = "<termSetIds><termSetId>{0}</termSetId></termSetIds>";
+        internal const string Id = "a9";
+        internal const string SearchTermGuid = "//T/LS/TL[@a32='{0}']";
         internal const string SharePoint = "Share point";
-        internal const string TaxonomyProxyUrl = "Taxonomy proxy url";
-        internal const string Term = "Term";
-        internal const string TermValue = "Term value";
-        internal const string Tns = "Tns";
+        internal const string TaxonomyProxyUrl = "{0}/_vti_bin/TaxonomyClientService.asmx";
+        internal const string Term = "T";
+        internal const string TermValue = "a32";
+        internal const string Tns = "tns";
         internal static class Type
         {
             internal const string GetCachedTermSets = "Get cached term sets";
@@ -27,10 +27,10 @@ namespace Pelvera.DocKIT.Core
             internal const string TryAddTerm = "Try add term";
             internal const string UpdateTermsCache = "Update terms cache";
         }
-        internal const string ValueName = "Value name";
-        internal const string WebService = "Web service";
+        internal const string ValueName = "/T/LS/TL[@a31='true']";
+        internal const string WebService = "http://schemas.microsoft.com/sharepoint/taxonomy/soap/";
         internal const string XPathExactMatchTermObject = "Xpath exact match term object";
-        internal const string XPathStringTermLabel = "Xpath string term label";
-        internal const string XPathStringTermNode = "Xpath string term node";
+        internal const string XPathStringTermLabel = "/{0}/TMS/TM[@a40='{1}' and @a24='{2}']";
+        internal const string XPathStringTermNode = "/{0}/TMS/TM[@a24='{1}']";
     }
 }

@@ -7,7 +7,7 @@ namespace Pelvera.DocKIT.Core
         internal const string CancellingReplication = "Cancelling replication";
         internal const string EventTaskExecute = "Event task execute";
         internal const string ModuleName = "Module name";
-        internal const string PathFieldsRestFormat = "Path fields rest format";
+        internal const string PathFieldsRestFormat = "{0}/_api/web/fields";
         internal const string ReplicationCompleted = "Replication completed";
         internal const string StatusCancelled = "Status cancelled";
         internal const string TemplateColumnBlobName = "Template column blob name";
@@ -17,10 +17,10 @@ namespace Pelvera.DocKIT.Core
         internal const string TemplateListCacheLookup = "Template list cache lookup";
         internal const string TemplateSiteFieldsReplicate = "Template site fields replicate";
         internal const string TemplateTryGetFieldsReplicate = "Template try get fields replicate";
-        internal const string TypeLookup = "Type lookup";
+        internal const string TypeLookup = "Microsoft.SharePoint.Client.FieldLookup";
         internal const string TypeMultipleLookup = "Type multiple lookup";
-        internal const string XPathToEntry = "Xpath to entry";
-        internal const string XPathToInternalNameFromXml = "Xpath to internal name from xml";
-        internal const string XPathTypeKindString = "Xpath type kind string";
+        internal const string XPathToEntry = "//m:properties";
+        internal const string XPathToInternalNameFromXml = "d:InternalName";
+        internal const string XPathTypeKindString = "d:TypeAsString";
     }
 }

@@ -48,7 +48,7 @@ namespace Pelvera.DocKIT.Core
         internal const string Core_SubJobPackageGeneratorDisabled_Warning = "Core sub job package generator disabled warning";
         internal const string Core_TargetCredentials_Text = "Core target credentials text";
         internal const string Critical = "Critical";
-        internal const string D = "D";
+        internal const string D = "//m:properties";
         internal const string DARKGOLDENROD = "Darkgoldenrod";
         internal const string DefaultWeb = "Default web";
         internal const string DestinationPathRelativeFormat = "Destination path relative format";
@@ -65,7 +65,7 @@ namespace Pelvera.DocKIT.Core
         internal const string FailedOperation = "Failed operation";
         internal const string FailureCaption = "Failure caption";
         internal const string FetchingTargetColumns = "Fetching target columns";
-        internal const string FieldAddFieldFromXmlUrlTemplate = "Field add field from xml url template";
+        internal const string FieldAddFieldFromXmlUrlTemplate = "{0}/_api/web/fields/CreateFieldAsXml";
         internal const string FieldNotCreatedErrorMessage = "Field not created error message";
         internal const string FileFailedDueToSyntaxError = "File failed due to syntax error";
         internal const string GRAY1 = "Gray1";
@@ -115,7 +115,7 @@ namespace Pelvera.DocKIT.Core
         internal const string ListMetadataReplicationErrorMessage = "List metadata replication error message";
         internal const string ListMetadataUpdateErrorMessage = "List metadata update error message";
         internal const string LoadMethod = "Load method";
-        internal const string LookupField = "Lookup field";
+        internal const string LookupField = "LookupField";
         internal const string LookupListDataJSON = "Lookup list data json";
         internal const string MetadataErrorOccuredMessageEnding = "Metadata error occured message ending";
         internal const string MethodCallerReplicateSiteContentTypes = "Method caller replicate site content types";
@@ -288,7 +288,7 @@ namespace Pelvera.DocKIT.Core
         }
         internal const string VIOLET = "Violet";
         internal const string VIOLET1 = "Violet1";
-        internal const string ValidationMessageAttribute = "Validation message attribute";
+        internal const string ValidationMessageAttribute = "Message";
         internal static class Views
         {
             internal static class DMSSettings

@@ -3,7 +3,7 @@ namespace Pelvera.DocKIT.Core
 {
     internal static partial class SPCommon
     {
-        internal const string SharePointDateTimeFormat = "Share point date time format";
+        internal const string SharePointDateTimeFormat = "yyyy-MM-dd'T'HH:mm:ss'Z'";
         internal const string UrlSplitter = "Url splitter";
     }
 }

@@ -3,6 +3,6 @@ namespace Pelvera.DocKIT.Core
 {
     internal static partial class SPFieldGroups
     {
-        internal const string HiddenGroup = "Hidden group";
+        internal const string HiddenGroup = "_Hidden";
     }
 }

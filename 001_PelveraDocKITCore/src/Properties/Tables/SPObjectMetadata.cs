@@ -3,10 +3,10 @@ namespace Pelvera.DocKIT.Core
 {
     internal static partial class SPObjectMetadata
     {
-        internal const string ID = "Id";
-        internal const string ProcessWebsURL = "Process webs url";
-        internal const string SubWebParameter = "Sub web parameter";
-        internal const string TargetContentNode = "Target content node";
-        internal const string URL = "Url";
+        internal const string ID = "d:Id";
+        internal const string ProcessWebsURL = "{0}/_api/web/webs/add";
+        internal const string SubWebParameter = "SP.WebCreationInformation";
+        internal const string TargetContentNode = "//m:properties";
+        internal const string URL = "d:Url";
     }
 }

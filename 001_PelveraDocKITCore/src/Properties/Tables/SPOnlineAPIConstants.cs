@@ -4,9 +4,9 @@ namespace Pelvera.DocKIT.Core
     internal static partial class SPOnlineAPIConstants
     {
         internal const string ADD = "Add";
-        internal const string IdXPath = "Id xpath";
+        internal const string IdXPath = "//m:properties/d:Id";
         internal const string TAG_REPLICATION = "Tag replication";
-        internal const string TARGETROLE_FULLCONTROL = "Targetrole fullcontrol";
-        internal const string TitleXPath = "Title xpath";
+        internal const string TARGETROLE_FULLCONTROL = "Full Control";
+        internal const string TitleXPath = "//m:properties/d:Title";
     }
 }

@@ -3,9 +3,9 @@ namespace Pelvera.DocKIT.Core
 {
     internal static partial class SPRESTConstants
     {
-        internal const string idNode = "Id node";
-        internal const string parentWebUrlNode = "Parent web url node";
-        internal const string synchPropsNode = "Synch props node";
-        internal const string titleNode = "Title node";
+        internal const string idNode = "d:Id";
+        internal const string parentWebUrlNode = "d:ParentWebUrl";
+        internal const string synchPropsNode = "//m:properties";
+        internal const string titleNode = "d:Title";
     }
 }

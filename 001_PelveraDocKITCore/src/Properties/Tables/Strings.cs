@@ -57,15 +57,15 @@ namespace Pelvera.DocKIT.Core
         internal const string Ineffective = "Ineffective";
         internal const string InitProcess = "Init process";
         internal const string Initializing = "Initializing";
-        internal const string ItemTypeColumn = "Item type column";
+        internal const string ItemTypeColumn = "ItemType";
         internal const string JsonMediaType = "application/json";
-        internal const string ListIdColumn = "List id column";
+        internal const string ListIdColumn = "ListId";
         internal const string MetadataFile = "Metadata file";
         internal const string MetadataFileFilterCondition = "[File Path] = {0}";
         internal const string NamedFolderCreateText = "Named folder create text";
         internal const string NoIdAssignedText = "No id assigned text";
         internal const string OdataUrlText = "odata";
-        internal const string PackageIndexColumn = "Package index column";
+        internal const string PackageIndexColumn = "PackageIndex";
         internal const string PartiallyCompleted = "Partially completed";
         internal const string PathSeparator = "/";
         internal const string PersonalSiteRetrievalFailed = "Personal site retrieval failed";
@@ -82,12 +82,12 @@ namespace Pelvera.DocKIT.Core
         internal const string RelativeAddressWithTopFolderFormat = "{0}{1}{2}";
         internal const string ResultName = "Result name";
         internal const string Solidus = "/";
-        internal const string SourceColumn = "Source column";
-        internal const string SourceIndexColumn = "Source index column";
+        internal const string SourceColumn = "Source";
+        internal const string SourceIndexColumn = "SourceIndex";
         internal const string SourcePathNotFound = "Source path not found";
         internal const string StagingProcess = "Staging process";
         internal const string Started = "Started";
-        internal const string StateColumn = "State column";
+        internal const string StateColumn = "State";
         internal const string StatisticsReportBroadcasterActivated = "Statistics report broadcaster activated";
         internal const string StatisticsReporterMissing = "Statistics reporter missing";
         internal const string StorageClientSubmissionMessage = "Storage client submission message";
@@ -96,9 +96,9 @@ namespace Pelvera.DocKIT.Core
         internal const string Structure = "Structure";
         internal const string SystemFileSkipped = "System file skipped";
         internal const string SystemFolderSkipped = "System folder skipped";
-        internal const string TargetFolderUrlColumn = "Target folder url column";
-        internal const string TargetItemIdColumn = "Target item id column";
-        internal const string TargetItemUrlColumn = "Target item url column";
+        internal const string TargetFolderUrlColumn = "TargetFolderUrl";
+        internal const string TargetItemIdColumn = "TargetItemId";
+        internal const string TargetItemUrlColumn = "TargetItemUrl";
         internal const string TraversalCancelled = "Traversal cancelled";
         internal const string UnableToAccessUserPersonalSite = "Unable to access user personal site";
         internal const string UserAccessReverted = "User access reverted";
@@ -110,7 +110,7 @@ namespace Pelvera.DocKIT.Core
         internal const string ValidateItemProcess = "Validate item process";
         internal const string ValidateProcess = "Validate process";
         internal const string VerboseText = "verbose";
-        internal const string WebServerRelativeUrlColumn = "Web server relative url column";
-        internal const string WebUrlColumn = "Web url column";
+        internal const string WebServerRelativeUrlColumn = "WebServerRelativeUrl";
+        internal const string WebUrlColumn = "WebUrl";
     }
 }

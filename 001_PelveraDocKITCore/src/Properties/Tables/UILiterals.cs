@@ -31,7 +31,7 @@ namespace Pelvera.DocKIT.Core
         internal const string Process_ContextMenuShoppingCart = "Process context menu shopping cart";
         internal const string Reason_TheFolderHasSubFolders = "Reason the folder has sub folders";
         internal const string Reason_TheFoldersNotEmpty = "Reason the folders not empty";
-        internal const string Status_AllowedStorageSetTo1GB = "Status allowed storage set to1 gb";
+        internal const string Status_AllowedStorageSetTo1GB = "Allowed storage set to {0} bytes.";
         internal const string Status_UnlimitedUnits = "Status unlimited units";
         internal const string Task_CatchException = "Task catch exception";
         internal const string Task_Copy = "Task copy";
