@@ -8,7 +8,7 @@ namespace Pelvera.DocKIT.Core
         internal const string ErrorMessageSiteCreateRoleAssignment = "Error message site create role assignment";
         internal const string ProgressReportItemPermission = "Progress report item permission";
         internal const string ProgressReportRoleAssignments = "Progress report role assignments";
-        internal const string ProgressReportUrlStructure = "Progress report url structure";
+        internal const string ProgressReportUrlStructure = "{0}/{1}";
         internal const string ProgressReportWebPermission = "Progress report web permission";
         internal const string ReplicationActionCheck = "Replication action check";
         internal const string ReplicationSiteSourceNotFoundRemark = "Replication site source not found remark";

@@ -6,7 +6,7 @@ namespace Pelvera.DocKIT.Core
         internal const string ACTION_REPLICATE = "Action replicate";
         internal const string DOCUMENT_NOT_FOUND = "Document not found";
         internal const string EMPTY_STRING = "";
-        internal const string FIRST_BACKSLASH_AND_STRING_FORMAT = "First backslash and string format";
+        internal const string FIRST_BACKSLASH_AND_STRING_FORMAT = "{0}\\{1}";
         internal const string GET_VIEW_FIELDS_FORMAT = "{0}/views(guid'{1}')/ViewFields";
         internal const string GROUP_BY_PATTERN = "<GroupBy.*?</GroupBy>";
         internal const string LIST_SERVICE_FORMAT1 = "{0}/views/GetByTitle('{1}')";

@@ -10,7 +10,7 @@ namespace Pelvera.DocKIT.Core
         internal const string PathFieldsRestFormat = "{0}/_api/web/fields";
         internal const string ReplicationCompleted = "Replication completed";
         internal const string StatusCancelled = "Status cancelled";
-        internal const string TemplateColumnBlobName = "Template column blob name";
+        internal const string TemplateColumnBlobName = "{0}/{1}";
         internal const string TemplateColumnReplication = "Template column replication";
         internal const string TemplateDescriptionColumnName = "Template description column name";
         internal const string TemplateExtractExisitingSiteFields = "Template extract exisiting site fields";

@@ -10,7 +10,7 @@ namespace Pelvera.DocKIT.Core
         internal const string ListLevelSecurity_InheritsPermission = "List level security inherits permission";
         internal const string Migration = "Migration";
         internal const string NetworkUserAccount = "Network user account";
-        internal const string ReplicatorReport_RoleAssignment_LOG = "Replicator report role assignment log";
+        internal const string ReplicatorReport_RoleAssignment_LOG = "{0}/{1}";
         internal const string SecurityGroup = "Security group";
         internal const string Success = "Success";
         internal const string Target_ListInfo = "Target list info";

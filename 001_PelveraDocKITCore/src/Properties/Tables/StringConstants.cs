@@ -4,6 +4,6 @@ namespace Pelvera.DocKIT.Core
     internal static partial class StringConstants
     {
         internal const string Default = "Default";
-        internal const string OutputFileNameFormat = "Output file name format";
+        internal const string OutputFileNameFormat = "yyyyMMddHHmmss";
     }
 }
