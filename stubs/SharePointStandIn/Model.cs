@@ -282,7 +282,8 @@ namespace SharePointStandIn
                         var w = n.Web;
                         d["Id"] = w.Id; d["Title"] = w.Title; d["Description"] = w.Description; d["Url"] = Abs(w.ServerRelativeUrl).TrimEnd('/');
                         d["ServerRelativeUrl"] = w.ServerRelativeUrl; d["WebTemplate"] = w.WebTemplate; d["Configuration"] = w.Configuration; d["Language"] = w.Language;
-                        d["Created"] = w.Created; d["LastItemModifiedDate"] = w.LastItemModifiedDate; d["HasUniqueRoleAssignments"] = w.HasUniqueRoleAssignments; break;
+                        d["Created"] = w.Created; d["LastItemModifiedDate"] = w.LastItemModifiedDate; d["HasUniqueRoleAssignments"] = w.HasUniqueRoleAssignments;
+                        d["UIVersion"] = 15; break; // the user interface of SharePoint 2013 and later
                     }
                 case "list":
                     {
