@@ -223,11 +223,11 @@ namespace Pelvera.DocKIT.UX.View
                     ScheduleTaskRunType objtype = objTrigger.ScheduleRunType;
                     switch (objtype)
                     {
-                        case ScheduleTaskRunType.DAILY:
+                        case ScheduleTaskRunType.RunDaily:
                             nmDailyDays.NumValue = objTrigger.DaysInterval;
                             cmbScheduleFrequency.SelectedIndex = 0;
                             break;
-                        case ScheduleTaskRunType.WEEKLY:
+                        case ScheduleTaskRunType.RunWeekly:
                             cmbScheduleFrequency.SelectedIndex = 1;
                             txtRecurWeeek.NumValue = objTrigger.WeeksInterval;
                             string weekDays = objTrigger.SelectedWeekDays;
@@ -248,7 +248,7 @@ namespace Pelvera.DocKIT.UX.View
                             if (weekDays.ToUpper().Contains(ControlText._schedule_saturday.ToUpper()))
                                 chkSat.IsChecked = true;
                             break;
-                        case ScheduleTaskRunType.MONTHLY:
+                        case ScheduleTaskRunType.RunMonthly:
                             cmbScheduleFrequency.SelectedIndex = 2;
                             // Months are stored joined by the delimiter. They are shown
                             // comma-separated and in lower case in the multi-select box.
@@ -259,7 +259,7 @@ namespace Pelvera.DocKIT.UX.View
                             rdoNthDayOfMonth.IsChecked = false;
                             nmDaysOfMonth.NumValue = System.Convert.ToInt32(objTrigger.DaysOfMonth);
                             break;
-                        case ScheduleTaskRunType.MONTHLYDOW:
+                        case ScheduleTaskRunType.RunMonthlyDayOfWeek:
                             cmbScheduleFrequency.SelectedIndex = 2;
                             string monthdow = objTrigger.SelectedMonths.Trim();
                             monthdow = monthdow.Replace(Pelvera.DocKIT.Core.Logging.ControlText._schedule_delimiter, Pelvera.DocKIT.Core.Logging.ControlText._schedule_comma);
@@ -273,7 +273,7 @@ namespace Pelvera.DocKIT.UX.View
                             cboWeekPart.SelectedValue = selectedWeekPart;
                             cboWeekDays.SelectedValue = selectedWeekDay;
                             break;
-                        case ScheduleTaskRunType.ONCE:
+                        case ScheduleTaskRunType.RunOnce:
                             cmbScheduleFrequency.SelectedIndex = 3;
                             break;
                         case ScheduleTaskRunType.DONTSTART:
@@ -395,7 +395,7 @@ namespace Pelvera.DocKIT.UX.View
                     switch (cmbScheduleFrequency.Text)
                     {
                         case Pelvera.DocKIT.Core.Logging.ControlText._schedule_daily:
-                            trigger.ScheduleRunType = ScheduleTaskRunType.DAILY;
+                            trigger.ScheduleRunType = ScheduleTaskRunType.RunDaily;
                             // Numericupdown keeps its text box as the first child of its content
                             // Grid. The daily interval is read from that text rather than from
                             // NumValue.
@@ -403,7 +403,7 @@ namespace Pelvera.DocKIT.UX.View
                             trigger.DaysInterval = Convert.ToInt32(nmDays.Text);
                             break;
                         case Pelvera.DocKIT.Core.Logging.ControlText._schedule_weekly:
-                            trigger.ScheduleRunType = ScheduleTaskRunType.WEEKLY;
+                            trigger.ScheduleRunType = ScheduleTaskRunType.RunWeekly;
                             var control = (nmDailyDays.Content as Grid).Children[0];
                             // A weekly interval of 0 is changed to 1, and the control itself is
                             // updated, so the screen shows the value that gets saved.
@@ -438,7 +438,7 @@ namespace Pelvera.DocKIT.UX.View
                         case Pelvera.DocKIT.Core.Logging.ControlText._schedule_monthly:
                             if (rdoDaysOfMonth.IsChecked == true)
                             {
-                                trigger.ScheduleRunType = ScheduleTaskRunType.MONTHLY;
+                                trigger.ScheduleRunType = ScheduleTaskRunType.RunMonthly;
                                 var mycontrol = (nmDailyDays.Content as System.Windows.Controls.Grid).Children[0];
                                 // A day of month of 0 becomes 1 and is written back to the
                                 // control. The value is stored as a string.
@@ -521,7 +521,7 @@ namespace Pelvera.DocKIT.UX.View
                                     }
                                 }
                                 trigger.SelectedMonths = myselectedmonths;
-                                trigger.ScheduleRunType = ScheduleTaskRunType.MONTHLYDOW;
+                                trigger.ScheduleRunType = ScheduleTaskRunType.RunMonthlyDayOfWeek;
                                 // If no week part or week day was chosen, the first entry of each
                                 // list is selected. The trigger always gets a value, and the
                                 // screen shows it.
@@ -538,7 +538,7 @@ namespace Pelvera.DocKIT.UX.View
                             }
                             break;
                         case Pelvera.DocKIT.Core.Logging.ControlText._schedule_once:
-                            trigger.ScheduleRunType = ScheduleTaskRunType.ONCE;
+                            trigger.ScheduleRunType = ScheduleTaskRunType.RunOnce;
                             // With no start date chosen, the current time is used. The block below
                             // still asks for a date for this frequency.
                             trigger.StartDateTime = (!txbScheduleStart.SelectedDate.HasValue) ? DateTime.Now : Convert.ToDateTime(txbScheduleStart.SelectedDate.ToString());
