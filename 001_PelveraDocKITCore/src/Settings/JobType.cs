@@ -18,6 +18,9 @@ namespace Pelvera.DocKIT.Core.Settings
         [System.Xml.Serialization.XmlIgnore]
         Basic = Office365,
         [System.Xml.Serialization.XmlIgnore]
-        MigrateToOneDrivePersonalSite = PersonalSite
+        MigrateToOneDrivePersonalSite = PersonalSite,
+        // Permission-only job on lists (four stages) and the scheduled job with a scheduler stage.
+        ListPermission = OfflineCleanUp + 1,
+        Timer
     }
 }

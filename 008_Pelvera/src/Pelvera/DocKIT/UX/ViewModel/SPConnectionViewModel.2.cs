@@ -197,7 +197,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                     _spContext = null;
                    await _mainViewModel.SaveRenamingRulesTemplate();
                  
-                    if (TypeOfMigration == MigrationType.SPOnline)
+                    if (TypeOfMigration == MigrationType.Office365)
                     {
                         _settings.MigrationJobType = JobType.SharePoint;
                         
@@ -238,7 +238,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                             }
                         }
                     }
-                    else if (TypeOfMigration == MigrationType.OneDrive && TypeOfUser == MigrationUserType.SingleUser)
+                    else if (TypeOfMigration == MigrationType.OneDrive && TypeOfUser == MigrationUserType.CurrentUser)
                     {
                         _settings.MigrationJobType = JobType.OneDrive;
                         _settings.MigrationJobUserType = JobUserType.Single;

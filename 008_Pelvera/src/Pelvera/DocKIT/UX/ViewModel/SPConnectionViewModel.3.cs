@@ -263,11 +263,11 @@ namespace Pelvera.DocKIT.UX.ViewModel
 				// mode; otherwise the trimmed name preselects the stored profile.
 				if (string.IsNullOrWhiteSpace(_settings.profileManager.SourceProfileName.Trim()))
 				{
-					credentialdialog = new CredentialDialog(SPOSiteConnectionUrl, _settings.MigrationJobType, _settings.profileManager.SourceAuthenticationMode, Pelvera.DocKIT.UX.View.MigrationEnvironmentTypes.SourceEnvironment, "", isNew: true);
+					credentialdialog = new CredentialDialog(SPOSiteConnectionUrl, _settings.MigrationJobType, _settings.profileManager.SourceAuthenticationMode, Pelvera.DocKIT.UX.View.MigrationEnvironmentTypes.Source, "", isNew: true);
 				}
 				else
 				{
-					credentialdialog = new CredentialDialog(SPOSiteConnectionUrl, _settings.MigrationJobType, _settings.profileManager.SourceAuthenticationMode, Pelvera.DocKIT.UX.View.MigrationEnvironmentTypes.SourceEnvironment, _settings.profileManager.SourceProfileName.Trim(), isNew: false);
+					credentialdialog = new CredentialDialog(SPOSiteConnectionUrl, _settings.MigrationJobType, _settings.profileManager.SourceAuthenticationMode, Pelvera.DocKIT.UX.View.MigrationEnvironmentTypes.Source, _settings.profileManager.SourceProfileName.Trim(), isNew: false);
 				}
 				credentialdialog.ErrorMessagePanelVisisbility = Visibility.Collapsed;
 				// Runs each time the dialog reports success. Returning false keeps the dialog open

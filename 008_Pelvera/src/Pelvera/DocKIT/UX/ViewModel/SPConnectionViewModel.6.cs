@@ -43,7 +43,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
             _context = null;
             try
             {
-                if (TypeOfMigration == MigrationType.SPOnline)
+                if (TypeOfMigration == MigrationType.Office365)
                 {
                     // Set before the dialog is shown so that the finally block does not reset the
                     // UI while the dialog is still open and waiting for credentials.
@@ -56,9 +56,9 @@ namespace Pelvera.DocKIT.UX.ViewModel
                     // mode; otherwise it is preloaded with the stored profile name and the flag is
                     // false.
                     if (string.IsNullOrWhiteSpace(_settings.profileManager.TargetProfileName))
-                        credentialdialog = new CredentialDialog(SPSiteConnectionUrl, _settings.MigrationJobType, _settings.profileManager.TargetAuthenticationMode, MigrationEnvironmentTypes.OnlineToOffline, "", true);
+                        credentialdialog = new CredentialDialog(SPSiteConnectionUrl, _settings.MigrationJobType, _settings.profileManager.TargetAuthenticationMode, MigrationEnvironmentTypes.Target, "", true);
                     else
-                        credentialdialog = new CredentialDialog(SPSiteConnectionUrl, _settings.MigrationJobType, _settings.profileManager.TargetAuthenticationMode, MigrationEnvironmentTypes.OnlineToOffline, _settings.profileManager.TargetProfileName, false);
+                        credentialdialog = new CredentialDialog(SPSiteConnectionUrl, _settings.MigrationJobType, _settings.profileManager.TargetAuthenticationMode, MigrationEnvironmentTypes.Target, _settings.profileManager.TargetProfileName, false);
 
                     credentialdialog.URLText = Dockit365Constants.SPOnlineInvalidUrl;
 
@@ -136,7 +136,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                         AddCredentialDialogUIContainer(credentialdialog);
                     }
                 }
-                else if (TypeOfMigration == MigrationType.OneDrive && TypeOfUser == MigrationUserType.SingleUser)
+                else if (TypeOfMigration == MigrationType.OneDrive && TypeOfUser == MigrationUserType.CurrentUser)
                 {
                     isConnected = true;
 
@@ -145,9 +145,9 @@ namespace Pelvera.DocKIT.UX.ViewModel
 
                     CredentialDialog credentialdialog = null;
                     if (string.IsNullOrWhiteSpace(_settings.profileManager.TargetProfileName))
-                        credentialdialog = new CredentialDialog(SPSiteConnectionUrl, _settings.MigrationJobType, _settings.profileManager.TargetAuthenticationMode, MigrationEnvironmentTypes.OnlineToOffline, "", true);
+                        credentialdialog = new CredentialDialog(SPSiteConnectionUrl, _settings.MigrationJobType, _settings.profileManager.TargetAuthenticationMode, MigrationEnvironmentTypes.Target, "", true);
                     else
-                        credentialdialog = new CredentialDialog(SPSiteConnectionUrl, _settings.MigrationJobType, _settings.profileManager.TargetAuthenticationMode, MigrationEnvironmentTypes.OnlineToOffline, _settings.profileManager.TargetProfileName, false);
+                        credentialdialog = new CredentialDialog(SPSiteConnectionUrl, _settings.MigrationJobType, _settings.profileManager.TargetAuthenticationMode, MigrationEnvironmentTypes.Target, _settings.profileManager.TargetProfileName, false);
 
                     credentialdialog.URLText = Dockit365Constants.SPOnlineInvalidUrl;
 
@@ -218,9 +218,9 @@ namespace Pelvera.DocKIT.UX.ViewModel
 
                     CredentialDialog credentialdialog = null;
                     if (string.IsNullOrWhiteSpace(_settings.profileManager.TargetProfileName))
-                        credentialdialog = new CredentialDialog(SPSiteConnectionUrl, _settings.MigrationJobType, _settings.profileManager.TargetAuthenticationMode, MigrationEnvironmentTypes.OnlineToOffline, "", true);
+                        credentialdialog = new CredentialDialog(SPSiteConnectionUrl, _settings.MigrationJobType, _settings.profileManager.TargetAuthenticationMode, MigrationEnvironmentTypes.Target, "", true);
                     else
-                        credentialdialog = new CredentialDialog(SPSiteConnectionUrl, _settings.MigrationJobType, _settings.profileManager.TargetAuthenticationMode, MigrationEnvironmentTypes.OnlineToOffline, _settings.profileManager.TargetProfileName, false);
+                        credentialdialog = new CredentialDialog(SPSiteConnectionUrl, _settings.MigrationJobType, _settings.profileManager.TargetAuthenticationMode, MigrationEnvironmentTypes.Target, _settings.profileManager.TargetProfileName, false);
 
                     credentialdialog.URLText = Dockit365Constants.SPOnlineInvalidUrl;
 

@@ -24,7 +24,7 @@ using SPUIManagement.Wizards.Views;
             // Cleared first so a context from an earlier sign-in is not reused if this attempt
             // fails.
             _context = null;
-            if(TypeOfMigration == MigrationType.SPOnline)
+            if(TypeOfMigration == MigrationType.Office365)
             {
                 // Set before the dialog opens so the finally block does not reset the status bar
                 // and re-enable the panel while the dialog is still up.
@@ -33,23 +33,23 @@ using SPUIManagement.Wizards.Views;
                 // An empty or whitespace profile name opens the dialog with no profile and the
                 // last argument true; otherwise the saved target profile is passed with false.
                 if (string.IsNullOrWhiteSpace(_settings.profileManager.TargetProfileName))
-                    credentialdialog = new CredentialDialog(SPSiteConnectionUrl, _settings.MigrationJobType, _settings.profileManager.TargetAuthenticationMode, MigrationEnvironmentTypes.target, "", true);
+                    credentialdialog = new CredentialDialog(SPSiteConnectionUrl, _settings.MigrationJobType, _settings.profileManager.TargetAuthenticationMode, MigrationEnvironmentTypes.Target, "", true);
                 else
-                    credentialdialog = new CredentialDialog(SPSiteConnectionUrl, _settings.MigrationJobType, _settings.profileManager.TargetAuthenticationMode, MigrationEnvironmentTypes.target, _settings.profileManager.TargetProfileName, false);
+                    credentialdialog = new CredentialDialog(SPSiteConnectionUrl, _settings.MigrationJobType, _settings.profileManager.TargetAuthenticationMode, MigrationEnvironmentTypes.Target, _settings.profileManager.TargetProfileName, false);
 
                 credentialdialog.URLText = Resource.PathUrlText;
                 credentialdialog.OnSuccess = () => OnLoginSuccess();
                 ShowCredentialDialog(credentialdialog);
             }
-            else if(TypeOfMigration == MigrationType.OneDrive && TypeOfUser == MigrationUserType.SingleUser)
+            else if(TypeOfMigration == MigrationType.OneDrive && TypeOfUser == MigrationUserType.CurrentUser)
             {
                 isConnected = true;
                 _settings.MigrationJobType = JobType.OneDriveMigration;
                 _settings.MigrationJobUserType = JobUserType.SingleUser;
                 if (string.IsNullOrWhiteSpace(_settings.profileManager.TargetProfileName))
-                    credentialdialog = new CredentialDialog(SPSiteConnectionUrl, _settings.MigrationJobType, _settings.profileManager.TargetAuthenticationMode, MigrationEnvironmentTypes.target, "", true);
+                    credentialdialog = new CredentialDialog(SPSiteConnectionUrl, _settings.MigrationJobType, _settings.profileManager.TargetAuthenticationMode, MigrationEnvironmentTypes.Target, "", true);
                 else
-                    credentialdialog = new CredentialDialog(SPSiteConnectionUrl, _settings.MigrationJobType, _settings.profileManager.TargetAuthenticationMode, MigrationEnvironmentTypes.target, _settings.profileManager.TargetProfileName, false);
+                    credentialdialog = new CredentialDialog(SPSiteConnectionUrl, _settings.MigrationJobType, _settings.profileManager.TargetAuthenticationMode, MigrationEnvironmentTypes.Target, _settings.profileManager.TargetProfileName, false);
 
                 credentialdialog.URLText = Resource.PathUrlText;
                 credentialdialog.OnSuccess = () => OnLoginSuccessForOneDrive();
@@ -61,9 +61,9 @@ using SPUIManagement.Wizards.Views;
                 _settings.MigrationJobType = JobType.OneDriveMigration;
                 _settings.MigrationJobUserType = JobUserType.MultipleUsers;
                 if (string.IsNullOrWhiteSpace(_settings.profileManager.TargetProfileName))
-                    credentialdialog = new CredentialDialog(SPSiteConnectionUrl, _settings.MigrationJobType, _settings.profileManager.TargetAuthenticationMode, MigrationEnvironmentTypes.target, "", true);
+                    credentialdialog = new CredentialDialog(SPSiteConnectionUrl, _settings.MigrationJobType, _settings.profileManager.TargetAuthenticationMode, MigrationEnvironmentTypes.Target, "", true);
                 else
-                    credentialdialog = new CredentialDialog(SPSiteConnectionUrl, _settings.MigrationJobType, _settings.profileManager.TargetAuthenticationMode, MigrationEnvironmentTypes.target, _settings.profileManager.TargetProfileName, false);
+                    credentialdialog = new CredentialDialog(SPSiteConnectionUrl, _settings.MigrationJobType, _settings.profileManager.TargetAuthenticationMode, MigrationEnvironmentTypes.Target, _settings.profileManager.TargetProfileName, false);
 
                 credentialdialog.URLText = Resource.PathUrlText;
                 credentialdialog.OnSuccess = () => OnLoginSuccessForMultiOneDrive();
