@@ -11,20 +11,8 @@ namespace DockitMigrator.Tests
 {
     // J008-8: a project's settings, saved as the job screens save them, are read back as the
     // dashboard's rows; a folder without settings is no project.
-    [Collection("user data folder")]
-    public class DashBoardTests : IDisposable
+    public class DashBoardTests : UserDataFolderTest
     {
-        private readonly string _data = Path.Combine(Path.GetTempPath(), "dash008-" + Guid.NewGuid().ToString("N"));
-        private readonly string _saved = Product.CommonUserDataFolderPath;
-
-        public DashBoardTests() { Product.CommonUserDataFolderPath = _data; }
-
-        public void Dispose()
-        {
-            Product.CommonUserDataFolderPath = _saved;
-            if (Directory.Exists(_data)) Directory.Delete(_data, true);
-        }
-
         [Fact]
         public void SavedProjectsAreListedAndTheirSettingsReadBack()
         {

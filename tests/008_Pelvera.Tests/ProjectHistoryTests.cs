@@ -9,20 +9,8 @@ namespace DockitMigrator.Tests
 {
     // J008-13: the project history screen lists a project's runs from the time-stamped folders
     // its runs leave under the histories folder.
-    [Collection("user data folder")]
-    public class ProjectHistoryTests : IDisposable
+    public class ProjectHistoryTests : UserDataFolderTest
     {
-        private readonly string _data = Path.Combine(Path.GetTempPath(), "hist008-" + Guid.NewGuid().ToString("N"));
-        private readonly string _saved = Product.CommonUserDataFolderPath;
-
-        public ProjectHistoryTests() { Product.CommonUserDataFolderPath = _data; }
-
-        public void Dispose()
-        {
-            Product.CommonUserDataFolderPath = _saved;
-            if (Directory.Exists(_data)) Directory.Delete(_data, true);
-        }
-
         [Fact]
         public void RunsOfAProjectAreReadFromItsTimeStampedFolders()
         {

@@ -9,20 +9,8 @@ namespace DockitMigrator.Tests
 {
     // J008-8: the SharePoint elements screen reads back a saved project's element choices and its
     // inclusion lists, and hands a view an independent copy to edit.
-    [Collection("user data folder")]
-    public class ProjectSettingsScreenTests : IDisposable
+    public class ProjectSettingsScreenTests : UserDataFolderTest
     {
-        private readonly string _data = Path.Combine(Path.GetTempPath(), "pset008-" + Guid.NewGuid().ToString("N"));
-        private readonly string _saved = Product.CommonUserDataFolderPath;
-
-        public ProjectSettingsScreenTests() { Product.CommonUserDataFolderPath = _data; }
-
-        public void Dispose()
-        {
-            Product.CommonUserDataFolderPath = _saved;
-            if (Directory.Exists(_data)) Directory.Delete(_data, true);
-        }
-
         [Fact]
         public void ElementChoicesAndInclusionListsAreReadBackFromTheSavedProject()
         {
