@@ -19,7 +19,7 @@ namespace ListMetadataCollator.Tests
     /// the connect page and the export page drive it: organizer connect, the chosen fields, the
     /// workbook writer, then ExportMetadata, and the workbook read back.
     /// </summary>
-    public class LegacyExportTests : IDisposable
+    public class LegacyExportTests : StandInSiteTest
     {
         private const string Farm = "{\"Version\":\"14.0.0.7015\",\"Sites\":[{\"Users\":[{\"Id\":7,\"LoginName\":\"standin\\\\ann\",\"Title\":\"Ann\"},{\"Id\":8,\"LoginName\":\"standin\\\\bob\",\"Title\":\"Bob\"}],"
             + "\"RootWeb\":{\"Title\":\"Team\",\"ServerRelativeUrl\":\"/sites/team\",\"Lists\":[{\"Title\":\"Docs\",\"BaseTemplate\":101,\"RootFolderUrl\":\"/sites/team/Docs\",\"EnableVersioning\":true,"
@@ -30,26 +30,7 @@ namespace ListMetadataCollator.Tests
             + "{\"VersionId\":1024,\"Label\":\"2.0\",\"CreatedBy\":8,\"Values\":{\"Title\":\"Report\",\"Status\":\"Final\",\"Editor\":8}}]},"
             + "{\"Id\":2,\"Values\":{\"Title\":\"Plan\",\"Status\":\"Open\",\"FileLeafRef\":\"plan.docx\",\"Editor\":7}}]}]}}]}";
 
-        private readonly string _folder = Path.Combine(Path.GetTempPath(), "lmc-legacy-" + Guid.NewGuid().ToString("N"));
-        private readonly StandInServer _server;
-
-        public LegacyExportTests()
-        {
-            lock (typeof(LogService))
-            {
-                if (LogService.ActiveLogWriter == null)
-                    LogService.CreateLogWriter(Directory.CreateDirectory(_folder + "-log").FullName, "005.Tests", new Dictionary<string, string>());
-            }
-            Directory.CreateDirectory(_folder);
-            _server = StandInServer.StartOnFreePort(_folder);
-            _server.Seed(Farm);
-        }
-
-        public void Dispose()
-        {
-            _server.Dispose();
-            Directory.Delete(_folder, true);
-        }
+        public LegacyExportTests() : base(Farm) { }
 
         private string[][] Export(bool allVersions)
         {

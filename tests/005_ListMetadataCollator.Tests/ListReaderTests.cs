@@ -15,32 +15,13 @@ namespace ListMetadataCollator.Tests
     /// The connect step against the SharePoint stand-in server: the context signs in and the
     /// library typed in the URL is mounted with the columns the export page offers.
     /// </summary>
-    public class ListReaderTests : IDisposable
+    public class ListReaderTests : StandInSiteTest
     {
         private const string Farm = "{\"Sites\":[{\"RootWeb\":{\"Title\":\"Team\",\"ServerRelativeUrl\":\"/sites/team\",\"Lists\":[{\"Title\":\"Docs\",\"BaseTemplate\":101,\"RootFolderUrl\":\"/sites/team/Docs\","
             + "\"Fields\":[{\"InternalName\":\"Due\",\"Title\":\"Due Date\",\"TypeAsString\":\"DateTime\"},{\"InternalName\":\"Secret\",\"Title\":\"Secret\",\"Hidden\":true}],"
             + "\"Items\":[{\"Id\":1,\"Values\":{\"Title\":\"Report\",\"FileLeafRef\":\"report.docx\",\"FileRef\":\"/sites/team/Docs/report.docx\"}},{\"Id\":2,\"Values\":{\"Title\":\"Plan\",\"FileLeafRef\":\"plan.docx\",\"FileRef\":\"/sites/team/Docs/plan.docx\"}}]}]}}]}";
 
-        private readonly string _folder = Path.Combine(Path.GetTempPath(), "lmc-standin-" + Guid.NewGuid().ToString("N"));
-        private readonly StandInServer _server;
-
-        public ListReaderTests()
-        {
-            lock (typeof(LogService))
-            {
-                if (LogService.ActiveLogWriter == null)
-                    LogService.CreateLogWriter(Directory.CreateDirectory(_folder + "-log").FullName, "005.Tests", new Dictionary<string, string>());
-            }
-            Directory.CreateDirectory(_folder);
-            _server = StandInServer.StartOnFreePort(_folder);
-            _server.Seed(Farm);
-        }
-
-        public void Dispose()
-        {
-            _server.Dispose();
-            Directory.Delete(_folder, true);
-        }
+        public ListReaderTests() : base(Farm) { }
 
         [Fact]
         public void ConnectMountsTheLibraryWithItsColumns()
