@@ -225,7 +225,7 @@ namespace Microsoft.SharePoint.Client
         public string Url { get; set; }
         public int TemplateType { get; set; }
         public Guid TemplateFeatureId { get; set; }
-        public string DocumentTemplateType { get; set; }
+        public int DocumentTemplateType { get; set; }
     }
 
     public class CamlQuery : ClientValueObject

@@ -658,7 +658,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
         /// This class renders multi-value managed metadata like the SPMetadataTextMultiRenderer class
         /// and additionally exposes the object ID property.
         /// </summary>
-        private sealed partial class SPMetadataTaxonomyRenderer : SPMetadataTextMultiRenderer
+        private partial class SPMetadataTaxonomyRenderer : SPMetadataTextMultiRenderer
         {
             #region Class Implementation
             public SPMetadataTaxonomyRenderer(SPFieldCache field, SPMetadataInterpreter interpreter)

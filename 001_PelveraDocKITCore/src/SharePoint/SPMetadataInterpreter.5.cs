@@ -20,7 +20,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
     {
         #region Content Type
 
-        private sealed partial class ContentTypeSetter : TaxonomyMetadataInterpretor
+        private sealed partial class ContentTypeSetter : SPMetadataTaxonomyRenderer
         {
             protected override Term GetTerm(String value)
             {

@@ -31,9 +31,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 ActivityDate = DateTime.Now,
                 ProjectName = this._storageClient.Project.Name,
                 UniqueID = Guid.NewGuid(),
-                WebID = this._targetWeb.ID,
+                WebID = this.targetWeb.ID,
                 BlobName = string.Format(Labels.PCLoMJODMToFGbeIbDJAAlIL, list.Title, Labels.PCLoMJbbFmHvdAyNnBAIq),
-                Path = _sourceUrl,
+                Path = _contextUrl,
                 SourceIndex = 1,
                 ObjectType = FileSystemObjectType.Permission,
                 TargetPath = targetPath,
@@ -54,10 +54,10 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                     await this._storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
                     {
-                        WebId = this._targetWeb.ID,
-                        ListId = new Guid(this._listId),
-                        SourceUrl = this._sourceUrl,
-                        TargetUrl = this._targetUrl,
+                        WebId = this.targetWeb.ID,
+                        ListId = new Guid(this._listid),
+                        SourceUrl = this._contextUrl,
+                        TargetUrl = this.targetWeb.Url,
                         Action = Labels.PCLoMJOMNXyNsahOaGHObApIE,
                         Object = list.Title,
                         Status = Labels.PCLoMJMxoFpPpegLeBVREmYOl,
@@ -83,7 +83,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     // If the service is still going on..
                     // First create the list again..
                     var unresolvedUsers = new List<string>();
-                    await RestApiHelper.CreateContentRequestAsync(string.Empty, string.Format(Labels.PCLoMJPHrHLgDxgoFNFJVaPJyQmygWrQkiCeKdaYnyAE, targetPath, this._listId));
+                    await RestApiHelper.CreateContentRequestAsync(string.Empty, string.Format(Labels.PCLoMJPHrHLgDxgoFNFJVaPJyQmygWrQkiCeKdaYnyAE, targetPath, this._listid));
                     Core.Logging.LogService.Trace(() => "List {0} has been created successfully..".LogService_ActiveLogWriter_WriteLine(Labels.PCLoMJbZTHw, Labels.PCLoMJOdTFbGBUUZfFeIioJ, new string[] { list.Title }));
 
                     #region Progress Reporting
@@ -101,7 +101,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         // The field-reuse flag is kept as a string per list id and parsed here; a
                         // missing key or a value other than "True"/"False" throws and lands in the
                         // catch as a fault.
-                        var siteSupportsFieldReuse = this._storageClient._spoFieldCache[this._listId];
+                        var siteSupportsFieldReuse = this._storageClient._spoFieldCache[this._listid];
                         if (bool.Parse(siteSupportsFieldReuse) is false)
                         {
                             await CreatePermissionAtTargetWithoutFieldReuseAsync(list, obj, targetPath);

@@ -56,7 +56,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 					UniqueID = new Guid(this._listid),
 					WebID = this.targetWeb.ID,
 					BlobName = String.Format(ata.hna(), field.DisplayName, ata.lhq()),
-					Path = this.KSsPu,
+					Path = this._contextUrl,
 					SourceIndex = 1,
 					ObjectType = FileSystemObjectType.Column,
 					TargetPath = targetPath,
@@ -315,7 +315,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 						{
 							WebId = this.targetWeb.ID,
 							ListId = new Guid(this._listid),
-							SourceUrl = this.KSsPu,
+							SourceUrl = this._contextUrl,
 							TargetUrl = this.bja,
 							Action = ata.lnh(),
 							Object = field.DisplayName,
@@ -333,7 +333,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 						{
 							WebId = this.targetWeb.ID,
 							ListId = new Guid(this._listid),
-							SourceUrl = this.KSsPu,
+							SourceUrl = this._contextUrl,
 							TargetUrl = this.bja,
 							Action = ata.lnh(),
 							Object = field.DisplayName,

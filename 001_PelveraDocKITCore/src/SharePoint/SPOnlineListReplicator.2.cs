@@ -406,17 +406,17 @@ namespace Pelvera.DocKIT.Core.SharePoint
         {
             get
             {
-                return j1z6T;
+                return targetWeb.ID.ToString();
             }
         }
         public string TargetListServerRelativeUrl
         {
             get
             {
-                return bjb;
+                return bja;
             }
         }
-        public string TargetListTitle => sGmvh;
+        public string TargetListTitle => _listTitle;
 
         /// <summary>
         /// A new Guid is parsed from _listid on each read; an unparseable value throws FormatException
@@ -433,7 +433,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
         /// </summary>
         bool IsSelfLookup(ISPFieldInfo field)
         {
-            return _replicateRequest.SourceList.Id.Equals(new Guid(field.LookupListID));
+            return _sourceList.Id.Equals(new Guid(field.LookupListID));
         }
 
         /// <summary>

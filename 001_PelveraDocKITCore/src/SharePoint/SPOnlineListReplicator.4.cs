@@ -34,13 +34,13 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     {
                         if (Product.Project.ListElement.Views)
                         {
-                            this._storageClient._statisticsReport._statusMsg = string.Format(Pelvera.DocKIT.UX.View.ata.lkf(), this.drDtpZ.Title);
+                            this._storageClient._statisticsReport._statusMsg = string.Format(Pelvera.DocKIT.UX.View.ata.lkf(), this._sourceList.Title);
                             this._storageClient.StatisticsReporter.Report(this._storageClient._statisticsReport);
-                            await this.bkd(this.drDtpZ, spListCache);
+                            await this.bkd(this._sourceList, spListCache);
                         }
                         else
                         {
-                            await this.mifcn(this.drDtpZ, spListCache);
+                            await this.mifcn(this._sourceList, spListCache);
                         }
                         // Checked again because the copy step above may have stopped the run;
                         // alerts are skipped in that case.
@@ -48,9 +48,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         {
                             if (Product.Project.SiteElement.Alerts)
                             {
-                                this._storageClient._statisticsReport._statusMsg = string.Format(Pelvera.DocKIT.UX.View.ata.lqt(), this.drDtpZ.Title);
+                                this._storageClient._statisticsReport._statusMsg = string.Format(Pelvera.DocKIT.UX.View.ata.lqt(), this._sourceList.Title);
                                 this._storageClient.StatisticsReporter.Report(this._storageClient._statisticsReport);
-                                await this.bke(this.drDtpZ);
+                                await this.bke(this._sourceList);
                             }
                         }
                     }
@@ -58,7 +58,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     {
                         Pelvera.DocKIT.Core.Logging.LogService.ActiveLogWriter.WriteError(Guid.Empty, Pelvera.DocKIT.UX.View.ata.hki(), Pelvera.DocKIT.UX.View.ata.lqu(), new string[]
                         {
-                            sGmvh,
+                            _listTitle,
                             bja,
                             Pelvera.DocKIT.UX.View.ata.lqv()
                         });
@@ -71,7 +71,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     // and swallowed, so the caller never sees an exception from this method.
                     Pelvera.DocKIT.Core.Logging.LogService.ActiveLogWriter.WriteError(Guid.Empty, Pelvera.DocKIT.UX.View.ata.hki(), Pelvera.DocKIT.UX.View.ata.lqu(), new string[]
                     {
-                        sGmvh,
+                        _listTitle,
                         bja,
                         ex.Message
                     });
@@ -92,7 +92,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             cmpackageCloudUploadProgressReport.UniqueID = Guid.NewGuid();
             cmpackageCloudUploadProgressReport.WebID = this.targetWeb.ID;
             cmpackageCloudUploadProgressReport.BlobName = string.Format(Pelvera.DocKIT.UX.View.ata.hna(), list.Title, Pelvera.DocKIT.UX.View.ata.hmq());
-            cmpackageCloudUploadProgressReport.Path = this.KSsPu;
+            cmpackageCloudUploadProgressReport.Path = this._contextUrl;
             // The report always describes a single list entry, so the source index is fixed at 1.
             cmpackageCloudUploadProgressReport.SourceIndex = 1;
             cmpackageCloudUploadProgressReport.ObjectType = Pelvera.DocKIT.Core.Azure.FileSystemObjectType.List;

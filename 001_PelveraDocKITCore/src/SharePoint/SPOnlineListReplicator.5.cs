@@ -17,13 +17,13 @@ namespace Pelvera.DocKIT.Core.SharePoint
         /// <summary>
         /// CreateList
         /// </summary>
-        public async Task<bool> CreateList(ListInfo list, string TargetSiteUrl, string targetListName, int templateType)
+        public async Task<bool> CreateList(Pelvera.DocKIT.Utilities.ISPListInfo list, string TargetSiteUrl, string targetListName, int templateType)
         {
             try
             {
                 // Only lists with rating turned on and a voting experience other than Default are
                 // touched. Every other list returns true at once without opening a target context.
-                if (list.IsRatingEnabled && list.VotingExperienceType != Utilities.VotingExperience.Default)
+                if (list.IsRatingEnabled && list.VotingExperienceType != Pelvera.DocKIT.Utilities.VotingExperience.None)
                 {
                     using (var context = _storageClient.TargetContext.CreateClientContext(TargetSiteUrl))
                     {
@@ -81,7 +81,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                         context.ExecuteQuery();
 
-                        if (list.VotingExperienceType == Utilities.VotingExperience.Reactions)
+                        if (list.VotingExperienceType == Pelvera.DocKIT.Utilities.VotingExperience.Likes)
                         {
                             if (templateType == 108)
                             {
@@ -124,7 +124,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             existinglist.RootFolder.Properties["vti_voteexperienceoptions"] = "1";
 
                         }
-                        else if (list.VotingExperienceType == Utilities.VotingExperience.Votes)
+                        else if (list.VotingExperienceType == Pelvera.DocKIT.Utilities.VotingExperience.Ratings)
                         {
                             if (templateType == 108)
                             {
@@ -168,7 +168,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         // the view already shows.
                         context.Load(view.ViewFields);
                         context.ExecuteQuery();
-                        if (list.VotingExperienceType == Utilities.VotingExperience.Reactions)
+                        if (list.VotingExperienceType == Pelvera.DocKIT.Utilities.VotingExperience.Likes)
                         {
                             // These internal names must match the names the added fields received
                             // on the list. A name the list does not have makes the ExecuteQuery
@@ -249,7 +249,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         context.Load(filesView);
                         context.Load(filesView.ViewFields);
                         context.ExecuteQuery();
-                        if (list.VotingExperienceType == Utilities.VotingExperience.Reactions)
+                        if (list.VotingExperienceType == Pelvera.DocKIT.Utilities.VotingExperience.Likes)
                         {
                             if (!filesView.ViewFields.Contains(@"AvgRatingOne"))
                             {

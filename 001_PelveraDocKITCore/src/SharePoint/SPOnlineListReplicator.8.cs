@@ -29,9 +29,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 ActivityDate = DateTime.Now,
                 ProjectName = _storageClient.Project.Name,
                 UniqueID = Guid.NewGuid(),
-                WebID = this.Web.ID,
+                WebID = this.targetWeb.ID,
                 BlobName = string.Format(Resources_Reports.ReplicatorReport_RoleAssignment_LOG, list.Title, Globalization.ReportsPermissions),
-                Path = this.SourceUrl,
+                Path = this._contextUrl,
                 SourceIndex = 1,
                 ObjectType = FileSystemObjectType.Permission,
                 TargetPath = targetPath,
@@ -62,7 +62,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         // This request is made before any role is set, and its response is neither
                         // checked nor disposed. The End Point trace that follows reports the
                         // address the helper resolves for an empty path.
-                        await RestApiHelper.CreateContentRequestAsync(string.Empty, string.Format(Resources_Metadata.MigrateListPermission, targetPath, _webListID)).ConfigureAwait(false);
+                        await RestApiHelper.CreateContentRequestAsync(string.Empty, string.Format(Resources_Metadata.MigrateListPermission, targetPath, _listid)).ConfigureAwait(false);
 
                         LogService.Trace(() =>
                             LogService.ActiveLogWriter.WriteLine("", Resources_Logs.Category_Trace, "End Point = '{0}'", new string[] { RestApiHelper.GetContentAPIEndPoint(string.Empty) })
@@ -98,10 +98,10 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             {
                                 ActivityDate = DateTime.Now,
                                 ProjectName = _storageClient.Project.Name,
-                                UniqueID = new Guid(_webListID),
-                                WebID = this.Web.ID,
+                                UniqueID = new Guid(_listid),
+                                WebID = this.targetWeb.ID,
                                 BlobName = string.Format(Resources_Reports.ReplicatorReport_RoleAssignment_LOG, roleAssignment.Member.Title, Globalization.ReportsRoleAssignment),
-                                Path = this.SourceUrl,
+                                Path = this._contextUrl,
                                 SourceIndex = 1,
                                 ObjectType = FileSystemObjectType.Permission,
                                 TargetPath = targetPath,
@@ -140,7 +140,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                     // null check further down, so a null result throws here. The
                                     // inner catch then logs it against this member, and the loop
                                     // goes on with the next assignment.
-                                    var principalCache = await _storageClient.TryGetMappedPrincipal(roleAssignment.Member, this.Web, targetPath, MappingScope.FullMapping).ConfigureAwait(false);
+                                    var principalCache = await _storageClient.TryGetMappedPrincipal(roleAssignment.Member, this.targetWeb, targetPath, MappingScope.FullMapping).ConfigureAwait(false);
 
                                     memberName = principalCache.MappedUserTitleOrName;
 
@@ -214,7 +214,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                                                         if (spTargetRoleCache != null)
                                                         {
-                                                            using (var targetResponseMessage = await RestApiHelper.CreateContentRequestAsync(string.Empty, string.Format(Resources_Metadata.SetPermissions, targetPath, _webListID, targetID, spTargetRoleCache.Id)).ConfigureAwait(false))
+                                                            using (var targetResponseMessage = await RestApiHelper.CreateContentRequestAsync(string.Empty, string.Format(Resources_Metadata.SetPermissions, targetPath, _listid, targetID, spTargetRoleCache.Id)).ConfigureAwait(false))
                                                             {
                                                                 // Only a successful response updates the cached form
                                                                 // digest. A failed status is not logged or raised,
@@ -227,7 +227,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                                         }
                                                         else
                                                         {
-                                                            using (var targetResponseMessage = await RestApiHelper.CreateContentRequestAsync(string.Empty, string.Format(Resources_Metadata.SetPermissions, targetPath, _webListID, targetID, roleDefinition.Id)).ConfigureAwait(false))
+                                                            using (var targetResponseMessage = await RestApiHelper.CreateContentRequestAsync(string.Empty, string.Format(Resources_Metadata.SetPermissions, targetPath, _listid, targetID, roleDefinition.Id)).ConfigureAwait(false))
                                                             {
                                                                 if (targetResponseMessage.IsSuccessStatusCode)
                                                                 {
@@ -244,7 +244,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                             }
                                             else
                                             {
-                                                using (var targetResponseMessage = await RestApiHelper.CreateContentRequestAsync(string.Empty, string.Format(Resources_Metadata.SetPermissions, targetPath, _webListID, targetID, spRoleCache.Id)).ConfigureAwait(false))
+                                                using (var targetResponseMessage = await RestApiHelper.CreateContentRequestAsync(string.Empty, string.Format(Resources_Metadata.SetPermissions, targetPath, _listid, targetID, spRoleCache.Id)).ConfigureAwait(false))
                                                 {
                                                     if (targetResponseMessage.IsSuccessStatusCode)
                                                     {
@@ -258,9 +258,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                         // The mapping is recorded and the member is audited as
                                         // Success once the loop ends, whatever the individual role
                                         // requests returned.
-                                        await _storageClient.WriteTargetUsersAsync(new CMPackageCloudStorageClient.MappedUsers() { WebId = this.Web.ID, ListId = new Guid(_webListID), SourceId = roleAssignment.Member.Id, SourceName = roleAssignment.Member.LoginName, TargetId = targetID, TargetName = targetUser }).ConfigureAwait(false);
+                                        await _storageClient.WriteTargetUsersAsync(new CMPackageCloudStorageClient.MappedUsers() { WebId = this.targetWeb.ID, ListId = new Guid(_listid), SourceId = roleAssignment.Member.Id, SourceName = roleAssignment.Member.LoginName, TargetId = targetID, TargetName = targetUser }).ConfigureAwait(false);
 
-                                        await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation() { WebId = this.Web.ID, ListId = new Guid(_webListID), SourceUrl = SourceUrl, TargetUrl = TargetUrl, Action = Resources_Reports.Migration, Object = roleAssignment.Member.LoginName, Status = Resources_Reports.Success, Remarks = string.Format(Resources_Reports.Target_ListInfo, memberType), Category = Resources_Reports.ListLevelSecurity }).ConfigureAwait(false);
+                                        await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation() { WebId = this.targetWeb.ID, ListId = new Guid(_listid), SourceUrl = _contextUrl, TargetUrl = targetWeb.Url, Action = Resources_Reports.Migration, Object = roleAssignment.Member.LoginName, Status = Resources_Reports.Success, Remarks = string.Format(Resources_Reports.Target_ListInfo, memberType), Category = Resources_Reports.ListLevelSecurity }).ConfigureAwait(false);
 
                                         LogService.Trace(() =>
                                             LogService.ActiveLogWriter.WriteLine("", Resources_Logs.Category_Trace, "Migration of View level security of the list {0} to {1} destination is successful.", new string[] { list.Title, targetPath })
@@ -275,7 +275,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                         // unresolved note lists names as the mapping reports them.
                                         unresolvedUsers.Add(memberName);
 
-                                        await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation() { WebId = this.Web.ID, ListId = new Guid(_webListID), SourceUrl = SourceUrl, TargetUrl = TargetUrl, Action = Resources_Reports.Migration, Object = roleAssignment.Member.LoginName, Status = Resources_Logs.Warning, Remarks = string.Format(Resources_Reports.Target_ListInfo_Warning, memberType), Category = Resources_Reports.ListLevelSecurity }).ConfigureAwait(false);
+                                        await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation() { WebId = this.targetWeb.ID, ListId = new Guid(_listid), SourceUrl = _contextUrl, TargetUrl = targetWeb.Url, Action = Resources_Reports.Migration, Object = roleAssignment.Member.LoginName, Status = Resources_Logs.Warning, Remarks = string.Format(Resources_Reports.Target_ListInfo_Warning, memberType), Category = Resources_Reports.ListLevelSecurity }).ConfigureAwait(false);
 
                                         LogService.Trace(() =>
                                             LogService.ActiveLogWriter.WriteLine("", Resources_Logs.Category_Trace, "Translation is not available. Please check the target cache service for the translation of principal", new string[] { list.Title, targetPath })
@@ -317,7 +317,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         LogService.ActiveLogWriter.WriteLine(string.Empty, Resources_Logs.Category_Trace, "{0} does not have unique permission", new string[] { list.Title })
                     );
 
-                    await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation() { WebId = this.Web.ID, ListId = new Guid(_webListID), SourceUrl = SourceUrl, TargetUrl = TargetUrl, Action = Resources_Reports.Migration, Object = list.Title, Status = Resources_Reports.Information, Remarks = Resources_Reports.ListLevelSecurity_InheritsPermission, Category = Resources_Reports.ListLevelSecurity }).ConfigureAwait(false);
+                    await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation() { WebId = this.targetWeb.ID, ListId = new Guid(_listid), SourceUrl = _contextUrl, TargetUrl = targetWeb.Url, Action = Resources_Reports.Migration, Object = list.Title, Status = Resources_Reports.Information, Remarks = Resources_Reports.ListLevelSecurity_InheritsPermission, Category = Resources_Reports.ListLevelSecurity }).ConfigureAwait(false);
                 }
             }
             catch (Exception ex)

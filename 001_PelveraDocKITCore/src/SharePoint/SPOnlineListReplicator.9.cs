@@ -89,7 +89,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             report.UniqueID = new Guid(_listid);
             report.WebID = targetWeb.ID;
             report.BlobName = string.Format(ata.hna(), principal.Name, ata.jef());
-            report.Path = KSsPu;
+            report.Path = _contextUrl;
             report.SourceIndex = 1;
             report.ObjectType = FileSystemObjectType.Permission;
             report.TargetPath = targetPath;
@@ -111,7 +111,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     case PrincipalType.SecurityGroup:
                         logSPAction = ata.jeg();
                         break;
-                    case PrincipalType.SPGroup:
+                    case PrincipalType.SharePointGroup:
                         logSPAction = ata.hxi();
                         break;
                     case PrincipalType.User:
@@ -261,7 +261,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         {
                             WebId = targetWeb.ID,
                             ListId = new Guid(_listid),
-                            SourceUrl = KSsPu,
+                            SourceUrl = _contextUrl,
                             TargetUrl = bja,
                             Action = ata.jel(),
                             Object = principal.LoginName,
@@ -292,7 +292,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         {
                             WebId = targetWeb.ID,
                             ListId = new Guid(_listid),
-                            SourceUrl = KSsPu,
+                            SourceUrl = _contextUrl,
                             TargetUrl = bja,
                             Action = ata.jel(),
                             Object = principal.LoginName,

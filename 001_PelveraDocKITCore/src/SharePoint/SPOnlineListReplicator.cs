@@ -22,31 +22,6 @@ namespace Pelvera.DocKIT.Core.SharePoint
 {
     public partial class SPOnlineListReplicator
     {
-        /// <summary>The job this replicator works for: its target, reports, audit and cancel.</summary>
-        private readonly CMPackageCloudStorageClient _storageClient;
-        /// <summary>The target web the list is replicated into.</summary>
-        private readonly SPWebCache targetWeb;
-        /// <summary>The source site the list comes from.</summary>
-        private readonly string _contextUrl;
-        /// <summary>The target list: its id, title and server-relative address.</summary>
-        private string _listid;
-        private string _listTitle;
-        private string bja;
-        /// <summary>The site fields created on the target, searched by later lookups.</summary>
-        private readonly List<SiteFieldNode> bir = new List<SiteFieldNode>();
-        /// <summary>The target's open term sets, read once.</summary>
-        private List<TaxonomyDetails> bit;
-
-        public SPOnlineListReplicator(CMPackageCloudStorageClient storageClient, SPWebCache targetWeb, string contextUrl, string listId, string listTitle, string listUrl)
-        {
-            _storageClient = storageClient;
-            this.targetWeb = targetWeb;
-            _contextUrl = contextUrl;
-            _listid = listId;
-            _listTitle = listTitle;
-            bja = listUrl;
-        }
-
         #region Site Field replication
 
         /// <summary>

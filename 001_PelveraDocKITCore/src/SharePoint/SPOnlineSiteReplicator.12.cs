@@ -188,7 +188,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                     }
                                     else
                                     {
-                                        var apiPath = string.Format(ata.lfp(), targetPath, Id, roleDefItem.Id);
+                                        var apiPath = string.Format(ata.lfp(), targetPath, Id, roleDefItem.ID);
                                         using (var response = await RestApiHelper.CreateContentRequestAsync("", apiPath))
                                         {
                                             if (response.IsSuccessStatusCode)

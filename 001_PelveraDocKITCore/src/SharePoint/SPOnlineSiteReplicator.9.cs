@@ -17,7 +17,6 @@ using System.Threading;
 using System.Xml.XPath;
 using Newtonsoft.Json.Linq;
 using Pelvera.DocKIT.Utilities;
-using TaskStatus = Pelvera.DocKIT.Utilities.TaskStatus;
 using FileSystemObjectType = Pelvera.DocKIT.Core.Azure.FileSystemObjectType;
 using System.Windows;
 using Pelvera.DocKIT.UX.View;

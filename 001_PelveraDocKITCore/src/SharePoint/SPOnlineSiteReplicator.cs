@@ -38,16 +38,6 @@ namespace Pelvera.DocKIT.Core.SharePoint
     {
         private List<VT.ISPFieldInfo> _siteFields;
         private string _targetWebUrl;
-        /// <summary>The job this replicator works for: its target, reports, audit and cancel.</summary>
-        private readonly CMPackageCloudStorageClient _storageClient;
-        /// <summary>The target's subsites waiting to be deleted, most recently found first.</summary>
-        private readonly System.Collections.Concurrent.ConcurrentStack<SubSiteInfo> bks = new System.Collections.Concurrent.ConcurrentStack<SubSiteInfo>();
-
-        public SPOnlineSiteReplicator(CMPackageCloudStorageClient storageClient)
-        {
-            _storageClient = storageClient;
-        }
-
         /// <summary>
         /// Replicates one web, then its optional parts, in this order: file links, site and folder
         /// permissions, views, and content types. Each optional part runs only if the project
