@@ -81,7 +81,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                         context.ExecuteQuery();
 
-                        if (list.VotingExperienceType == Pelvera.DocKIT.Utilities.VotingExperience.Likes)
+                        if (list.VotingExperienceType == Pelvera.DocKIT.Utilities.VotingExperience.Ratings)
                         {
                             if (templateType == 108)
                             {
@@ -124,7 +124,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             existinglist.RootFolder.Properties["vti_voteexperienceoptions"] = "1";
 
                         }
-                        else if (list.VotingExperienceType == Pelvera.DocKIT.Utilities.VotingExperience.Ratings)
+                        else if (list.VotingExperienceType == Pelvera.DocKIT.Utilities.VotingExperience.Likes)
                         {
                             if (templateType == 108)
                             {
@@ -168,7 +168,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         // the view already shows.
                         context.Load(view.ViewFields);
                         context.ExecuteQuery();
-                        if (list.VotingExperienceType == Pelvera.DocKIT.Utilities.VotingExperience.Likes)
+                        if (list.VotingExperienceType == Pelvera.DocKIT.Utilities.VotingExperience.Ratings)
                         {
                             // These internal names must match the names the added fields received
                             // on the list. A name the list does not have makes the ExecuteQuery
@@ -249,7 +249,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         context.Load(filesView);
                         context.Load(filesView.ViewFields);
                         context.ExecuteQuery();
-                        if (list.VotingExperienceType == Pelvera.DocKIT.Utilities.VotingExperience.Likes)
+                        if (list.VotingExperienceType == Pelvera.DocKIT.Utilities.VotingExperience.Ratings)
                         {
                             if (!filesView.ViewFields.Contains(@"AvgRatingOne"))
                             {
