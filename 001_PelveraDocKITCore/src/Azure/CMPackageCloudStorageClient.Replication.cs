@@ -1,8 +1,10 @@
 using System;
 using System.Collections.Concurrent;
+using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Threading.Tasks;
+using Newtonsoft.Json.Linq;
 using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.Core.SharePoint;
 using Pelvera.DocKIT.Utilities;
@@ -26,6 +28,30 @@ namespace Pelvera.DocKIT.Core.Azure
 
         /// <summary>The target list each replicated source list became, by source list id.</summary>
         internal readonly ConcurrentDictionary<Guid, SPListCache> _mappedSourceTargetListsCache = new ConcurrentDictionary<Guid, SPListCache>();
+
+        /// <summary>The target webs this job created.</summary>
+        internal readonly List<Guid> _newWebs = new List<Guid>();
+
+        /// <summary>The default pages of the replicated webs, whose web parts follow the webs.</summary>
+        internal readonly List<WebPartManager> _defaultPageWebparts = new List<WebPartManager>();
+
+        private JObject _exclusions;
+
+        /// <summary>
+        /// False for a site or web feature that the project's exclusion list (ExcludeIncludeList.json,
+        /// an object whose "Features" array names the features left out) excludes; true otherwise.
+        /// </summary>
+        internal bool CanAllowSiteORWebFeature(string featureId) => !IsExcluded("Features", featureId);
+
+        private bool IsExcluded(string kind, string name)
+        {
+            if (_exclusions == null)
+            {
+                string file = _project.ExclusionInclusionListFile;
+                _exclusions = File.Exists(file) ? JObject.Parse(File.ReadAllText(file)) : new JObject();
+            }
+            return (_exclusions[kind] as JArray)?.Any(v => string.Equals((string)v, name, StringComparison.InvariantCultureIgnoreCase)) == true;
+        }
 
         private PermissionMappingSetting _permissionMapping;
 

@@ -49,9 +49,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 // touching the target.
                 if (userPrincipalCache.PrincipalCache == null)
                 {
-                    await _replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation()
+                    await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation()
                     {
-                        WebId = new Guid(_webId),
+                        WebId = new Guid(_newWebEntityValue),
 
                         ListId = Guid.Empty,
                         SourceUrl = sourceWeb.Url,
@@ -65,9 +65,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 }
                 else
                 {
-                    await _replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation()
+                    await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation()
                     {
-                        WebId = new Guid(_webId),
+                        WebId = new Guid(_newWebEntityValue),
 
                         ListId = Guid.Empty,
                         SourceUrl = sourceWeb.Url,
@@ -90,9 +90,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     // only the in-progress and skipped entries are awaited.
                     LogService.Trace(() =>
                     {
-                        _replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation()
+                        _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation()
                         {
-                            WebId = new Guid(_webId),
+                            WebId = new Guid(_newWebEntityValue),
 
                             ListId = Guid.Empty,
                             SourceUrl = sourceWeb.Url,
@@ -147,9 +147,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 // skipped audit entry and false is returned.
                 if (mappedPrincipalCache.PrincipalCache != null)
                 {
-                    await _replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation()
+                    await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation()
                     {
-                        WebId = new Guid(_webId),
+                        WebId = new Guid(_newWebEntityValue),
                         ListId = Guid.Empty,
                         SourceUrl = sourceWeb.Url,
                         TargetUrl = targetPath,
@@ -183,9 +183,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     // unlike the in-progress and skipped entries above.
                     LogService.Trace(() =>
                     {
-                        _replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation()
+                        _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation()
                         {
-                            WebId = new Guid(_webId),
+                            WebId = new Guid(_newWebEntityValue),
                             ListId = Guid.Empty,
                             SourceUrl = sourceWeb.Url,
                             TargetUrl = targetPath,
@@ -200,9 +200,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 }
                 else
                 {
-                    await _replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation()
+                    await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation()
                     {
-                        WebId = new Guid(_webId),
+                        WebId = new Guid(_newWebEntityValue),
                         ListId = Guid.Empty,
                         SourceUrl = sourceWeb.Url,
                         TargetUrl = targetPath,

@@ -73,7 +73,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                             await _storageClient._replicatorAudit.RegisterAsync(new Azure.CMPackageCloudStorageClient.AuditInformation
                                         {
-                                            WebId = new Guid(_webId),
+                                            WebId = new Guid(_newWebEntityValue),
                                             ListId = Guid.Empty,
                                             SourceUrl = sourceWeb.Url,
                                             TargetUrl = targetPath,
@@ -102,7 +102,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     status = true;
                     await _storageClient._replicatorAudit.RegisterAsync(new Azure.CMPackageCloudStorageClient.AuditInformation
                     {
-                        WebId = new Guid(_webId),
+                        WebId = new Guid(_newWebEntityValue),
                         ListId = Guid.Empty,
                         SourceUrl = sourceWeb.Url,
                         TargetUrl = targetPath,
@@ -166,7 +166,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                                     var parameters = new Azure.CMPackageCloudStorageClient.AuditInformation
                                     {
-                                        WebId = new Guid(_webId),
+                                        WebId = new Guid(_newWebEntityValue),
                                         ListId = Guid.Empty,
                                         SourceUrl = sourceWeb.Url,
                                         TargetUrl = targetPath,
@@ -201,7 +201,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                     await _storageClient._replicatorAudit.RegisterAsync(new Azure.CMPackageCloudStorageClient.AuditInformation
                        {
-                           WebId = new Guid(_webId),
+                           WebId = new Guid(_newWebEntityValue),
                            ListId = Guid.Empty,
                            SourceUrl = sourceWeb.Url,
                            TargetUrl = targetPath,
@@ -280,7 +280,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                     else
                                         await _storageClient._replicatorAudit.RegisterAsync(new Azure.CMPackageCloudStorageClient.AuditInformation
                                         {
-                                            WebId = new Guid(_webId),
+                                            WebId = new Guid(_newWebEntityValue),
                                             ListId = Guid.Empty,
                                             SourceUrl = String.Empty,
                                             TargetUrl = targetPath,
@@ -298,7 +298,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                                                     new[] { targetPath, roleDef.Name });
                                 await _storageClient._replicatorAudit.RegisterAsync(new Azure.CMPackageCloudStorageClient.AuditInformation
                                 {
-                                    WebId = new Guid(_webId),
+                                    WebId = new Guid(_newWebEntityValue),
                                     ListId = Guid.Empty,
                                     SourceUrl = String.Empty,
                                     TargetUrl = targetPath,

@@ -66,15 +66,15 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 // it is kept, and the else branch near the end records it as already existing.
                 if(targetWeb != null && entity.SiteOptions.MigrationOption == Settings.SiteOption.DeleteAndCreate)
                 {
-                    _subSites.Push(new SubSiteInfo { URL = targetWeb.Url, Id = targetWeb.ID.ToString(), Title = targetWeb.Title });
+                    bks.Push(new SubSiteInfo { URL = targetWeb.Url, Id = targetWeb.ID.ToString(), Title = targetWeb.Title });
 
                     // The push just above always makes this true, so deletion always runs here.
-                    if(_subSites.Count > 0)
+                    if(bks.Count > 0)
                     {
                         // Child sites are removed before the site itself.
-                        await DeleteChildSitesAsync(targetWeb.Url, _storageClient.TargetContext);
+                        await LoadSubSitesAsync(_storageClient.TargetContext, targetWeb.Url);
 
-                        DeleteSubSiteResult _deleteStatus = await DeleteSubSiteAsync();
+                        DeleteSubSiteResult _deleteStatus = await DeleteSubSitesAsync();
 
                         if(_deleteStatus.Result == false)
                         {
@@ -151,7 +151,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                     // The template must appear in the root web's template list, matched
                     // case-insensitively on TemplateTitle, before creation is attempted.
-                    if (_webTemplates.Where(s => s.TemplateTitle.Equals(webTemplateName, StringComparison.InvariantCultureIgnoreCase)).Select(s => s.TemplateTitle).Count() == 0)
+                    if (_webTemplates.Where(s => s.Title.Equals(webTemplateName, StringComparison.InvariantCultureIgnoreCase)).Select(s => s.Title).Count() == 0)
                     {
                         _progressReport.UploadState = CMPackageCloudUploadState.Faulted;
                         _exceptionInfo += SPExceptionStrings.WebTemplateDoesnotExists + webTemplateName + SPExceptionStrings.InvalidWebTemplateSuffix;

@@ -48,7 +48,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             siteInfo.Id = id;
                             siteInfo.Title = title;
                             bks.Push(siteInfo);
-                            await SK5hnZ(url, context);
+                            await LoadSubSitesAsync(context, url);
                         }
                         catch (Exception ex)
                         {

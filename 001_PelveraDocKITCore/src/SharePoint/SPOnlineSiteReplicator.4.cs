@@ -34,7 +34,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 				ActivityDate = DateTime.Now,
 				ProjectName = _storageClient.Project.Name,
 				UniqueID = Guid.NewGuid(),
-				WebID = new Guid(j1z6T),
+				WebID = new Guid(_newWebEntityValue),
 				BlobName = string.Format(Pelvera.DocKIT.UX.View.ata.hna(), web.Title, Pelvera.DocKIT.UX.View.ata.lim()),
 				Path = web.Url,
 				SourceIndex = 1,
@@ -108,8 +108,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
 					{
 						ActivityDate = DateTime.Now,
 						ProjectName = _storageClient.Project.Name,
-						UniqueID = new Guid(j1z6T),
-						WebID = new Guid(j1z6T),
+						UniqueID = new Guid(_newWebEntityValue),
+						WebID = new Guid(_newWebEntityValue),
 						BlobName = string.Format(Pelvera.DocKIT.UX.View.ata.hna(), featureReader.TryGeFeatureDisplayname(featureId), Pelvera.DocKIT.UX.View.ata.jcb()),
 						Path = web.Url,
 						SourceIndex = 1,
@@ -139,7 +139,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 						// Dependent features go through bkw first; the request below activates
 						// dependentFeature.Id, not featureId, so the returned FeatureInfo must
 						// carry the requested feature's own id.
-						List<string> failedDependentFeatures = await bkw(dependentFeature, targetPath, featureReader).ConfigureAwait(false);
+						List<string> failedDependentFeatures = await DeployDependentFeaturesAsync(dependentFeature, targetPath, featureReader).ConfigureAwait(false);
 
 						using (HttpResponseMessage response = await RestApiHelper.CreateContentRequestAsync(string.Empty, string.Format(Pelvera.DocKIT.UX.View.ata.jcc(), targetPath, dependentFeature.Id)).ConfigureAwait(false))
 						{
@@ -150,7 +150,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 							{
 								await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
 								{
-									WebId = new Guid(j1z6T),
+									WebId = new Guid(_newWebEntityValue),
 									ListId = Guid.Empty,
 									SourceUrl = web.Url,
 									TargetUrl = targetPath,
@@ -193,7 +193,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
 								await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
 								{
-									WebId = new Guid(j1z6T),
+									WebId = new Guid(_newWebEntityValue),
 									ListId = Guid.Empty,
 									SourceUrl = web.Url,
 									TargetUrl = targetPath,

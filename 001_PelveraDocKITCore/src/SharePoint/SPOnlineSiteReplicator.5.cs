@@ -31,7 +31,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 ActivityDate = DateTime.Now,
                 ProjectName = this._storageClient.Project.Name,
                 UniqueID = Guid.NewGuid(),
-                WebID = new Guid(this.j1z6T),
+                WebID = new Guid(this._newWebEntityValue),
                 BlobName = string.Format(View.ata.hna(), web.Title, View.ata.lim()),
                 Path = web.Url,
                 SourceIndex = 1,                                
@@ -89,8 +89,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             // UniqueID reuses the web id rather than a fresh Guid, so every
                             // feature report from this web shares one identifier, unlike the
                             // overall report above.
-                            replicationReport.UniqueID = new Guid(this.j1z6T);
-                            replicationReport.WebID = new Guid(this.j1z6T);
+                            replicationReport.UniqueID = new Guid(this._newWebEntityValue);
+                            replicationReport.WebID = new Guid(this._newWebEntityValue);
                             replicationReport.BlobName = string.Format(View.ata.hna(), featureReader.TryGeFeatureDisplayname(featureId), View.ata.jcb());
                             replicationReport.Path = web.Url;
                             replicationReport.SourceIndex = 1;
@@ -119,7 +119,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                 // Resolves the feature's dependencies first; a non-empty result
                                 // means some of them could not be activated and is treated as a
                                 // failure after the request.
-                                List<string> dependentFeatures = await this.bkw(feature, targetPath, featureReader).ConfigureAwait(false);
+                                List<string> dependentFeatures = await this.DeployDependentFeaturesAsync(feature, targetPath, featureReader).ConfigureAwait(false);
                                 string activateRequestUri = string.Empty;
                                 // Site-scoped and web-scoped features use different activation
                                 // endpoints.
@@ -139,7 +139,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                     {
                                         await this._storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation()
                                         {
-                                            WebId = new Guid(this.j1z6T),
+                                            WebId = new Guid(this._newWebEntityValue),
                                             ListId = Guid.Empty,
                                             SourceUrl = web.Url,
                                             TargetUrl = targetPath,
@@ -183,7 +183,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                                         await this._storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation()
                                         {
-                                            WebId = new Guid(this.j1z6T),
+                                            WebId = new Guid(this._newWebEntityValue),
                                             ListId = Guid.Empty,
                                             SourceUrl = web.Url,
                                             TargetUrl = targetPath,
@@ -288,11 +288,11 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     ActivityDate = DateTime.Now,
                     ProjectName = _storageClient.Project.Name,
                     UniqueID = Guid.NewGuid(),
-                    WebID = new Guid(j1z6T),
-                    BlobName = string.Format(View.ata.hna(), _storageClient.TargetContext.UserAgent.ActiveSite.Title, View.ata.hog()),
+                    WebID = new Guid(_newWebEntityValue),
+                    BlobName = string.Format(View.ata.hna(), _storageClient.TargetContext.Web.Title, View.ata.hog()),
                     Path = web.Url,
                     SourceIndex = 1,
-                    ObjectType = FileSystemObjectType.Field,
+                    ObjectType = FileSystemObjectType.Column,
                     TargetPath = targetPath,
                     EntityState = JobEntityState.Replicate,
                     PercentageCompleted = 0,
@@ -300,12 +300,12 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 };
                 // Each column is handled in its own try block, so one failure is logged and the
                 // rest continue; the column counter rises before processing, failed or not.
-                this.RoLzof(web.Fields, async (field) =>
+                await web.GetFieldsAsync(async (field) =>
                 {
                     try
                     {
                         Interlocked.Increment(ref this._storageClient._statisticsReport._totalColumns);
-                        await this.bla(field, web, targetPath, fieldCollection, progressReport).ConfigureAwait(false);
+                        await this.ReplicateSiteColumn(web, targetPath, field, progressReport, fieldCollection).ConfigureAwait(false);
                     }
                     catch (Exception ex)
                     {

@@ -102,9 +102,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                 ProgressReport.ProjectName = _storageClient.Project.Name;
 
-                ProgressReport.UniqueID = new Guid(this._webId);
+                ProgressReport.UniqueID = new Guid(this._newWebEntityValue);
 
-                ProgressReport.WebID = new Guid(this._webId);
+                ProgressReport.WebID = new Guid(this._newWebEntityValue);
 
                 ProgressReport.BlobName = String.Format(ata.hna(), content.Name, ata.jbq());
 
@@ -166,7 +166,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                             await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation()
                             {
-                                WebId = new Guid(this._webId),
+                                WebId = new Guid(this._newWebEntityValue),
                                 ListId = Guid.Empty,
                                 SourceUrl = web.Url,
                                 TargetUrl = targetPath,
@@ -301,7 +301,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     {
                         await this._storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation()
                         {
-                            WebId = new Guid(this._webId),
+                            WebId = new Guid(this._newWebEntityValue),
                             ListId = Guid.Empty,
                             SourceUrl = web.Url,
                             TargetUrl = targetPath,

@@ -24,8 +24,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
             {
                 ActivityDate = DateTime.Now,
                 ProjectName = _storageClient.Project.Name,
-                UniqueID = new Guid(jobId),
-                WebID = new Guid(jobId),
+                UniqueID = new Guid(_newWebEntityValue),
+                WebID = new Guid(_newWebEntityValue),
                 BlobName = String.Format(DisplayText.ProgressReportUrlStructure, web.Title, DisplayText.ProgressReportWebPermission),
                 Path = web.Url,
                 SourceIndex = 1,
@@ -72,7 +72,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 ActivityDate = DateTime.Now,
                 ProjectName = _storageClient.Project.Name,
                 UniqueID = Guid.NewGuid(),
-                WebID = new Guid(jobId),
+                WebID = new Guid(_newWebEntityValue),
                 BlobName = String.Format(DisplayText.ProgressReportUrlStructure, web.Title, DisplayText.ProgressReportItemPermission),
                 Path = web.Url,
                 SourceIndex = 1,
@@ -93,7 +93,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                     await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
                     {
-                        WebId = new Guid(jobId),
+                        WebId = new Guid(_newWebEntityValue),
                         ListId = Guid.Empty,
                         SourceUrl = web.Url,
                         TargetUrl = targetPath,
@@ -194,8 +194,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     {
                         ActivityDate = DateTime.Now,
                         ProjectName = _storageClient.Project.Name,
-                        UniqueID = new Guid(jobId),
-                        WebID = new Guid(jobId),
+                        UniqueID = new Guid(_newWebEntityValue),
+                        WebID = new Guid(_newWebEntityValue),
                         BlobName = String.Format(DisplayText.ProgressReportUrlStructure, roleAssignment.Member.Title, DisplayText.ProgressReportRoleAssignments),
                         Path = web.Url,
                         SourceIndex = 1,

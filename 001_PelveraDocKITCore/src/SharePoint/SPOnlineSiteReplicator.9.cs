@@ -52,7 +52,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 ActivityDate = DateTime.Now,
                 ProjectName = _storageClient.Project.Name,
                 UniqueID = Guid.NewGuid(),
-                WebID = new Guid(j1z6T),
+                WebID = new Guid(_newWebEntityValue),
                 BlobName = string.Format(UX.View.ata.hna(), web.Title, UX.View.ata.lgp()),
                 Path = web.Url,
                 SourceIndex = 1,
@@ -73,7 +73,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                     await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation()
                     {
-                        WebId = new System.Guid(j1z6T),
+                        WebId = new System.Guid(_newWebEntityValue),
                         ListId = System.Guid.Empty,
                         SourceUrl = web.Url,
                         TargetUrl = targetPath,
@@ -177,8 +177,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         {
                             ActivityDate = DateTime.Now,
                             ProjectName = _storageClient.Project.Name,
-                            UniqueID = new System.Guid(j1z6T),
-                            WebID = new System.Guid(j1z6T),
+                            UniqueID = new System.Guid(_newWebEntityValue),
+                            WebID = new System.Guid(_newWebEntityValue),
                             BlobName = string.Format(UX.View.ata.hna(), user.Name, UX.View.ata.jbn()),
                             Path = web.Url,
                             SourceIndex = 1,
@@ -292,7 +292,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 {
                     await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation()
                     {
-                        WebId = new System.Guid(j1z6T),
+                        WebId = new System.Guid(_newWebEntityValue),
                         ListId = System.Guid.Empty,
                         SourceUrl = sourceWeb.Url,
                         TargetUrl = targetPath,
@@ -309,7 +309,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                     await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation()
                     {
-                        WebId = new System.Guid(j1z6T),
+                        WebId = new System.Guid(_newWebEntityValue),
                         ListId = System.Guid.Empty,
                         SourceUrl = sourceWeb.Url,
                         TargetUrl = targetPath,

@@ -1,3 +1,4 @@
+using System.Collections.Generic;
 using Pelvera.DocKIT.Core.Azure;
 
 namespace Pelvera.DocKIT.Core.SharePoint
@@ -9,6 +10,14 @@ namespace Pelvera.DocKIT.Core.SharePoint
         private readonly CMPackageCloudStorageClient _storageClient;
         /// <summary>The target's subsites waiting to be deleted, most recently found first.</summary>
         private readonly System.Collections.Concurrent.ConcurrentStack<SubSiteInfo> bks = new System.Collections.Concurrent.ConcurrentStack<SubSiteInfo>();
+
+        /// <summary>The id and address of the target web this replicator created or found.</summary>
+        private string _newWebEntityValue;
+        private string _newWebTargetUrl;
+        /// <summary>What went wrong while the web was replicated, for its report.</summary>
+        private string _exceptionInfo = string.Empty;
+        /// <summary>The features active on the target web, and those activated since.</summary>
+        private readonly List<string> vfvWGZ = new List<string>();
 
         public SPOnlineSiteReplicator(CMPackageCloudStorageClient storageClient)
         {

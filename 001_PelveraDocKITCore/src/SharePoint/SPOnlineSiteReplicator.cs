@@ -102,9 +102,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     });
                     Interlocked.Increment(ref _storageClient._statisticsReport._totalSites);
                     this._storageClient.StatisticsReporter.Report(this._storageClient._statisticsReport);
-                    // CurrentWebId must be in GUID format. Otherwise the constructor throws, and
+                    // _newWebEntityValue must be in GUID format. Otherwise the constructor throws, and
                     // the catch marks the report Faulted.
-                    Guid currentWebId = new Guid(this.CurrentWebId);
+                    Guid currentWebId = new Guid(this._newWebEntityValue);
                     string currentWebUrl = this._targetWebUrl;
                     progReport.WebID = currentWebId;
                     progReport.UniqueID = currentWebId;
@@ -113,7 +113,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     progReport.UploadState = CMPackageCloudUploadState.InProgress;
 
                     // Each target web gets its own log folder under the run's timestamp folder.
-                    string siteLogFolder = Path.Combine(_storageClient.Project.TimestampLogsFolder, CurrentWebId);
+                    string siteLogFolder = Path.Combine(_storageClient.Project.TimestampLogsFolder, _newWebEntityValue);
                     if (!Directory.Exists(siteLogFolder))
                     {
                         Directory.CreateDirectory(siteLogFolder);
