@@ -4,6 +4,8 @@ using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Threading.Tasks;
+using Principal = Microsoft.SharePoint.Client.Principal;
+using PrincipalType = Microsoft.SharePoint.Client.Utilities.PrincipalType;
 using Newtonsoft.Json.Linq;
 using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.Core.SharePoint;
@@ -34,6 +36,41 @@ namespace Pelvera.DocKIT.Core.Azure
 
         /// <summary>The default pages of the replicated webs, whose web parts follow the webs.</summary>
         internal readonly List<WebPartManager> _defaultPageWebparts = new List<WebPartManager>();
+
+        private UserMappingSettings _userMapping;
+
+        /// <summary>
+        /// Finds the target principal a source principal maps to: the project's user mapping names
+        /// it first; without a rule a full mapping keeps the source name. A group is looked up among
+        /// the target's principals, a user is ensured on the target web.
+        /// </summary>
+        internal Task<MappedPrincipalCache> TryGetMappedPrincipal(Principal principal, SPWebCache targetWeb, string targetPath, MappingScope scope) =>
+            TryGetMappedPrincipal(principal.LoginName, principal.Title, principal.PrincipalType == PrincipalType.SharePointGroup, targetWeb, scope);
+
+        internal Task<MappedPrincipalCache> TryGetMappedPrincipal(ISPPrincipal principal, SPWebCache targetWeb, string targetPath, MappingScope scope) =>
+            TryGetMappedPrincipal(principal.LoginName, principal.Name, principal.PrincipalType == Pelvera.DocKIT.Utilities.PrincipalType.SharePointGroup, targetWeb, scope);
+
+        private async Task<MappedPrincipalCache> TryGetMappedPrincipal(string loginName, string title, bool isGroup, SPWebCache targetWeb, MappingScope scope)
+        {
+            var mapped = new MappedPrincipalCache { MappedUserTitleOrName = string.IsNullOrEmpty(title) ? loginName : title, State = MappedPrincipalCacheState.NotMapped };
+            if (_userMapping == null)
+            {
+                string file = _project.UserMappingFile;
+                _userMapping = File.Exists(file) ? await UserMappingSettings.LoadAsync(file) : new UserMappingSettings();
+            }
+            string source = isGroup ? title : loginName;
+            string target = _userMapping.UserMappingItems.FirstOrDefault(m => string.Equals(m.Source, source, StringComparison.InvariantCultureIgnoreCase))?.Target;
+            if (string.IsNullOrEmpty(target) && scope == MappingScope.FullMapping)
+                target = source;
+            if (string.IsNullOrEmpty(target))
+                return mapped;
+            mapped.MappedUserTitleOrName = target;
+            mapped.PrincipalCache = isGroup
+                ? TargetContext._allPrincipalsCache?.Values.FirstOrDefault(p => p.Type == SPPrincipalType.SharePointGroup && p.Compare(target))
+                : await RestApiHelper.EnsureUserAsync(target, targetWeb);
+            mapped.State = mapped.PrincipalCache == null ? MappedPrincipalCacheState.NotFound : MappedPrincipalCacheState.Found;
+            return mapped;
+        }
 
         private JObject _exclusions;
 

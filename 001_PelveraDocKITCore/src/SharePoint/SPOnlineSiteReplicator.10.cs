@@ -81,7 +81,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                     // Roles go to the mapped target principal's ID, not to the source member, so
                     // source and target principals may differ.
-                    await AssignRolesToUser(roleAssignment.RoleDefinitionBindings, targetPath, userPrincipalCache.PrincipalCache.ID, targetWeb);
+                    await AssignRoleDefinitionsAsync(targetWeb, roleAssignment.RoleDefinitionBindings, targetPath, userPrincipalCache.PrincipalCache.ID);
                     // Set only after the roles were assigned without an exception; any failure
                     // leaves the result false.
                     isRoleAssigned = true;
@@ -168,7 +168,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     // through the catch below.
                     if (users.Count() == 0)
                     {
-                        Group group = targetWeb.ClientContext.Web.SiteGroups.GetByName(roleAssignment.Member.LoginName);
+                        Microsoft.SharePoint.Client.Group group = targetWeb.ClientContext.Web.SiteGroups.GetByName(roleAssignment.Member.LoginName);
                         targetWeb.ClientContext.Load(group);
                         targetWeb.ClientContext.ExecuteQuery();
                     }
@@ -177,7 +177,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     User user = targetWeb.ClientContext.Web.EnsureUser(roleAssignment.Member.LoginName);
                     targetWeb.ClientContext.Load(user);
                     targetWeb.ClientContext.ExecuteQuery();
-                    await AssignRolesToUser(roleAssignment.RoleDefinitionBindings, targetPath, user.Id, targetWeb);
+                    await AssignRoleDefinitionsAsync(targetWeb, roleAssignment.RoleDefinitionBindings, targetPath, user.Id);
                     isRoleAssigned = true;
                     // The success entry is registered inside the trace callback and not awaited,
                     // unlike the in-progress and skipped entries above.

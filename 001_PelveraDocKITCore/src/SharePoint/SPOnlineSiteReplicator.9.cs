@@ -323,7 +323,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     // Role bindings are applied only after the mapping has been audited, using the
                     // mapped principal's target ID. If applying them throws, the audit entry
                     // remains but false is returned.
-                    await e4XeaZ(roleAssignment.RoleDefinitionBindings, targetPath, userPrincipalCache.PrincipalCache.ID, targetWeb);
+                    await AssignRoleDefinitionsAsync(targetWeb, roleAssignment.RoleDefinitionBindings, targetPath, userPrincipalCache.PrincipalCache.ID);
                     isMapped = true;
 
                 }
