@@ -1009,7 +1009,7 @@ Namespace Pelvera.DocKIT.Utilities
             End Try
         End Sub
 
-        Public Sub VerifyStatus()
+        Public Sub VerifyStatus() Implements IRemoteStatus.VerifyStatus
             ' Nothing changes while the status is Error. The presence of the versionLabel key
             ' alone decides whether a checked-out version exists.
             If Properties IsNot Nothing AndAlso _status <> RemoteObjectStatus.Error Then

@@ -54,7 +54,7 @@ Namespace Pelvera.DocKIT.Utilities
             Return Me.InnerList.Add(list)
         End Function
 
-        Public ReadOnly Property CollectLibrariesOnly As Boolean
+        Public ReadOnly Property CollectLibrariesOnly As Boolean Implements RequestManagement.IListCollectRequest.CollectLibrariesOnly
             Get
                 Return m_bCollectLibrariesOnly
             End Get
@@ -66,7 +66,7 @@ Namespace Pelvera.DocKIT.Utilities
             End Get
         End Property
 
-        Public ReadOnly Property Url As String
+        Public ReadOnly Property Url As String Implements RequestManagement.IRequest.Url
             Get
                 Return m_lParent.Url
             End Get

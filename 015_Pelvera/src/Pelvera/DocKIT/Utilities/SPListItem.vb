@@ -218,7 +218,7 @@ Namespace Pelvera.DocKIT.Utilities
             End Get
         End Property
 
-        Public ReadOnly Property RequestManager As HttpRequestManager
+        Public ReadOnly Property RequestManager As HttpRequestManager Implements IRemoteObject.RequestManager
             Get
                 Return ParentWeb.RequestManager
             End Get
@@ -457,7 +457,7 @@ Namespace Pelvera.DocKIT.Utilities
         ''' Gets the object type of current item.
         ''' </summary>
         ''' <value>A <c>RemoteObjectType</c> value of File, Folder or ListItem.</value>
-        Public ReadOnly Property ObjectType() As RemoteObjectType Implements IRemoteObject.ObjectType
+        Public ReadOnly Property ObjectType() As RemoteObjectType
             Get
                 Try
                     Dim xmlObjectType As String = String.Empty
@@ -1971,7 +1971,7 @@ Namespace Pelvera.DocKIT.Utilities
                 End Get
             End Property
 
-            Public ReadOnly Property CollectResultType() As RequestResultType Implements IRequest.ResultType
+            Public ReadOnly Property CollectResultType() As RequestResultType Implements IListItemCollectRequest.CollectResultType
                 Get
                     Return RequestResultType.RawXml
                 End Get

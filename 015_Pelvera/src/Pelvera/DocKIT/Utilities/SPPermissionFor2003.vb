@@ -32,19 +32,19 @@ Public Class SPPermissionFor2003
         Return Nothing
     End Function
 
-    Public ReadOnly Property Name As String Implements IRequest.Name
+    Public ReadOnly Property Name As String Implements IMemberCollectRequest.Name
         Get
             Return roleDefinition.Name
         End Get
     End Property
 
-    Public ReadOnly Property Type As SoapRequestManager.DefinitionType Implements IRequest.Type
+    Public ReadOnly Property Type As SoapRequestManager.DefinitionType Implements IMemberCollectRequest.Type
         Get
             Return SoapRequestManager.DefinitionType.RoleDefinition
         End Get
     End Property
 
-    Public ReadOnly Property Family As SPVersionFamily Implements IRequest.Family
+    Public ReadOnly Property Family As SPVersionFamily Implements IMemberCollectRequest.Family
         Get
             Return fmSPVersionFamily
         End Get

@@ -87,7 +87,7 @@ Public NotInheritable Class SPRoleDefinitionCollection
     ''' <summary>
     ''' Read from the containing web on every call rather than stored, so it follows that web.
     ''' </summary>
-    Public ReadOnly Property Family As SPVersionFamily Implements IRequest.Family
+    Public ReadOnly Property Family As SPVersionFamily Implements IRoleDefinitionCollectRequest.Family
         Get
             Return _ContainingWeb.Version.Family
         End Get

@@ -433,7 +433,7 @@ Namespace Pelvera.DocKIT.Utilities
 			End Get
 		End Property
 
-		Public ReadOnly Property Url() As String
+		Public ReadOnly Property Url() As String Implements IViewCollectRequest.Url
 			Get
 				Return _url
 			End Get

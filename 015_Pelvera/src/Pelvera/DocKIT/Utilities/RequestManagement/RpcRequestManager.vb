@@ -525,7 +525,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
             End Try
         End Sub
 
-        Shared Function GetDateObject(objDate As Object, cultureInfo As Globalization.CultureInfo) As DateTime
+        Shared Function GetDateObject(objDate As Object, cultureInfo As System.Globalization.CultureInfo) As DateTime
             Dim s = objDate.ToString()
             Dim result As DateTime = DateTime.Now
             'Split date and time selection into 6 elements
