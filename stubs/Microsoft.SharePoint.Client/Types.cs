@@ -90,6 +90,7 @@ namespace Microsoft.SharePoint.Client
         public User EnsureUser(string logonName) => Call<User>("EnsureUser", logonName);
         public List GetList(string strUrl) => PathTo<List>("GetList", strUrl);
         public File GetFileByServerRelativeUrl(string serverRelativeUrl) => PathTo<File>("GetFileByServerRelativeUrl", serverRelativeUrl);
+        public Folder GetFolderByServerRelativeUrl(string serverRelativeUrl) => PathTo<Folder>("GetFolderByServerRelativeUrl", serverRelativeUrl);
         public WebTemplateCollection GetAvailableWebTemplates(uint lcid, bool doIncludeCrossLanguage) => PathTo<WebTemplateCollection>("GetAvailableWebTemplates", lcid, doIncludeCrossLanguage);
         public ListTemplateCollection ListTemplates => Child<ListTemplateCollection>("ListTemplates");
         public Microsoft.BusinessData.MetadataModel.Entity GetEntity(string @namespace, string name) => PathTo<Microsoft.BusinessData.MetadataModel.Entity>("GetEntity", @namespace, name);
@@ -290,6 +291,12 @@ namespace Microsoft.SharePoint.Client
     {
         public int LookupId { get; set; }
         public string LookupValue { get; set; }
+    }
+
+    /// <summary>A user field's value: the user's list item id and name.</summary>
+    public class FieldUserValue : FieldLookupValue
+    {
+        public string Email { get; set; }
     }
 
     public class FieldUrlValue : ClientValueObject

@@ -508,7 +508,7 @@ Namespace Pelvera.DocKIT.Utilities
                     ' manager. Otherwise the target web is used when it has no parent, or else its
                     ' root web.
                     If _targetWeb.Version.Family >= 2 Then
-                        targetSite = CType(_targetWeb.RequestManager.CSOM.tk(_targetWeb.Url), SPWeb)
+                        targetSite = CType(_targetWeb.RequestManager.CSOM.GetRootWeb(_targetWeb.Url), SPWeb)
                     ElseIf _targetWeb IsNot Nothing AndAlso _targetWeb.ParentWeb Is Nothing Then
                         targetSite = _targetWeb
                     Else
@@ -1065,7 +1065,7 @@ Namespace Pelvera.DocKIT.Utilities
                 If _sourceWeb.ContentTypes.Count > 0 Then
                     Dim contentType As SPContentType = _sourceWeb.ContentTypes(0)
                     If contentType IsNot Nothing Then
-                        Dim associatedColumns = From columnName As String In contentType.AssociatedColumns
+                        Dim associatedColumns = From columnName As String In contentType.AssociatedColumns.Keys
                                                 Where CStr(fieldElement.Attribute("RowIndex")) IsNot Nothing AndAlso String.Equals(columnName, CStr(fieldElement.Attribute("RowIndex")))
                                                 Select columnName
                         If associatedColumns.Count() > 0 Then
@@ -1125,7 +1125,7 @@ Namespace Pelvera.DocKIT.Utilities
                 If _sourceList.ContentTypes.Count > 0 Then
                     Dim contentType As SPContentType = _sourceList.ContentTypes(0)
                     If contentType IsNot Nothing Then
-                        Dim associatedColumns = From columnName As String In contentType.AssociatedColumns
+                        Dim associatedColumns = From columnName As String In contentType.AssociatedColumns.Keys
                                                 Where CStr(fieldElement.Attribute("RowIndex")) IsNot Nothing AndAlso String.Equals(columnName, CStr(fieldElement.Attribute("RowIndex")))
                                                 Select columnName
                         If associatedColumns.Count() > 0 Then

@@ -75,7 +75,7 @@ Namespace Pelvera.DocKIT.Utilities
             ' _containingList and _requestParams must be set before loading, because ParentWeb
             ' reads the list and LoadFileMetadataEx removes an entry from _requestParams. The
             ' loader is chosen by RequestManager.VersionFamily.
-            If ParentWeb.RequestManager.VersionFamily >= SharePointVersionFamilyMajor.SharePoint2010 Then
+            If ParentWeb.RequestManager.VersionFamily >= SPVersionFamily.SharePoint2010 Then
                 LoadFileMetadata()
             Else
                 LoadFileMetadataEx()
@@ -260,13 +260,13 @@ Namespace Pelvera.DocKIT.Utilities
 
         Friend Function DownloadFile(ByVal fileVersion As String, ByVal fileContent As IO.BinaryWriter) As Boolean
             Dim taggedProperties As New NameValueCollection()
-            Return ParentWeb.RequestManager.Rpc.DownloadFile(ParentWeb.Url, GetRpcFileUrl(Url), taggedProperties, fileContent, fileVersion)
+            Return ParentWeb.RequestManager.Rpc.GetWebVersionDocByUrl(ParentWeb.Url, GetRpcFileUrl(Url), taggedProperties, fileContent, fileVersion)
         End Function
 
         Friend Function DownloadFile(ByVal fileVersion As String) As IO.Stream
             Dim responseStream As New IO.MemoryStream
             Dim spv As NameValueCollection = New NameValueCollection
-            ParentWeb.RequestManager.Rpc.DownloadFile(ParentWeb.Url, GetRpcFileUrl(Url), spv, responseStream, fileVersion)
+            ParentWeb.RequestManager.Rpc.GetWebVersionDocByUrl(ParentWeb.Url, GetRpcFileUrl(Url), spv, responseStream, fileVersion)
             ' The stream is rewound so the caller reads from the start. The caller owns the
             ' MemoryStream, and the Boolean result of the download is not passed on.
             responseStream.Position = 0
@@ -280,9 +280,9 @@ Namespace Pelvera.DocKIT.Utilities
             ' HttpDav downloads by AbsoluteUrl and ignores fileVersion. Any other protocol type
             ' returns an empty stream positioned at 0.
             If applicationProtocolType = ApplicationProtocolLayerType.HttpRpc Then
-                ParentWeb.RequestManager.Rpc.DownloadFile(ParentWeb.Url, GetRpcFileUrl(Url), taggedProperties, fileContents, fileVersion)
+                ParentWeb.RequestManager.Rpc.GetWebVersionDocByUrl(ParentWeb.Url, GetRpcFileUrl(Url), taggedProperties, fileContents, fileVersion)
             ElseIf applicationProtocolType = ApplicationProtocolLayerType.HttpDav Then
-                ParentWeb.RequestManager.Rpc.DownloadFile(AbsoluteUrl, fileContents)
+                ParentWeb.RequestManager.Rpc.GetDocFile(AbsoluteUrl, fileContents)
             End If
 
             fileContents.Position = 0

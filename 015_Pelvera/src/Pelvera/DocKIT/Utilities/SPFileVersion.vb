@@ -156,10 +156,10 @@ Namespace Pelvera.DocKIT.Utilities
                 If Me.File.ContainingList.ServerTemplate = 116 Then
                     oStream = openBinary(RequestManagement.ApplicationProtocolLayerType.HttpWeb)
                 Else
-                    Return Me._SPFile.RequestManager.Rpc.OpenBinarySPF(_strFileVerUrl)
+                    Return Me._SPFile.RequestManager.Rpc.GetStreamForURL(_strFileVerUrl)
                 End If
             Else
-                oStream = Me._SPFile.OpenBinaryStreamWeb(Me._ID.ToString)
+                oStream = Me._SPFile.DownloadFile(Me._ID.ToString)
             End If
             Return oStream
         End Function
@@ -174,7 +174,7 @@ Namespace Pelvera.DocKIT.Utilities
             Dim Stream As Stream
             Dim memoryFileStream As New MemoryStream()
             If applicationProtocolType = ApplicationProtocolLayerType.HttpRpc Then
-                Stream = Me._SPFile.OpenBinaryStreamWeb(Me._ID.ToString)
+                Stream = Me._SPFile.DownloadFile(Me._ID.ToString)
             ElseIf applicationProtocolType = ApplicationProtocolLayerType.HttpWeb Then
                 Return Me._SPFile.OpenBinary(Me._ID.ToString, ApplicationProtocolLayerType.HttpWeb)
             Else
@@ -185,19 +185,19 @@ Namespace Pelvera.DocKIT.Utilities
         End Function
 
         Public Function GetServerResponseStream() As HttpWebResponse
-            Return Me._SPFile.ServerResponseStreamWeb(Me._ID.ToString)
+            Return Me._SPFile.GetServerResponse(Me._ID.ToString)
         End Function
 
         Public Function GetServerResponse() As HttpWebResponse
-            Return Me._SPFile.ParentWeb.RequestManager.Rpc.ServerResponse(Me.Url)
+            Return Me._SPFile.ParentWeb.RequestManager.Rpc.TestSiteUrlForAuthentication(Me.Url)
         End Function
         Public Function WriteBinaryTo(ByVal writer As BinaryWriter, ByVal protocolType As ApplicationProtocolLayerType) As Boolean
             ' This uses the same family split as OpenBinary but has no template-116 branch; it
             ' returns whatever the underlying write reports.
             If Me.File.ParentWeb.Version.Family >= 2 Then
-                Return Me._SPFile.ParentWeb.RequestManager.Rpc.OpenBinarySPF(_strFileVerUrl, writer)
+                Return Me._SPFile.ParentWeb.RequestManager.Rpc.GetStreamForURL(_strFileVerUrl, writer)
             Else
-                Return Me._SPFile.OpenBinaryStreamWeb(Me._ID.ToString, writer)
+                Return Me._SPFile.DownloadFile(Me._ID.ToString, writer)
             End If
         End Function
 

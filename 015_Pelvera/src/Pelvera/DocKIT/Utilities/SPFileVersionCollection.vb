@@ -390,7 +390,7 @@ Namespace Pelvera.DocKIT.Utilities
               filterresult1 = s0(0)
             ElseIf s0.Count > 1 Then
               For Each gr In s0
-                For Each f In gr.group
+                For Each f As MetadataVersions In gr.group
                   If String.Equals(f.FieldName, DockitResources.version_Guid, StringComparison.InvariantCultureIgnoreCase) AndAlso String.Equals(f.FieldValue, versionID, StringComparison.InvariantCultureIgnoreCase) Then
                     filterresult1 = gr
                     Exit For
@@ -413,7 +413,7 @@ Namespace Pelvera.DocKIT.Utilities
                 ' Each changed field is taken from the first group that has it, not necessarily
                 ' the matched group. A duplicate key makes Add throw; the catch logs it and skips
                 ' the remaining changed fields.
-                For Each c In _changedfields
+                For Each c As String In _changedfields
                   For Each gr In s0
                     Dim f0 = From f In gr.group Where String.Equals(f.FieldName, c, StringComparison.InvariantCultureIgnoreCase)
                     Dim re2 = From f In f0 Select f
@@ -509,7 +509,7 @@ Namespace Pelvera.DocKIT.Utilities
             fieldname = RpcText.GetRpcInternalName(sysfield.InternalName)
             Try
               If sysfield.InternalName <> DockitResources.version_MODIFIED AndAlso sysfield.InternalName <> DockitResources.version_CREATED Then
-                soapversionsdoc = soap.ListTextVersionsListItemWS(fileurl, listGuid, CInt(itemID), sysfield.InternalName)
+                soapversionsdoc = soap.yn(fileurl, listGuid, CInt(itemID), sysfield.InternalName)
               End If
             Catch ex As Exception
               LogService.ActiveLogWriter.WriteError(Guid.Empty, DockitResources.CategoryLogistics, DockitResources.PopulateFieldVersionParallel_Calling_ListTextVersions, New String() {ex.Message})
@@ -556,7 +556,7 @@ Namespace Pelvera.DocKIT.Utilities
             Select Case fieldType
               ' Only metadata navigation fields are requested in this pass.
               Case DockitResources.Metadata_Navigation_Type
-                soapversionsdoc = soap.ListTextVersionsListItemWS(fileurl, listGuid, CInt(itemID), sysfield.InternalName)
+                soapversionsdoc = soap.yn(fileurl, listGuid, CInt(itemID), sysfield.InternalName)
             End Select
           Catch ex As Exception
             LogService.ActiveLogWriter.WriteError(Guid.Empty, DockitResources.CategoryLogistics, DockitResources.PopulateFieldVersionNew_Calling_ListTextVersions, New String() {ex.Message})
@@ -659,7 +659,7 @@ Namespace Pelvera.DocKIT.Utilities
           soapversionsdoc = Nothing
           fieldname = RpcText.GetRpcInternalName(sysfield.InternalName)
           Try
-            soapversionsdoc = soap.ListTextVersionsListItemWS(fileurl, listGuid, CInt(itemID), sysfield.InternalName)
+            soapversionsdoc = soap.yn(fileurl, listGuid, CInt(itemID), sysfield.InternalName)
 
 
           Catch ex As Exception
@@ -765,7 +765,7 @@ Namespace Pelvera.DocKIT.Utilities
       Dim soapversionsdoc As XmlElement = Nothing
       Try
         web = _affius.ParentWeb
-        soapversionsdoc = web.RequestManager.Soap.ListTextVersionsListItemWS(web.Url, _affius.ContainingList.ID, CInt(_affius(DockitResources.ID).ToString()), fieldname)
+        soapversionsdoc = web.RequestManager.Soap.yn(web.Url, _affius.ContainingList.ID, CInt(_affius(DockitResources.ID).ToString()), fieldname)
       Catch ex As Exception
         LogService.ActiveLogWriter.WriteError(Guid.Empty, DockitResources.CategoryLogistics, DockitResources.PopulateApproveStatuVersion, New String() {ex.Message})
       End Try

@@ -243,7 +243,7 @@ Namespace Pelvera.DocKIT.Utilities
             ' Family 0 answers from the list's InheritedSecurity, looked up by this folder's
             ' Title. Family 1 takes neither branch and returns False.
             If ParentWeb.Version.Family >= 2 Then
-                hasUniqueRole = ParentWeb.RequestManager.CSOM.HasUniqueRoleAssignment(ParentWeb, RelativeUrl)
+                hasUniqueRole = ParentWeb.RequestManager.CSOM.HasFileUniquePermissions(ParentWeb, RelativeUrl)
             ElseIf ParentWeb.Version.Family = 0 Then
                 Dim list = ParentWeb.RequestManager.Soap.GetListMetadata(ParentWeb.Url, Title)
                 hasUniqueRole = Not list.InheritedSecurity

@@ -109,13 +109,13 @@ Namespace Pelvera.DocKIT.Utilities
 					' reassigns every list property from the schema, not just the fields.
 					If ParentWeb.RequestManager.VersionFamily < SPFamily.SP2010 Then
 
-						Dim resultListSchema As XmlElement = ParentWeb.RequestManager.Soap.BuildInternalListSchema(ParentWeb.Url, Me.ID, Me.Title, False)
+						Dim resultListSchema As XmlElement = ParentWeb.RequestManager.Soap.r6tE3Z(ParentWeb.Url, Me.ID, Me.Title, False)
 						AssignListProperties(resultListSchema) 'Assign Value in fields array
 
 						LogService.ActiveLogWriter.WriteError(Guid.Empty, "SPList", "Fields_Get", resultListSchema.OuterXml)
 					Else
 
-						Dim _fieldsXmlNode As XmlElement = ParentWeb.RequestManager.CSOM.CollectFields(Me.ParentWeb, Me.ID.ToString())
+						Dim _fieldsXmlNode As XmlElement = ParentWeb.RequestManager.CSOM.GetListSchema(Me.ParentWeb, Me.ID.ToString())
 						' Later versions rebuild only the fields and the moderation status table
 						' from the CSOM result.
 						assignFields(_fieldsXmlNode)
@@ -868,7 +868,7 @@ Namespace Pelvera.DocKIT.Utilities
 
 			' Consider the 2010 list permission inheritance status.
 			If Me.ParentWeb.Version.Family >= SPFamily.SP2010 Then
-				inheritedSecurity = Me.ParentWeb.RequestManager.CSOM.CollectListPermissionInheritance(Me.ParentWeb, Me.ID)
+				inheritedSecurity = Not Me.ParentWeb.RequestManager.CSOM.HasListUniquePermissions(Me.ParentWeb, Me.ID)
 			Else
 
 				If Me.ParentWeb.Version.Family = SPFamily.SP2003 Then
@@ -1577,7 +1577,7 @@ Namespace Pelvera.DocKIT.Utilities
 						field = New SPField(Me, item, DirectCast(objectNode, XmlElement))
 
 						' adds the field object to collection
-						_Fields.AddFieldForListCreation(field)
+						_Fields.Add(field)
 
 						' Populate the Moderation status table.
 						If field.InternalName = ModerationStatusFieldName Then
@@ -1815,7 +1815,7 @@ Namespace Pelvera.DocKIT.Utilities
 						For Each item As XmlElement In fieldNode.ChildNodes
 							Try
 								field = New SPField(Me, item, objectNode)
-								_Fields.AddFieldForListCreation(field)
+								_Fields.Add(field)
 
 								' Populate the Moderation status table.
 								If field.InternalName = ModerationStatusFieldName Then
@@ -1927,10 +1927,10 @@ Namespace Pelvera.DocKIT.Utilities
 		Private Function GetServerRelativeUrl() As String
 			' SP2007 and earlier use the SOAP service, passing the ID as text.
 			If Me.ParentWeb.Version.Family > SPFamily.SP2007 Then
-				Return ParentWeb.RequestManager.CSOM.GetListServerRelativeUrl(Me.ParentWeb.Url, Me.ID)
+				Return ParentWeb.RequestManager.CSOM.GetRootFolderUrl(Me.ParentWeb.Url, Me.ID)
 			End If
 
-			Return Me.ParentWeb.RequestManager.Soap.GetListServerRelativeUrl(Me.ParentWeb.Url, Me.ID.ToString())
+			Return Me.ParentWeb.RequestManager.Soap.hgymIZ(Me.ParentWeb.Url, Me.ID.ToString())
 
 		End Function
 

@@ -1718,7 +1718,7 @@ Namespace Pelvera.DocKIT.Utilities
             If ParentWeb.Version.Family >= SPVersionFamily.SharePoint2010 Then
                 ' 2010 and later servers ask CSOM and 2003 servers ask SOAP. 2007 servers return
                 ' False without a request.
-                Return ParentWeb.RequestManager.CSOM.HasUniqueRoleAssignment(ParentWeb, ContainingList.ID, ID)
+                Return ParentWeb.RequestManager.CSOM.HasItemUniquePermissions(ParentWeb, ContainingList.ID, ID)
             ElseIf ParentWeb.Version.Family = SPVersionFamily.SharePoint2003 Then
                 Return Not ParentWeb.RequestManager.Soap.GetListMetadata(ParentWeb.Url, Title).InheritedSecurity
             Else

@@ -6,6 +6,11 @@ Namespace Pelvera.DocKIT.Utilities
 	''' UTC, mandatory columns included and RecursiveScope off.
 	''' </summary>
 	Public Class SPQuery
+		''' <summary>CAML that selects one item by its ID, or by its file name, when the value is put between start and end.</summary>
+		Public Const XmlItemIdQueryStart As String = "<Where><Eq><FieldRef Name='ID' /><Value Type='Counter'>"
+		Public Const XmlFileRefQueryStart As String = "<Where><Eq><FieldRef Name='FileLeafRef' /><Value Type='Text'>"
+		Public Const XmlItemIdQueryEnd As String = "</Value></Eq></Where>"
+
 		Private _query As String
 		Private _thresholdSafeQuery As String
 		Private _viewFields As String

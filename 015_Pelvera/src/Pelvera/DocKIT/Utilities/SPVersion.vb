@@ -5,6 +5,10 @@ Namespace Pelvera.DocKIT.Utilities
 	''' A four-part server version. The major number decides VersionType and Family.
 	''' </summary>
 	Public Class SPVersion
+		''' <summary>The families of the 2003 portal server and of the 2003 services with SP1, as the role and user readers compare them.</summary>
+		Public Const SharePointPortalServer2003 As SPVersionFamily = SPVersionFamily.SharePoint2003
+		Public Const SPServicesDotNet2003SP1 As SPVersionFamily = SPVersionFamily.SharePoint2003
+
 		Private _major As Integer
 		Private _minor As Integer
 		Private _phase As Integer

@@ -156,9 +156,9 @@ Namespace Pelvera.DocKIT.Utilities
 				If _query Is Nothing Then
 					Dim viewDocument As XmlElement
 					If _parentlist.ParentWeb.RequestManager.VersionFamily <= SPVersionFamily.SharePoint2007 Then
-						viewDocument = DirectCast(ParentList.ParentWeb.RequestManager.Soap.GetView(ParentList.ParentWeb.Url, ParentList.ID, ID), XmlElement)
+						viewDocument = DirectCast(ParentList.ParentWeb.RequestManager.Soap.tNNK7(ParentList.ParentWeb.Url, ParentList.ID, ID), XmlElement)
 					Else
-						viewDocument = ParentList.ParentWeb.RequestManager.CSOM.GetView(ParentList.ParentWeb, ParentList.ID, ID.ToString())
+						viewDocument = ParentList.ParentWeb.RequestManager.CSOM.GetViewSchema(ParentList.ParentWeb, ParentList.ID, ID.ToString())
 					End If
 					UpdateSPView(viewDocument)
 				End If
@@ -173,9 +173,9 @@ Namespace Pelvera.DocKIT.Utilities
 				If _viewFields Is Nothing Then
 					Dim viewDocument As XmlElement
 					If _parentlist.ParentWeb.RequestManager.VersionFamily <= SPVersionFamily.SharePoint2007 Then
-						viewDocument = DirectCast(ParentList.ParentWeb.RequestManager.Soap.GetView(ParentList.ParentWeb.Url, ParentList.ID, ID), XmlElement)
+						viewDocument = DirectCast(ParentList.ParentWeb.RequestManager.Soap.tNNK7(ParentList.ParentWeb.Url, ParentList.ID, ID), XmlElement)
 					Else
-						viewDocument = ParentList.ParentWeb.RequestManager.CSOM.GetView(ParentList.ParentWeb, ParentList.ID, ID.ToString())
+						viewDocument = ParentList.ParentWeb.RequestManager.CSOM.GetViewSchema(ParentList.ParentWeb, ParentList.ID, ID.ToString())
 					End If
 					UpdateSPView(viewDocument)
 				End If
@@ -188,9 +188,9 @@ Namespace Pelvera.DocKIT.Utilities
 				If _viewData Is Nothing Then
 					Dim viewDocument As XmlElement
 					If _parentlist.ParentWeb.RequestManager.VersionFamily <= SPVersionFamily.SharePoint2007 Then
-						viewDocument = DirectCast(ParentList.ParentWeb.RequestManager.Soap.GetView(ParentList.ParentWeb.Url, ParentList.ID, ID), XmlElement)
+						viewDocument = DirectCast(ParentList.ParentWeb.RequestManager.Soap.tNNK7(ParentList.ParentWeb.Url, ParentList.ID, ID), XmlElement)
 					Else
-						viewDocument = ParentList.ParentWeb.RequestManager.CSOM.GetView(ParentList.ParentWeb, ParentList.ID, ID.ToString())
+						viewDocument = ParentList.ParentWeb.RequestManager.CSOM.GetViewSchema(ParentList.ParentWeb, ParentList.ID, ID.ToString())
 					End If
 					UpdateSPView(viewDocument)
 				End If
@@ -203,9 +203,9 @@ Namespace Pelvera.DocKIT.Utilities
 				If _aggregationData Is Nothing Then
 					Dim viewDocument As XmlElement
 					If _parentlist.ParentWeb.RequestManager.VersionFamily <= SPVersionFamily.SharePoint2007 Then
-						viewDocument = DirectCast(ParentList.ParentWeb.RequestManager.Soap.GetView(ParentList.ParentWeb.Url, ParentList.ID, ID), XmlElement)
+						viewDocument = DirectCast(ParentList.ParentWeb.RequestManager.Soap.tNNK7(ParentList.ParentWeb.Url, ParentList.ID, ID), XmlElement)
 					Else
-						viewDocument = ParentList.ParentWeb.RequestManager.CSOM.GetView(ParentList.ParentWeb, ParentList.ID, ID.ToString())
+						viewDocument = ParentList.ParentWeb.RequestManager.CSOM.GetViewSchema(ParentList.ParentWeb, ParentList.ID, ID.ToString())
 					End If
 					UpdateSPView(viewDocument)
 				End If
@@ -427,7 +427,7 @@ Namespace Pelvera.DocKIT.Utilities
 			End If
 		End Function
 
-		Public ReadOnly Property ListGuid() As Guid
+		Public ReadOnly Property ListGuid() As Guid Implements IViewCollectRequest.ListGuid
 			Get
 				Return _listId
 			End Get

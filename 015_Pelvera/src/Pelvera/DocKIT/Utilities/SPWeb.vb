@@ -358,9 +358,9 @@ Namespace Pelvera.DocKIT.Utilities
                 If _fieldCollection Is Nothing Then
                     Dim fieldResult As XmlElement
                     If Version.Family >= SPVersionFamily.SharePoint2010 Then
-                        fieldResult = CType(RequestManager.CSOM.SiteColumnGetFieldCollection(Me), XmlElement)
+                        fieldResult = CType(RequestManager.CSOM.GetAvailableFieldsSchema(Me), XmlElement)
                     Else
-                        fieldResult = RequestManager.Soap.GetFields(Me.Url)
+                        fieldResult = RequestManager.Soap.ym(Me.Url)
                     End If
                     BuildFieldCollection(fieldResult)
                 End If
@@ -554,7 +554,7 @@ Namespace Pelvera.DocKIT.Utilities
                     ' The lookup is skipped when the cut URL is shorter than the root web's URL.
                     ' For the root web the parent therefore stays Nothing.
                     If localParentWeb.Length >= TopRoot.Url.Length Then
-                        _parentWeb = RequestManager.CSOM.GetParentWeb(localParentWeb)
+                        _parentWeb = RequestManager.CSOM.OpenWeb(localParentWeb)
                     End If
                 Else
                     localParentWeb = Url.Remove(Url.LastIndexOfAny("/"))
@@ -687,7 +687,7 @@ Namespace Pelvera.DocKIT.Utilities
             Dim retWebRemote As SPWeb = Nothing
             Try
                 If Version.Family >= SPVersionFamily.SharePoint2010 Then
-                    retWebRemote = CType(RequestManager.CSOM.GetTopRoot(Url), SPWeb)
+                    retWebRemote = CType(RequestManager.CSOM.GetRootWeb(Url), SPWeb)
                 Else
                     retWebRemote = web
                     retWeb = web.ParentWeb
@@ -715,7 +715,7 @@ Namespace Pelvera.DocKIT.Utilities
                 If Version.Family >= SPVersionFamily.SharePoint2010 Then
                     list = RequestManager.CSOM.GetListbyID(Me, id)
                 Else
-                    list = New SPList(RequestManager.Soap.GetListMetadata(Url, New Guid(id), "", False), Me)
+                    list = New SPList(RequestManager.Soap.r6tE3Z(Url, New Guid(id), "", False), Me)
                 End If
             Catch ex As Exception
                 LogService.ActiveLogWriter.WriteError(Guid.Empty, CommonLog.Category, CommonConst.GetListbyIDEx, id, ex.Message)
@@ -729,7 +729,7 @@ Namespace Pelvera.DocKIT.Utilities
                 If Version.Family >= SPVersionFamily.SharePoint2010 Then
                     list = RequestManager.CSOM.GetListbyTitle(Me, title)
                 Else
-                    list = RequestManager.Soap.GetListInWeb(Me, title)
+                    list = RequestManager.Soap.wcqjtZ(Me, title)
                 End If
             Catch ex As Exception
                 LogService.ActiveLogWriter.WriteError(Guid.Empty, CommonLog.Category, CommonConst.GetListbyTItleEx, title, ex.Message)
@@ -744,7 +744,7 @@ Namespace Pelvera.DocKIT.Utilities
             Dim web As SPWeb = Nothing
             Try
                 If Version.Family >= SPVersionFamily.SharePoint2010 Then
-                    web = RequestManager.CSOM.GetWebByTitle(Me, title)
+                    web = RequestManager.CSOM.GetSubWeb(Me, title)
                 End If
             Catch ex As Exception
                 LogService.ActiveLogWriter.WriteError(Guid.Empty, CommonLog.Category, CommonConst.GetListbyTItleEx, title, ex.Message)

@@ -41,6 +41,8 @@ Public Enum SPVersionFamily
     Office365 = SharePointOnline
     ''' <summary>SharePoint Server 2019, whose feature catalogue SPFeatureReader reads.</summary>
     SharePoint2019
+    ''' <summary>A server whose version is not read yet.</summary>
+    Unknown = -1
 
 End Enum
 

@@ -522,7 +522,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                         clientContext.ExecuteQuery()
 
                         For Each ov As FileVersion In oFile.Versions
-                            If _requestManager.VersionFamily > SPVersionFamily.SP2007 Then
+                            If _requestManager.VersionFamily > SPVersionFamily.SharePoint2007 Then
                                 clientContext.Load(ov, Function(v1) v1.Created, Function(v2) v2.CreatedBy, Function(v3) v3.Size, Function(v4) v4.Url, Function(v5) v5.IsCurrentVersion, Function(v6) v6.CheckInComment)
                             Else
                                 clientContext.Load(ov, Function(v1) v1.Created, Function(v2) v2.CreatedBy, Function(v3) v3.Url, Function(v4) v4.IsCurrentVersion, Function(v5) v5.CheckInComment)

@@ -54,6 +54,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
     ''' <summary>A list's views.</summary>
     Public Interface IViewCollectRequest
         Inherits IRequest
+        ReadOnly Property ListGuid As Guid
     End Interface
 
     ''' <summary>An item's attachments.</summary>

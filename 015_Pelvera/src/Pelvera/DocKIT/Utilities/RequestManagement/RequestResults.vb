@@ -22,6 +22,8 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
         ''' <summary>Whether another page follows.</summary>
         Public MgHX1 As Boolean
         Public ListItemNode As XmlElement
+        ''' <summary>The page's rows as a data set, for DataRow results.</summary>
+        Public MetadataSet As DataSet
 
         Public Sub New(fileName As String, title As String, path As String, itemId As Integer, isFolder As Boolean)
             Me.FileName = fileName
@@ -36,6 +38,8 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
     Public Class ListItemRequestResultEx
         Inherits RequestResult
         Public ReadOnly ListItemNode As XmlElement
+        ''' <summary>The number of items of the page.</summary>
+        Public vu As Integer
         Public Sub New(itemNode As XmlElement)
             ListItemNode = itemNode
         End Sub

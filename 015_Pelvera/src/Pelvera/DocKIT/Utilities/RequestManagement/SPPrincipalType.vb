@@ -10,5 +10,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
         ADUser
         ADGroup
         SharePointGroup
+        ''' <summary>Users, groups and SharePoint groups alike, as the people search takes it.</summary>
+        All
     End Enum
 End Namespace

@@ -2162,7 +2162,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
         Friend Function yp(webUrl As String) As SPVersion
             Dim version As SPVersion = Nothing
             Try
-                Me._requestManager.Rpc.xf(webUrl, True, version)
+                Me._requestManager.Rpc.TestSiteUrlForAuthentication(webUrl, True, version)
             Catch ex As Exception
                 LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.ғ, ex.Message)
             End Try
@@ -2230,7 +2230,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
 
                 ' Request.ItemID <= 0 will pass invalid values, which is ignored by the web service.
                 If CDbl(request.ListItemID) > 0 Then
-                    attachmentNode = CType(listService.GetAttachmentCollection(request.ListGuid, request.ListItemID), XmlElement)
+                    attachmentNode = CType(listService.GetAttachmentCollection(request.ListGuid.ToString(), request.ListItemID.ToString()), XmlElement)
                 End If
 
             Catch ex As SoapException

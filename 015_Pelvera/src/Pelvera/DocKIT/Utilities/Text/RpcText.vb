@@ -3,6 +3,9 @@ Imports System.Xml
 Namespace Pelvera.DocKIT.Utilities.Text
 
     Public Module RpcText
+        ''' <summary>The author and editor an item has before its row names them.</summary>
+        Public Const RpcGuestUser As String = ""
+
         ''' <summary>
         ''' Each match replaces seven characters with one character. Its code is SPECIAL_PATTERN
         ''' followed by the four characters after the match's first two. Any failure drops the

@@ -169,6 +169,18 @@ Namespace Pelvera.DocKIT.Utilities.UserGroupManagement
             End If
         End Sub
 
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://schemas.microsoft.com/sharepoint/soap/directory/GetUserCollectionFromWeb", RequestNamespace:="http://schemas.microsoft.com/sharepoint/soap/directory/", ResponseNamespace:="http://schemas.microsoft.com/sharepoint/soap/directory/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        Public Function GetUserCollectionFromWeb() As System.Xml.XmlNode
+            Dim results() As Object = Me.Invoke("GetUserCollectionFromWeb", New Object(-1) {})
+            Return CType(results(0),System.Xml.XmlNode)
+        End Function
+
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://schemas.microsoft.com/sharepoint/soap/directory/GetRoleCollectionFromWeb", RequestNamespace:="http://schemas.microsoft.com/sharepoint/soap/directory/", ResponseNamespace:="http://schemas.microsoft.com/sharepoint/soap/directory/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        Public Function GetRoleCollectionFromWeb() As System.Xml.XmlNode
+            Dim results() As Object = Me.Invoke("GetRoleCollectionFromWeb", New Object(-1) {})
+            Return CType(results(0),System.Xml.XmlNode)
+        End Function
+
         <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://schemas.microsoft.com/sharepoint/soap/directory/GetRolesAndPermissionsForSite", RequestNamespace:="http://schemas.microsoft.com/sharepoint/soap/directory/", ResponseNamespace:="http://schemas.microsoft.com/sharepoint/soap/directory/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function GetRolesAndPermissionsForSite() As System.Xml.XmlNode
             Dim results() As Object = Me.Invoke("GetRolesAndPermissionsForSite", New Object(-1) {})

@@ -1,0 +1,47 @@
+' Names and texts SPField reads; written from their callers.
+
+Namespace Pelvera.DocKIT.Utilities
+    Partial Class SPField
+
+        Private Const ClassName As String = "SPField"
+        Private Const DOT_MARKS As String = "."
+        Private Const FIELD_APPENDONLY_ATTRIBUTE As String = "AppendOnly"
+        Private Const FIELD_AUTHORINGINFO_ATTRIBUTE As String = "AuthoringInfo"
+        Private Const FIELD_CANTOGGLEHIDDEN_ATTRIBUTE As String = "CanToggleHidden"
+        Private Const FIELD_DECIMALS_ATTRIBUTE As String = "Decimals"
+        Private Const FIELD_DESCRIPTION_ATTRIBUTE As String = "Description"
+        Private Const FIELD_DISPLAYNAME_ATTRIBUTE As String = "DisplayName"
+        Private Const FIELD_FIELDREF_ATTRIBUTE As String = "FieldRef"
+        Private Const FIELD_FILLIN_ATTRIBUTE As String = "FillInChoice"
+        Private Const FIELD_FILTERABLE_ATTRIBUTE As String = "Filterable"
+        Private Const FIELD_FORMAT_ATTRIBUTE As String = "Format"
+        Private Const FIELD_FROMBASETYPE_ATTRIBUTE As String = "FromBaseType"
+        Private Const FIELD_GROUP_ATTRIBUTE As String = "Group"
+        Private Const FIELD_HIDDEN_ATTRIBUTE As String = "Hidden"
+        Private Const FIELD_ID_ATTRIBUTE As String = "ID"
+        Private Const FIELD_INDEXED_ATTRIBUTE As String = "Indexed"
+        Private Const FIELD_LOBFIELD_ATTRIBUTE As String = "BdcField"
+        Private Const FIELD_MAX_ATTRIBUTE As String = "Max"
+        Private Const FIELD_MIN_ATTRIBUTE As String = "Min"
+        Private Const FIELD_NAME_ATTRIBUTE As String = "Name"
+        Private Const FIELD_PERCENTAGE_ATTRIBUTE As String = "Percentage"
+        Private Const FIELD_READONLY_ATTRIBUTE As String = "ReadOnly"
+        Private Const FIELD_REORDERABLE_ATTRIBUTE As String = "Reorderable"
+        Private Const FIELD_REQUIRED_ATTRIBUTE As String = "Required"
+        Private Const FIELD_RESULTTYPE_ATTRIBUTE As String = "ResultType"
+        Private Const FIELD_RICHTEXT_ATTRIBUTE As String = "RichText"
+        Private Const FIELD_SEALED_ATTRIBUTE As String = "Sealed"
+        Private Const FIELD_SORTABLE_ATTRIBUTE As String = "Sortable"
+        Private Const FIELD_SOURCEID_ATTRIBUTE As String = "SourceID"
+        Private Const FIELD_TYPE_ATTRIBUTE As String = "Type"
+        Private Const FIELD_WEBID_ATTRIBUTE As String = "WebId"
+        Private Const LIST_TITLE_FIELD As String = "Title"
+        Private Const MESSAGE_ErrorInFetchingTermName As String = "Message error in fetching term name"
+        Private Const MESSAGE_ErrorInFetchingTermset As String = "Message error in fetching termset"
+        Private Const MESSAGE_INNERMOST_ERROR_WHILEEXTRACTION As String = "Message innermost error whileextraction"
+        Private Const MESSAGE_PATH_EXTRACTION_ERROR As String = "Message path extraction error"
+        Private Const MethodName As String = "POST"
+        Private Const SPID_NOTFOUND As String = "-1"
+
+    End Class
+End Namespace
