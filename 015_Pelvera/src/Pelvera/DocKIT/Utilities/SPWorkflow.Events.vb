@@ -20,6 +20,17 @@ Namespace Pelvera.DocKIT.Utilities
     Partial Class SPWorkflow
         Private Class [Enum] : Inherits WorkflowEventNames
         End Class
+
+        ''' <summary>
+        ''' The id of the workflow template the association is built on (the BaseId of its
+        ''' WorkflowTemplateIdSet), or an empty string without an association node.
+        ''' </summary>
+        Public ReadOnly Property BaseId As String
+            Get
+                Dim idSet As System.Xml.XmlNode = _xmlData?.SelectSingleNode("*[local-name()='WorkflowTemplateIdSet']")
+                Return If(idSet?.Attributes("BaseId")?.Value, String.Empty)
+            End Get
+        End Property
     End Class
 
     Partial Class SPWorkflowCollection
