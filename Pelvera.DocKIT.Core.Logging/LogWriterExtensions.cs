@@ -46,6 +46,14 @@ namespace Pelvera.DocKIT.Core.Logging
 
     public sealed partial class LogService
     {
+        /// <summary>Writes a trace message, made only while verbose tracing is on; true when it was written.</summary>
+        public static bool Trace(Func<string> message)
+        {
+            bool written = false;
+            Trace(() => { ActiveLogWriter?.WriteLine(Guid.Empty, TRACE_HEADER_MODULE, message()); written = true; });
+            return written;
+        }
+
         /// <summary>Writes a heading line into the active log; callers wrap it in Trace.</summary>
         public static void TraceHeader(string header)
         {

@@ -6,6 +6,11 @@ using Microsoft.WindowsAzure.Storage;
 using Microsoft.WindowsAzure.Storage.Blob;
 using Pelvera.DocKIT.Core.Azure;
 using Pelvera.DocKIT.Core.Settings;
+using Pelvera.DocKIT.Core.SharePoint;
+using CamlQuery = Microsoft.SharePoint.Client.CamlQuery;
+using ClientContext = Microsoft.SharePoint.Client.ClientContext;
+using SharePointStandIn;
+using System.Net;
 using Xunit;
 
 namespace Pelvera.DocKIT.Core.Tests
@@ -16,18 +21,19 @@ namespace Pelvera.DocKIT.Core.Tests
         private static readonly string Connection = Environment.GetEnvironmentVariable("AZURE_STORAGE_CONNECTION_STRING") ?? "UseDevelopmentStorage=true";
 
         /// <summary>A project whose batch file sends a file share folder of two files to a library.</summary>
-        private static async Task<ProjectSettings> CreateShareProjectAsync(string name)
+        private static async Task<ProjectSettings> CreateShareProjectAsync(string name, string target = "https://tenant.example/sites/t/Shared Documents")
         {
             var project = new ProjectSettings { Name = name };
             project.AzureStorage.UseFreeAzureStorage = false;
             project.AzureStorage.StorageName = Connection;
+            project.AzureStorage.AccountKey = "local";
             await project.SaveAsync();
 
             string share = Path.Combine(Product.HistoriesFolderPath, name + "-source");
             Directory.CreateDirectory(Path.Combine(share, "Reports"));
             File.WriteAllText(Path.Combine(share, "readme.txt"), "hello");
             File.WriteAllText(Path.Combine(share, "Reports", "q1.csv"), "a,b");
-            File.WriteAllLines(project.BatchFile, new[] { "SourcePath,TargetPath", share + ",https://tenant.example/sites/t/Shared Documents" });
+            File.WriteAllLines(project.BatchFile, new[] { "SourcePath,TargetPath", share + "," + target });
             return project;
         }
 
@@ -37,8 +43,9 @@ namespace Pelvera.DocKIT.Core.Tests
         {
             string connection = Connection;
             var project = await CreateShareProjectAsync("Share");
+            project.AzureStorage.UseEncryptedBlobs = false;
 
-            using (var client = new CMPackageCloudStorageClient(null, project))
+            using (var client = new CMPackageCloudStorageClient(null, project) { ProgressReporter = new SynchronousProgress<CMPackageCloudUploadProgressReport>(r => { }) })
             {
                 await client.LoadEntitiesAsync();
                 Assert.Single(client.Entities);
@@ -72,6 +79,40 @@ namespace Pelvera.DocKIT.Core.Tests
             Assert.Contains(rows, r => r.Contains("Shared Documents/Share-source/Reports/q1.csv") && r.Contains("\"Failed\""));
         }
 
+        /// <summary>
+        /// J001-2: a file share folder goes to a stand-in site's library. The run's licence check
+        /// refuses, so the test begins behind it, where the job runner signs in (the sign-in's
+        /// cookie) and runs the single target client; the items are then read back from the site.
+        /// </summary>
+        [Fact]
+        public async Task AFileShareFolderIsMigratedIntoTheSitesLibrary()
+        {
+            using (var server = StandInServer.StartOnFreePort(Path.Combine(Product.HistoriesFolderPath, "farm")))
+            {
+                server.Seed("{\"Sites\":[{\"RootWeb\":{\"Title\":\"Team\",\"ServerRelativeUrl\":\"/sites/t\",\"Lists\":[{\"Title\":\"Documents\",\"BaseTemplate\":101,\"RootFolderUrl\":\"/sites/t/Shared Documents\"}]}}]}");
+                var project = await CreateShareProjectAsync("Migrated", server.BaseUrl + "/sites/t/Shared Documents");
+                var cookies = new CookieContainer();
+                cookies.Add(new Uri(server.BaseUrl), new Cookie("StandInUser", "ann"));
+                using (var context = await SPOnlineClaimsContext.CreateContextAsync(server.BaseUrl + "/sites/t", cookies))
+                using (var client = new CMPackageCloudStorageClient(context, project) { ProgressReporter = new SynchronousProgress<CMPackageCloudUploadProgressReport>(r => { }) })
+                {
+                    await client.LoadEntitiesAsync();
+                    await client.ExecuteAsync();
+                    Assert.Equal(ExecutionResult.Completed, await client.CompleteExecutionAsync());
+                    Assert.NotEqual(Guid.Empty, client.StorageInformation.JobID);
+                }
+
+                using (var ctx = new ClientContext(server.BaseUrl + "/sites/t"))
+                {
+                    var items = ctx.Web.Lists.GetByTitle("Documents").GetItems(new CamlQuery { ViewXml = "<View Scope=\"RecursiveAll\"></View>" });
+                    ctx.Load(items);
+                    ctx.ExecuteQuery();
+                    var urls = items.Select(i => (string)i["FileRef"]).OrderBy(u => u, StringComparer.Ordinal).ToArray();
+                    Assert.Equal(new[] { "/sites/t/Shared Documents/Migrated-source", "/sites/t/Shared Documents/Migrated-source/Reports", "/sites/t/Shared Documents/Migrated-source/Reports/q1.csv", "/sites/t/Shared Documents/Migrated-source/readme.txt" }, urls);
+                }
+            }
+        }
+
         /// <summary>With the run's data allowance used up, nothing is uploaded and the job ends at the limit.</summary>
         [Fact]
         public async Task AnUploadStopsWhenTheDataAllowanceIsUsedUp()
@@ -80,7 +121,7 @@ namespace Pelvera.DocKIT.Core.Tests
             EvalRestrictor.Open();
             try
             {
-                using (var client = new CMPackageCloudStorageClient(null, project))
+                using (var client = new CMPackageCloudStorageClient(null, project) { ProgressReporter = new SynchronousProgress<CMPackageCloudUploadProgressReport>(r => { }) })
                 {
                     CMPackageCloudUploadStatisticsReport statistics = null;
                     client.StatisticsReporter = new SynchronousProgress<CMPackageCloudUploadStatisticsReport>(r => statistics = r);

@@ -5,6 +5,9 @@ namespace Pelvera.DocKIT.Core.Azure
     /// <summary>One entry of a batch file: a source to migrate and where it goes.</summary>
     public class CMPackageCloudImportEntity
     {
+        /// <summary>The entity's place in the batch file, from 0.</summary>
+        public int SourceIndex { get; set; }
+
         public string SourcePath { get; set; }
 
         public string TargetPath { get; set; }

@@ -2,12 +2,18 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Security.Cryptography;
+using System.Text;
 using System.Threading;
 using System.Threading.Tasks;
 using System.Xml.Serialization;
 using Microsoft.WindowsAzure.Storage;
 using Microsoft.WindowsAzure.Storage.Auth;
 using Microsoft.WindowsAzure.Storage.Blob;
+using Microsoft.WindowsAzure.Storage.Queue;
+using ClientContext = Microsoft.SharePoint.Client.ClientContext;
+using EncryptionOption = Microsoft.SharePoint.Client.EncryptionOption;
+using MigrationJobState = Microsoft.SharePoint.Client.MigrationJobState;
 using Pelvera.DocKIT.Core.Azure.Validation;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.Orchestration;
@@ -100,9 +106,10 @@ namespace Pelvera.DocKIT.Core.Azure
                     return;
                 }
 
-                while (CanProceed && batchFile.FetchNextEntity())
+                for (int index = 0; CanProceed && batchFile.FetchNextEntity(); index++)
                 {
                     var entity = batchFile.CurrentEntity;
+                    entity.SourceIndex = index;
                     if (_pool == null || entity.TargetPath.StartsWith(_context.Web.Url, StringComparison.InvariantCultureIgnoreCase))
                         _entities.Add(entity);
                 }
@@ -114,9 +121,11 @@ namespace Pelvera.DocKIT.Core.Azure
         }
 
         /// <summary>
-        /// Uploads every source file of every entity into the job's content container, then the
-        /// package's manifest (one SPObject a file, naming its blob and its target URL) into the
-        /// manifest container.
+        /// Makes the job's package: every entity's entries go through its source handler into the
+        /// package generator, whose files are uploaded into the content container; the manifest is
+        /// then written to the job's manifest folder and uploaded into the manifest container.
+        /// Unless job submission is off (a mock run), the package is then submitted as a migration
+        /// job to the target site and followed until it ends.
         /// </summary>
         public async Task ExecuteAsync()
         {
@@ -125,30 +134,31 @@ namespace Pelvera.DocKIT.Core.Azure
             _statistics._currentStage = CMPackageCloudUploadStages.UploadFilesStage;
             try
             {
-                var blobClient = CreateBlobClient();
-                StorageInformation.SourceContainerName = _correlationId.ToString("N") + "-content";
-                StorageInformation.ManifestContainerName = _correlationId.ToString("N") + "-manifest";
-                var content = blobClient.GetContainerReference(StorageInformation.SourceContainerName);
-                var manifest = blobClient.GetContainerReference(StorageInformation.ManifestContainerName);
-                await content.CreateIfNotExistsAsync(BlobContainerPublicAccessType.Off, null, null, Token).ConfigureAwait(false);
-                await manifest.CreateIfNotExistsAsync(BlobContainerPublicAccessType.Off, null, null, Token).ConfigureAwait(false);
-
-                var objects = new List<SPGenericObject>();
+                var storage = await ProvisionStorageAsync().ConfigureAwait(false);
+                generator = new CMPackageGenerator(this);
+                _fileUploader = new CMPackageFileUploader(this, storage.Key, storage.Value);
                 for (int index = 0; index < _entities.Count && CanProceed && !_evalLimitReached; index++)
-                    await UploadEntityAsync(content, index, _entities[index], objects).ConfigureAwait(false);
+                    await new FileSystemSourceHandler(this, _entities[index]).HandleAsync().ConfigureAwait(false);
 
                 if (CanProceed)
                 {
+                    generator.State = CMPackageGeneratorState.Completed;
                     Interlocked.Increment(ref _statistics._migrationPackagesCreated);
+                    string package = Path.Combine(_project.TimestampManifestFolder, _correlationId.ToString("N"));
+                    Directory.CreateDirectory(package);
                     var serializer = new XmlSerializer(typeof(SPGenericObject[]), new XmlRootAttribute("SPObjects") { Namespace = "urn:deployment-manifest-schema" });
-                    using (var stream = new MemoryStream())
-                    {
-                        serializer.Serialize(stream, objects.ToArray());
-                        stream.Position = 0;
-                        await manifest.GetBlockBlobReference("Manifest.xml").UploadFromStreamAsync(stream, null, null, null, Token).ConfigureAwait(false);
-                    }
+                    using (var stream = File.Create(Path.Combine(package, "Manifest.xml")))
+                        serializer.Serialize(stream, generator.Objects.ToArray());
+                    await new CMPackageCloudBlobContainer(this, storage.Value).UploadPackageAsync(package).ConfigureAwait(false);
+                }
 
+                await _fileUploader.CompleteAsync().ConfigureAwait(false);
+                if (CanProceed)
+                {
                     Interlocked.Increment(ref _statistics._migrationPackagesUploaded);
+                    await SaveStorageInformationAsync().ConfigureAwait(false);
+                    if (_context != null && _project.EnableAutoMigrationJobSubmission)
+                        await DispatchAsync().ConfigureAwait(false);
                 }
 
                 _statistics._currentStage = CanProceed ? CMPackageCloudUploadStages.CompletedStage : CMPackageCloudUploadStages.CancellationStage;
@@ -171,6 +181,186 @@ namespace Pelvera.DocKIT.Core.Azure
         public CMPackageCloudStorageInformation StorageInformation { get; } = new CMPackageCloudStorageInformation(1);
 
         /// <summary>
+        /// The package's content and manifest containers and the job's report queue: the target
+        /// site provisions them when the project uses the free storage, else they are made in the
+        /// project's own account with shared access addresses for the migration job; an encrypted
+        /// package gets its key from the site, or a new one.
+        /// </summary>
+        private async Task<KeyValuePair<CloudBlobContainer, CloudBlobContainer>> ProvisionStorageAsync()
+        {
+            var info = StorageInformation;
+            if (_project.AzureStorage.UseFreeAzureStorage && _context != null)
+            {
+                using (var ctx = _context.CreateClientContext(_context.BaseAddress.ToString()))
+                {
+                    var containers = ctx.Site.ProvisionMigrationContainers();
+                    var queue = ctx.Site.ProvisionMigrationQueue();
+                    await ctx.ExecuteQueryAsync().ConfigureAwait(false);
+                    info.SourceContainerSASUri = containers.Value.DataContainerUri.ToString();
+                    info.ManifestContainerSASUri = containers.Value.MetadataContainerUri.ToString();
+                    info.ReportQueueSASUri = queue.Value.JobQueueUri.ToString();
+                    info.EncryptionKey = containers.Value.EncryptionKey;
+                }
+
+                var content = new CloudBlobContainer(new Uri(info.SourceContainerSASUri));
+                var manifest = new CloudBlobContainer(new Uri(info.ManifestContainerSASUri));
+                info.SourceContainerName = content.Name;
+                info.ManifestContainerName = manifest.Name;
+                info.ReportQueueName = new CloudQueue(new Uri(info.ReportQueueSASUri)).Name;
+                return new KeyValuePair<CloudBlobContainer, CloudBlobContainer>(content, manifest);
+            }
+
+            var account = CreateStorageAccount();
+            var blobClient = account.CreateCloudBlobClient();
+            info.SourceContainerName = _correlationId.ToString("N") + "-content";
+            info.ManifestContainerName = _correlationId.ToString("N") + "-manifest";
+            info.ReportQueueName = _correlationId.ToString("N") + "-queue";
+            var source = blobClient.GetContainerReference(info.SourceContainerName);
+            var target = blobClient.GetContainerReference(info.ManifestContainerName);
+            var reports = account.CreateCloudQueueClient().GetQueueReference(info.ReportQueueName);
+            await source.CreateIfNotExistsAsync(BlobContainerPublicAccessType.Off, null, null, Token).ConfigureAwait(false);
+            await target.CreateIfNotExistsAsync(BlobContainerPublicAccessType.Off, null, null, Token).ConfigureAwait(false);
+            await reports.CreateIfNotExistsAsync(null, null, Token).ConfigureAwait(false);
+            var expiry = DateTimeOffset.UtcNow.AddDays(30);
+            info.SourceContainerSASUri = source.Uri + source.GetSharedAccessSignature(new SharedAccessBlobPolicy { Permissions = SharedAccessBlobPermissions.Read | SharedAccessBlobPermissions.List, SharedAccessExpiryTime = expiry });
+            info.ManifestContainerSASUri = target.Uri + target.GetSharedAccessSignature(new SharedAccessBlobPolicy { Permissions = SharedAccessBlobPermissions.Read | SharedAccessBlobPermissions.List | SharedAccessBlobPermissions.Write, SharedAccessExpiryTime = expiry });
+            info.ReportQueueSASUri = reports.Uri + reports.GetSharedAccessSignature(new SharedAccessQueuePolicy { Permissions = SharedAccessQueuePermissions.Add | SharedAccessQueuePermissions.Read | SharedAccessQueuePermissions.Update | SharedAccessQueuePermissions.ProcessMessages, SharedAccessExpiryTime = expiry });
+            if (_project.AzureStorage.UseEncryptedBlobs)
+            {
+                info.EncryptionKey = new byte[32];
+                using (var random = RandomNumberGenerator.Create())
+                    random.GetBytes(info.EncryptionKey);
+            }
+
+            return new KeyValuePair<CloudBlobContainer, CloudBlobContainer>(source, target);
+        }
+
+        /// <summary>
+        /// The package's storage information goes beside the job's logs, where the activity log
+        /// generator and the storage cleanup read it; its folder and file names are hidden strings
+        /// (the ata accessors idi, lyj), so a failure to write it is only logged.
+        /// </summary>
+        private async Task SaveStorageInformationAsync()
+        {
+            try
+            {
+                await StorageInformation.SaveAsync(_project.TimestampLogsFolder).ConfigureAwait(false);
+            }
+            catch (Exception ex)
+            {
+                LogService.ActiveLogWriter.WriteWarning(_correlationId, nameof(CMPackageCloudStorageClient), nameof(SaveStorageInformationAsync), ex.Message);
+            }
+        }
+
+        /// <summary>
+        /// Submits the package as a migration job to the target web and follows it; a job with
+        /// objects that failed is submitted again while the storage information asks for it.
+        /// </summary>
+        private async Task DispatchAsync()
+        {
+            _statistics._currentStage = CMPackageCloudUploadStages.MigrationStage;
+            _statistics._migrateStageState = JobStageState.Running;
+            var info = StorageInformation;
+            using (var ctx = _context.CreateClientContext(_context.BaseAddress.ToString()))
+            {
+                var web = ctx.Web;
+                ctx.Load(web);
+                await ctx.ExecuteQueryAsync().ConfigureAwait(false);
+                do
+                {
+                    var job = info.EncryptionKey == null
+                        ? ctx.Site.CreateMigrationJob(web.Id, info.SourceContainerSASUri, info.ManifestContainerSASUri, info.ReportQueueSASUri)
+                        : ctx.Site.CreateMigrationJobEncrypted(web.Id, info.SourceContainerSASUri, info.ManifestContainerSASUri, info.ReportQueueSASUri, new EncryptionOption { AES256CBCKey = info.EncryptionKey });
+                    await ctx.ExecuteQueryAsync().ConfigureAwait(false);
+                    info.SetJobId(job.Value);
+                    Interlocked.Increment(ref _statistics._migrationPackagesSubmitted);
+                    LogService.ActiveLogWriter.WriteLine(_correlationId, nameof(CMPackageCloudStorageClient), nameof(DispatchAsync), info.JobID.ToString());
+                    await FollowAsync(ctx, info.JobID).ConfigureAwait(false);
+                }
+                while (CanProceed && !info.IsDispatchComplete(info.JobID));
+            }
+
+            Interlocked.Increment(ref _statistics._migrationPackagesCompleted);
+            _statistics._migrateStageState = JobStageState.Completed;
+            await SaveStorageInformationAsync().ConfigureAwait(false);
+        }
+
+        /// <summary>
+        /// Reads the job's report queue until the site says the job is no longer queued or
+        /// processing, then reads what is left on the queue.
+        /// </summary>
+        private async Task FollowAsync(ClientContext ctx, Guid jobId)
+        {
+            var queue = new CloudQueue(new Uri(StorageInformation.ReportQueueSASUri));
+            while (true)
+            {
+                var state = ctx.Site.GetMigrationJobStatus(jobId);
+                await ctx.ExecuteQueryAsync().ConfigureAwait(false);
+                await ReadReportsAsync(queue, jobId).ConfigureAwait(false);
+                if (state.Value == MigrationJobState.None)
+                    break;
+                _statistics._migrationJobStatus = state.Value.ToString();
+                StatisticsReporter?.Report(_statistics);
+                await Task.Delay(TimeSpan.FromSeconds(1), Token).ConfigureAwait(false);
+            }
+
+            await ReadReportsAsync(queue, jobId).ConfigureAwait(false);
+            _statistics._migrationJobStatus = MigrationJobState.None.ToString();
+        }
+
+        /// <summary>
+        /// Takes the job's events off its queue: progress and end carry the job's counters, an error
+        /// names a failed object; an encrypted message is read with the package's key. The event's
+        /// type is told by its name, whose texts are hidden strings (the ata accessors lzb-lzi).
+        /// </summary>
+        private async Task ReadReportsAsync(CloudQueue queue, Guid jobId)
+        {
+            var visibility = TimeSpan.FromMinutes(5);
+            for (var message = await queue.GetMessageAsync(visibility, null, null).ConfigureAwait(false); message != null; message = await queue.GetMessageAsync(visibility, null, null).ConfigureAwait(false))
+            {
+                string text = message.AsString;
+                var type = MigrationJobEvent.GetEventType(text);
+                if (type == MigrationJobEventType.Encrypted && StorageInformation.EncryptionKey != null)
+                {
+                    var encrypted = (EncryptionMigrationQueueMessage)MigrationJobEvent.DeserializeObject(type, text);
+                    using (var aes = Aes.Create())
+                    using (var decryptor = aes.CreateDecryptor(StorageInformation.EncryptionKey, Convert.FromBase64String(encrypted.IV)))
+                    {
+                        var content = Convert.FromBase64String(encrypted.Content);
+                        text = Encoding.UTF8.GetString(decryptor.TransformFinalBlock(content, 0, content.Length));
+                    }
+                    type = MigrationJobEvent.GetEventType(text);
+                }
+
+                var report = MigrationJobEvent.DeserializeObject(type, text);
+                _statistics.LastMessageReceived = DateTime.UtcNow;
+                if (report is MigrationJobErrorEvent error && type == MigrationJobEventType.JobError)
+                {
+                    Interlocked.Increment(ref _statistics._totalErrors);
+                    if (!string.IsNullOrEmpty(error.Id))
+                        StorageInformation.AddFailedObject(jobId, error.Id);
+                }
+                else if (report is MigrationJobProgressEvent progress)
+                {
+                    _statistics._totalFilesMigrated = progress.FilesCreated ?? _statistics._totalFilesMigrated;
+                    _statistics._totalBytesProcessedDuringMigration = progress.BytesProcessed ?? _statistics._totalBytesProcessedDuringMigration;
+                    _statistics._totalItemsMigrated = progress.ObjectsProcessed ?? _statistics._totalItemsMigrated;
+                }
+
+                LogService.ActiveLogWriter.WriteLine(_correlationId, nameof(CMPackageCloudStorageClient), nameof(ReadReportsAsync), type.ToString(), text);
+                try
+                {
+                    await queue.DeleteMessageAsync(message).ConfigureAwait(false);
+                }
+                catch (StorageException ex) when (ex.RequestInformation?.HttpStatusCode == 404)
+                {
+                    // Read already: the message was taken off the queue.
+                }
+                StatisticsReporter?.Report(_statistics);
+            }
+        }
+
+        /// <summary>
         /// The files of an entity with their paths below the target: the project's folder options
         /// decide which files of a folder go and whether the folder's own name leads their paths;
         /// system files stay behind.
@@ -189,104 +379,16 @@ namespace Pelvera.DocKIT.Core.Azure
                 .Select(f => new KeyValuePair<string, string>(f, (prefix + f.Substring(root.Length).TrimStart(Path.DirectorySeparatorChar, '\\', '/')).Replace('\\', '/')));
         }
 
-        private async Task UploadEntityAsync(CloudBlobContainer container, int index, CMPackageCloudImportEntity entity, List<SPGenericObject> objects)
-        {
-            if (Directory.Exists(entity.SourcePath))
-                _statistics._totalFolders += Directory.EnumerateDirectories(entity.SourcePath, Strings.AllFilesSearchPattern, SearchOption.AllDirectories).Count();
-
-            foreach (var entry in EnumerateEntityFiles(entity))
-            {
-                var path = entry.Key;
-                var relative = entry.Value;
-                if (!CanProceed)
-                    return;
-
-                // The run's data allowance (opened by the job runner) is checked before each file.
-                var allowance = EvalRestrictor.Statistics;
-                if (allowance != null && !allowance.CanProceed)
-                {
-                    _evalLimitReached = _statistics._isEvalLimitReached = true;
-                    LogService.ActiveLogWriter.WriteWarning(_correlationId, nameof(CMPackageCloudStorageClient), nameof(ExecuteAsync), path);
-                    return;
-                }
-
-                var size = new FileInfo(path).Length;
-                var report = new CMPackageCloudUploadProgressReport
-                {
-                    SourceIndex = index + 1,
-                    ContainerIndex = StorageInformation.JobIndex,
-                    UniqueID = Guid.NewGuid(),
-                    ProjectName = _project.Name,
-                    Path = path,
-                    Size = size,
-                    ObjectType = FileSystemObjectType.File,
-                    BlobName = relative,
-                    TargetPath = entity.TargetPath.TrimEnd('/') + "/" + relative,
-                    UploadState = CMPackageCloudUploadState.InProgress,
-                    UploadFileType = CMPackageUploadFileType.Content,
-                };
-                Interlocked.Increment(ref _statistics._totalFiles);
-                Interlocked.Add(ref _statistics._totalSize, size);
-                try
-                {
-                    var blob = container.GetBlockBlobReference(index + "/" + report.BlobName);
-                    blob.Metadata["TargetPath"] = Uri.EscapeDataString(report.TargetPath);
-                    await blob.UploadFromFileAsync(path, null, null, null, Token).ConfigureAwait(false);
-                    report.BlobUrl = blob.Uri.ToString();
-                    var file = new FileInfo(path);
-                    objects.Add(new SPGenericObject
-                    {
-                        Id = report.UniqueID.ToString(),
-                        ObjectType = SPObjectType.SPFile,
-                        ObjectTypeSpecified = true,
-                        Url = report.TargetPath,
-                        Item = new SPFile
-                        {
-                            Name = file.Name,
-                            Url = report.TargetPath,
-                            FileValue = blob.Name,
-                            TimeCreated = file.CreationTimeUtc.ToString("s"),
-                            TimeCreatedSpecified = true,
-                            TimeLastModified = file.LastWriteTimeUtc.ToString("s"),
-                            TimeLastModifiedSpecified = true,
-                        }
-                    });
-                    report.UploadState = CMPackageCloudUploadState.Completed;
-                    report.PercentageCompleted = 100;
-                    report.ActionResult = 1;
-                    Interlocked.Increment(ref _statistics._totalFilesUploaded);
-                    Interlocked.Add(ref _statistics._totalBytesUploaded, size);
-                    Interlocked.Add(ref totalBytesUploaded, size);
-                    allowance?.UpdateBytesConsumed(size);
-                    allowance?.UpdateFileProcessed();
-                }
-                catch (Exception ex) when (!(ex is OperationCanceledException))
-                {
-                    report.UploadState = CMPackageCloudUploadState.Faulted;
-                    report.Remarks = ex.Message;
-                    Interlocked.Increment(ref _statistics._totalFilesUploadFailed);
-                    Interlocked.Increment(ref _statistics._totalErrors);
-                }
-
-                await _replicatorAudit.WriteActivityAsync(report).ConfigureAwait(false);
-                Interlocked.Increment(ref _statistics._totalFilesProcessed);
-                Interlocked.Increment(ref itemsCount);
-                ProgressReporter?.Report(report);
-                StatisticsReporter?.Report(_statistics);
-            }
-        }
-
         /// <summary>
         /// The project's own storage account; a storage name that holds a whole connection string
         /// (such as a local emulator's) is used as it stands.
         /// </summary>
-        private CloudBlobClient CreateBlobClient()
+        private CloudStorageAccount CreateStorageAccount()
         {
             var storage = _project.AzureStorage;
-            var account = storage.StorageName != null && storage.StorageName.Contains("=")
+            return storage.StorageName != null && storage.StorageName.Contains("=")
                 ? CloudStorageAccount.Parse(storage.StorageName)
                 : new CloudStorageAccount(new StorageCredentials(storage.StorageName, storage.AccountKey), true);
-            return account.CreateCloudBlobClient();
         }
 
         /// <summary>Settles the job's result, saves the statistics beside its logs and stops the broadcast.</summary>
@@ -447,13 +549,22 @@ namespace Pelvera.DocKIT.Core.Azure
             public Task RegisterAsync(AuditInformation info) => WriteAsync("ReplicationAudit.csv", info.WebId, info.ListId, info.SourceUrl, info.TargetUrl, info.Action, info.Object, info.Status, info.Remarks, info.Category);
 
             /// <summary>Adds an upload to the job's activity log, which the activity log generator reads.</summary>
-            internal Task WriteActivityAsync(CMPackageCloudUploadProgressReport r)
+            internal async Task WriteActivityAsync(CMPackageCloudUploadProgressReport r)
             {
                 string log = Path.Combine(_client._project.TimestampLogsFolder, "DockitActivity.log");
-                Directory.CreateDirectory(_client._project.TimestampLogsFolder);
-                if (!File.Exists(log))
-                    File.WriteAllText(log, "ActivityDate,SourceIndex,Container,WebID,UniqueID,Path,Type,Blob,Destination,MD5,Size,Status,Remarks,ActionResult" + Environment.NewLine);
-                return WriteAsync("DockitActivity.log", r.ActivityDate.ToString("s"), r.SourceIndex, r.ContainerIndex, r.WebID, r.UniqueID, r.Path, r.ObjectType, r.BlobName, r.TargetPath, r.ContentMD5, r.Size, r.Status, r.Remarks, r.ActionResult);
+                await _lock.WaitAsync().ConfigureAwait(false);
+                try
+                {
+                    Directory.CreateDirectory(_client._project.TimestampLogsFolder);
+                    if (!File.Exists(log))
+                        File.WriteAllText(log, "ActivityDate,SourceIndex,Container,WebID,UniqueID,Path,Type,Blob,Destination,MD5,Size,Status,Remarks,ActionResult" + Environment.NewLine);
+                }
+                finally
+                {
+                    _lock.Release();
+                }
+
+                await WriteAsync("DockitActivity.log", r.ActivityDate.ToString("s"), r.SourceIndex, r.ContainerIndex, r.WebID, r.UniqueID, r.Path, r.ObjectType, r.BlobName, r.TargetPath, r.ContentMD5, r.Size, r.Status, r.Remarks, r.ActionResult);
             }
 
             internal async Task WriteAsync(string fileName, params object[] values)

@@ -5,6 +5,7 @@ using System.Threading.Tasks;
 using System.Threading.Tasks.Dataflow;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.Utilities;
+using CMPackageCloudStorageResources = Pelvera.DocKIT.Core.Resources;
 
 namespace Pelvera.DocKIT.Core.Azure
 {
@@ -74,7 +75,7 @@ namespace Pelvera.DocKIT.Core.Azure
                     {
                         // A declined item is logged as already existing and is skipped, not
                         // retried.
-                        _ = LogService.ActiveLogWriter.WriteWarning(_client._recordKeeper.CorrelationID, nameof(UploadDirectoriesAsync), "{0}: {1}", file.FullName, CMPackageCloudStorageResources.StatusObjectExists);
+                        LogService.ActiveLogWriter.WriteWarning(_client._recordKeeper.CorrelationID, nameof(UploadDirectoriesAsync), "{0}: {1}", file.FullName, CMPackageCloudStorageResources.StatusObjectExists);
                     }
                 }
                 else

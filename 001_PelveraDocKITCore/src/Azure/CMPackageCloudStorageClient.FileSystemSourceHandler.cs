@@ -43,7 +43,7 @@ namespace Pelvera.DocKIT.Core.Azure
                 // whether a hotspot is recorded.
                 if (_client.generator.State == CMPackageCloudStorageClient.CMPackageGeneratorState.Processing && await _client._recordKeeper.ValidationService(_client.generator, sourceInfo))
                 {
-                    _ = LogService.ActiveLogWriter.WriteLine(_client._recordKeeper.CorrelationID, nameof(ProcessDirectory), nameof(ProcessDirectory), "REPL=REPL", sourceInfo.FullName);
+                    LogService.ActiveLogWriter.WriteLine(_client._recordKeeper.CorrelationID, nameof(ProcessDirectory), nameof(ProcessDirectory), "REPL=REPL", sourceInfo.FullName);
                     await _client._recordKeeper.NotifyAudit(_client.generator, false);
                     await _client._recordKeeper.CreateHotspotAsync(nameof(ProcessDirectory), sourceInfo.FullName);
                     // The generator is replaced by the one the hotspot update returns, so its
@@ -52,7 +52,7 @@ namespace Pelvera.DocKIT.Core.Azure
                     // A faulted generator cancels the whole job and this item is not sent.
                     if (_client.generator.State == CMPackageGeneratorState.Faulted)
                     {
-                        _ = LogService.ActiveLogWriter.WriteError(_client._recordKeeper.ConsoleCancellationTokenSource, nameof(ProcessDirectory), nameof(ProcessDirectory), "Validation failed {0} - Rule: {1}", Environment.NewLine);
+                        LogService.ActiveLogWriter.WriteError(_client._recordKeeper.ConsoleCancellationTokenSource, nameof(ProcessDirectory), nameof(ProcessDirectory), "Validation failed {0} - Rule: {1}", Environment.NewLine);
                         _client._recordKeeper.Cancel();
                         return;
                     }
@@ -72,7 +72,7 @@ namespace Pelvera.DocKIT.Core.Azure
                     if (string.Equals(urlTester.LocalPath, targetListCache.ServerRelativeUrl, StringComparison.InvariantCultureIgnoreCase))
                     {
                         nameLiteral.NewName = "Lists_Special";
-                        _ = LogService.ActiveLogWriter.WriteWarning(_client._recordKeeper.ConsoleCancellationTokenSource, nameof(ProcessDirectory), nameof(ProcessDirectory), "URL: {0} is not supported in {1} will be corrected to {1} here", urlTester.LocalPath, targetListCache.ServerRelativeUrl, destinationFolderPath);
+                        LogService.ActiveLogWriter.WriteWarning(_client._recordKeeper.ConsoleCancellationTokenSource, nameof(ProcessDirectory), nameof(ProcessDirectory), "URL: {0} is not supported in {1} will be corrected to {1} here", urlTester.LocalPath, targetListCache.ServerRelativeUrl, destinationFolderPath);
                     }
                 }
 
@@ -104,7 +104,7 @@ namespace Pelvera.DocKIT.Core.Azure
                 }
                 else
                 {
-                    _ = LogService.ActiveLogWriter.WriteWarning(_client._recordKeeper.ConsoleCancellationTokenSource, nameof(ProcessDirectory), nameof(ProcessDirectory), sourceInfo.FullName, Resources.StatusObjectExists);
+                    LogService.ActiveLogWriter.WriteWarning(_client._recordKeeper.ConsoleCancellationTokenSource, nameof(ProcessDirectory), nameof(ProcessDirectory), sourceInfo.FullName, Resources.StatusObjectExists);
                 }
             }
         }

@@ -44,11 +44,13 @@ namespace Pelvera.DocKIT.Core.Utilities
             get { return Path.GetFileName(FullName.TrimEnd(Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar)); }
         }
 
-        /// <summary>The name as it stands on the disk, before any renaming rule.</summary>
-        public string NameLiteral
+        /// <summary>The name as it stands on the disk, and the name a renaming rule gives it.</summary>
+        public NameLiteral NameLiteral
         {
-            get { return Name; }
+            get { return _nameLiteral ?? (_nameLiteral = new NameLiteral(Name)); }
         }
+
+        private NameLiteral _nameLiteral;
 
         public string Extension
         {
@@ -67,5 +69,21 @@ namespace Pelvera.DocKIT.Core.Utilities
         public DateTime CreationTime { get; }
 
         public DateTime LastWriteTime { get; }
+    }
+
+    /// <summary>An entry's name on the disk and the name it takes in the target.</summary>
+    public sealed class NameLiteral
+    {
+        public NameLiteral(string name)
+        {
+            Name = name;
+            NewName = name;
+        }
+
+        public string Name { get; }
+
+        public string NewName { get; set; }
+
+        public override string ToString() => NewName;
     }
 }

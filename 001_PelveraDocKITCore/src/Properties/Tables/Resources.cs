@@ -51,7 +51,7 @@ namespace Pelvera.DocKIT.Core
         internal const string D = "//m:properties";
         internal const string DARKGOLDENROD = "Darkgoldenrod";
         internal const string DefaultWeb = "Default web";
-        internal const string DestinationPathRelativeFormat = "Destination path relative format";
+        internal const string DestinationPathRelativeFormat = "/{0}";
         internal const string DirectoryFailedDueToSyntaxError = "Directory failed due to syntax error";
         internal const string DockitActivityLogFileMissing = "Dockit activity log file missing";
         internal const string DynamicsSiteCloumnCreationErrored = "Dynamics site cloumn creation errored";

@@ -7,7 +7,7 @@ using System.Xml.Serialization;
 namespace Pelvera.DocKIT.Core.Schemas.DeploymentManifest
 {
     /// <summary>One SPObject entry of the manifest; Item is the object it carries.</summary>
-    [XmlType(Namespace = "urn:deployment-manifest-schema")]
+    [XmlType("SPObject", Namespace = "urn:deployment-manifest-schema")]
     [XmlRoot("SPObject", Namespace = "urn:deployment-manifest-schema")]
     public partial class SPGenericObject
     {

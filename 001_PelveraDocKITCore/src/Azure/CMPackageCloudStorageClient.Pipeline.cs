@@ -1,0 +1,384 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Security.Cryptography;
+using System.Threading;
+using System.Threading.Tasks;
+using System.Threading.Tasks.Dataflow;
+using Microsoft.WindowsAzure.Storage.Blob;
+using Pelvera.DocKIT.Core.Logging;
+using Pelvera.DocKIT.Core.Schemas.DeploymentManifest;
+using Pelvera.DocKIT.Core.Settings;
+using Pelvera.DocKIT.Core.SharePoint;
+using Pelvera.DocKIT.Core.Utilities;
+
+namespace Pelvera.DocKIT.Core.Azure
+{
+    /// <summary>
+    /// The package pipeline of a client: a source handler walks a source and sends one manifest
+    /// record an entry to the package generator, which schedules the files' content on the file
+    /// uploader and keeps the package's manifest objects; the blob container then uploads the
+    /// package files. The client itself keeps the records (state, audit, hotspots).
+    /// </summary>
+    public partial class CMPackageCloudStorageClient
+    {
+        internal CMPackageGenerator generator;
+        internal CMPackageFileUploader _fileUploader;
+        internal readonly string[] _mappingColumns = new string[0];
+
+        /// <summary>The client keeps the package's records.</summary>
+        internal CMPackageCloudStorageClient _recordKeeper => this;
+
+        /// <summary>The job's correlation id under which the console logs its messages.</summary>
+        internal Guid ConsoleCancellationTokenSource => _correlationId;
+
+        /// <summary>True when the item breaks a rule of the validator's type, so a hotspot is recorded for it.</summary>
+        internal Task<bool> ValidationService(CMPackageGenerator packageGenerator, FileSystemInfoCache info)
+        {
+            var entity = _entities.FirstOrDefault(e => info.FullName.StartsWith(e.SourcePath.TrimEnd('\\', '/'), StringComparison.OrdinalIgnoreCase));
+            return Task.FromResult(entity != null && !Passes(entity, info.FullName, info.Name));
+        }
+
+        internal Task NotifyAudit(CMPackageGenerator packageGenerator, bool passed)
+        {
+            if (!passed && packageGenerator.IsDirectory)
+                Interlocked.Increment(ref _statistics._totalFoldersManifestFailed);
+            else if (!passed)
+                Interlocked.Increment(ref _statistics._totalFilesManifestFailed);
+            StatisticsReporter?.Report(_statistics);
+            return Task.CompletedTask;
+        }
+
+        internal Task CreateHotspotAsync(string origin, string path) => _replicatorAudit.WriteAsync("Hotspots.csv", origin, ValidatorType, path);
+
+        internal Task<CMPackageGenerator> AddOrUpdateHotSpotAsync() => Task.FromResult(generator);
+
+        /// <summary>The metadata file's row for an item; the project names no metadata mapping for a file share here.</summary>
+        internal object GetMetadataRow(FileSystemInfoCache info, string sourcePath) => null;
+
+        /// <summary>A target URL below the target web as the package's manifest names it.</summary>
+        internal string RelativeToWeb(string url)
+        {
+            var web = _context?.BaseAddress?.ToString().TrimEnd('/');
+            return web != null && url.StartsWith(web + "/", StringComparison.OrdinalIgnoreCase) ? Uri.UnescapeDataString(url.Substring(web.Length + 1)) : url;
+        }
+
+        public enum CMPackageGeneratorState
+        {
+            Processing,
+            Completed,
+            Faulted
+        }
+
+        public enum CMPackageInitiatorType
+        {
+            PackageGenerator,
+            Uploader
+        }
+
+        /// <summary>One source entry on its way into the package.</summary>
+        public sealed class CMPackageCloudUploadManifestRecord
+        {
+            public string ManifestedItemId { get; set; }
+            public int SourceIndex { get; set; }
+            public string SourcePath { get; set; }
+            public NameLiteral SourceNameLiteral { get; set; }
+            public bool IsDirectory { get; set; }
+            public string DestinationFolderPath { get; set; }
+            public SPListCache DestinationListCache { get; set; }
+            public object MetadataRow { get; set; }
+            public string[] MetadataMappedColumns { get; set; }
+            public SourceItemInfo SourceItem { get; set; }
+            public long Size { get; set; }
+            public CMPackageInitiatorType InitiatorType { get; set; }
+        }
+
+        /// <summary>One file for the uploader.</summary>
+        public sealed class CMPackageFileUploadItem
+        {
+            public int SourceIndex { get; set; }
+            public string SourceFilePath { get; set; }
+            public long Size { get; set; }
+            public CMPackageCloudUploadProgressReport ProgressReport { get; set; }
+        }
+
+        /// <summary>Where a handler sends the entries of one batch entity.</summary>
+        public abstract class MigrationSourceHandler
+        {
+            protected readonly CMPackageCloudStorageClient _client;
+            protected readonly CMPackageCloudImportEntity entity;
+            protected SPListCache targetListCache;
+
+            protected MigrationSourceHandler(CMPackageCloudStorageClient client, CMPackageCloudImportEntity entity)
+            {
+                _client = client;
+                this.entity = entity;
+            }
+
+            public abstract Task HandleAsync();
+        }
+
+        public sealed partial class FileSystemSourceHandler
+        {
+            public FileSystemSourceHandler(CMPackageCloudStorageClient client, CMPackageCloudImportEntity entity) : base(client, entity)
+            {
+            }
+
+            /// <summary>
+            /// Walks the entity's file or folder as the project's folder options say: the folder's
+            /// own name leads the paths when the top level folder is created; system entries stay
+            /// behind.
+            /// </summary>
+            public override async Task HandleAsync()
+            {
+                var root = new FileSystemInfoCache(entity.SourcePath.TrimEnd('\\', '/'), FileAttributes.Normal);
+                var options = _client._project.FolderOptions;
+                if (!root.IsDirectory)
+                {
+                    await SendAsync(root, string.Empty);
+                    return;
+                }
+
+                string relative = string.Empty;
+                if (options.CreateTopLevelFolder)
+                {
+                    await SendAsync(root, string.Empty);
+                    relative = root.Name;
+                }
+
+                await TraverseAsync(root.FullName, relative, options.TraversalOption);
+            }
+
+            private async Task TraverseAsync(string path, string relative, FolderTraversalOption option)
+            {
+                if (option == FolderTraversalOption.None)
+                    return;
+                if (option != FolderTraversalOption.FoldersOnly)
+                {
+                    foreach (var file in NativeDirectoryHelper.EnumerateFiles(path, Strings.AllFilesSearchPattern))
+                        if (_client.CanProceed && !FileSystemHelper.IsSystemFile(file))
+                            await SendAsync(file, relative);
+                }
+
+                if (option == FolderTraversalOption.TopLevelFilesOnly)
+                    return;
+                foreach (var folder in NativeDirectoryHelper.EnumerateDirectories(path, Strings.AllFilesSearchPattern))
+                {
+                    if (!_client.CanProceed || FileSystemHelper.IsSystemFile(folder))
+                        continue;
+                    Interlocked.Increment(ref _client._statistics._totalFolders);
+                    if (option != FolderTraversalOption.FilesOnly)
+                        await SendAsync(folder, relative);
+                    await TraverseAsync(folder.FullName, relative.Length == 0 ? folder.Name : relative + Strings.PathSeparator + folder.Name, option);
+                }
+            }
+
+            /// <summary>A file goes only while the run's data allowance (opened by the job runner) lasts.</summary>
+            private async Task SendAsync(FileSystemInfoCache info, string relative)
+            {
+                var allowance = EvalRestrictor.Statistics;
+                if (!info.IsDirectory && allowance != null && !allowance.CanProceed)
+                {
+                    _client._evalLimitReached = _client._statistics._isEvalLimitReached = true;
+                    LogService.ActiveLogWriter.WriteWarning(_client._correlationId, nameof(FileSystemSourceHandler), nameof(HandleAsync), info.FullName);
+                    return;
+                }
+
+                try
+                {
+                    await ProcessDirectory(info, relative);
+                }
+                catch (Exception ex)
+                {
+                    Interlocked.Increment(ref _client._statistics._totalErrors);
+                    LogService.ActiveLogWriter.WriteError(_client._correlationId, nameof(FileSystemSourceHandler), nameof(ProcessDirectory), info.FullName, ex.Message);
+                }
+            }
+        }
+
+        /// <summary>
+        /// Makes the package: a folder becomes a folder object, a file a file object whose content
+        /// is scheduled on the uploader under a blob of the entity's index.
+        /// </summary>
+        internal sealed class CMPackageGenerator
+        {
+            private readonly CMPackageCloudStorageClient _client;
+            private readonly List<SPGenericObject> _objects = new List<SPGenericObject>();
+
+            public CMPackageGenerator(CMPackageCloudStorageClient client)
+            {
+                _client = client;
+            }
+
+            public CMPackageGeneratorState State { get; set; }
+
+            /// <summary>Whether the record last sent was a folder.</summary>
+            public bool IsDirectory { get; private set; }
+
+            public IList<SPGenericObject> Objects => _objects;
+
+            public async Task<bool> SendAsync(CMPackageCloudUploadManifestRecord record)
+            {
+                if (State != CMPackageGeneratorState.Processing)
+                    return false;
+                IsDirectory = record.IsDirectory;
+                string target = record.DestinationFolderPath.TrimEnd('/') + "/" + record.SourceNameLiteral.NewName;
+                string url = _client.RelativeToWeb(target);
+                var item = record.SourceItem;
+                if (record.IsDirectory)
+                {
+                    _objects.Add(new SPGenericObject
+                    {
+                        Id = record.ManifestedItemId, ObjectType = SPObjectType.SPFolder, ObjectTypeSpecified = true, Url = url,
+                        Item = new SPFolder { Id = record.ManifestedItemId, Url = url, Name = record.SourceNameLiteral.NewName, TimeCreated = item.Created.ToUniversalTime(), TimeCreatedSpecified = true, TimeLastModified = item.Modified.ToUniversalTime().ToString("s"), TimeLastModifiedSpecified = true }
+                    });
+                    Interlocked.Increment(ref _client._statistics._totalFoldersProcessed);
+                    return true;
+                }
+
+                var entityTarget = _client._entities.FirstOrDefault(e => e.SourceIndex == record.SourceIndex)?.TargetPath.Trim() ?? string.Empty;
+                var blobName = record.SourceIndex + "/" + target.Substring(Math.Min(entityTarget.Length, target.Length)).TrimStart('/');
+                var report = new CMPackageCloudUploadProgressReport
+                {
+                    SourceIndex = record.SourceIndex + 1,
+                    ContainerIndex = _client.StorageInformation.JobIndex,
+                    UniqueID = Guid.Parse(record.ManifestedItemId),
+                    ProjectName = _client._project.Name,
+                    Path = item.FullName,
+                    Size = record.Size,
+                    ObjectType = FileSystemObjectType.File,
+                    BlobName = blobName,
+                    TargetPath = target,
+                    UploadState = CMPackageCloudUploadState.Scheduled,
+                    UploadFileType = CMPackageUploadFileType.Content,
+                };
+                Interlocked.Increment(ref _client._statistics._totalFiles);
+                Interlocked.Add(ref _client._statistics._totalSize, record.Size);
+                if (!await _client._fileUploader.SendAsync(new CMPackageFileUploadItem { SourceIndex = record.SourceIndex, SourceFilePath = item.FullName, Size = record.Size, ProgressReport = report }))
+                    return false;
+
+                _objects.Add(new SPGenericObject
+                {
+                    Id = record.ManifestedItemId, ObjectType = SPObjectType.SPFile, ObjectTypeSpecified = true, Url = url,
+                    Item = new SPFile { Name = record.SourceNameLiteral.NewName, Url = url, FileValue = blobName, TimeCreated = item.Created.ToUniversalTime().ToString("s"), TimeCreatedSpecified = true, TimeLastModified = item.Modified.ToUniversalTime().ToString("s"), TimeLastModifiedSpecified = true }
+                });
+                return true;
+            }
+        }
+
+        /// <summary>
+        /// Uploads scheduled files, a few at once, into the content container (package files into
+        /// the manifest container); with the package's key each blob goes AES-256-CBC encrypted,
+        /// its IV in the blob's metadata. A blob already scheduled is declined.
+        /// </summary>
+        internal sealed class CMPackageFileUploader
+        {
+            private readonly CMPackageCloudStorageClient _client;
+            private readonly CloudBlobContainer _content;
+            private readonly CloudBlobContainer _manifest;
+            private readonly HashSet<string> _scheduled = new HashSet<string>(StringComparer.OrdinalIgnoreCase);
+            private readonly ActionBlock<CMPackageFileUploadItem> _block;
+
+            public CMPackageFileUploader(CMPackageCloudStorageClient client, CloudBlobContainer content, CloudBlobContainer manifest)
+            {
+                _client = client;
+                _content = content;
+                _manifest = manifest;
+                _block = new ActionBlock<CMPackageFileUploadItem>(UploadAsync, new ExecutionDataflowBlockOptions { MaxDegreeOfParallelism = 4, CancellationToken = client.Token });
+            }
+
+            public Task<bool> SendAsync(CMPackageFileUploadItem item)
+            {
+                lock (_scheduled)
+                {
+                    if (!_scheduled.Add(item.ProgressReport.UploadFileType + "/" + item.ProgressReport.BlobName))
+                        return Task.FromResult(false);
+                }
+
+                return _block.SendAsync(item);
+            }
+
+            public Task CompleteAsync()
+            {
+                _block.Complete();
+                return _block.Completion;
+            }
+
+            private async Task UploadAsync(CMPackageFileUploadItem item)
+            {
+                var report = item.ProgressReport;
+                var statistics = _client._statistics;
+                bool content = report.UploadFileType == CMPackageUploadFileType.Content;
+                report.UploadState = CMPackageCloudUploadState.InProgress;
+                try
+                {
+                    var blob = (content ? _content : _manifest).GetBlockBlobReference(report.BlobName);
+                    var bytes = File.ReadAllBytes(item.SourceFilePath);
+                    var key = _client.StorageInformation.EncryptionKey;
+                    if (key != null)
+                    {
+                        using (var aes = Aes.Create())
+                        {
+                            aes.Key = key;
+                            aes.GenerateIV();
+                            blob.Metadata["IV"] = Convert.ToBase64String(aes.IV);
+                            using (var encryptor = aes.CreateEncryptor())
+                                bytes = encryptor.TransformFinalBlock(bytes, 0, bytes.Length);
+                        }
+                    }
+
+                    await blob.UploadFromByteArrayAsync(bytes, 0, bytes.Length, null, null, null, _client.Token).ConfigureAwait(false);
+                    report.BlobUrl = blob.Uri.ToString();
+                    report.UploadState = CMPackageCloudUploadState.Completed;
+                    report.PercentageCompleted = 100;
+                    report.ActionResult = 1;
+                    if (content)
+                    {
+                        Interlocked.Increment(ref statistics._totalFilesUploaded);
+                        Interlocked.Add(ref statistics._totalBytesUploaded, item.Size);
+                        Interlocked.Add(ref _client.totalBytesUploaded, item.Size);
+                        EvalRestrictor.Statistics?.UpdateBytesConsumed(item.Size);
+                        EvalRestrictor.Statistics?.UpdateFileProcessed();
+                    }
+                }
+                catch (Exception ex) when (!(ex is OperationCanceledException))
+                {
+                    report.UploadState = CMPackageCloudUploadState.Faulted;
+                    report.Remarks = ex.Message;
+                    Interlocked.Increment(ref statistics._totalErrors);
+                    if (content)
+                        Interlocked.Increment(ref statistics._totalFilesUploadFailed);
+                    LogService.ActiveLogWriter.WriteError(_client._correlationId, nameof(CMPackageFileUploader), nameof(UploadAsync), item.SourceFilePath, ex.Message);
+                }
+
+                if (!content)
+                    return;
+                await _client._replicatorAudit.WriteActivityAsync(report).ConfigureAwait(false);
+                Interlocked.Increment(ref statistics._totalFilesProcessed);
+                Interlocked.Increment(ref _client.itemsCount);
+                _client.ProgressReporter?.Report(report);
+                _client.StatisticsReporter?.Report(statistics);
+            }
+        }
+
+        public sealed partial class CMPackageCloudBlobContainer
+        {
+            private readonly CMPackageCloudStorageClient _client;
+            private CloudBlobDirectory targetLocation;
+
+            public CMPackageCloudBlobContainer(CMPackageCloudStorageClient client, CloudBlobContainer container)
+            {
+                _client = client;
+                targetLocation = container.GetDirectoryReference(string.Empty);
+            }
+
+            /// <summary>Schedules the package's files (its manifest) for the manifest container.</summary>
+            public async Task UploadPackageAsync(string packageFolder)
+            {
+                foreach (var file in NativeDirectoryHelper.EnumerateFiles(packageFolder, Strings.AllFilesSearchPattern))
+                    await UploadDirectoriesAsync(file, string.Empty);
+            }
+        }
+    }
+}
