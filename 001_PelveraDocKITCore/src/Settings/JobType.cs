@@ -21,6 +21,37 @@ namespace Pelvera.DocKIT.Core.Settings
         MigrateToOneDrivePersonalSite = PersonalSite,
         // Permission-only job on lists (four stages) and the scheduled job with a scheduler stage.
         ListPermission = OfflineCleanUp + 1,
-        Timer
+        Timer,
+        // SharePoint to SharePoint Online; it keeps its source site in the recent source list.
+        SP2SPO,
+        [System.Xml.Serialization.XmlIgnore]
+        SPOToSPO = SP2SPO,
+        [System.Xml.Serialization.XmlIgnore]
+        SharepointOnlineSharepoint = SP2SPO,
+        // The connection screens' names of the three targets the sign-in dialog knows.
+        [System.Xml.Serialization.XmlIgnore]
+        FileShareOnlineSharepoint = Office365,
+        [System.Xml.Serialization.XmlIgnore]
+        Migration = Office365,
+        [System.Xml.Serialization.XmlIgnore]
+        SharePoint = Office365,
+        [System.Xml.Serialization.XmlIgnore]
+        SPOnline = Office365,
+        [System.Xml.Serialization.XmlIgnore]
+        Move = Office365,
+        [System.Xml.Serialization.XmlIgnore]
+        OneDriveMigration = OneDrive,
+        [System.Xml.Serialization.XmlIgnore]
+        ODMigration = OneDrive,
+        [System.Xml.Serialization.XmlIgnore]
+        OnPremiseSharePoint = SPOnPremises,
+        FileShareToFileShare,
+        ListMigration,
+        MigrateSubSites,
+        MigrationWithAddOnly,
+        MigrationWithMetadataCollator,
+        TenantMigrationWithMetadataCollator,
+        SPWORootMigrationJob,
+        DocumentLibraryWithFilesAndFolders
     }
 }

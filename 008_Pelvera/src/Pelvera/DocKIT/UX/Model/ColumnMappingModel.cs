@@ -332,6 +332,12 @@ namespace Pelvera.DocKIT.UX.Model
             }
         }
 
+        /// <summary>The SharePoint field kind of the target column, e.g. FieldDateTime.</summary>
+        public string DataType { get; set; }
+
+        /// <summary>Whether the row is written into the project's column mapping settings.</summary>
+        public bool MapColumn { get; set; }
+
         #endregion
     }
 }

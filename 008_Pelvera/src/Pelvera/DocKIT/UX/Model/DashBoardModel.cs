@@ -777,5 +777,8 @@ namespace Pelvera.DocKIT.UX.Model
                 OnPropertyChanged(nameof(SourceURL));
             }
         }
+
+        /// <summary>Whether the job's list manager tab is shown.</summary>
+        public System.Windows.Visibility IsListManager { get; set; } = System.Windows.Visibility.Collapsed;
     }
 }

@@ -26,5 +26,30 @@ namespace Pelvera.DocKIT.UX.View
         {
             return !string.IsNullOrEmpty(text) && text.All(char.IsDigit);
         }
+
+        /// <summary>The status bar's counters: items processed, items selected and SharePoint items listed.</summary>
+        public static int StatusCount { get; private set; }
+        public static int SelectedItemsCount { get; private set; }
+        public static long SelectedItemsSize { get; private set; }
+        public static int SharePointItemsCount { get; private set; }
+
+        public static System.Threading.Tasks.Task DisplayStatusCount(int count)
+        {
+            StatusCount = count;
+            return System.Threading.Tasks.Task.CompletedTask;
+        }
+
+        public static System.Threading.Tasks.Task DisplaySelectedItemsCount(int count, long? size)
+        {
+            SelectedItemsCount = count;
+            SelectedItemsSize = size ?? 0;
+            return System.Threading.Tasks.Task.CompletedTask;
+        }
+
+        public static System.Threading.Tasks.Task DisplaySharePointItemsCount(int count)
+        {
+            SharePointItemsCount = count;
+            return System.Threading.Tasks.Task.CompletedTask;
+        }
     }
 }

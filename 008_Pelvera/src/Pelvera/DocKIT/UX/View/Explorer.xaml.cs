@@ -1,0 +1,17 @@
+namespace Pelvera.DocKIT.UX.View
+{
+    /// <summary>
+    /// The explorer of a connected project: the source tree on the left and, on the right, the
+    /// SharePoint or file share view of the selected item.
+    /// </summary>
+    public partial class Explorer : System.Windows.Controls.UserControl
+    {
+        /// <summary>The explorer view model the screens hand in; it is also the data context.</summary>
+        public Pelvera.DocKIT.UX.ViewModel.ExplorerViewModel _explorerViewModel;
+
+        public Explorer()
+        {
+            InitializeComponent();
+        }
+    }
+}
