@@ -106,6 +106,9 @@ namespace Pelvera.XPlica.Exporting.Model
     public class DestinationSite
     {
         public string UserContextName { get; set; } = string.Empty;
+        public string URL { get; set; } = string.Empty;
+        public bool SaveCredential { get; set; }
+        public string AuthenticationMode { get; set; } = string.Empty;
     }
 
     /// <summary>A SharePoint field a rule or mapping can name.</summary>

@@ -57,6 +57,9 @@ namespace Pelvera.XPlica.Exporting.Model
         public ItemOptions.ItemOptions ItemOptions { get; set; } = new ItemOptions.ItemOptions();
         public FolderOptions FolderOptions { get; set; } = new FolderOptions();
         public DestinationSite DestinationSite { get; set; } = new DestinationSite();
+
+        /// <summary>The site the job reads from, with the same connection details as the target.</summary>
+        public DestinationSite SourceSite { get; set; } = new DestinationSite();
         public List<FieldNameCollection> FieldNameCollection { get; set; } = new List<FieldNameCollection>();
         public RulePair Rules { get; set; } = new RulePair();
         public IncrementalModes IncrementalMode { get; set; }

@@ -59,6 +59,27 @@ namespace Pelvera.XPlica
             return Directory.Exists(Path.Combine(CommonUserDataPath, "Tasks", taskName));
         }
 
+        /// <summary>
+        /// Removes a task: its folder and its definition file in the tasks folder. False when
+        /// neither is there or they cannot be removed.
+        /// </summary>
+        public bool DeleteTask(string taskName)
+        {
+            string folder = Path.Combine(CommonUserDataPath, "Tasks", taskName);
+            bool found = false;
+            try
+            {
+                if (Directory.Exists(folder)) { Directory.Delete(folder, true); found = true; }
+                if (File.Exists(folder + ".xml")) { File.Delete(folder + ".xml"); found = true; }
+            }
+            catch (Exception ex)
+            {
+                DataRetrieveError = ex.Message;
+                return false;
+            }
+            return found;
+        }
+
         public static bool IsValidFileName(string name)
         {
             return !string.IsNullOrWhiteSpace(name) && name.IndexOfAny(Path.GetInvalidFileNameChars()) < 0;

@@ -15,6 +15,7 @@ namespace DockitMigrator
             MainFrame.Navigate(new System.Uri("/DockIT_Migrator;component/DockitMigrator/View/DMSHome/MainPage.xaml", System.UriKind.Relative));
         }
 
+        public Frame Navigation => MainFrame;
         public Frame mainFrame => MainFrame;
         public Frame fnw => MainFrame;
         public Frame pageFrame => MainFrame;

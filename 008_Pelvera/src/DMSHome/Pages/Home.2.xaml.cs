@@ -21,6 +21,7 @@ namespace DMSHome.Pages
   using Microsoft.VisualBasic.CompilerServices;
   using Pelvera.DMS;
   using Pelvera.DocKIT.Core.Logging;
+  using Pelvera.Dockit.UIManagement.Wizard;
   using Pelvera.Windows.Application.Logging;
   using Pelvera.Windows.Application.Usage;
 
@@ -32,14 +33,14 @@ namespace DMSHome.Pages
       {
         // Stays false while the history loads and is set back to true after the catch, so it
         // returns to true even when loading fails.
-        this.axo = false;
+        this.firstInstance = false;
         this.JobInstanceItemCollection = new ObservableCollection<JobInstanceListItem>();
-        // Registers the lock qSaUb with WPF so bound views can read the collection while items are
+        // Registers the lock lockObj with WPF so bound views can read the collection while items are
         // added to it from this background thread.
         BindingOperations.DisableCollectionSynchronization((IEnumerable) this.JobInstanceItemCollection);
         // This must run before the collection is bound or filled. Otherwise adding items from a
         // non-UI thread would raise a cross-thread collection error.
-        BindingOperations.EnableCollectionSynchronization((IEnumerable) this.JobInstanceItemCollection, this.qSaUb);
+        BindingOperations.EnableCollectionSynchronization((IEnumerable) this.JobInstanceItemCollection, this.lockObj);
         // Invoke blocks until the UI thread has shown the loading element and hidden the list and
         // the count text.
         this.Dispatcher.Invoke(new Action(() =>
@@ -90,7 +91,7 @@ namespace DMSHome.Pages
               else if (jobType == c.awx.mlr())
                 instanceItem.Image = c.awx.mqk();
               instanceItem.Margin = new Thickness(4.0d, 8.0d, 4.0d, 4.0d);
-              string[] strArray = this.BM2f7Z(fileName, ref statisticsInformation);
+              string[] strArray = this.LoadDocKITMigratorStatitics(fileName, ref statisticsInformation);
               instanceItem.StatsInfo = statisticsInformation;
               instanceItem.SourceCount = strArray[0];
               instanceItem.Completed = strArray[1];
@@ -116,7 +117,7 @@ namespace DMSHome.Pages
                 instanceItem.Image = c.awx.mql();
               instanceItem.Margin = new Thickness(4.0d, 4.0d, 4.0d, 4.0d);
               SPStatisticsInformation spStatisticsInformation = new SPStatisticsInformation();
-              string[] strArray = this.c4gzx(fileName, ref spStatisticsInformation);
+              string[] strArray = this.LoadDockITBackupStatitics(fileName, ref spStatisticsInformation);
               instanceItem.SourceCount = strArray[0];
               instanceItem.Completed = strArray[1];
               instanceItem.Errors = strArray[2];
@@ -177,19 +178,19 @@ namespace DMSHome.Pages
       {
         ErrorLog.ActiveErrorLogWriter.WriteToLog(c.awx.mmy(), c.awx.muy(), ex.Message);
       }
-      this.axo = true;
+      this.firstInstance = true;
     }
 
     private void HomePage_Loaded(object sender, RoutedEventArgs e)
     {
-      // axi stops a second load from starting while one is still running, for example when the
+      // _generating stops a second load from starting while one is still running, for example when the
       // page is revisited. It is set back to true only after the background load finishes.
-      if (!this.axi)
+      if (!this._generating)
         return;
-      this.axi = false;
+      this._generating = false;
       // The original item panels are kept so the layout can be restored after a switch.
-      this.axk = this.ayr.ItemsPanel;
-      this.v9evOZ = this.azb.ItemsPanel;
+      this.itemPanelTemplate = this.ayr.ItemsPanel;
+      this.ItemsPanelTemplate = this.azb.ItemsPanel;
       // Toggling each box on and then off fires both its Checked and Unchecked handlers, so both
       // views start from the unchecked state.
       this.ayz.IsChecked = new bool?(true);
@@ -198,14 +199,14 @@ namespace DMSHome.Pages
       this.NwYRZ.IsChecked = new bool?(false);
       // The job list loads off the UI thread. Selecting the first job must wait for the
       // continuation, because before that the list is still empty.
-      Task.Factory.StartNew((Action) (() => this.azz(string.Empty))).ContinueWith((Action<Task>) (T =>
+      Task.Factory.StartNew((Action) (() => this.LoadJobTaskInstanceCollection(string.Empty))).ContinueWith((Action<Task>) (T =>
       {
         this.Dispatcher.Invoke(new Action(() =>
         {
           // The first job is selected only when at least one job exists.
           if (this.ayr != null && this.ayr.Items.Count > 0)
             this.ayr.SelectedItem = this.ayr.Items[0];
-          this.axi = true;
+          this._generating = true;
         }));
       }));
       Window mainWindow = System.Windows.Application.Current.MainWindow;
@@ -238,9 +239,9 @@ namespace DMSHome.Pages
         // A new task reloads without a preselected name. An edited task reloads with the selected
         // job's name so that job stays selected.
         if (isNewTask)
-          this.azz(string.Empty);
+          this.LoadJobTaskInstanceCollection(string.Empty);
         else
-          this.azz(selectedItem.JobName);
+          this.LoadJobTaskInstanceCollection(selectedItem.JobName);
         this.DoAction(false, false, (JobListItem) null);
       }
       catch (Exception ex)
@@ -326,7 +327,7 @@ namespace DMSHome.Pages
           jobListItem = this.ayr.SelectedItem as JobListItem;
         JobListItem jobListItem1 = jobListItem;
         string jobType1 = jobListItem1.JobType;
-        this.Fb0XT = (ITemplateManager) this;
+        this.dupmgr = (ITemplateManager) this;
         // The job type decides which of the three wizard families edits the job. Types matching
         // none of them fall through and return without doing anything.
         if (jobListItem1.JobType.StartsWith(c.awx.mog()) || jobListItem1.JobType.StartsWith(c.awx.moh()))
@@ -336,11 +337,11 @@ namespace DMSHome.Pages
           // sees a normal edit.
           Pelvera.XPlica.Exporting.Model.TaskSettings taskSettings = Pelvera.XPlica.Exporting.Model.TaskSettings.CreateInstance(jobListItem1.JobName, c.awx.mqn());
           taskSettings.CreatedThroughReimportFeature = false;
-          ((Pelvera.XPlica.TaskBase) taskSettings).Save(false, false, false);
+          ((Pelvera.DMS.TaskBase) taskSettings).Save(false);
           taskWizardManager.TaskName = jobListItem1.JobName;
           taskWizardManager.TaskType = jobListItem1.JobType;
           taskWizardManager.ISNewTask = false;
-          taskWizardManager.TemplateMgr = this.Fb0XT;
+          taskWizardManager.TemplateMgr = this.dupmgr;
           taskWizardManager.ApplicationPath = Pelvera.XPlica.TaskManagerBase.CommonUserDataPath;
           // If the wizard does not end with OK, the method returns without refreshing anything.
           if (taskWizardManager.ShowWizard() != System.Windows.Forms.DialogResult.OK)
@@ -361,7 +362,7 @@ namespace DMSHome.Pages
           ((Pelvera.DMS.TaskBase) taskSettings2).Save(false);
           wizard.TaskName = jobListItem1.JobName;
           wizard.TaskType = jobListItem1.JobType;
-          wizard.TemplateMgr = this.Fb0XT;
+          wizard.TemplateMgr = this.dupmgr;
           wizard.ApplicationPath = TaskManager.CommonUserDataPath;
           if (wizard.ShowWizard() != System.Windows.Forms.DialogResult.OK)
             return;
@@ -377,7 +378,7 @@ namespace DMSHome.Pages
           wizardManager.IsNewTask = false;
           wizardManager.TaskName = jobListItem1.JobName;
           wizardManager.TaskType = jobListItem1.JobType;
-          wizardManager.TemplateMgr = this.Fb0XT;
+          wizardManager.TemplateMgr = this.dupmgr;
           wizardManager.ApplicationPath = Pelvera.Dockit.AllList.TaskManagerBase.CommonUserDataPath;
           if (wizardManager.ShowWizard() != System.Windows.Forms.DialogResult.OK)
             return;
@@ -433,9 +434,9 @@ namespace DMSHome.Pages
         {
           // A job registered with the scheduler is started through the scheduler instead of a
           // child process. A job that is already running only gets a message.
-          if (ScheduleTaskSettings.IsTaskExists(jobListItem1.JobName, true))
+          if (new QuanoVex.ScheduleTaskSettings().IsTaskExists(jobListItem1.JobName))
           {
-            if (ScheduleTaskSettings.IsTaskRunning(jobListItem1.JobName))
+            if (IsScheduledTaskRunning(jobListItem1.JobName))
             {
               int num = (int) System.Windows.Forms.MessageBox.Show(c.awx.mtx() + jobListItem1.JobName + c.awx.mty(), c.awx.mtz(), System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Asterisk);
             }
@@ -469,7 +470,7 @@ namespace DMSHome.Pages
               }
             }
           }
-          else if (this.axl.Contains((object) jobListItem1.JobName))
+          else if (this.arrayList.Contains((object) jobListItem1.JobName))
           {
             int num = (int) System.Windows.Forms.MessageBox.Show(c.awx.muf() + jobListItem1.JobName + c.awx.mug(), c.awx.mtz(), System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation);
           }
@@ -515,7 +516,7 @@ namespace DMSHome.Pages
                 flag1 = taskSettings1.IsRunRequires;
               str2 = string.Format(c.awx.muk(), (object) c.awx.mui(), (object) taskSettings1.DestinationSite.UserContextName);
             }
-            // When the settings do not require a run, nothing is started and axl is left
+            // When the settings do not require a run, nothing is started and arrayList is left
             // unchanged.
             if (flag1)
             {
@@ -534,7 +535,7 @@ namespace DMSHome.Pages
               process.StartInfo.Verb = c.awx.muq();
               process.Start();
               // The process is recorded against the job name so its exit can be tracked.
-              this.bal(jobListItem1.JobName, process);
+              this.AddTaskToRunningList(jobListItem1.JobName, process);
             }
           }
         }
@@ -556,7 +557,7 @@ namespace DMSHome.Pages
       string str2 = string.Empty;
       string str3 = string.Empty;
       string str4 = string.Empty;
-      Pelvera.XPlica.Exporting.Model.TaskSettings taskSettings1 = new Pelvera.XPlica.Exporting.Model.TaskSettings();
+      Pelvera.XPlica.Exporting.Model.TaskSettings taskSettings1 = null;
       if (taskType.StartsWith(c.awx.mog()) || taskType.StartsWith(c.awx.moh()))
       {
         Pelvera.XPlica.Exporting.Model.TaskSettings taskSettings2 = Pelvera.XPlica.Exporting.Model.TaskSettings.CreateInstance(taskName, taskType);
@@ -566,13 +567,13 @@ namespace DMSHome.Pages
             str1 = taskSettings2.Category;
           else
             str1 = c.awx.mnh();
-          string sourceTaskName = ((Pelvera.XPlica.TaskBase) taskSettings2).SourceTaskName.Trim();
+          string sourceTaskName = ((Pelvera.DMS.TaskBase) taskSettings2).SourceTaskName.Trim();
           string str5 = taskSettings2.Description;
-          string totalItemsProcessed = ((Pelvera.XPlica.TaskBase) taskSettings2).TotalItemsProcessed;
-          string str6 = ((Pelvera.XPlica.TaskBase) taskSettings2).TotalFilesProcessed + c.awx.mto() + ((Pelvera.XPlica.TaskBase) taskSettings2).TotalFoldersProcessed + c.awx.mtp();
+          string totalItemsProcessed = ((Pelvera.DMS.TaskBase) taskSettings2).TotalItemsProcessed;
+          string str6 = ((Pelvera.DMS.TaskBase) taskSettings2).TotalFilesProcessed + c.awx.mto() + ((Pelvera.DMS.TaskBase) taskSettings2).TotalFoldersProcessed + c.awx.mtp();
           // The files/folders text joins both counts with fixed separators. For example, 12 files
           // and 3 folders give "12", the mto text, "3", then the mtp text.
-          taskListProperties1 = new TaskListProperties(((Pelvera.XPlica.TaskBase) taskSettings2).TaskName, ((Pelvera.XPlica.TaskBase) taskSettings2).TaskType, str5, str4, ((Pelvera.XPlica.TaskBase) taskSettings2).CreatedOn, ((Pelvera.XPlica.TaskBase) taskSettings2).LastModified, str6, ((Pelvera.XPlica.TaskBase) taskSettings2).TotalDataTransferred, ((Pelvera.XPlica.TaskBase) taskSettings2).TotalFilesProcessed, ((Pelvera.XPlica.TaskBase) taskSettings2).TotalFoldersProcessed, str1, false, taskSettings2.IsRunRequires, taskSettings2.IsScheduleTask, false);
+          taskListProperties1 = new TaskListProperties(((Pelvera.DMS.TaskBase) taskSettings2).TaskName, ((Pelvera.DMS.TaskBase) taskSettings2).TaskType, str5, str4, ((Pelvera.DMS.TaskBase) taskSettings2).CreatedOn, ((Pelvera.DMS.TaskBase) taskSettings2).LastModified, str6, ((Pelvera.DMS.TaskBase) taskSettings2).TotalDataTransferred, ((Pelvera.DMS.TaskBase) taskSettings2).TotalFilesProcessed, ((Pelvera.DMS.TaskBase) taskSettings2).TotalFoldersProcessed, str1, false, taskSettings2.IsRunRequires, taskSettings2.IsScheduleTask, false);
           return taskListProperties1;
         }
       }
@@ -634,9 +635,9 @@ namespace DMSHome.Pages
     {
       try
       {
-        // The history and folders are rescanned only when bak returns false. The axl cleanup below
+        // The history and folders are rescanned only when bak returns false. The arrayList cleanup below
         // runs either way.
-        if (!this.bak())
+        if (!this.IsTaskRunningInList())
         {
           this.ScanTaskFolders();
           object selectedInstance = this.azb.SelectedItem;
@@ -650,13 +651,13 @@ namespace DMSHome.Pages
             this.CLalPZ.Visibility = Visibility.Visible;
           }))));
         }
-        // The cleanup returns early when axl is empty.
-        if (this.axl.Count <= 0)
+        // The cleanup returns early when arrayList is empty.
+        if (this.arrayList.Count <= 0)
           return;
-        string str = this.axl[0].ToString();
+        string str = this.arrayList[0].ToString();
         // Clearing every tracked name allows any job to be launched again once one process has
         // exited.
-        this.axl.Clear();
+        this.arrayList.Clear();
       }
       catch (Exception ex)
       {
@@ -679,10 +680,10 @@ namespace DMSHome.Pages
           // The folder name after the last separator is used as the task name.
           empty1 = path.Substring(path.LastIndexOf(c.awx.mda()) + 1);
           // Only folders that contain a settings file are passed on. Other folders are skipped.
-          if (File.Exists(Pelvera.XPlica.TaskBase.GetTaskSettingsFile(empty1)))
+          if (File.Exists(Pelvera.DMS.TaskBase.GetTaskSettingsFile(empty1)))
           {
             empty2 = c.awx.mqn();
-            this.baj(empty1, empty2);
+            this.SubscribeTaskHistoryEvent(empty1, empty2);
           }
         }
       }

@@ -37,13 +37,13 @@ namespace DMSHome.Pages
 		{
 			try
 			{
-				if (ScheduleTaskSettings.IsTaskExists(taskName, true))
+				if (new QuanoVex.ScheduleTaskSettings().IsTaskExists(taskName))
 				{
-					if (!ScheduleTaskSettings.IsTaskRunning(taskName))
+					if (!IsScheduledTaskRunning(taskName))
 					{
 						// The history object is disposed straight after unlocking, so it holds
 						// nothing open once this method returns.
-						using (Pelvera.XPlica.TaskHistoryBase taskHistoryBase = new Pelvera.XPlica.TaskHistoryBase(taskName, taskType))
+						using (Pelvera.DMS.TaskHistoryBase taskHistoryBase = new Pelvera.DMS.TaskHistoryBase(taskName, taskType))
 						{
 							taskHistoryBase.UnlockTaskHistory();
 						}
@@ -51,7 +51,7 @@ namespace DMSHome.Pages
 				}
 				else
 				{
-					using (Pelvera.XPlica.TaskHistoryBase taskHistoryBase2 = new Pelvera.XPlica.TaskHistoryBase(taskName, taskType))
+					using (Pelvera.DMS.TaskHistoryBase taskHistoryBase2 = new Pelvera.DMS.TaskHistoryBase(taskName, taskType))
 					{
 						taskHistoryBase2.UnlockTaskHistory();
 					}
@@ -104,15 +104,15 @@ namespace DMSHome.Pages
 		{
 			try
 			{
-				if (!this.axl.Contains(taskName))
+				if (!this.arrayList.Contains(taskName))
 				{
-					this.axl.Add(taskName);
-					if (!this.axm.ContainsKey(process))
+					this.arrayList.Add(taskName);
+					if (!this.instanceConnections.ContainsKey(process))
 					{
-						this.axm.Add(process, taskName);
+						this.instanceConnections.Add(process, taskName);
 					}
 				}
-				this.axl.TrimToSize();
+				this.arrayList.TrimToSize();
 			}
 			catch (Exception ex)
 			{
@@ -123,11 +123,11 @@ namespace DMSHome.Pages
 		
 		public void RemoveTaskFromRunningList(string taskName)
 		{
-			if (this.axl.Contains(taskName))
+			if (this.arrayList.Contains(taskName))
 			{
-				this.axl.Remove(taskName);
+				this.arrayList.Remove(taskName);
 			}
-			this.axl.TrimToSize();
+			this.arrayList.TrimToSize();
 		}
 
 		
@@ -141,15 +141,15 @@ namespace DMSHome.Pages
 			{
 				// Scheduled tasks take their state from the scheduler. Tasks that are not
 				// scheduled fall back to the in-process list of running names.
-				if (ScheduleTaskSettings.IsTaskExists(taskName, true))
+				if (new QuanoVex.ScheduleTaskSettings().IsTaskExists(taskName))
 				{
 					LogService.ActiveLogWriter.WriteError(default(Guid), "Home", "CheckTaskRunningFlag", new string[]
 					{
-						"IsTaskRunning : " + ScheduleTaskSettings.IsTaskRunning(taskName).ToString()
+						"IsTaskRunning : " + IsScheduledTaskRunning(taskName).ToString()
 					});
-					return ScheduleTaskSettings.IsTaskRunning(taskName);
+					return IsScheduledTaskRunning(taskName);
 				}
-				return this.axl.Contains(taskName);
+				return this.arrayList.Contains(taskName);
 			}
 			return false;
 		}
@@ -161,14 +161,14 @@ namespace DMSHome.Pages
 			this.axr.Visibility = Visibility.Visible;
 			// Throws if nothing is selected, because the cast result is used without a check.
 			this.rXikx.Text = LogMessages.General_Message_Runs + (this.ayr.SelectedItem as JobListItem).JobName + LogMessages.Dockit_Migrator_Home;
-			this.rXikx.Tag = this.mddMJZ;
+			this.rXikx.Tag = this.selectedJobs;
 			this.axq.Height = new GridLength(50.0);
 			// Earlier frames are cleared first, so only one run list is hosted at a time.
 			this.wSjHWZ.Children.Clear();
 			Frame frame = new Frame();
 			frame.NavigationUIVisibility = NavigationUIVisibility.Hidden;
 			frame.Margin = new Thickness(0.0, 0.0, 0.0, 10.0);
-			JobInstancesPage content = new JobInstancesPage(this, this.mddMJZ);
+			JobInstancesPage content = new JobInstancesPage(this, this.selectedJobs);
 			frame.Navigate(content);
 			this.wSjHWZ.Children.Add(frame);
 		}
@@ -196,7 +196,7 @@ namespace DMSHome.Pages
 		/// </summary>
 		private string taskSize(string taskName)
 		{
-			string path = Path.Combine(TaskManager.TaskHistoryFolderPath, taskName);
+			string path = Path.Combine(Pelvera.DMS.TaskManager.TaskHistoryFolderPath, taskName);
 			double num = 0.0;
 			double num2 = 0.0;
 			double num3 = 0.0;
@@ -208,12 +208,12 @@ namespace DMSHome.Pages
 					string path2 = directories[i];
 					// TransferData is joined to the run folder by plain concatenation, not
 					// Path.Combine, so it must carry its own separator.
-					if (File.Exists(Path.Combine(path2 + ExportItem.TransferData, StatisticsInformation.StatisticsFileName)))
+					if (File.Exists(Path.Combine(path2 + ExportItem.TransferData, ExportItem.StatisticsFileName)))
 					{
 						XmlReaderSettings xmlReaderSettings = new XmlReaderSettings();
 						XmlReader xmlReader = null;
 						xmlReaderSettings.IgnoreComments = true;
-						xmlReader = XmlReader.Create(Path.Combine(path2 + ExportItem.TransferData, StatisticsInformation.StatisticsFileName), xmlReaderSettings);
+						xmlReader = XmlReader.Create(Path.Combine(path2 + ExportItem.TransferData, ExportItem.StatisticsFileName), xmlReaderSettings);
 						xmlReader.MoveToElement();
 						while (xmlReader.Read())
 						{
@@ -257,7 +257,7 @@ namespace DMSHome.Pages
 		/// </summary>
 		private string[] LoadDockITBackupStatitics(string subFolderName, ref SPStatisticsInformation objspStats)
 		{
-			string path = TaskManager.TaskHistoryFolderPath + "\\" + subFolderName + "\\" + SPStatisticsInformation.StatisticsFileName;
+			string path = Pelvera.DMS.TaskManager.TaskHistoryFolderPath + "\\" + subFolderName + "\\" + ExportItem.StatisticsFileName;
 			double num = 0.0;
 			double num2 = 0.0;
 			double num3 = 0.0;
@@ -319,7 +319,7 @@ namespace DMSHome.Pages
 			objStats = new StatisticsInformation();
 			try
 			{
-				string path = Path.Combine(TaskManager.TaskHistoryFolderPath, subFolderName) + "\\" + StatisticsInformation.StatisticsFileName;
+				string path = Path.Combine(Pelvera.DMS.TaskManager.TaskHistoryFolderPath, subFolderName) + "\\" + ExportItem.StatisticsFileName;
 				if (File.Exists(path))
 				{
 					// Attachment rows and rows with an empty Type are left out of every total. A
@@ -541,29 +541,29 @@ namespace DMSHome.Pages
 			{
 				JobListItem selectedItem = this.ayr.SelectedItem as JobListItem;
 				// A second start is ignored while the previous start task is still running.
-				if (this.axn != null && this.axn.Status == TaskStatus.Running)
+				if (this._UpdateTask != null && this._UpdateTask.Status == TaskStatus.Running)
 				{
 					return;
 				}
-				this.axn = Task.Factory.StartNew(delegate()
+				this._UpdateTask = Task.Factory.StartNew(delegate()
 				{
-					this.Start(selectedItem);
+					this.DoAction(false, true, selectedItem);
 				});
 				return;
 			}
 			else if (this.axv.SelectedIndex == 1)
 			{
-				if (this.ZwS6gZ != null && this.ZwS6gZ.Status == TaskStatus.Running)
+				if (this._UpdateAllList != null && this._UpdateAllList.Status == TaskStatus.Running)
 				{
 					return;
 				}
-				this.ZwS6gZ = Task.Factory.StartNew(delegate()
+				this._UpdateAllList = Task.Factory.StartNew(delegate()
 				{
-					this.bgwJobInstance_DoWork();
+					this.LoadJobInstances();
 				});
 				// The continuation runs off the UI thread, so all control updates go through
 				// Dispatcher.Invoke.
-				this.ZwS6gZ.ContinueWith(delegate(Task T)
+				this._UpdateAllList.ContinueWith(delegate(Task T)
 				{
 					this.Dispatcher.Invoke(new Action(delegate
 					{
@@ -647,7 +647,7 @@ namespace DMSHome.Pages
 							mainWindow.SourceUrl = taskSettings.SourceSite.URL;
 							mainWindow.TargetUrl = taskSettings.DestinationSite.URL;
 							mainWindow.TaskName = jobListItem.JobName;
-							mainWindow.SettingsFolderPath = Path.Combine(TaskManager.CommonUserDataPath, "Tasks");
+							mainWindow.SettingsFolderPath = Path.Combine(Pelvera.DMS.TaskManager.CommonUserDataPath, "Tasks");
 							mainWindow.RunFromProduct = true;
 							mainWindow.TaskType = jobListItem.JobType;
 							mainWindow.FolderPath = Path.Combine(taskSettings.TaskSettingsPath, jobListItem.JobName);

@@ -11,6 +11,8 @@ using System.Windows.Navigation;
 using DMSHome;
 using Pelvera.DMS;
 using Pelvera.DocKIT.Core.Logging;
+using Pelvera.Dockit.UIManagement.Wizard;
+using GridView = System.Windows.Controls.GridView;
 
 namespace DMSHome.Pages
 {
@@ -57,7 +59,7 @@ namespace DMSHome.Pages
                 // twice, since an element can have only one parent.
                 this.wSjHWZ.Children.Clear();
                 this.wSjHWZ.Children.Add((UIElement)this.axt);
-                this.ShowActivity(newDockITExportWizard.TaskName);
+                this.ShowActivity(newDockITExportWizard.TaskName, string.Empty, string.Empty);
               }
               catch (Exception ex)
               {
@@ -92,7 +94,7 @@ namespace DMSHome.Pages
                 this.axr.Visibility = Visibility.Collapsed;
                 this.wSjHWZ.Children.Clear();
                 this.wSjHWZ.Children.Add((UIElement)this.axt);
-                this.ShowActivity(xplicaWizardManager.TaskName);
+                this.ShowActivity(xplicaWizardManager.TaskName, string.Empty, string.Empty);
               }
               catch (Exception ex)
               {
@@ -127,7 +129,7 @@ namespace DMSHome.Pages
                 this.axr.Visibility = Visibility.Collapsed;
                 this.wSjHWZ.Children.Clear();
                 this.wSjHWZ.Children.Add((UIElement)this.axt);
-                this.ShowActivity(wizardManager.TaskName);
+                this.ShowActivity(wizardManager.TaskName, string.Empty, string.Empty);
               }
               catch (Exception ex)
               {
@@ -147,7 +149,7 @@ namespace DMSHome.Pages
       {
         // Failures while creating or showing a wizard are logged only; the home screen stays as it
         // was.
-        Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(Pelvera.DMS.TaskManager.cThreadName, this.cActivityName, ex.Message);
+        Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(this.cMSGThreadName, this.cActivityName, ex.Message);
       }
     }
     #endregion
@@ -241,7 +243,7 @@ namespace DMSHome.Pages
       if (this.axv.SelectedIndex == 0)
       {
         JobListItem jobListItem = this.ayr.SelectedItem as JobListItem;
-        this.EditProcess(jobListItem);
+        this.EditJob(jobListItem);
         return;
       }
       this.axs.Visibility = Visibility.Collapsed;
@@ -475,13 +477,13 @@ namespace DMSHome.Pages
       this.rXikx.Text = "Select Data to be migration" + (this.ayr.SelectedItem as JobListItem).JobName + "?";
       // Storing the instance list in the Tag lets Back_MouseDown return to this same instances
       // page.
-      this.rXikx.Tag = (object)this.mddMJZ;
+      this.rXikx.Tag = (object)this.selectedJobs;
       this.axq.Height = new GridLength(50.0);
       this.wSjHWZ.Children.Clear();
       Frame frame = new Frame();
       frame.NavigationUIVisibility = NavigationUIVisibility.Hidden;
       ((FrameworkElement)frame).Margin = new Thickness(0.0, 0.0, 0.0, 10.0);
-      JobInstancesPage jobInstancesPage = new JobInstancesPage((IActions)this, this.mddMJZ);
+      JobInstancesPage jobInstancesPage = new JobInstancesPage((IActions)this, this.selectedJobs);
       frame.Content = (object)jobInstancesPage;
       this.wSjHWZ.Children.Add((UIElement)frame);
     }
@@ -493,8 +495,8 @@ namespace DMSHome.Pages
     private void tabControl1_SelectionChanged(object sender, SelectionChangedEventArgs e)
     {
       // Job instances load only once, in the background, when the second tab is opened, the flag
-      // axo is set and the collection is still empty.
-      if (this.axv.SelectedIndex != 1 || !this.axo || this.JobInstanceItemCollection.Count != 0)
+      // firstInstance is set and the collection is still empty.
+      if (this.axv.SelectedIndex != 1 || !this.firstInstance || this.JobInstanceItemCollection.Count != 0)
         return;
       // LoadJobInstances runs off the UI thread, so anything it touches in the UI has to be
       // marshalled back by that method.
@@ -562,7 +564,7 @@ namespace DMSHome.Pages
       string str = (sender as MenuItem).Header.ToString();
       if (str == "Edit")
       {
-        this.EditProcess((JobListItem)null);
+        this.EditJob((JobListItem)null);
         return;
       }
       if (str == "Refresh")
@@ -572,12 +574,12 @@ namespace DMSHome.Pages
       }
       if (str == "Run")
       {
-        this.ExecuteProcess((JobListItem)null);
+        this.DoAction(false, true, (JobListItem)null);
         return;
       }
       if (str == "Delete")
       {
-        this.DeleteProcess();
+        this.DeleteTask();
         return;
       }
       this.axs.Visibility = Visibility.Collapsed;
@@ -586,13 +588,13 @@ namespace DMSHome.Pages
       this.MIIXcZ.Visibility = Visibility.Visible;
       this.CcgTz.Text = "Job History";
       this.rXikx.Text = "Select Data to be migration" + (this.ayr.SelectedItem as JobListItem).JobName + "?";
-      this.rXikx.Tag = (object)this.mddMJZ;
+      this.rXikx.Tag = (object)this.selectedJobs;
       this.axq.Height = new GridLength(50.0);
       this.wSjHWZ.Children.Clear();
       Frame frame = new Frame();
       frame.NavigationUIVisibility = NavigationUIVisibility.Hidden;
       ((FrameworkElement)frame).Margin = new Thickness(0.0, 0.0, 0.0, 10.0);
-      JobInstancesPage Content = new JobInstancesPage((IActions)this, this.mddMJZ);
+      JobInstancesPage Content = new JobInstancesPage((IActions)this, this.selectedJobs);
       frame.Navigate((object)Content);
       this.wSjHWZ.Children.Add((UIElement)frame);
     }
@@ -665,7 +667,7 @@ namespace DMSHome.Pages
               selectedItem.JobType = "ReImport_" + selectedItem.JobType;
             // The process is started first, then the list is refreshed with the selected item, so
             // the refreshed list shows the new run.
-            this.InitiateProcessStart(selectedItem.JobName);
+            this.SubscribeTaskHistoryEvent(selectedItem.JobName, selectedItem.JobType);
             this.DoAction(false, true, selectedItem);
           }
           else

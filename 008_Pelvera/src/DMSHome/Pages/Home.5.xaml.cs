@@ -382,7 +382,7 @@ namespace DMSHome.Pages
                 {
                     // The settings form opens with the source job's name, not the name of the
                     // copy.
-                    ShowJobSettingsForm(JobItemInformation.JobName);
+                    EditJob(JobItemInformation);
                 }
             }
             catch (Exception ex)
@@ -397,7 +397,7 @@ namespace DMSHome.Pages
             JobListItem selectedJob = ayr.SelectedItem as JobListItem;
             // selectedJob is not null-checked here, and this lookup runs outside the try, so a
             // failure at this point is not caught.
-            TaskListProperties selectedTask = getFederatedTaskPropertiesForJob(selectedJob.JobName, selectedJob.JobType);
+            TaskListProperties selectedTask = GetTaskListProperties(selectedJob.JobName, selectedJob.JobType);
 
             global::TaskManager.CreateScheduleTaskDialog schedueTaskDialog
                = new global::TaskManager.CreateScheduleTaskDialog(selectedJob.JobName,
@@ -494,7 +494,7 @@ namespace DMSHome.Pages
                 // selected job, the cast gives null, and the exception is swallowed by the empty
                 // catch.
                 rXikx.Text = DMSMigrator.Instance.T("rstJ") + (ayr.SelectedItem as JobListItem).JobName + DMSMigrator.Instance.T("rstL");
-                rXikx.Tag = mddMJZ;
+                rXikx.Tag = selectedJobs;
                 axq.Height = new GridLength(50);
 
                 // The old content is cleared first, so each click hosts exactly one instance page.
@@ -506,7 +506,7 @@ namespace DMSHome.Pages
                 frHostDockitCompiler.NavigationUIVisibility = System.Windows.Navigation.NavigationUIVisibility.Hidden;
                 frHostDockitCompiler.Margin = new Thickness(0, 0, 0, 10);
 
-                JobInstancesPage jobInstances = new JobInstancesPage(this, mddMJZ);
+                JobInstancesPage jobInstances = new JobInstancesPage(this, selectedJobs);
                 frHostDockitCompiler.Navigate(jobInstances);
 
                 wSjHWZ.Children.Add(frHostDockitCompiler);
@@ -525,7 +525,7 @@ namespace DMSHome.Pages
                 azb.ItemContainerStyle = this.Resources[DMSMigrator.Instance.T("rstG")] as Style;
                 // Loaded can fire more than once, so GroupStyle is cleared before adding to avoid
                 // stacking duplicate group styles.
-                azb.ItemsPanel = v9evOZ;
+                azb.ItemsPanel = ItemsPanelTemplate;
                 azb.GroupStyle.Clear();
                 azb.GroupStyle.Add(this.Resources[DMSMigrator.Instance.T("rstH")] as GroupStyle);
                 double controlsWidth = azb.ActualWidth;
@@ -569,7 +569,7 @@ namespace DMSHome.Pages
 
                 azb.View = this.Resources[DMSMigrator.Instance.T("lecc")] as ViewBase;
                 azb.ItemContainerStyle = this.Resources[DMSMigrator.Instance.T("rstG")] as Style;
-                azb.ItemsPanel = v9evOZ;
+                azb.ItemsPanel = ItemsPanelTemplate;
                 azb.GroupStyle.Clear();
                 azb.GroupStyle.Add(this.Resources[DMSMigrator.Instance.T("rstH")] as GroupStyle);
                 double controlsWidth = azb.ActualWidth;

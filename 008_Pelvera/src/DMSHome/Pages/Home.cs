@@ -21,6 +21,7 @@ namespace DMSHome.Pages
 
     using JobManager = Pelvera.DMS.TaskManager;
     using System.Text.RegularExpressions;
+    using GridView = System.Windows.Controls.GridView;
 
     public partial class Home : Page, IActions, ITaskActivityController, ITaskHistory, ITask,
                             ITemplateManager, INotifyPropertyChanged
@@ -201,7 +202,7 @@ namespace DMSHome.Pages
                 {
                     // Pressing Return with an empty box goes to BtnRefresh, which calls
                     // DeleteTask(null). That acts on the jobs selected in ayr.
-                    BtnRefresh("");
+                    BtnRefresh(null, null);
                 }
             }
         }
@@ -297,7 +298,7 @@ namespace DMSHome.Pages
                                     // completed, 2 ignored, 3 errors, then sizes 4 to 7. Any
                                     // failure, including a short array, is swallowed, and the item
                                     // is added with only what was set before the fault.
-                                    string[] values = GetInstanceStatistics(folderName, ref info);
+                                    string[] values = LoadDocKITMigratorStatitics(folderName, ref info);
 
                                     jobInstanceDetail.StatsInfo = info;
 
@@ -332,7 +333,7 @@ namespace DMSHome.Pages
 
                                     // The SP statistics array has errors at 2 and ignored at 3,
                                     // the reverse of the order in the other branch.
-                                    string[] values = GetInstanceStatisticsSP(folderName, ref info);
+                                    string[] values = LoadDockITBackupStatitics(folderName, ref info);
 
                                     jobInstanceDetail.SourceCount = values[0];
                                     jobInstanceDetail.Completed = values[1];
@@ -381,7 +382,7 @@ namespace DMSHome.Pages
                 }
                 else
                 {
-                    RefreshInstanceList();
+                    LoadJobInstances();
                 }
             }
         }
@@ -425,7 +426,7 @@ namespace DMSHome.Pages
                         // match, not the whole word. Regex characters in the search that mean
                         // something inside a class, such as "]", "\" or "^", change the pattern or
                         // make the constructor throw. The catch below logs that.
-                        HP9qY = new Regex(constants.OpenSquareBracket + searchedText + constants.CloseSquareBracket, RegexOptions.IgnoreCase);
+                        regEx = new Regex(constants.OpenSquareBracket + searchedText + constants.CloseSquareBracket, RegexOptions.IgnoreCase);
                         myTextBlock = searchObject as TextBlock;
 
                         // Empty search text rebuilds the text as one plain inline. This clears any
@@ -443,11 +444,11 @@ namespace DMSHome.Pages
                             // characters are dropped from the rebuilt text. Each piece is then
                             // tested again, so only pieces holding a matching character get the
                             // yellow background.
-                            string[] searchWords = HP9qY.Split(myTextBlock.Text);
+                            string[] searchWords = regEx.Split(myTextBlock.Text);
                             myTextBlock.Inlines.Clear();
                             foreach (string word in searchWords)
                             {
-                                if (HP9qY.Match(word).Success)
+                                if (regEx.Match(word).Success)
                                 {
                                     Run myRun = new Run(word);
                                     myRun.Background = Brushes.Yellow;
@@ -561,9 +562,9 @@ namespace DMSHome.Pages
             ayo.Visibility = Visibility.Visible;
             ayr.View = this.Resources[constants.FirstLVStyle] as ViewBase;
             ayr.ItemContainerStyle = this.Resources[constants.ItemContainerStyle] as Style;
-            // axk holds the panel template that the narrow layout goes back to. The wide layout
+            // itemPanelTemplate holds the panel template that the narrow layout goes back to. The wide layout
             // replaces it with a resource.
-            ayr.ItemsPanel = axk;
+            ayr.ItemsPanel = itemPanelTemplate;
             ayr.GroupStyle.Clear();
             ayr.GroupStyle.Add(this.Resources[constants.FirstLiteGroupStyle] as GroupStyle);
 
@@ -617,13 +618,13 @@ namespace DMSHome.Pages
                     // success. Only items marked Unlock can be deleted.
                     if (Pelvera.DMS.TaskManager.DeleteTaskHistoryFolder(folderPath, true) == true)
                     {
-                        this.mddMJZ.Remove(detail);
+                        this.selectedJobs.Remove(detail);
                         
                         // The ItemsSource is reset to null and bound again, so the default view is
                         // rebuilt. The grouping is then applied again, by run date only, whatever
                         // sort the combo box holds.
                         azb.ItemsSource = null;
-                        azb.ItemsSource = mddMJZ;
+                        azb.ItemsSource = selectedJobs;
 
                         CollectionView itemSource = (CollectionView)CollectionViewSource.GetDefaultView(azb.ItemsSource);
                         itemSource.GroupDescriptions.Clear();
@@ -717,7 +718,7 @@ namespace DMSHome.Pages
                         MessageBoxResult result = MessageBox.Show(constants.AreYouSureWantDelete + item.JobName + "?", constants.DeleteJob, MessageBoxButton.YesNo, MessageBoxImage.Question);
                         if (result == MessageBoxResult.Yes)
                         {
-                            TaskManager jobManager = new TaskManager();
+                            TaskManagerBase jobManager = new TaskManagerBase();
                             if (jobManager.DeleteTask(item.JobName) == true)
                             {
                                 JobListItemCollection.Remove(item);

@@ -322,7 +322,7 @@ namespace DMSHome.Pages
                         if (string.Equals(((Pelvera.DMS.TaskBase)taskSettings).TaskType, Text.ImportTask_TaskType, StringComparison.InvariantCultureIgnoreCase))
                         {
                             Pelvera.XPlica.Exporting.Model.TaskSettings taskSettings1 = Pelvera.XPlica.Exporting.Model.TaskSettings.CreateInstance(directoryInfo.Name, Text.ImportTask_TaskType);
-                            if (string.Equals(((Pelvera.XPlica.TaskBase)taskSettings1).TaskType, Text.ImportTask_TaskType, StringComparison.InvariantCultureIgnoreCase))
+                            if (string.Equals(((Pelvera.DMS.TaskBase)taskSettings1).TaskType, Text.ImportTask_TaskType, StringComparison.InvariantCultureIgnoreCase))
                             {
                                 Pelvera.Dockit.AllList.Updating.Model.TaskSettings taskSettings2 = Pelvera.Dockit.AllList.Updating.Model.TaskSettings.CreateInstance(directoryInfo.Name, Text.ImportTask_TaskType);
                                 jobName = taskSettings2.TaskName;
@@ -601,7 +601,7 @@ namespace DMSHome.Pages
                             if (string.Equals(((Pelvera.DMS.TaskBase)taskSettings).TaskType, Text.ImportTask_TaskType, StringComparison.InvariantCultureIgnoreCase))
                             {
                                 Pelvera.XPlica.Exporting.Model.TaskSettings taskSettings1 = Pelvera.XPlica.Exporting.Model.TaskSettings.CreateInstance(folder.Name, Text.ImportTask_TaskType);
-                                if (string.Equals(((Pelvera.XPlica.TaskBase)taskSettings1).TaskType, Text.ImportTask_TaskType, StringComparison.InvariantCultureIgnoreCase))
+                                if (string.Equals(((Pelvera.DMS.TaskBase)taskSettings1).TaskType, Text.ImportTask_TaskType, StringComparison.InvariantCultureIgnoreCase))
                                 {
                                     Pelvera.Dockit.AllList.Updating.Model.TaskSettings taskSettings2 = Pelvera.Dockit.AllList.Updating.Model.TaskSettings.CreateInstance(folder.Name, Text.ImportTask_TaskType);
                                     jobName = taskSettings2.TaskName;

@@ -21,6 +21,7 @@ namespace DMSHome.Pages
     using Pelvera.DMS;
     using Pelvera.Windows.Application.Logging;
     using Pelvera.Windows.Application.UI;
+    using GridView = System.Windows.Controls.GridView;
     #endregion
 
 

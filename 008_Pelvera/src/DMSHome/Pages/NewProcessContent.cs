@@ -97,7 +97,7 @@ namespace DMSHome.Pages
 
                         // Every new task starts with an empty name and ISNewTask set, and saves
                         // under CommonUserDataPath.
-                        Pelvera.DMS.IWizard wizard = new WizardBase();
+                        Pelvera.Dockit.UIManagement.Wizard.IWizard wizard = new Pelvera.Dockit.UIManagement.Wizard.WizardBase();
                         wizard.TaskName = "";
                         wizard.TaskType = TaskType;
                         wizard.ISNewTask = true;
