@@ -9,12 +9,14 @@ namespace DMSHome.Pages
     using Pelvera.DMS;
     using DMSHome.Pages;
     using System.Windows.Forms.Integration;
+    using TaskActivityViewer = global::TaskManager.TaskActivityViewer;
+    using ActivityLogViewerDialog = global::TaskManager.Dialogs.ActivityLogViewerDialog;
     #endregion
 
     /// <summary>
     /// Interaction logic for ViewActivityPage.xaml
     /// </summary>
-    public partial class ViewActivityPage : Page, ITaskActivityController
+    public partial class ViewActivityPage : Page, ITaskActivityController, ITaskHistory
     {
 
         private string taskname = "";
