@@ -9,6 +9,7 @@ namespace DockitMigrator.Tests
 {
     // J008-14: a file-share job saved by its wizard is found in the tasks folder the job list
     // scans, read back with its type and description, and the list's delete removes it.
+    [Collection("user data folder")]
     public class JobListTests : IDisposable
     {
         private readonly string _folder = Path.Combine(Path.GetTempPath(), "jobs008-" + Guid.NewGuid().ToString("N"));
