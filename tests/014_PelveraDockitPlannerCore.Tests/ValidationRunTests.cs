@@ -38,10 +38,17 @@ namespace Pelvera.Dockit.Planner.Core.Tests
             try { Directory.Delete(_folder, true); } catch { }
         }
 
+        // The contexts come from the cookie factory, as after a sign-in: the credential factory stops at its
+        // signed-in user query, whose address and XPaths are hidden strings.
         private async Task<SPWebCache> MountWebAsync(string path)
         {
-            var context = await new SPOnlineClaimsContext().GetCreateContextAsync(_server.BaseUrl + path, new NetworkCredential("ann", "secret", "standin"), _folder, false);
-            return context.Web;
+            var site = new Uri(_server.BaseUrl + path);
+            var cookies = new CookieContainer();
+            cookies.Add(site, new Cookie("SPWebUrl", _server.BaseUrl + "/") { Path = "/" });
+            SPOnlineClaimsContext context = await SPOnlineClaimsContext.CreateContextAsync(site.ToString(), cookies);
+            SPWebCache web = await context.GetWebAsync(site.ToString());
+            await web.MountAsync();
+            return web;
         }
 
         [Fact]
