@@ -38,16 +38,6 @@ namespace Pelvera.DocKIT.Core.SharePoint
     {
         private List<VT.ISPFieldInfo> _siteFields;
         private string _targetWebUrl;
-        /// <summary>The job this replicator works for: its target, reports, audit and cancel.</summary>
-        private readonly CMPackageCloudStorageClient _storageClient;
-        /// <summary>The target's subsites waiting to be deleted, most recently found first.</summary>
-        private readonly System.Collections.Concurrent.ConcurrentStack<SubSiteInfo> bks = new System.Collections.Concurrent.ConcurrentStack<SubSiteInfo>();
-
-        public SPOnlineSiteReplicator(CMPackageCloudStorageClient storageClient)
-        {
-            _storageClient = storageClient;
-        }
-
         /// <summary>
         /// Replicates one web, then its optional parts, in this order: file links, site and folder
         /// permissions, views, and content types. Each optional part runs only if the project
@@ -112,9 +102,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     });
                     Interlocked.Increment(ref _storageClient._statisticsReport._totalSites);
                     this._storageClient.StatisticsReporter.Report(this._storageClient._statisticsReport);
-                    // CurrentWebId must be in GUID format. Otherwise the constructor throws, and
+                    // _newWebEntityValue must be in GUID format. Otherwise the constructor throws, and
                     // the catch marks the report Faulted.
-                    Guid currentWebId = new Guid(this.CurrentWebId);
+                    Guid currentWebId = new Guid(this._newWebEntityValue);
                     string currentWebUrl = this._targetWebUrl;
                     progReport.WebID = currentWebId;
                     progReport.UniqueID = currentWebId;
@@ -123,7 +113,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     progReport.UploadState = CMPackageCloudUploadState.InProgress;
 
                     // Each target web gets its own log folder under the run's timestamp folder.
-                    string siteLogFolder = Path.Combine(_storageClient.Project.TimestampLogsFolder, CurrentWebId);
+                    string siteLogFolder = Path.Combine(_storageClient.Project.TimestampLogsFolder, _newWebEntityValue);
                     if (!Directory.Exists(siteLogFolder))
                     {
                         Directory.CreateDirectory(siteLogFolder);
