@@ -338,6 +338,7 @@ namespace SharePointStandIn
                     {
                         var url = (string)n.Data; var it = n.Item;
                         d["Name"] = url.Split('/').Last(); d["ServerRelativeUrl"] = url; d["Url"] = Abs(url); d["WelcomePage"] = "";
+                        d["Exists"] = it != null || string.Equals(n.List?.RootFolderUrl, url, StringComparison.OrdinalIgnoreCase);
                         d["ItemCount"] = n.List == null ? 0 : n.List.Items.Count(i => string.Equals(i.DirRef, url, StringComparison.OrdinalIgnoreCase));
                         d["TimeCreated"] = it != null ? Store.ToDate(it.Value("Created")) : n.List?.Created ?? n.Web.Created;
                         d["TimeLastModified"] = it != null ? Store.ToDate(it.Value("Modified")) : n.List?.LastItemModifiedDate ?? n.Web.LastItemModifiedDate; break;

@@ -100,12 +100,9 @@ namespace Pelvera.DocKIT.Core.Azure
                 if (flag)
                 {
                     var directoryName = info.Directory.FullName;
-                    // The name embeds DateTime.Now in its default current-culture form, so it
-                    // varies with the machine's regional settings and may contain characters that
-                    // file names do not allow; a failure here is caught below and MountAsync
-                    // returns false.
+                    // The name embeds the local time in a form file names allow.
                     _loggedFile = Path.Combine(directoryName,
-                        $"azure-{info.Name}-{DateTime.Now}.list");
+                        $"azure-{info.Name}-{DateTime.Now:yyyyMMddHHmmss}.list");
                     // OpenOrCreate does not truncate an existing file, so a shorter new run would
                     // leave old bytes after its own content. FileShare.Read lets other programs
                     // read the list while it is being written.
