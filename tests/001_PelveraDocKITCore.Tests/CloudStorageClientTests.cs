@@ -6,6 +6,7 @@ using Microsoft.WindowsAzure.Storage;
 using Microsoft.WindowsAzure.Storage.Blob;
 using Pelvera.DocKIT.Core.Azure;
 using Pelvera.DocKIT.Core.Settings;
+using Pelvera.DocKIT.UX.View;
 using Pelvera.DocKIT.Core.SharePoint;
 using CamlQuery = Microsoft.SharePoint.Client.CamlQuery;
 using ClientContext = Microsoft.SharePoint.Client.ClientContext;
@@ -134,6 +135,28 @@ namespace Pelvera.DocKIT.Core.Tests
             finally
             {
                 EvalRestrictor.Close();
+            }
+        }
+
+        /// <summary>
+        /// J001-6: a job cancelled (as the executive cancels the process it is associated with)
+        /// uploads nothing, submits no migration job and ends Cancelled. The hub that carries the
+        /// cancel request is reached only through hidden strings (its address and header keys).
+        /// </summary>
+        [Fact]
+        public async Task ACancelledJobUploadsNothingAndEndsCancelled()
+        {
+            var project = await CreateShareProjectAsync("Cancelled");
+            using (var client = new CMPackageCloudStorageClient(null, project))
+            {
+                CMPackageCloudUploadStatisticsReport statistics = null;
+                client.StatisticsReporter = new SynchronousProgress<CMPackageCloudUploadStatisticsReport>(r => statistics = r);
+                await client.LoadEntitiesAsync();
+                ((ICancellable)client).Cancel();
+                await client.ExecuteAsync();
+                Assert.Equal(ExecutionResult.Cancelled, await client.CompleteExecutionAsync());
+                Assert.Equal(0, statistics.TotalFilesUploaded);
+                Assert.Equal(Guid.Empty, client.StorageInformation.JobID);
             }
         }
 
