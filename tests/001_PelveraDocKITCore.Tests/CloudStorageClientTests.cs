@@ -92,6 +92,8 @@ namespace Pelvera.DocKIT.Core.Tests
             {
                 server.Seed("{\"Sites\":[{\"RootWeb\":{\"Title\":\"Team\",\"ServerRelativeUrl\":\"/sites/t\",\"Lists\":[{\"Title\":\"Documents\",\"BaseTemplate\":101,\"RootFolderUrl\":\"/sites/t/Shared Documents\"}]}}]}");
                 var project = await CreateShareProjectAsync("Migrated", server.BaseUrl + "/sites/t/Shared Documents");
+                // The free storage, as a new project has it: the site provisions the package's containers and key.
+                project.AzureStorage.UseFreeAzureStorage = true;
                 var cookies = new CookieContainer();
                 cookies.Add(new Uri(server.BaseUrl), new Cookie("StandInUser", "ann"));
                 using (var context = await SPOnlineClaimsContext.CreateContextAsync(server.BaseUrl + "/sites/t", cookies))

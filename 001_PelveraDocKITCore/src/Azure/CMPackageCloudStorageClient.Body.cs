@@ -469,7 +469,7 @@ namespace Pelvera.DocKIT.Core.Azure
                 case ValidatorType.UrlLength:
                     return !SPItemNameValidator.IsUrlLengthExceeded(entity.TargetPath.TrimEnd('/') + "/" + relative);
                 case ValidatorType.FileSizeExceed:
-                    return new FileInfo(path).Length <= 2L * 1024 * 1024 * 1024;
+                    return !File.Exists(path) || new FileInfo(path).Length <= 2L * 1024 * 1024 * 1024;
                 default:
                     return true;
             }
