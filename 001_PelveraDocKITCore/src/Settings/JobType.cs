@@ -52,6 +52,9 @@ namespace Pelvera.DocKIT.Core.Settings
         MigrationWithMetadataCollator,
         TenantMigrationWithMetadataCollator,
         SPWORootMigrationJob,
-        DocumentLibraryWithFilesAndFolders
+        DocumentLibraryWithFilesAndFolders,
+        // Batch jobs: one line per user's drive, or one line per source and destination.
+        Users,
+        Jobs
     }
 }

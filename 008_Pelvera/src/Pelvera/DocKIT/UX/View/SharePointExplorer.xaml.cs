@@ -20,6 +20,8 @@ namespace Pelvera.DocKIT.UX.View
         #region Public Attributes
         public MainViewModel _mainViewModel;
         public FileShareListViewModel _sourceViewModel;
+        /// <summary>The explorer's list, under the name the main view model reads it by.</summary>
+        public SharePointExplorerListView FolderList_ListView => ListView;
         #endregion Public Attributes
 
         #region Constructor

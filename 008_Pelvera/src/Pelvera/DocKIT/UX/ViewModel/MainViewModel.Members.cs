@@ -77,31 +77,6 @@ namespace Pelvera.DocKIT.UX.ViewModel
         /// <summary>The dispatcher of the window the screens run on.</summary>
         public Dispatcher Dispatcher => Application.Current.Dispatcher;
 
-        /// <summary>Records a site the screens connected to in the recent-site list.</summary>
-        public Task AddToRecentUrl(string url, string name, JobType type)
-        {
-            return AddRecentSite(type, url, name);
-        }
-
-        /// <summary>Writes the project's column mappings to its settings folder.</summary>
-        public Task SaveMappedColumnsAsync()
-        {
-            return WriteColumnMappingMetatdaValuesAsync();
-        }
-
-        /// <summary>Writes the renaming rules the job applies to files and folders.</summary>
-        public Task SaveRenamingRules()
-        {
-            WriteRenamingRuleMetadataValues();
-            return Task.CompletedTask;
-        }
-
-        /// <summary>Writes the renaming rules before a connection starts a new job.</summary>
-        public Task SaveRenamingRulesTemplate()
-        {
-            return SaveRenamingRules();
-        }
-
         /// <summary>Writes the project's settings, which hold its site and list template choices.</summary>
         public Task SaveSiteListTemplatesAsync()
         {

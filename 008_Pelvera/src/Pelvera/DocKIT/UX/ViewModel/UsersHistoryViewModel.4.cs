@@ -11,7 +11,6 @@ using System.Windows;
 using Pelvera.DocKIT.Core.Logging;
 using System.IO;
 using Pelvera.DocKIT.Core.Azure;
-using Pelvera.DocKIT.Core.Constants;
 using System.Threading.Tasks;
 using SPUIManagement.Wizards.Views;
 

@@ -228,6 +228,25 @@ namespace Pelvera.DocKIT.UX.ViewModel
         internal const string UsersViewModel = "Users view model";
         internal const string ValuePrincipalType = "Value principal type";
     }
+    internal static class DocKITModuleConstant
+    {
+        internal const string HWQDZP = "Batch mode";
+    }
+    internal static class DocKITModuleActivity
+    {
+        internal const string ExportFileToAzure = "Provisioning a batch item";
+    }
+    /// <summary>The site's users, read to fill a batch item's owner.</summary>
+    internal static class DockitAzureConstants
+    {
+        internal const string GetUserInformationRequestWataQueryUrl = "{0}/_api/web/siteusers";
+        internal const string GetUserInformationRequestKeyRow = "//atom:entry";
+        internal const string GetUserInformationRequestKeyName = "atom:content/m:properties/d:LoginName";
+        internal const string GetUserInformationRequestKeyId = "atom:content/m:properties/d:Id";
+        internal const string GetUserInformationRequestKeyLogin = "atom:content/m:properties/d:LoginName";
+        internal const string GetUserInformationRequestKeyFullName = "atom:content/m:properties/d:Title";
+        internal const string GetUserInformationRequestKeyWorkEmail = "atom:content/m:properties/d:Email";
+    }
     internal static class ResourceConstants
     {
         internal const string SelectMenu = "Select";

@@ -6,7 +6,6 @@ using System.IO;
 using System.Linq;
 using System.Threading.Tasks;
 using Pelvera.DocKIT.Core;
-using Pelvera.DocKIT.Core.Constants;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.Core.SharePoint;
