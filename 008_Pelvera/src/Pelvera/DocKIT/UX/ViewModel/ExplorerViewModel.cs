@@ -27,6 +27,9 @@ namespace Pelvera.DocKIT.UX.ViewModel
         private Visibility _cmDeleteVisibility = Visibility.Visible;
 
         /// <summary>The project the explorer works for.</summary>
+        /// <summary>The explorer view this view model is shown in.</summary>
+        public View.Explorer ExplorerView { get; set; }
+
         public ProjectSettings _projectSettings;
 
         /// <summary>The source and target SharePoint contexts the explorer browses.</summary>

@@ -62,17 +62,20 @@ namespace Pelvera.DocKIT.UX.ViewModel
         public ObservableCollection<MainViewModelMenu> LeftMenuItems { get; set; } = new ObservableCollection<MainViewModelMenu>();
         public ObservableCollection<MainViewModelMenu> userAccountItems { get; set; } = new ObservableCollection<MainViewModelMenu>();
         public ObservableCollection<TimeZoneMapping> WebTimeZoneItems { get; set; } = new ObservableCollection<TimeZoneMapping>();
+        public ObservableCollection<TimeZoneInfo> SystemTimeZones { get; set; } = new ObservableCollection<TimeZoneInfo>();
         public List<SourceCache> SourceCacheItems { get; set; } = new List<SourceCache>();
 
         public SPConnectionViewModel SPConnectionViewModel { get; set; }
         public ConnectionDetailViewModel ConnectionDetailsViewModel { get; set; }
-        public ColumnMappingViewModel ColumnMappingViewModel { get; set; }
         public PermissionMappingViewModel PermissionMappingVM { get; set; }
         public MetadataListViewModel MetadataListViewModel { get; set; }
         public MigrationPageViewModel PageViewModel { get; set; } = new MigrationPageViewModel();
 
         private DashBoardViewModel dashBoardVModel = new DashBoardViewModel();
         public DashBoardViewModel DashBoardVModel { get => dashBoardVModel; set { dashBoardVModel = value; OnPropertyChanged(); } }
+
+        /// <summary>The explorer view of the connected project.</summary>
+        public View.Explorer ExplorerView { get; set; }
 
         /// <summary>The dispatcher of the window the screens run on.</summary>
         public Dispatcher Dispatcher => Application.Current.Dispatcher;

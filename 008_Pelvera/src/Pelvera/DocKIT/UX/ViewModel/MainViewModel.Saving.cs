@@ -5,6 +5,8 @@ namespace Pelvera.DocKIT.UX.ViewModel
 {
     public partial class MainViewModel
     {
+        public ColumnMappingViewModel ColumnMappingViewModel { get; set; }
+
         /// <summary>Records a site the screens connected to in the recent-site list.</summary>
         public Task AddToRecentUrl(string url, string name, JobType type)
         {
