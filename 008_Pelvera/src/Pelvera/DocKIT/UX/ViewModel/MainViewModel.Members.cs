@@ -65,8 +65,6 @@ namespace Pelvera.DocKIT.UX.ViewModel
         public ObservableCollection<TimeZoneInfo> SystemTimeZones { get; set; } = new ObservableCollection<TimeZoneInfo>();
         public List<SourceCache> SourceCacheItems { get; set; } = new List<SourceCache>();
 
-        public SPConnectionViewModel SPConnectionViewModel { get; set; }
-        public ConnectionDetailViewModel ConnectionDetailsViewModel { get; set; }
         public PermissionMappingViewModel PermissionMappingVM { get; set; }
         public MetadataListViewModel MetadataListViewModel { get; set; }
         public MigrationPageViewModel PageViewModel { get; set; } = new MigrationPageViewModel();
