@@ -779,6 +779,6 @@ namespace Pelvera.DocKIT.UX.Model
         }
 
         /// <summary>Whether the job's list manager tab is shown.</summary>
-        public System.Windows.Visibility IsListManager { get; set; } = System.Windows.Visibility.Collapsed;
+        public bool IsListManager { get; set; }
     }
 }

@@ -22,8 +22,8 @@ namespace Pelvera.DocKIT.UX.ViewModel
         private Visibility _bcVisiblity = Visibility.Collapsed, _spListViewVisiblity = Visibility.Collapsed, _spArrows = Visibility.Collapsed,
             _spSplitterVisibility = Visibility.Collapsed, _bdrFileSystemVisiblitiy = Visibility.Collapsed, _azureUploadIconVisiblity = Visibility.Collapsed,
             _bdrFSStatusVisiblity = Visibility.Collapsed, _bdrSPStatusVisiblity = Visibility.Collapsed, _ucrSharePoint = Visibility.Collapsed,
-            _userAccountVisible = Visibility.Collapsed, _menuComboVisible = Visibility.Collapsed, _goBackVisible = Visibility.Collapsed,
-            _listManagerTabVisibility = Visibility.Collapsed;
+            _userAccountVisible = Visibility.Collapsed, _menuComboVisible = Visibility.Collapsed, _goBackVisible = Visibility.Collapsed;
+        private bool _listManagerTabVisibility;
         private double _fsColumnDefinition;
         private string _spItemType, _windowTitle, _btnNewProjectContent;
         private double _btnNewProjectIconAngle;
@@ -40,7 +40,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         public Visibility userAccountVisible { get => _userAccountVisible; set { _userAccountVisible = value; OnPropertyChanged(); } }
         public Visibility menuComboVisible { get => _menuComboVisible; set { _menuComboVisible = value; OnPropertyChanged(); } }
         public Visibility goBackVisible { get => _goBackVisible; set { _goBackVisible = value; OnPropertyChanged(); } }
-        public Visibility ListManagerTabVisibility { get => _listManagerTabVisibility; set { _listManagerTabVisibility = value; OnPropertyChanged(); } }
+        public bool ListManagerTabVisibility { get => _listManagerTabVisibility; set { _listManagerTabVisibility = value; OnPropertyChanged(); } }
         public double FSColumnDefinition { get => _fsColumnDefinition; set { _fsColumnDefinition = value; OnPropertyChanged(); } }
         public string SPItemType { get => _spItemType; set { _spItemType = value; OnPropertyChanged(); } }
         public string windowTitle { get => _windowTitle; set { _windowTitle = value; OnPropertyChanged(); } }

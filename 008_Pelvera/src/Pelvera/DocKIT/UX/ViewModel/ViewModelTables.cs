@@ -275,10 +275,9 @@ namespace Pelvera.DocKIT.UX.ViewModel
     /// <summary>Whether the list manager's tab is offered: only where its controls are installed.</summary>
     internal static class ClientInformationHelper
     {
-        internal static System.Windows.Visibility GetListManagerVisibility()
+        internal static bool GetListManagerVisibility()
         {
-            return System.IO.File.Exists(System.IO.Path.Combine(System.AppDomain.CurrentDomain.BaseDirectory, "Pelvera.Dockit.AllList.Controls.dll"))
-                ? System.Windows.Visibility.Visible : System.Windows.Visibility.Collapsed;
+            return System.IO.File.Exists(System.IO.Path.Combine(System.AppDomain.CurrentDomain.BaseDirectory, "Pelvera.Dockit.AllList.Controls.dll"));
         }
     }
 }
