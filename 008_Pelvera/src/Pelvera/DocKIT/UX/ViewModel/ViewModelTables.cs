@@ -228,6 +228,25 @@ namespace Pelvera.DocKIT.UX.ViewModel
         internal const string UsersViewModel = "Users view model";
         internal const string ValuePrincipalType = "Value principal type";
     }
+    internal static class DocKITModuleConstant
+    {
+        internal const string HWQDZP = "Batch mode";
+    }
+    internal static class DocKITModuleActivity
+    {
+        internal const string ExportFileToAzure = "Provisioning a batch item";
+    }
+    /// <summary>The site's users, read to fill a batch item's owner.</summary>
+    internal static class DockitAzureConstants
+    {
+        internal const string GetUserInformationRequestWataQueryUrl = "{0}/_api/web/siteusers";
+        internal const string GetUserInformationRequestKeyRow = "//atom:entry";
+        internal const string GetUserInformationRequestKeyName = "atom:content/m:properties/d:LoginName";
+        internal const string GetUserInformationRequestKeyId = "atom:content/m:properties/d:Id";
+        internal const string GetUserInformationRequestKeyLogin = "atom:content/m:properties/d:LoginName";
+        internal const string GetUserInformationRequestKeyFullName = "atom:content/m:properties/d:Title";
+        internal const string GetUserInformationRequestKeyWorkEmail = "atom:content/m:properties/d:Email";
+    }
     internal static class ResourceConstants
     {
         internal const string SelectMenu = "Select";
@@ -256,10 +275,9 @@ namespace Pelvera.DocKIT.UX.ViewModel
     /// <summary>Whether the list manager's tab is offered: only where its controls are installed.</summary>
     internal static class ClientInformationHelper
     {
-        internal static System.Windows.Visibility GetListManagerVisibility()
+        internal static bool GetListManagerVisibility()
         {
-            return System.IO.File.Exists(System.IO.Path.Combine(System.AppDomain.CurrentDomain.BaseDirectory, "Pelvera.Dockit.AllList.Controls.dll"))
-                ? System.Windows.Visibility.Visible : System.Windows.Visibility.Collapsed;
+            return System.IO.File.Exists(System.IO.Path.Combine(System.AppDomain.CurrentDomain.BaseDirectory, "Pelvera.Dockit.AllList.Controls.dll"));
         }
     }
 }
