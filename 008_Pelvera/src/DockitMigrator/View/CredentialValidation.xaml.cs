@@ -67,7 +67,7 @@ namespace DockitMigrator.View
 
             {
 
-                DockitMigrator.View.DMSHome.ContactUsPage.MAPI oldmail = new DockitMigrator.View.DMSHome.ContactUsPage.MAPI();
+                DockitMigrator.View.DMSHome.ContactUsPage.SendMail oldmail = new DockitMigrator.View.DMSHome.ContactUsPage.SendMail();
 
                 _filePath = Pelvera.DocKIT.Core.Product.LogFolderPath;
 
@@ -112,7 +112,7 @@ namespace DockitMigrator.View
 
             {
 
-                Pelvera.Windows.Logging.LogService.ActiveLogWriter.WriteError(Guid.Empty, DockitMigrator.Modal.Constantss.Action_Report, DockitMigrator.Modal.Constantss.Action_SendErrorTo_Pelvera_Titile, new string[] { ex.Message });
+                Pelvera.DocKIT.Core.Logging.LogService.ActiveLogWriter.WriteError(Guid.Empty, DockitMigrator.Modal.Constantss.Action_Report, DockitMigrator.Modal.Constantss.Action_SendErrorTo_Pelvera_Titile, new string[] { ex.Message });
 
             }
 

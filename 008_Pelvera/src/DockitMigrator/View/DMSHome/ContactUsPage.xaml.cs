@@ -519,7 +519,7 @@ namespace DockitMigrator.View.DMSHome
 		/// Wraps Simple MAPI MAPISendMail. The object is one-shot: CleanUp clears recipients and
 		/// attachments after every send, so they must be added again before the next call.
 		/// </summary>
-		class SendMail
+		internal class SendMail
         {
             internal enum RecipientClass
             {
