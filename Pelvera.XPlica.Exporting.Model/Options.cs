@@ -8,6 +8,8 @@ using Pelvera.DocKIT.Utilities.RequestManagement;
 namespace Pelvera.XPlica.Exporting.Model
 {
     public enum IncrementalModes { None, SinceLastMigration, DateRange }
+    /// <summary>How a job runs: on its own, or as a federated task kept up to date by incremental updates.</summary>
+    public enum TaskModes { NORMAL_TASK, FEDERATED_TASK }
     public enum ChangedTypes { LastDays, ModifiedOnDateRange }
     public enum MetadataOptions { None, FromExternalFile }
     public enum MappingOptions { FirstRowAsHeader, OneDriveForBusiness }
@@ -227,6 +229,8 @@ namespace Pelvera.XPlica.Exporting.Model.ItemOptions
     public class ItemOptions
     {
         public ExistingItemSettingsOptions Option { get; set; }
+        /// <summary>The template an incremental update of the job refers to.</summary>
+        public string ReferenceTemplateName { get; set; } = string.Empty;
     }
 }
 

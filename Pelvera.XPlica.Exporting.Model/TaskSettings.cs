@@ -62,6 +62,7 @@ namespace Pelvera.XPlica.Exporting.Model
         public DestinationSite SourceSite { get; set; } = new DestinationSite();
         public List<FieldNameCollection> FieldNameCollection { get; set; } = new List<FieldNameCollection>();
         public RulePair Rules { get; set; } = new RulePair();
+        public TaskModes TaskMode { get; set; }
         public IncrementalModes IncrementalMode { get; set; }
         public ChangedTypes ChangedType { get; set; }
         public string NDays { get; set; } = string.Empty;

@@ -19,6 +19,7 @@ namespace DMSHome.Pages
     using Pelvera.DMS;
     using System.Windows.Forms;
     using Pelvera.XPlica;
+    using GridView = System.Windows.Controls.GridView;
 
 
 
@@ -72,22 +73,22 @@ namespace DMSHome.Pages
                     // Maintain. Only the enum values differ between these blocks.
                     if (webSettingsDialog.MasterPages == false)
 
-                        TaskSettings.WebPageOption.MasterPageOption = Pelvera.XPlica.Exporting.Model.WebPageOptions.MasterPageOptions.Maintain;
+                        TaskSettings.WebPageOption.MasterPageOption = Pelvera.XPlica.Exporting.Model.WebPageOptions.WebPageOptions.MasterPageOptions.DoNotMigrateMasterPage;
 
                     else
-                        TaskSettings.WebPageOption.MasterPageOption = Pelvera.XPlica.Exporting.Model.WebPageOptions.MasterPageOptions.Update;
+                        TaskSettings.WebPageOption.MasterPageOption = Pelvera.XPlica.Exporting.Model.WebPageOptions.WebPageOptions.MasterPageOptions.MigrateMasterPage;
 
 
                     if (webSettingsDialog.Themes == false)
-                        TaskSettings.WebPageOption.ThemeOption = Pelvera.XPlica.Exporting.Model.WebPageOptions.ThemeOptions.Maintain;
+                        TaskSettings.WebPageOption.ThemeOption = Pelvera.XPlica.Exporting.Model.WebPageOptions.WebPageOptions.ThemeOptions.DoNotMigrateTheme;
                     else
-                        TaskSettings.WebPageOption.ThemeOption = Pelvera.XPlica.Exporting.Model.WebPageOptions.ThemeOptions.Update;
+                        TaskSettings.WebPageOption.ThemeOption = Pelvera.XPlica.Exporting.Model.WebPageOptions.WebPageOptions.ThemeOptions.MigrateTheme;
 
 
                     if (webSettingsDialog.HomePage == false)
-                        TaskSettings.WebPageOption.HomePageOption = Pelvera.XPlica.Exporting.Model.WebPageOptions.HomePageOptions.Maintain;
+                        TaskSettings.WebPageOption.HomePageOption = Pelvera.XPlica.Exporting.Model.WebPageOptions.WebPageOptions.HomePageOptions.DoNotMigrateHomePage;
                     else
-                        TaskSettings.WebPageOption.HomePageOption = Pelvera.XPlica.Exporting.Model.WebPageOptions.HomePageOptions.Update;
+                        TaskSettings.WebPageOption.HomePageOption = Pelvera.XPlica.Exporting.Model.WebPageOptions.WebPageOptions.HomePageOptions.MigrateHomePage;
 
 
                     // The boolean options copy the dialog flag directly, so an unchecked box
@@ -137,47 +138,47 @@ namespace DMSHome.Pages
                     //Webparts
                     if (webSettingsDialog.SiteWebParts && webSettingsDialog.ListWebParts)
                     {
-                        TaskSettings.Webparts.option = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.Maintain;
-                        TaskSettings.Webparts.optionType = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptionsType.Site_List;
+                        TaskSettings.Webparts.option = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.MigrateWithoutOverwriting;
+                        TaskSettings.Webparts.optionType = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptionsType.MigrateAllWebparts;
 
-                        TaskSettings.Webparts.landingPage = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.Maintain;
-                        TaskSettings.Webparts.formWebparts = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.Maintain;
-                        TaskSettings.Webparts.pageWebparts = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.Maintain;
-                        TaskSettings.Webparts.listViewWebparts = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.Maintain;
+                        TaskSettings.Webparts.landingPage = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.MigrateWithoutOverwriting;
+                        TaskSettings.Webparts.formWebparts = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.MigrateWithoutOverwriting;
+                        TaskSettings.Webparts.pageWebparts = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.MigrateWithoutOverwriting;
+                        TaskSettings.Webparts.listViewWebparts = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.MigrateWithoutOverwriting;
                     }
                     else if (webSettingsDialog.SiteWebParts)
                     {
-                        TaskSettings.Webparts.option = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.Maintain;
-                        TaskSettings.Webparts.optionType = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptionsType.Site;
+                        TaskSettings.Webparts.option = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.MigrateWithoutOverwriting;
+                        TaskSettings.Webparts.optionType = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptionsType.MigrateSiteWebPartsOnly;
 
-                        TaskSettings.Webparts.landingPage = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.Maintain;
-                        TaskSettings.Webparts.formWebparts = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.Maintain;
-                        TaskSettings.Webparts.pageWebparts = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.Maintain;
-                        TaskSettings.Webparts.listViewWebparts = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.Maintain;
+                        TaskSettings.Webparts.landingPage = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.MigrateWithoutOverwriting;
+                        TaskSettings.Webparts.formWebparts = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.MigrateWithoutOverwriting;
+                        TaskSettings.Webparts.pageWebparts = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.MigrateWithoutOverwriting;
+                        TaskSettings.Webparts.listViewWebparts = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.MigrateWithoutOverwriting;
                     }
                     else if (webSettingsDialog.ListWebParts)
                     {
-                        TaskSettings.Webparts.option = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.Maintain;
-                        TaskSettings.Webparts.optionType = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptionsType.List;
+                        TaskSettings.Webparts.option = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.MigrateWithoutOverwriting;
+                        TaskSettings.Webparts.optionType = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptionsType.MigrateListWebpartsOnly;
 
-                        TaskSettings.Webparts.landingPage = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.Maintain;
-                        TaskSettings.Webparts.formWebparts = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.Maintain;
-                        TaskSettings.Webparts.pageWebparts = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.Maintain;
-                        TaskSettings.Webparts.listViewWebparts = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.Maintain;
+                        TaskSettings.Webparts.landingPage = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.MigrateWithoutOverwriting;
+                        TaskSettings.Webparts.formWebparts = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.MigrateWithoutOverwriting;
+                        TaskSettings.Webparts.pageWebparts = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.MigrateWithoutOverwriting;
+                        TaskSettings.Webparts.listViewWebparts = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.MigrateWithoutOverwriting;
                     }
                     else
                     {
                         // This is the only web part branch that sets webPartAction, to Overwrite.
                         // The other branches leave whatever value TaskSettings.CreateInstance
                         // loaded.
-                        TaskSettings.Webparts.option = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.Update;
-                        TaskSettings.Webparts.optionType = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptionsType.All;
+                        TaskSettings.Webparts.option = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.MigrateAndOverwrite;
+                        TaskSettings.Webparts.optionType = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptionsType.MigrateAllWebparts;
 
-                        TaskSettings.Webparts.landingPage = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.Update;
-                        TaskSettings.Webparts.formWebparts = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.Update;
-                        TaskSettings.Webparts.pageWebparts = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.Update;
-                        TaskSettings.Webparts.listViewWebparts = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.Update;
-                        TaskSettings.Webparts.webPartAction = Pelvera.XPlica.Exporting.Model.WebParts.ExistingWebpartSettings.Overwrite;
+                        TaskSettings.Webparts.landingPage = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.MigrateAndOverwrite;
+                        TaskSettings.Webparts.formWebparts = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.MigrateAndOverwrite;
+                        TaskSettings.Webparts.pageWebparts = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.MigrateAndOverwrite;
+                        TaskSettings.Webparts.listViewWebparts = Pelvera.XPlica.Exporting.Model.WebParts.WebpartOptions.MigrateAndOverwrite;
+                        TaskSettings.Webparts.webPartAction = Pelvera.XPlica.Exporting.Model.WebParts.ExistingWebpartSettings.ReplaceAll;
                     }
 
 
@@ -186,21 +187,21 @@ namespace DMSHome.Pages
                     // the reverse holds for list workflows only.
                     if (webSettingsDialog.ListWorkflows == true && webSettingsDialog.SiteWorkflows == true)
                     {
-                        TaskSettings.SharePointContentOptions.WorkflowOption = Pelvera.XPlica.Exporting.Model.SPContentOptions.WorkflowSettings.ExportWorkflows;
+                        TaskSettings.SharePointContentOptions.WorkflowOption = Pelvera.XPlica.Exporting.Model.SPContentOptions.WorkflowSettings.MigrateButDontActivateWorkflowsOnTarget;
                         TaskSettings.SharePointContentOptions.WorkflowType = Pelvera.XPlica.Exporting.Model.SPContentOptions.WorkflowTypes.Both;
                         TaskSettings.SharePointContentOptions.SiteWorkflowHistory = webSettingsDialog.WorkflowHistory;
                         TaskSettings.SharePointContentOptions.ListWorkflowHistory = webSettingsDialog.ListWorkflowHistory;
                     }
                     else if (webSettingsDialog.SiteWorkflows == true)
                     {
-                        TaskSettings.SharePointContentOptions.WorkflowOption = Pelvera.XPlica.Exporting.Model.SPContentOptions.WorkflowSettings.ExportWorkflows;
+                        TaskSettings.SharePointContentOptions.WorkflowOption = Pelvera.XPlica.Exporting.Model.SPContentOptions.WorkflowSettings.MigrateButDontActivateWorkflowsOnTarget;
                         TaskSettings.SharePointContentOptions.WorkflowType = Pelvera.XPlica.Exporting.Model.SPContentOptions.WorkflowTypes.SiteWorkflow;
 
                             TaskSettings.SharePointContentOptions.SiteWorkflowHistory = webSettingsDialog.WorkflowHistory;
                     }
                     else if (webSettingsDialog.ListWorkflows == true)
                     {
-                        TaskSettings.SharePointContentOptions.WorkflowOption = Pelvera.XPlica.Exporting.Model.SPContentOptions.WorkflowSettings.ExportWorkflows;
+                        TaskSettings.SharePointContentOptions.WorkflowOption = Pelvera.XPlica.Exporting.Model.SPContentOptions.WorkflowSettings.MigrateButDontActivateWorkflowsOnTarget;
                         TaskSettings.SharePointContentOptions.WorkflowType = Pelvera.XPlica.Exporting.Model.SPContentOptions.WorkflowTypes.ListWorkflow;
                         TaskSettings.SharePointContentOptions.ListWorkflowHistory = webSettingsDialog.ListWorkflowHistory;
                     }
@@ -210,21 +211,21 @@ namespace DMSHome.Pages
                         // ExistingWorkflows is set to OverwriteExisting. The exporting branches
                         // never touch ExistingWorkflows.
                         TaskSettings.SharePointContentOptions.WorkflowType = Pelvera.XPlica.Exporting.Model.SPContentOptions.WorkflowTypes.Both;
-                        TaskSettings.SharePointContentOptions.WorkflowOption = Pelvera.XPlica.Exporting.Model.SPContentOptions.WorkflowSettings.DoNotExportWorkflows;
-                        TaskSettings.SharePointContentOptions.ExistingWorkflows = Pelvera.XPlica.Exporting.Model.SPContentOptions.WorkflowsConflict.OverwriteExisting;
+                        TaskSettings.SharePointContentOptions.WorkflowOption = Pelvera.XPlica.Exporting.Model.SPContentOptions.WorkflowSettings.DonotMigrateWorkflows;
+                        TaskSettings.SharePointContentOptions.ExistingWorkflows = Pelvera.XPlica.Exporting.Model.SPContentOptions.WorkflowsConflict.UpdateExisting;
                     }
 
 
                     if (webSettingsDialog.UserAlerts == true)
                     {
-                        TaskSettings.SharePointContentOptions.AlertOption = Pelvera.XPlica.Exporting.Model.SPContentOptions.AlertOptions.ExportAlerts;
+                        TaskSettings.SharePointContentOptions.AlertOption = Pelvera.XPlica.Exporting.Model.SPContentOptions.AlertOptions.MigrateEnabledAlerts;
                     }
                     else
                     {
-                        TaskSettings.SharePointContentOptions.AlertOption = Pelvera.XPlica.Exporting.Model.SPContentOptions.AlertOptions.DoNotExportAlerts;
+                        TaskSettings.SharePointContentOptions.AlertOption = Pelvera.XPlica.Exporting.Model.SPContentOptions.AlertOptions.DoNotMigrateAlerts;
                         // ExistingAlerts is written only when alerts are not exported. When alerts
                         // are exported, it keeps its loaded value.
-                        TaskSettings.SharePointContentOptions.ExistingAlerts = Pelvera.XPlica.Exporting.Model.SPContentOptions.AlertsConflict.OverwriteExisting;
+                        TaskSettings.SharePointContentOptions.ExistingAlerts = Pelvera.XPlica.Exporting.Model.SPContentOptions.AlertsConflict.UpdateExisting;
                     }
 
 
@@ -234,37 +235,37 @@ namespace DMSHome.Pages
                     // Overwrite.
                     if (webSettingsDialog.SitePermissions && webSettingsDialog.ListPermission)
                     {
-                        TaskSettings.PermissionSettings.option = Pelvera.XPlica.Exporting.Model.SPPermissionSettings.PermissionOption.Export;
+                        TaskSettings.PermissionSettings.option = Pelvera.XPlica.Exporting.Model.SPPermissionSettings.PermissionOption.IsEnabled;
                         TaskSettings.PermissionSettings.optionType = Pelvera.XPlica.Exporting.Model.SPPermissionSettings.PermissionOptionType.Both;
 
-                        TaskSettings.PermissionSettings.migrateRoles = Pelvera.XPlica.Exporting.Model.SPPermissionSettings.PermissionOption.Export;
-                        TaskSettings.PermissionSettings.migrateUserAndUserGroups = Pelvera.XPlica.Exporting.Model.SPPermissionSettings.PermissionOption.Export;
+                        TaskSettings.PermissionSettings.migrateRoles = Pelvera.XPlica.Exporting.Model.SPPermissionSettings.PermissionOption.IsEnabled;
+                        TaskSettings.PermissionSettings.migrateUserAndUserGroups = Pelvera.XPlica.Exporting.Model.SPPermissionSettings.PermissionOption.IsEnabled;
                     }
                     else if (webSettingsDialog.SitePermissions)
                     {
-                        TaskSettings.PermissionSettings.option = Pelvera.XPlica.Exporting.Model.SPPermissionSettings.PermissionOption.Export;
-                        TaskSettings.PermissionSettings.optionType = Pelvera.XPlica.Exporting.Model.SPPermissionSettings.PermissionOptionType.SiteAndSubsitesPermission;
+                        TaskSettings.PermissionSettings.option = Pelvera.XPlica.Exporting.Model.SPPermissionSettings.PermissionOption.IsEnabled;
+                        TaskSettings.PermissionSettings.optionType = Pelvera.XPlica.Exporting.Model.SPPermissionSettings.PermissionOptionType.SiteOnly;
 
-                        TaskSettings.PermissionSettings.migrateRoles = Pelvera.XPlica.Exporting.Model.SPPermissionSettings.PermissionOption.Export;
-                        TaskSettings.PermissionSettings.migrateUserAndUserGroups = Pelvera.XPlica.Exporting.Model.SPPermissionSettings.PermissionOption.Export;
+                        TaskSettings.PermissionSettings.migrateRoles = Pelvera.XPlica.Exporting.Model.SPPermissionSettings.PermissionOption.IsEnabled;
+                        TaskSettings.PermissionSettings.migrateUserAndUserGroups = Pelvera.XPlica.Exporting.Model.SPPermissionSettings.PermissionOption.IsEnabled;
                     }
                     else if (webSettingsDialog.ListPermission)
                     {
-                        TaskSettings.PermissionSettings.option = Pelvera.XPlica.Exporting.Model.SPPermissionSettings.PermissionOption.Export;
-                        TaskSettings.PermissionSettings.optionType = Pelvera.XPlica.Exporting.Model.SPPermissionSettings.PermissionOptionType.ListPermission;
+                        TaskSettings.PermissionSettings.option = Pelvera.XPlica.Exporting.Model.SPPermissionSettings.PermissionOption.IsEnabled;
+                        TaskSettings.PermissionSettings.optionType = Pelvera.XPlica.Exporting.Model.SPPermissionSettings.PermissionOptionType.ListOnly;
 
-                        TaskSettings.PermissionSettings.migrateRoles = Pelvera.XPlica.Exporting.Model.SPPermissionSettings.PermissionOption.Export;
-                        TaskSettings.PermissionSettings.migrateUserAndUserGroups = Pelvera.XPlica.Exporting.Model.SPPermissionSettings.PermissionOption.Export;
+                        TaskSettings.PermissionSettings.migrateRoles = Pelvera.XPlica.Exporting.Model.SPPermissionSettings.PermissionOption.IsEnabled;
+                        TaskSettings.PermissionSettings.migrateUserAndUserGroups = Pelvera.XPlica.Exporting.Model.SPPermissionSettings.PermissionOption.IsEnabled;
                     }
                     else
                     {
-                        TaskSettings.PermissionSettings.option = Pelvera.XPlica.Exporting.Model.SPPermissionSettings.PermissionOption.Update;
-                        TaskSettings.PermissionSettings.optionType = Pelvera.XPlica.Exporting.Model.SPPermissionSettings.PermissionOptionType.AllPermission;
+                        TaskSettings.PermissionSettings.option = Pelvera.XPlica.Exporting.Model.SPPermissionSettings.PermissionOption.Overwrite;
+                        TaskSettings.PermissionSettings.optionType = Pelvera.XPlica.Exporting.Model.SPPermissionSettings.PermissionOptionType.Both;
 
-                        TaskSettings.PermissionSettings.migrateRoles = Pelvera.XPlica.Exporting.Model.SPPermissionSettings.PermissionOption.Update;
-                        TaskSettings.PermissionSettings.migrateRolesIfAvailable = Pelvera.XPlica.Exporting.Model.SPPermissionSettings.updateObjectsOption.Overwrite;
-                        TaskSettings.PermissionSettings.migrateUserAndUserGroups = Pelvera.XPlica.Exporting.Model.SPPermissionSettings.PermissionOption.Update;
-                        TaskSettings.PermissionSettings.migrateUserAndUserGroupsIfAvailable = Pelvera.XPlica.Exporting.Model.SPPermissionSettings.updateObjectsOption.Overwrite;
+                        TaskSettings.PermissionSettings.migrateRoles = Pelvera.XPlica.Exporting.Model.SPPermissionSettings.PermissionOption.Overwrite;
+                        TaskSettings.PermissionSettings.migrateRolesIfAvailable = true;
+                        TaskSettings.PermissionSettings.migrateUserAndUserGroups = Pelvera.XPlica.Exporting.Model.SPPermissionSettings.PermissionOption.Overwrite;
+                        TaskSettings.PermissionSettings.migrateUserAndUserGroupsIfAvailable = true;
                     }
 
 
@@ -276,26 +277,26 @@ namespace DMSHome.Pages
                         // ReCreateAllViews.
                         if (TaskSettings.Metadata.doesExcludeViews && TaskSettings.Metadata.Views.Count > 0)
                         {
-                            TaskSettings.Metadata.ExportSharePointViews = Pelvera.XPlica.Exporting.Model.ExportSharePointViewsOptions.ExportViews;
+                            TaskSettings.Metadata.ExportSharePointViews = Pelvera.XPlica.Exporting.Model.ExportSharePointViewsOptions.ExportExcludingListedOnlyViews;
                         }
                         else if (!TaskSettings.Metadata.doesExcludeViews && TaskSettings.Metadata.Views.Count > 0)
                         {
 
-                            TaskSettings.Metadata.ExportSharePointViews = Pelvera.XPlica.Exporting.Model.ExportSharePointViewsOptions.ReCreateAll;
+                            TaskSettings.Metadata.ExportSharePointViews = Pelvera.XPlica.Exporting.Model.ExportSharePointViewsOptions.ExportIncludingListedOnlyViews;
                         }
                         else
                         {
-                            TaskSettings.Metadata.ExportSharePointViews = Pelvera.XPlica.Exporting.Model.ExportSharePointViewsOptions.ReCreateAllViews;
+                            TaskSettings.Metadata.ExportSharePointViews = Pelvera.XPlica.Exporting.Model.ExportSharePointViewsOptions.AllViews;
                         }
 
 
                     }
                     else
                     {
-                        TaskSettings.Metadata.ExportSharePointViews = Pelvera.XPlica.Exporting.Model.ExportSharePointViewsOptions.DoNotExport;
+                        TaskSettings.Metadata.ExportSharePointViews = Pelvera.XPlica.Exporting.Model.ExportSharePointViewsOptions.DoNotMigrateViews;
                         // viewOption is set to OverwriteExisting only when views are not exported.
                         // The export branches keep the loaded value.
-                        TaskSettings.Metadata.viewOption = Pelvera.XPlica.Exporting.Model.MetadataSettings.ExistingViewSettingsOptions.OverwriteExisting;
+                        TaskSettings.Metadata.viewOption = Pelvera.XPlica.Exporting.Model.ExistingViewSettingsOptions.DonotMigrateViews;
                     }
 
 
@@ -305,18 +306,18 @@ namespace DMSHome.Pages
                         // doesExcludeColumns and whether Columns is empty.
                         if (TaskSettings.Metadata.doesExcludeColumns && TaskSettings.Metadata.Columns.Count > 0)
                         {
-                            TaskSettings.Metadata.ExportSharePointColumns = Pelvera.XPlica.Exporting.Model.ExportSharePointColumnsOptions.ExportColumns;
+                            TaskSettings.Metadata.ExportSharePointColumns = Pelvera.XPlica.Exporting.Model.ExportSharePointColumnsOptions.ExportExcludingListedOnlyColumns;
 
                         }
                         else if (!TaskSettings.Metadata.doesExcludeColumns && TaskSettings.Metadata.Columns.Count > 0)
                         {
 
-                            TaskSettings.Metadata.ExportSharePointColumns = Pelvera.XPlica.Exporting.Model.ExportSharePointColumnsOptions.ReCreateAll;
+                            TaskSettings.Metadata.ExportSharePointColumns = Pelvera.XPlica.Exporting.Model.ExportSharePointColumnsOptions.ExportIncludingListedOnlyColumns;
 
                         }
                         else
                         {
-                            TaskSettings.Metadata.ExportSharePointColumns = Pelvera.XPlica.Exporting.Model.ExportSharePointColumnsOptions.ReCreateAllColumns;
+                            TaskSettings.Metadata.ExportSharePointColumns = Pelvera.XPlica.Exporting.Model.ExportSharePointColumnsOptions.AllColumns;
 
                         }
 
@@ -324,7 +325,7 @@ namespace DMSHome.Pages
                     }
                     else
                     {
-                        TaskSettings.Metadata.ExportSharePointColumns = Pelvera.XPlica.Exporting.Model.ExportSharePointColumnsOptions.DoNotExport;
+                        TaskSettings.Metadata.ExportSharePointColumns = Pelvera.XPlica.Exporting.Model.ExportSharePointColumnsOptions.DoNotMigrateColumns;
                         // Unlike views, turning off column export also empties the stored column
                         // list. A later edit that turns columns back on then finds an empty list
                         // and falls to ReCreateAllColumns.
