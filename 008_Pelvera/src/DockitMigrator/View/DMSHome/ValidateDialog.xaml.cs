@@ -11,14 +11,9 @@ namespace DockitMigrator.View.DMSHome
         /// Adds the name of each collected role to the caller's Permissionlevels list, which is
         /// shared and not copied.
         /// </summary>
-        public class RoleManager :
-          IAuthoringProvider,
-          IGettable,
-        IEndCollectable,
-        IPrepareCollectable,
-        IPermissionReceiver
+        public class RoleManager : IRoleCollector
         {
-            private readonly DefinitionType type;
+            private readonly RoleDefinition.DefinitionType type;
 
             private readonly SPVersionFamily versionFamily;
 
@@ -26,7 +21,7 @@ namespace DockitMigrator.View.DMSHome
 
             private readonly string url;
 
-            public RoleManager(string url, SPVersionFamily family, DefinitionType type, List<string> Permissionlevels)
+            public RoleManager(string url, SPVersionFamily family, RoleDefinition.DefinitionType type, List<string> Permissionlevels)
             {
                 this.type = type;
                 this.versionFamily = family;
@@ -34,56 +29,48 @@ namespace DockitMigrator.View.DMSHome
                 this.url = url;
             }
 
-            public void OnCollect(CollectedResult result)
+            public void OnCollect(CollectedItem result)
             {
-                // The cast throws if the result is not a Role.
-                var role = (Role)result;
+                // The cast throws if the result is not a role.
+                var role = (RoleEntry)result;
 
-                this.Permissionlevels.Add(role.Name);
+                this.Permissionlevels.Add(role.GetRoleName());
             }
 
-            string IAuthoringProvider.Name
+            string IRoleCollector.Name
             {
                 get { return string.Empty; }
             }
 
-            DefinitionType IAuthoringProvider.Type
+            RoleDefinition.DefinitionType IRoleCollector.Type
             {
                 get { return this.type; }
             }
 
-            SPVersionFamily IVersionChecker.Family
+            SPVersionFamily IVersionAware.Family
             {
                 get { return this.versionFamily; }
             }
 
-            string IGettable.Url
+            string ICollectionSource.Url
             {
                 get { return this.url; }
             }
 
             /// <summary>
-            /// The end, prepare and explicit permission callbacks throw, so a collector that calls
-            /// them fails. Only the public OnCollect is supported.
+            /// The end and prepare callbacks throw, so a collector that calls them fails. Only
+            /// OnCollect is supported.
             /// </summary>
-            void IEndCollectable.OnEndCollect()
+            void ICollectionSource.OnEndCollect()
             {
                 throw new NotSupportedException();
             }
 
-            void IPrepareCollectable.OnPrepareCollect(int total)
+            void ICollectionSource.OnPrepareCollect(int total)
             {
                 throw new NotSupportedException();
             }
 
-            /// <summary>
-            /// An explicit implementation, so a call made through IPermissionReceiver comes here
-            /// and throws, not to the public OnCollect above.
-            /// </summary>
-            void IPermissionReceiver.OnCollect(CollectedResult result)
-            {
-                throw new NotSupportedException();
-            }
         }
 
 
