@@ -6,6 +6,7 @@ namespace DMSHome.Pages
     using System.Windows;
     using System.Windows.Controls;
     using Pelvera.DocKIT.UX.ViewModel;
+    using Pelvera.Windows.Application.Logging;
 
     /// <summary>
     /// The job list as the task wizards see it: the launcher they return to, the migration state
@@ -87,6 +88,25 @@ namespace DMSHome.Pages
                 return;
             string totals = taskSize(item.JobName);
             Dispatcher.Invoke(new Action(() => MOcl.Text = totals));
+        }
+
+        /// <summary>Ends the runner process of the job and takes the job off the running list.</summary>
+        public void ExitJob(string jobName)
+        {
+            foreach (System.Diagnostics.Process process in instanceConnections.Where(pair => pair.Value == jobName).Select(pair => pair.Key).ToList())
+            {
+                try
+                {
+                    if (!process.HasExited)
+                        process.Kill();
+                }
+                catch (Exception ex)
+                {
+                    ErrorLog.ActiveErrorLogWriter.WriteToLog(cMSGThreadName, "ExitJob", ex.Message);
+                }
+                instanceConnections.Remove(process);
+            }
+            RemoveTaskFromRunningList(jobName);
         }
 
         /// <summary>Whether the scheduler reports the job's task as running now.</summary>
