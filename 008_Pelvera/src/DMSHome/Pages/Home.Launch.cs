@@ -34,7 +34,9 @@ namespace DMSHome.Pages
             DockitMigrator.MainWindow mainWindow = Application.Current.MainWindow as DockitMigrator.MainWindow;
             if (mainWindow != null && mainWindow.Navigation.Content != this)
                 mainWindow.Navigation.Navigate(this);
-            Reload(false, true);
+            // A cancelled reload only puts the default panel back; the list is then read again.
+            Reload(true, false);
+            LoadJobTaskInstanceCollection(string.Empty);
             JobListItem job = JobListItemCollection.FirstOrDefault(item => string.Equals(item.JobName, jobToSelect, StringComparison.InvariantCultureIgnoreCase));
             if (job == null)
                 return;
