@@ -6,6 +6,7 @@ namespace DMSHome.Pages
     using System.Windows;
     using System.Windows.Controls;
     using Pelvera.DocKIT.UX.ViewModel;
+    using Pelvera.Windows.Application.Logging;
 
     /// <summary>
     /// The job list as the task wizards see it: the launcher they return to, the migration state
@@ -33,7 +34,9 @@ namespace DMSHome.Pages
             DockitMigrator.MainWindow mainWindow = Application.Current.MainWindow as DockitMigrator.MainWindow;
             if (mainWindow != null && mainWindow.Navigation.Content != this)
                 mainWindow.Navigation.Navigate(this);
-            Reload(false, true);
+            // A cancelled reload only puts the default panel back; the list is then read again.
+            Reload(true, false);
+            LoadJobTaskInstanceCollection(string.Empty);
             JobListItem job = JobListItemCollection.FirstOrDefault(item => string.Equals(item.JobName, jobToSelect, StringComparison.InvariantCultureIgnoreCase));
             if (job == null)
                 return;
@@ -87,6 +90,25 @@ namespace DMSHome.Pages
                 return;
             string totals = taskSize(item.JobName);
             Dispatcher.Invoke(new Action(() => MOcl.Text = totals));
+        }
+
+        /// <summary>Ends the runner process of the job and takes the job off the running list.</summary>
+        public void ExitJob(string jobName)
+        {
+            foreach (System.Diagnostics.Process process in instanceConnections.Where(pair => pair.Value == jobName).Select(pair => pair.Key).ToList())
+            {
+                try
+                {
+                    if (!process.HasExited)
+                        process.Kill();
+                }
+                catch (Exception ex)
+                {
+                    ErrorLog.ActiveErrorLogWriter.WriteToLog(cMSGThreadName, "ExitJob", ex.Message);
+                }
+                instanceConnections.Remove(process);
+            }
+            RemoveTaskFromRunningList(jobName);
         }
 
         /// <summary>Whether the scheduler reports the job's task as running now.</summary>
