@@ -48,7 +48,9 @@ namespace Pelvera.SharePoint.Remoting.RequestManagement
         /// <summary>Online sign-in through an Azure AD account's user name and password.</summary>
         AzureAD = Saml + 1,
         /// <summary>An on-premises server signed in with the Windows account.</summary>
-        SpLegacy = Windows
+        SpLegacy = Windows,
+        /// <summary>The SharePoint wizard's last sign-in choice; the next free value after AzureAD.</summary>
+        ESPS = AzureAD + 1
     }
 
     /// <summary>The sign-in providers under the remoting names, with the SharePoint utilities' values.</summary>
@@ -61,12 +63,17 @@ namespace Pelvera.SharePoint.Remoting.RequestManagement
         /// <summary>A SharePoint 2007 or 2010 server on premises, read through its web services.</summary>
         Sts2007 = SharePointOnPremises,
         MOSS2007 = SharePointOnPremises,
-        WSS = SharePointOnPremises
+        WSS = SharePointOnPremises,
+        /// <summary>The data file viewer's providers: Windows sign-in on premises, and Azure AD online.</summary>
+        ActiveDirectory = SharePointOnPremises,
+        AzureAD = SharePointOnline
     }
 
     /// <summary>How a user column's value finds its user, with the SharePoint utilities' values.</summary>
     public enum UserIDQueryType
     {
+        /// <summary>The default, which a task saved without a lookup choice keeps.</summary>
+        LoginName = Requests.UserIDQueryType.LoginName,
         /// <summary>The value is taken as it stands, pasted from the lookup file; the next value after the utilities' last (ID).</summary>
         Paste = Requests.UserIDQueryType.ID + 1
     }

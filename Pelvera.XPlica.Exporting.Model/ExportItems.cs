@@ -8,7 +8,7 @@ namespace Pelvera.XPlica.Exporting.Model
     /// The sites, lists and folders a job copies, one row each (source and target URL, object type
     /// and the options chosen for it), saved with the task.
     /// </summary>
-    public class ExportItems
+    public class ExportItems : IDataFilePageable
     {
         public ExportItems()
         {
@@ -25,6 +25,15 @@ namespace Pelvera.XPlica.Exporting.Model
         }
 
         public DataTable ContentTable { get; set; }
+
+        /// <summary>The batch file the rows are read from.</summary>
+        [System.Xml.Serialization.XmlIgnore]
+        public string FileName { get; set; } = string.Empty;
+
+        public void ReadPage(int startIndex, int count)
+        {
+            ContentTable = Pelvera.Dockit.Importing.Model.CsvPageReader.ReadPage(FileName, startIndex, count);
+        }
 
         /// <summary>The row of that source and target, or null.</summary>
         public DataRow Find(string sourceUrl, string targetUrl)

@@ -23,7 +23,7 @@ namespace Pelvera.XPlica.Exporting.Model
     }
 
     /// <summary>The metadata file, mapping templates and user lookup of a job.</summary>
-    public class Lookup
+    public class Lookup : IDataFilePageable
     {
         public string MetadataFile { get; set; } = string.Empty;
         public string MetadataSheet { get; set; } = string.Empty;
@@ -41,7 +41,7 @@ namespace Pelvera.XPlica.Exporting.Model
         public bool UseInternalNameForMapping { get; set; }
         public MappingOptions MappingOption { get; set; }
         public MetadataOptions MetadataOption { get; set; }
-        public UserIDQueryType MetadataUserIDQueryType { get; set; }
+        public Pelvera.SharePoint.Remoting.RequestManagement.UserIDQueryType MetadataUserIDQueryType { get; set; }
 
         /// <summary>The rows of the metadata file last checked.</summary>
         [XmlIgnore]
@@ -53,6 +53,11 @@ namespace Pelvera.XPlica.Exporting.Model
             recordCount = CsvPageReader.CountRecords(fileName);
             ContentTable = CsvPageReader.ReadPage(fileName, 0, (int)recordCount);
             return ContentTable.Columns.Count > 0;
+        }
+
+        public void ReadPage(int startIndex, int count)
+        {
+            ContentTable = CsvPageReader.ReadPage(FileName, startIndex, count);
         }
     }
 

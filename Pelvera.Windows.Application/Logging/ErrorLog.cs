@@ -26,6 +26,15 @@ namespace Pelvera.Windows.Application.Logging
         void WriteToLog(string source, string context, params object[] details);
     }
 
+    public static class ErrorLogWriterExtensions
+    {
+        /// <summary>Logs under the full name of the class that failed.</summary>
+        public static void WriteToLog(this IErrorLogWriter writer, Type source, string context, params object[] details)
+        {
+            writer.WriteToLog(source.FullName, context, details);
+        }
+    }
+
     public class FileOpenFailedException : Exception
     {
         public FileOpenFailedException(string message, Exception innerException) : base(message, innerException) { }

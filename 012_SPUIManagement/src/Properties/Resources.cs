@@ -16,6 +16,7 @@ namespace SPUIManagement.Properties
         public const string Gray = "Gray";
         public const string Green = "Green";
         public const string Indexing_Title = "Indexing Title";
+        public const string LoadingConstant = "Loading...";
         public const string Maroon = "Maroon";
         public const string Name = "Name";
         public const string Navy = "Navy";
@@ -58,38 +59,40 @@ namespace SPUIManagement.Properties
         public const string RadioText_Str = "Single line of text";
 
         /// <summary>Hidden table of the settings hub: its strings are not in the program's files.</summary>
+        // Hidden table: its texts are not in the project. Each member stands for its own name, so the
+        // settings hub's case labels stay distinct; no text is decoded or supplied.
         public static class classReplacement
         {
-            public const string bk = "";
-            public const string bl = "";
-            public const string bm = "";
-            public const string bn = "";
-            public const string bo = "";
-            public const string bp = "";
-            public const string bq = "";
-            public const string bs = "";
-            public const string bt = "";
-            public const string bu = "";
-            public const string bv = "";
-            public const string bw = "";
-            public const string bx = "";
-            public const string by = "";
-            public const string bz = "";
-            public const string ca = "";
-            public const string cb = "";
-            public const string cc = "";
-            public const string cd = "";
-            public const string ce = "";
-            public const string cf = "";
-            public const string cg = "";
-            public const string ch = "";
-            public const string ru = "";
-            public const string uf = "";
-            public const string uh = "";
-            public const string vs = "";
-            public const string vu = "";
-            public const string vx = "";
-            public const string wq = "";
+            public const string bk = nameof(bk);
+            public const string bl = nameof(bl);
+            public const string bm = nameof(bm);
+            public const string bn = nameof(bn);
+            public const string bo = nameof(bo);
+            public const string bp = nameof(bp);
+            public const string bq = nameof(bq);
+            public const string bs = nameof(bs);
+            public const string bt = nameof(bt);
+            public const string bu = nameof(bu);
+            public const string bv = nameof(bv);
+            public const string bw = nameof(bw);
+            public const string bx = nameof(bx);
+            public const string by = nameof(by);
+            public const string bz = nameof(bz);
+            public const string ca = nameof(ca);
+            public const string cb = nameof(cb);
+            public const string cc = nameof(cc);
+            public const string cd = nameof(cd);
+            public const string ce = nameof(ce);
+            public const string cf = nameof(cf);
+            public const string cg = nameof(cg);
+            public const string ch = nameof(ch);
+            public const string ru = nameof(ru);
+            public const string uf = nameof(uf);
+            public const string uh = nameof(uh);
+            public const string vs = nameof(vs);
+            public const string vu = nameof(vu);
+            public const string vx = nameof(vx);
+            public const string wq = nameof(wq);
         }
     }
 }

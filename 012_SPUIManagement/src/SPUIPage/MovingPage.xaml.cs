@@ -71,6 +71,12 @@ namespace SPUIManagement.SPUIPage
 
         void btnFinish_Click(object sender, RoutedEventArgs e)
         {
+            Finish();
+        }
+
+        /// <summary>Saves the job from the task page and returns to the job list; the schedule page ends here too.</summary>
+        public void Finish()
+        {
             if (!_taskSettingsPage.Validate()) { return; }
             _taskSettingsPage.Save();
             _launch?.LoadHome(TaskSettings.TaskName, false);

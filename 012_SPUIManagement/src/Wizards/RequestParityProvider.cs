@@ -1,4 +1,4 @@
-using Pelvera.Windows.Application.Text;
+using Pelvera.DocKIT.Core.Utilities;
 
 namespace SPUIManagement.Wizards
 {

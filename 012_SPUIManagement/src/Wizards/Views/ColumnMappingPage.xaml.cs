@@ -1,4 +1,5 @@
 using DMSHome.Pages;
+using Home = DMSHome.Pages.Home;
 using DockitMigrator;
 using SPUIManagement.Dialogs;
 using SPUIManagement.SPUIPage;

@@ -10,6 +10,7 @@ using Pelvera.Windows.Application.Logging;
 using Pelvera.Windows.Application.UI;
 using Pelvera.XPlica.Exporting.Model;
 using SPUIManagement.Dialogs;
+using FileInfoFetcher = Pelvera.DMS.FileInfoFetcher;
 namespace SPUIManagement.Wizards.Views
 {
     //-- Page for looking-up the metadata file

@@ -7,6 +7,7 @@ using System.Windows.Controls;
 using System.Windows.Documents;
 using System.Windows.Input;
 using System.Windows.Media;
+using Pelvera.XPlica.Exporting.Model;
 
 
 namespace SPUIManagement.Wizards.Views

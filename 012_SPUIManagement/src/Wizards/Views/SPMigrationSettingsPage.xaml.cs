@@ -30,7 +30,7 @@ namespace SPUIManagement.Wizards.Views
 
         public PerformanceTunerPage performancePage;
 
-        public SPdragdrop spDragDrop;
+        public LookupFilePage spDragDrop;
 
         public SPFilterPage filterPage;
 
@@ -52,7 +52,7 @@ namespace SPUIManagement.Wizards.Views
             _movingPage = movingPage;
             InitializeComponent();
             LoadItemsView();
-            spDragDrop = new SPdragdrop(_movingPage);
+            spDragDrop = new LookupFilePage(_movingPage);
             columnMappingPage = new ColumnMappingPage(_movingPage);
             // Only the column mapping editor is loaded up front; the other editors are created
             // without a load call.

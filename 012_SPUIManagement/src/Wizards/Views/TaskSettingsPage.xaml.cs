@@ -6,6 +6,7 @@ using System.Xml;
 using Pelvera.XPlica;
 using Pelvera.XPlica.Exporting.Model;
 using TaskSettings = Pelvera.XPlica.Exporting.Model.TaskSettings;
+using TaskManagerBase = Pelvera.XPlica.TaskManagerBase;
 using QuanoVex;
 using System.Collections.Generic;
 using Pelvera.Dockit.AllList;
