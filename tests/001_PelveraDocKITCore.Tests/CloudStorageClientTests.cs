@@ -6,6 +6,12 @@ using Microsoft.WindowsAzure.Storage;
 using Microsoft.WindowsAzure.Storage.Blob;
 using Pelvera.DocKIT.Core.Azure;
 using Pelvera.DocKIT.Core.Settings;
+using Pelvera.DocKIT.UX.View;
+using Pelvera.DocKIT.Core.SharePoint;
+using CamlQuery = Microsoft.SharePoint.Client.CamlQuery;
+using ClientContext = Microsoft.SharePoint.Client.ClientContext;
+using SharePointStandIn;
+using System.Net;
 using Xunit;
 
 namespace Pelvera.DocKIT.Core.Tests
@@ -16,18 +22,19 @@ namespace Pelvera.DocKIT.Core.Tests
         private static readonly string Connection = Environment.GetEnvironmentVariable("AZURE_STORAGE_CONNECTION_STRING") ?? "UseDevelopmentStorage=true";
 
         /// <summary>A project whose batch file sends a file share folder of two files to a library.</summary>
-        private static async Task<ProjectSettings> CreateShareProjectAsync(string name)
+        private static async Task<ProjectSettings> CreateShareProjectAsync(string name, string target = "https://tenant.example/sites/t/Shared Documents")
         {
             var project = new ProjectSettings { Name = name };
             project.AzureStorage.UseFreeAzureStorage = false;
             project.AzureStorage.StorageName = Connection;
+            project.AzureStorage.AccountKey = "local";
             await project.SaveAsync();
 
             string share = Path.Combine(Product.HistoriesFolderPath, name + "-source");
             Directory.CreateDirectory(Path.Combine(share, "Reports"));
             File.WriteAllText(Path.Combine(share, "readme.txt"), "hello");
             File.WriteAllText(Path.Combine(share, "Reports", "q1.csv"), "a,b");
-            File.WriteAllLines(project.BatchFile, new[] { "SourcePath,TargetPath", share + ",https://tenant.example/sites/t/Shared Documents" });
+            File.WriteAllLines(project.BatchFile, new[] { "SourcePath,TargetPath", share + "," + target });
             return project;
         }
 
@@ -37,8 +44,9 @@ namespace Pelvera.DocKIT.Core.Tests
         {
             string connection = Connection;
             var project = await CreateShareProjectAsync("Share");
+            project.AzureStorage.UseEncryptedBlobs = false;
 
-            using (var client = new CMPackageCloudStorageClient(null, project))
+            using (var client = new CMPackageCloudStorageClient(null, project) { ProgressReporter = new SynchronousProgress<CMPackageCloudUploadProgressReport>(r => { }) })
             {
                 await client.LoadEntitiesAsync();
                 Assert.Single(client.Entities);
@@ -72,6 +80,42 @@ namespace Pelvera.DocKIT.Core.Tests
             Assert.Contains(rows, r => r.Contains("Shared Documents/Share-source/Reports/q1.csv") && r.Contains("\"Failed\""));
         }
 
+        /// <summary>
+        /// J001-2: a file share folder goes to a stand-in site's library. The run's licence check
+        /// refuses, so the test begins behind it, where the job runner signs in (the sign-in's
+        /// cookie) and runs the single target client; the items are then read back from the site.
+        /// </summary>
+        [Fact]
+        public async Task AFileShareFolderIsMigratedIntoTheSitesLibrary()
+        {
+            using (var server = StandInServer.StartOnFreePort(Path.Combine(Product.HistoriesFolderPath, "farm")))
+            {
+                server.Seed("{\"Sites\":[{\"RootWeb\":{\"Title\":\"Team\",\"ServerRelativeUrl\":\"/sites/t\",\"Lists\":[{\"Title\":\"Documents\",\"BaseTemplate\":101,\"RootFolderUrl\":\"/sites/t/Shared Documents\"}]}}]}");
+                var project = await CreateShareProjectAsync("Migrated", server.BaseUrl + "/sites/t/Shared Documents");
+                // The free storage, as a new project has it: the site provisions the package's containers and key.
+                project.AzureStorage.UseFreeAzureStorage = true;
+                var cookies = new CookieContainer();
+                cookies.Add(new Uri(server.BaseUrl), new Cookie("StandInUser", "ann"));
+                using (var context = await SPOnlineClaimsContext.CreateContextAsync(server.BaseUrl + "/sites/t", cookies))
+                using (var client = new CMPackageCloudStorageClient(context, project) { ProgressReporter = new SynchronousProgress<CMPackageCloudUploadProgressReport>(r => { }) })
+                {
+                    await client.LoadEntitiesAsync();
+                    await client.ExecuteAsync();
+                    Assert.Equal(ExecutionResult.Completed, await client.CompleteExecutionAsync());
+                    Assert.NotEqual(Guid.Empty, client.StorageInformation.JobID);
+                }
+
+                using (var ctx = new ClientContext(server.BaseUrl + "/sites/t"))
+                {
+                    var items = ctx.Web.Lists.GetByTitle("Documents").GetItems(new CamlQuery { ViewXml = "<View Scope=\"RecursiveAll\"></View>" });
+                    ctx.Load(items);
+                    ctx.ExecuteQuery();
+                    var urls = items.Select(i => (string)i["FileRef"]).OrderBy(u => u, StringComparer.Ordinal).ToArray();
+                    Assert.Equal(new[] { "/sites/t/Shared Documents/Migrated-source", "/sites/t/Shared Documents/Migrated-source/Reports", "/sites/t/Shared Documents/Migrated-source/Reports/q1.csv", "/sites/t/Shared Documents/Migrated-source/readme.txt" }, urls);
+                }
+            }
+        }
+
         /// <summary>With the run's data allowance used up, nothing is uploaded and the job ends at the limit.</summary>
         [Fact]
         public async Task AnUploadStopsWhenTheDataAllowanceIsUsedUp()
@@ -80,7 +124,7 @@ namespace Pelvera.DocKIT.Core.Tests
             EvalRestrictor.Open();
             try
             {
-                using (var client = new CMPackageCloudStorageClient(null, project))
+                using (var client = new CMPackageCloudStorageClient(null, project) { ProgressReporter = new SynchronousProgress<CMPackageCloudUploadProgressReport>(r => { }) })
                 {
                     CMPackageCloudUploadStatisticsReport statistics = null;
                     client.StatisticsReporter = new SynchronousProgress<CMPackageCloudUploadStatisticsReport>(r => statistics = r);
@@ -93,6 +137,28 @@ namespace Pelvera.DocKIT.Core.Tests
             finally
             {
                 EvalRestrictor.Close();
+            }
+        }
+
+        /// <summary>
+        /// J001-6: a job cancelled (as the executive cancels the process it is associated with)
+        /// uploads nothing, submits no migration job and ends Cancelled. The hub that carries the
+        /// cancel request is reached only through hidden strings (its address and header keys).
+        /// </summary>
+        [Fact]
+        public async Task ACancelledJobUploadsNothingAndEndsCancelled()
+        {
+            var project = await CreateShareProjectAsync("Cancelled");
+            using (var client = new CMPackageCloudStorageClient(null, project))
+            {
+                CMPackageCloudUploadStatisticsReport statistics = null;
+                client.StatisticsReporter = new SynchronousProgress<CMPackageCloudUploadStatisticsReport>(r => statistics = r);
+                await client.LoadEntitiesAsync();
+                ((ICancellable)client).Cancel();
+                await client.ExecuteAsync();
+                Assert.Equal(ExecutionResult.Cancelled, await client.CompleteExecutionAsync());
+                Assert.Equal(0, statistics.TotalFilesUploaded);
+                Assert.Equal(Guid.Empty, client.StorageInformation.JobID);
             }
         }
 

@@ -218,7 +218,7 @@ Namespace Pelvera.DocKIT.Utilities
             End Get
         End Property
 
-        Public ReadOnly Property RequestManager As HttpRequestManager
+        Public ReadOnly Property RequestManager As HttpRequestManager Implements IRemoteObject.RequestManager
             Get
                 Return ParentWeb.RequestManager
             End Get
@@ -457,7 +457,7 @@ Namespace Pelvera.DocKIT.Utilities
         ''' Gets the object type of current item.
         ''' </summary>
         ''' <value>A <c>RemoteObjectType</c> value of File, Folder or ListItem.</value>
-        Public ReadOnly Property ObjectType() As RemoteObjectType Implements IRemoteObject.ObjectType
+        Public ReadOnly Property ObjectType() As RemoteObjectType
             Get
                 Try
                     Dim xmlObjectType As String = String.Empty
@@ -1718,7 +1718,7 @@ Namespace Pelvera.DocKIT.Utilities
             If ParentWeb.Version.Family >= SPVersionFamily.SharePoint2010 Then
                 ' 2010 and later servers ask CSOM and 2003 servers ask SOAP. 2007 servers return
                 ' False without a request.
-                Return ParentWeb.RequestManager.CSOM.HasUniqueRoleAssignment(ParentWeb, ContainingList.ID, ID)
+                Return ParentWeb.RequestManager.CSOM.HasItemUniquePermissions(ParentWeb, ContainingList.ID, ID)
             ElseIf ParentWeb.Version.Family = SPVersionFamily.SharePoint2003 Then
                 Return Not ParentWeb.RequestManager.Soap.GetListMetadata(ParentWeb.Url, Title).InheritedSecurity
             Else
@@ -1971,7 +1971,7 @@ Namespace Pelvera.DocKIT.Utilities
                 End Get
             End Property
 
-            Public ReadOnly Property CollectResultType() As RequestResultType Implements IRequest.ResultType
+            Public ReadOnly Property CollectResultType() As RequestResultType Implements IListItemCollectRequest.CollectResultType
                 Get
                     Return RequestResultType.RawXml
                 End Get
