@@ -104,13 +104,13 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                         StringComparison.InvariantCultureIgnoreCase) > -1)
                                     {
                                         classificationType = RawValue.Replace(Interpreter.SourceItem.ContainingList.ParentWeb.Url,
-                                            Interpreter.TargetList.ParentWeb.Url);
+                                            Interpreter.listCache.ParentWeb.Url);
                                     }
                                     else if (RawValue.IndexOf(Interpreter.SourceItem.ContainingList.Context.Web.Url,
                                         StringComparison.InvariantCultureIgnoreCase) > -1)
                                     {
                                         classificationType = RawValue.Replace(Interpreter.SourceItem.ContainingList.Context.Web.Url,
-                                            Interpreter.TargetList.Context.Web.Url);
+                                            Interpreter.listCache.Context.Web.Url);
                                     }
                                     // The list view page is stripped so the value points at the
                                     // library itself rather than its AllItems view.
@@ -182,7 +182,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             //From the list
                             var sourceWebFullUrl = Interpreter.SourceItem.ContainingList.WebFullUrl;
                             //From the target web
-                            var targetWebFullUrl = Interpreter.TargetList.ParentWeb.ServerRelativeUrl;
+                            var targetWebFullUrl = Interpreter.listCache.ParentWeb.ServerRelativeUrl;
                             // This IndexOf overload is case-sensitive and culture-aware, so a
                             // source path that differs only in case is left unrebased.
                             var indexOf = RawValue.IndexOf(sourceWebFullUrl);
@@ -224,7 +224,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         {
                             var imageUrl = this.RawValue;
                             var sourceWebFullUrl = Interpreter.SourceItem.ContainingList.WebFullUrl;
-                            var targetWebFullUrl = Interpreter.TargetList.ParentWeb.ServerRelativeUrl;
+                            var targetWebFullUrl = Interpreter.listCache.ParentWeb.ServerRelativeUrl;
                             // The presence check ignores case, but string.Replace below matches
                             // case exactly and rewrites every occurrence. A value that matches
                             // only under a different casing passes through unchanged.

@@ -34,7 +34,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             {
                 get
                 {
-                    var option = this.Interpreter.JobSettings.MetadataFile.FillInFieldAppendOption;
+                    var option = this.Interpreter.settings.MetadataFile.FillInFieldAppendOption;
 
                     // Appending is allowed only with AppendAlways, or with UseSharePointDefault on
                     // a field that accepts fill-in choices; any other option disallows it.

@@ -77,7 +77,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 					{
 						'"'
 					}), out id)) {
-						CMPackageCloudStorageClient client = base.Interpreter.bog;
+						CMPackageCloudStorageClient client = base.Interpreter.cloudStorage;
 						try {
 							if (client._mappedSourceTargetListsCache.TryGetValue (id, out sourceTargetList)) {
 								if (sourceTargetList != null) {
@@ -121,13 +121,13 @@ namespace Pelvera.DocKIT.Core.SharePoint
 										// The target site is queried by title. The call returns an
 										// object even when the query fails, so ListId may still be
 										// null here.
-										if ((listInformation = await this.GetTargetListInformationAsync (base.Interpreter.boh.ParentWeb.Url, sourceList.Title)) != null) {
+										if ((listInformation = await this.GetTargetListInformationAsync (base.Interpreter.listCache.ParentWeb.Url, sourceList.Title)) != null) {
 											list2 [1] = listInformation.ListId.DoubleQuoted ();
 											List<string> list3 = values [1].Split (new char[]
 											{
 												':'
 											}).ToList<string> ();
-											list3 [1] = base.Interpreter.boh.ParentWeb.ID.ToString ().DoubleQuoted ();
+											list3 [1] = base.Interpreter.listCache.ParentWeb.ID.ToString ().DoubleQuoted ();
 											list.RemoveAt (1);
 											list.Add (string.Format ("{{{0}:{1}}}", list3 [0], list3 [1]));
 										}
@@ -165,7 +165,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 				base.Result.Fields [0].Value = "{" + text + "}";
 			}
 		}
-		private partial class evT78Z : InterpreterBase
+		private partial class evT78Z : LookupFieldInterpreterBase
 		{
 			public evT78Z (SPFieldCache field, SPMetadataInterpreter interpreter) : base (field, interpreter)
 			{
@@ -176,8 +176,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
 			protected override async Task InterpretAsync ()
 			{
 				string lookupValue = null;
-				if (base.dbp (base.RawValue)) {
-					string[] values = base.tKOGAZ (base.RawValue);
+				if (base.IsEnclosed (base.RawValue)) {
+					string[] values = base.SplitEnclosedValues (base.RawValue);
 					if (values.Length == 1) {
 						lookupValue = values [0];
 						await this.ApplyLookupValueAsync (lookupValue).ConfigureAwait (false);
@@ -202,13 +202,13 @@ namespace Pelvera.DocKIT.Core.SharePoint
 			{
 				// -1 means no item matched. The value is tried once as given, then once trimmed,
 				// before it is reported as not found.
-				int text = await this.dcj (value).ConfigureAwait (false);
+				int text = await this.GetItemIDAsync (value).ConfigureAwait (false);
 				if (text == -1) {
-					text = await this.dcj (value.Trim ()).ConfigureAwait (false);
+					text = await this.GetItemIDAsync (value.Trim ()).ConfigureAwait (false);
 					if (text == -1) {
 						base.Result.ErrorCode = SPMetadataErrorCode.NotFound;
 						base.Result.Status = SPMetadataStatus.Invalid;
-						base.Result.Message = this.dU7MH (Pelvera.DocKIT.UX.View.ata.jay (), new[]
+						base.Result.Message = this.FormatMessage (Pelvera.DocKIT.UX.View.ata.jay (), new[]
 						{
 							value
 						});

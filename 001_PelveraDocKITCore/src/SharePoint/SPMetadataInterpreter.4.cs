@@ -146,7 +146,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 {
                     // A new client context is opened for every value and disposed after the
                     // lookup, so no CSOM objects outlive this method.
-                    using (ClientContext context = Interpreter.ContextManager.CreateClientContext(Interpreter.TargetList.ParentWeb.Url))
+                    using (ClientContext context = Interpreter.context.CreateClientContext(Interpreter.listCache.ParentWeb.Url))
                     {
                         try
                         {
@@ -269,7 +269,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 Result.Fields.Add(new SPField { Name = field.RelatedFieldCache.InternalName, FieldId = field.RelatedFieldCache.ID });
                 Result.Properties[1].Type = SPDictionaryEntryValueType.LongText;
 
-                taxonomyService = new TaxonomyService(ClaimsContext, field);
+                taxonomyService = new TaxonomyService(interpreter.context, field);
             }
             /// <summary>
             /// This adds the missing trailing part of a term path under the deepest term that
@@ -399,7 +399,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             {
                 get
                 {
-                    FillInFieldAppendType canIfill = Interpreter.Settings.MetadataFile.FillInFieldAppendOption;
+                    FillInFieldAppendType canIfill = Interpreter.settings.MetadataFile.FillInFieldAppendOption;
                     if (canIfill == FillInFieldAppendType.UseSharePointDefault)
                     {
                         if (Field.FillInChoice)
@@ -472,7 +472,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         }
                     }
 
-                    XPathDocument doc = await this.ClaimsContext.GetDocumentAsync(expression, true).ConfigureAwait(false);
+                    XPathDocument doc = await this.context.GetDocumentAsync(expression, true).ConfigureAwait(false);
                     XPathNavigator navigator = doc.CreateNavigator();
 
                     // Missing nodes yield empty strings, so a query with no match still returns a

@@ -151,7 +151,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 if (ds == null)
                 {
                     LogService.ActiveLogWriter.WriteError(Guid.Empty, ErrorCode.InternalAssetsResolvingTermsSetDataError, nameof(SPMetadataInterpreter),
-                        Interpreter.Entry.FullName, Field.DisplayName,
+                        Interpreter.EntryFullName, Field.DisplayName,
                         String.Format("Unable to find Content Type '{0}' for Field 'ParentDocumentSet'.", RawValue));
                     Result.ErrorCode = SPMetadataErrorCode.NotFound;
                     Result.Status = SPMetadataStatus.Invalid;
@@ -159,7 +159,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     return;
                 }
 
-                switch (Interpreter.ItemType)
+                switch (Interpreter.itemType)
                 {
                     case SPItemType.File:
                         // A document set content type cannot be assigned to a file, so the field
@@ -167,7 +167,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         if (ds.ID.StartsWith(DKConstants.ContentType.DocumentSet, StringComparison.InvariantCultureIgnoreCase))
                         {
                             LogService.ActiveLogWriter.WriteError(Guid.Empty, ErrorCode.InternalAssetsResolvingTermsSetDataError, nameof(SPMetadataInterpreter),
-                                Interpreter.Entry.FullName, Field.DisplayName,
+                                Interpreter.EntryFullName, Field.DisplayName,
                                 String.Format("Content type '{0}' with ID '{1}' is Document Set and proposed on a standard document. Ignoring the ParentDocumentSet field.", ds.Name, ds.ID));
 
                             Result.ErrorCode = SPMetadataErrorCode.NotSupported;
@@ -241,7 +241,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             {
 
                                 LogService.ActiveLogWriter.WriteError(Guid.Empty, ErrorCode.InternalAssetsResolvingTermsSetDataError, nameof(SPMetadataInterpreter),
-                                Interpreter.Entry.FullName, Field.DisplayName,
+                                Interpreter.EntryFullName, Field.DisplayName,
                                 String.Format("Content type '{0}' with ID '{1}' is not a Document Set or not a document. Ignoring the ParentDocumentSet field.", ds.Name, ds.ID));
                                 Result.ErrorCode = SPMetadataErrorCode.NotSupported;
                                 Result.Status = SPMetadataStatus.Invalid;

@@ -40,7 +40,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         Core.Logging.LogService.ActiveLogWriter.WriteError(Guid.Empty,
                                             Resources.UxResources.MsgSharePointMetadataInterpreter_UnableToValidateLookup,
                                             Resources.UxResources.MsgSharePointMetadataInterpreter_LookupValidationException,
-                                            new[] { Interpreter.fieldType.FullName, string.Format(Resources.UxResources.MsgSharePointMetadataInterpreter_LookupFieldCrossSite
+                                            new[] { Interpreter.EntryFullName, string.Format(Resources.UxResources.MsgSharePointMetadataInterpreter_LookupFieldCrossSite
                                 , _lookupField) });
 
                         return -1;
@@ -53,7 +53,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         Field.ParentList.ParentWeb.ServerRelativeUrl.TrimEnd('/'),
                         _lookupList, _lookupField, contentValue.Quoted());
 
-                    var response = await this.clientWeb.GetDocumentAsync(camlQuery, true).ConfigureAwait(false);
+                    var response = await this.context.GetDocumentAsync(camlQuery, true).ConfigureAwait(false);
 
                     var navigator = response.CreateNavigator();
                     // When no row comes back, EnsureAvailability reports the value as not found;
@@ -104,7 +104,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 var builder = new StringBuilder();
                 var builderError = new StringBuilder();
 
-                var arrayLookupValues = this.ProcessLookupValues();
+                var arrayLookupValues = this.SplitValues();
 
                 List<string> errorItems = new List<string>();
 
@@ -168,7 +168,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                 if (errorItems.Count > 0)
                 {
-                    this.Result.Message = BuildMessage(Resources.UxResources.MsgSharePointMetadataInterpreter_MissingLookupItem
+                    this.Result.Message = FormatMessage(Resources.UxResources.MsgSharePointMetadataInterpreter_MissingLookupItem
                         , errorItems);
                 }
             }

@@ -72,7 +72,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         {
                             this.Result.ErrorCode = SPMetadataErrorCode.NotFound;
                             this.Result.Status = SPMetadataStatus.Invalid;
-                            this.Result.Message = this.BuildMessage(Resources.UxResources.MsgLobInstanceNotFound);
+                            this.Result.Message = this.FormatMessage(Resources.UxResources.MsgLobInstanceNotFound);
                         }
                     }
                     else
@@ -87,7 +87,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         {
                             this.Result.ErrorCode = SPMetadataErrorCode.NotFound;
                             this.Result.Status = SPMetadataStatus.Invalid;
-                            this.Result.Message = this.BuildMessage(Resources.UxResources.MsgLobInstanceNotFound);
+                            this.Result.Message = this.FormatMessage(Resources.UxResources.MsgLobInstanceNotFound);
                         }
                     }
                 });
@@ -108,7 +108,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 //Get value.
                 try
                 {
-                    using (var clientContext = Interpreter.clientContextPool.CreateClientContext(Interpreter.list.ParentWeb.Url))
+                    using (var clientContext = Interpreter.context.CreateClientContext(Interpreter.listCache.ParentWeb.Url))
                     {
                         try
                         {
@@ -194,7 +194,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 //Get value.
                 try
                 {
-                    using (var clientContext = Interpreter.clientContextPool.CreateClientContext(Interpreter.list.ParentWeb.Url))
+                    using (var clientContext = Interpreter.context.CreateClientContext(Interpreter.listCache.ParentWeb.Url))
                     {
                         try
                         {

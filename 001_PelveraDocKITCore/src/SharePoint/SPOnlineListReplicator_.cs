@@ -120,7 +120,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                     // Validation formula and message are read from the same schema element and
                     // copied into the record unchanged.
-                    fieldValidationInfo validations = fieldValidationInfo.GetValidationFormulas(root);
+                    FieldValidation validations = FieldValidation.GetValidationFormulas(root);
                     string DisplayName = Field.DisplayName;
                     this.Result = new
                     {
@@ -223,7 +223,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         format = root.Attribute(ata.lrn()).Value == ata.lro() ? 0 : 1;
                     }
 
-                    fieldValidationInfo validations = fieldValidationInfo.GetValidationFormulas(root);
+                    FieldValidation validations = FieldValidation.GetValidationFormulas(root);
                     string DisplayName = Field.DisplayName;
                     this.Result = new
                     {
@@ -267,7 +267,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         displayType = root.Attribute(ata.lrn()).Value;
                     }
 
-                    fieldValidationInfo validations = fieldValidationInfo.GetValidationFormulas(root);
+                    FieldValidation validations = FieldValidation.GetValidationFormulas(root);
                     string DisplayName = Field.DisplayName;
                     this.Result = new
                     {
@@ -364,7 +364,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     if (rootElement.Attribute(ata.lkm()) != null) {
                         maxValue = Convert.ToDouble(rootElement.Attribute(ata.lkm()).Value);
                     }
-                    fieldValidationInfo validations = fieldValidationInfo.GetValidationFormulas(rootElement);
+                    FieldValidation validations = FieldValidation.GetValidationFormulas(rootElement);
                     string DisplayName = Field.DisplayName;
                     this.Result = new
                     {
@@ -410,7 +410,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     if (rootElement.Attribute(ata.lrw()) != null) {
                         localeId = Convert.ToInt32(rootElement.Attribute(ata.lrw()).Value);
                     }
-                    fieldValidationInfo validations = fieldValidationInfo.GetValidationFormulas(rootElement);
+                    FieldValidation validations = FieldValidation.GetValidationFormulas(rootElement);
                     string DisplayName = Field.DisplayName;
                     this.Result = new
                     {
@@ -535,7 +535,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     string calculatedFormatString = string.Empty;
                     // The formula is taken from the schema element. The empty initial value above
                     // is always overwritten by this call.
-                    calculatedFormatString = fieldValidationInfo.GetCalculatedColumnFormula(rootElement);
+                    calculatedFormatString = FieldValidation.GetCalculatedColumnFormula(rootElement);
 
                     string DisplayName = Field.DisplayName;
                     this.Result = new
@@ -702,7 +702,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             }
         }
 
-        private sealed partial class fieldValidationInfo
+        private sealed partial class FieldValidation
         {
             /// <summary>
             /// Filled by GetValidationFormulas from the schema element and copied unchanged into

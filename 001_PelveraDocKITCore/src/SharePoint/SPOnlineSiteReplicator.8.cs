@@ -49,7 +49,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 {
                     // Permission levels are matched on RoleId, not on name. Only levels whose id
                     // is absent on the target are created, and existing ones are never changed.
-                    if (assignedPermission.Where(x => x.RoleId == permissionLevel.RoleId).ToList().Count == 0)
+                    if (assignedPermission.Where(x => x.Id == permissionLevel.ID).ToList().Count == 0)
                     {
                         AddRoleDefinition(targetWeb, permissionLevel, ref errorMesage);
                     }
@@ -218,12 +218,11 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         // reported as Faulted.
                         if (roleAssignment.Member.GetType() == typeof(User))
                         {
-                            isSuccesful = await AddRoleAssignment(web, roleAssignment, targetPath, targetWeb, mappedPrincipal);
+                            isSuccesful = await SetUniquePermissionUsingTargetAgent(web, roleAssignment, targetPath, targetWeb, mappedPrincipal);
                         }
                         else if (roleAssignment.Member.GetType() == typeof(Group))
                         {
-                            isSuccesful = await AddGroupRoleAssignments(web,
-                                roleAssignment, targetPath, targetWeb, mappedPrincipal);
+                            isSuccesful = await AssignPermissionToPrincipal(roleAssignment, mappedPrincipal, targetPath, web, targetWeb);
                         }
                         if (isSuccesful)
                         {

@@ -263,14 +263,8 @@ namespace Pelvera.DocKIT.Core
             internal const string MsgLobInstanceNotFound = "Msg lob instance not found";
             internal const string MsgLogFieldNotPopulated = "Msg log field not populated";
             internal const string MsgNotFountItemInLookup = "Msg not fount item in lookup";
-            internal static class MsgPopulateFieldLookupValues
-            {
-                internal static string AddFormatInfo() => string.Empty;
-            }
-            internal static class MsgRetriveFieldValue
-            {
-                internal static string AddFormatInfo() => string.Empty;
-            }
+            internal const string MsgPopulateFieldLookupValues = "Looking up the value {3} in the field {2} of the list {1} on the web {0}";
+            internal const string MsgRetriveFieldValue = "The value {3} in the field {2} of the list {1} on the web {0} is the item {4}";
             internal const string MsgSPFieldNotPopulated = "Msg spfield not populated";
             internal const string MsgSharePointMetadataInterpreter_LookupFieldCrossSite = "Msg share point metadata interpreter lookup field cross site";
             internal const string MsgSharePointMetadataInterpreter_LookupValidationAggregateException = "Msg share point metadata interpreter lookup validation aggregate exception";
