@@ -153,14 +153,14 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     case "MultiChoice":
                     case "GridChoice":
                         {
-                            SPChoiceInterpreter choiceInterpreter = new SPChoiceInterpreter(Field, Interpreter);
+                            TextInterpreter choiceInterpreter = new TextInterpreter(Field, Interpreter);
                             await choiceInterpreter.InterpretAsync(this.RawValue);
                             this.Result = choiceInterpreter.Result;
                             break;
                         }
                     case "DateTime":
                         {
-                            SPDateTimeInterpreter dateTimeInterpreter = new SPDateTimeInterpreter(this.Field,
+                            InterpretLiteralDateTime dateTimeInterpreter = new InterpretLiteralDateTime(this.Field,
                                 this.Interpreter);
 
                             await dateTimeInterpreter.InterpretAsync(RawValue);
@@ -253,7 +253,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             // UserMulti.
                             if (!this.Field.AllowMultipleValues)
                             {
-                                SPUserInterpreter userInterpreter = new SPUserInterpreter(this.Field, this.Interpreter);
+                                UserInterpreter userInterpreter = new UserInterpreter(this.Field, this.Interpreter);
 
                                 await userInterpreter.InterpretAsync(this.RawValue);
 
@@ -261,7 +261,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                 break;
                             }
 
-                            SPUserMultiInterpreter userMultiInterpreter = new SPUserMultiInterpreter(this.Field, this.Interpreter);
+                            MultiUserInterpreter userMultiInterpreter = new MultiUserInterpreter(this.Field, this.Interpreter);
 
                             await userMultiInterpreter.InterpretAsync(this.RawValue);
 
@@ -270,7 +270,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         }
                     case "UserMulti":
                         {
-                            SPUserMultiInterpreter userMultiInterpreter = new SPUserMultiInterpreter(this.Field, this.Interpreter);
+                            MultiUserInterpreter userMultiInterpreter = new MultiUserInterpreter(this.Field, this.Interpreter);
 
                             await userMultiInterpreter.InterpretAsync(this.RawValue);
 
@@ -295,21 +295,21 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         }
                     case "Lookup":
                         {
-                            SPLookupInterpreter lookupInterpreter = new SPLookupInterpreter(this.Field, this.Interpreter);
+                            LookupInterpreter lookupInterpreter = new LookupInterpreter(this.Field, this.Interpreter);
                             await lookupInterpreter.InterpretAsync(this.RawValue);
                             this.Result = lookupInterpreter.Result;
                             break;
                         }
                     case "LookupMulti":
                         {
-                            SPLookupMultiInterpreter lookupMultiInterpreter = new SPLookupMultiInterpreter(this.Field, this.Interpreter);
+                            LookupFieldInterpreter lookupMultiInterpreter = new LookupFieldInterpreter(this.Field, this.Interpreter);
                             await lookupMultiInterpreter.InterpretAsync(this.RawValue);
                             this.Result = lookupMultiInterpreter.Result;
                             break;
                         }
                     case "TaxonomyFieldType":
                         {
-                            SPTaxonomyFieldValueInterpreter taxonomySingleInterpreter = new SPTaxonomyFieldValueInterpreter(Field, Interpreter);
+                            SPMetadataTextSingleRenderer taxonomySingleInterpreter = new SPMetadataTextSingleRenderer(Field, Interpreter);
 
                             await taxonomySingleInterpreter.InterpretAsync(RawValue);
 

@@ -19,14 +19,14 @@ namespace Pelvera.DocKIT.Core.SharePoint
     public sealed partial class SPMetadataInterpreter
     {
 
-        abstract partial class ChoiceInterpretTaskBase : InterpreterBase
+        abstract partial class ChoiceInterpretTaskBase : InterpretLiteralChoiceBase
         {
             protected bool TryGetRelativeLanguageChoice(string raw, out string parsed)
             {
                 // The match ignores case, but parsed takes the entry from L0JJSZ, so the stored
                 // value uses that entry's casing, not the user's. Returns false when nothing
                 // matches.
-                parsed = L0JJSZ.FirstOrDefault(p => p.Equals(raw, StringComparison.InvariantCultureIgnoreCase));
+                parsed = choices.FirstOrDefault(p => p.Equals(raw, StringComparison.InvariantCultureIgnoreCase));
                 return parsed != null;
             }
 
@@ -135,7 +135,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 {
                     Result.ErrorCode = SPMetadataErrorCode.NotFound;
                     Result.Status = SPMetadataStatus.Invalid;
-                    Result.Message = ErrorMessage(DockitStrings.IsNotValidForChoiceField);
+                    Result.Message = FormatMessage(DockitStrings.IsNotValidForChoiceField);
                 }
             }
         }
@@ -165,7 +165,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                     var status = SPMetadataStatus.Valid;
 
-                    var rawValues = GetMultiFieldRawValues();
+                    var rawValues = SplitValues();
 
                     foreach (var rawValue in rawValues)
                     {
@@ -213,14 +213,14 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                     if (notFoundValues.Count > 0)
                     {
-                        Result.Message = ErrorMessage(DockitStrings.CannotFindChoiceValuesInField, notFoundValues);
+                        Result.Message = FormatMessage(DockitStrings.CannotFindChoiceValuesInField, notFoundValues);
                     }
 
                     if (warnings.Count > 0)
                     {
                         // The unsupported-identifier text is appended after any not-found text set
                         // just above, so both lists can appear in one message.
-                        Result.Message = ConcateMessage(Result.Message, ErrorMessage(DockitStrings.IdentifiersOrNamesNotSupported, warnings));
+                        Result.Message = CombineMessages(Result.Message, FormatMessage(DockitStrings.IdentifiersOrNamesNotSupported, warnings));
                     }
                 });
             }
@@ -276,14 +276,14 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
             async Task ValidateUserId(string value)
             {
-                SPUserQueryResult queryResult = this.Query.QueryUserID(value);
+                SPUserQueryResult queryResult = this.context.QueryUserID(value);
 
                 // A null result and a Failed status are treated alike: NotFound and Invalid.
-                if (queryResult == null || queryResult.Status == SPUserQueryStatus.Failed)
+                if (queryResult == null || queryResult.Status == SPUserQueryResultStatus.NotFound)
                 {
                     Result.ErrorCode = SPMetadataErrorCode.NotFound;
                     Result.Status = SPMetadataStatus.Invalid;
-                    Result.Message = ErrorMessage(DockitStrings.UserCannotBeResolved, value);
+                    Result.Message = FormatMessage(DockitStrings.UserCannotBeResolved, value);
                 }
                 else
                 {
@@ -324,15 +324,15 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                 var status = SPMetadataStatus.Valid;
 
-                var rawValues = GetMultiFieldRawValues();
+                var rawValues = SplitValues();
 
                 foreach (var rawValue in rawValues)
                 {
                     // Users are queried and bound one at a time, in input order; an unresolved
                     // entry is listed and skipped, so it is neither written nor bound.
-                    SPUserQueryResult queryResult = this.Query.QueryUserID(rawValue);
+                    SPUserQueryResult queryResult = this.context.QueryUserID(rawValue);
 
-                    if (queryResult == null || queryResult.Status == SPUserQueryStatus.Failed)
+                    if (queryResult == null || queryResult.Status == SPUserQueryResultStatus.NotFound)
                     {
                         // Warning rather than Invalid, so the users that did resolve are still
                         // written.
@@ -380,7 +380,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                 if (notFoundValues.Count > 0)
                 {
-                    Result.Message = ErrorMessage(DockitStrings.MultiUserValuesNotFound, notFoundValues);
+                    Result.Message = FormatMessage(DockitStrings.MultiUserValuesNotFound, notFoundValues);
                 }
 
 
@@ -430,7 +430,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     {
                         Result.ErrorCode = SPMetadataErrorCode.InvalidURL;
 
-                        Result.Message = ErrorMessage(DockitStrings.SchemeRequired);
+                        Result.Message = FormatMessage(DockitStrings.SchemeRequired);
                     }
                 }
                 catch (Exception exception)
@@ -440,7 +440,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     // InterpretAsync sets it.
                     Result.ErrorCode = SPMetadataErrorCode.InvalidURL;
 
-                    Result.Message = ErrorMessage(exception.Message);
+                    Result.Message = FormatMessage(exception.Message);
 
                     LogService.ActiveLogWriter.WriteError(Guid.Empty, DockitStrings.DocumentRelatedUriCategory, DockitStrings.UriCannotBeTransformed, this.RawValue ?? DockitStrings.NullText, exception.Message);
                 }

@@ -28,7 +28,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                 if (result == null)
                 {
-                    var termSets = Session.AllTermSets;
+                    var termSets = context.AllTermSets;
 
                     if (termSets == null)
                         return null;
@@ -72,7 +72,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
             private Term GetTermFromOtherSet(TermSet termSet, String value)
             {
-                var service = new TaxonomyService(Session, Field.ParentList.ParentWeb, termSet.TermStoreId.ToString("D"), termSet.Id.ToString("D"));
+                var service = new TaxonomyService(context, Field.ParentList.ParentWeb, termSet.TermStoreId.ToString("D"), termSet.Id.ToString("D"));
                 return service.GetTerm(value);
             }
         }
@@ -146,7 +146,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             {
                 // The content type name is matched without regard to case and the first match is
                 // used when names repeat.
-                var ds = Interpreter.CachedContentType.CachedContentTypes.FirstOrDefault(c => String.Equals(c.Name, RawValue, StringComparison.InvariantCultureIgnoreCase));
+                var ds = Interpreter.listCache.CachedContentTypes.FirstOrDefault(c => String.Equals(c.Name, RawValue, StringComparison.InvariantCultureIgnoreCase));
 
                 if (ds == null)
                 {
@@ -217,7 +217,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                 Value = DateTime.UtcNow.ToString(DKConstants.GeneralFormat.DateTime)
                             });
 
-                            var fieldUniqueIds = Interpreter.CachedContentType.CachedFields.FirstOrDefault(c => String.Equals(c.InternalName, DKConstants.InternalName.DocumentSetTemplate, StringComparison.InvariantCultureIgnoreCase));
+                            var fieldUniqueIds = Interpreter.listCache.CachedFields.FirstOrDefault(c => String.Equals(c.InternalName, DKConstants.InternalName.DocumentSetTemplate, StringComparison.InvariantCultureIgnoreCase));
 
                             // The document set template field is added only when the list's cached
                             // fields contain it; it receives the content type's ProgId.
@@ -277,7 +277,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 #pragma warning disable RCS1046 // Asynchronous method name should end with 'Async'.
             protected override async Task InterpretAsync()
             {
-                var queryResult = Session.QueryUserID(RawValue);
+                var queryResult = context.QueryUserID(RawValue);
 
                 if (queryResult == null || queryResult.Status == SPUserQueryResultStatus.NotFound )
                 {
@@ -324,9 +324,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 var outcast = SPMetadataErrorCode.NoError;
                 var status = SPMetadataStatus.Valid;
 
-                foreach (var item in SplitRawValue())
+                foreach (var item in SplitValues())
                 {
-                    var queryResult = Session.QueryUserID(item);
+                    var queryResult = context.QueryUserID(item);
 
                     if (queryResult == null || queryResult.Status == SPUserQueryResultStatus.NotFound)
                     {
@@ -394,7 +394,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 {
                     // Approval status is rejected outright when moderation is off, before the
                     // value itself is checked.
-                    if (!Interpreter.CachedContentType.EnableModeration)
+                    if (!Interpreter.listCache.EnableModeration)
                     {
                         Result.ErrorCode = SPMetadataErrorCode.NotSupported;
                         Result.Status = SPMetadataStatus.Invalid;
@@ -520,7 +520,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 // Constructing a CultureInfo from an unknown locale id throws; that exception
                 // reaches the catch in InterpretAsync and the value is reported as not
                 // convertible.
-                var cult = new CultureInfo(Interpreter.CachedListItem.ContainingList.LocaleId, false);
+                var cult = new CultureInfo(int.Parse(Interpreter.listCache.ParentWeb.Language), false);
                 // The list's locale is tried first, so a value like "03/04/2020" is read in the
                 // destination list's day and month order; the current culture is only a fallback
                 // when that parse fails. The first attempt parses RawValue and the fallback parses

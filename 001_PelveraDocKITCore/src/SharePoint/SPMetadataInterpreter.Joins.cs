@@ -1,4 +1,6 @@
 using System.IO;
+using System.Linq;
+using System.Threading.Tasks;
 
 namespace Pelvera.DocKIT.Core.SharePoint
 {
@@ -10,6 +12,43 @@ namespace Pelvera.DocKIT.Core.SharePoint
         private partial class nv
         {
             public nv(SPFieldCache field, SPMetadataInterpreter interpreter) : base(field, interpreter) { }
+        }
+
+        private abstract partial class InterpreterBase
+        {
+            /// <summary>True for a managed metadata value, "Label|TermGuid" with ';' between values.</summary>
+            protected bool IsTaxonomyField(string value) => value.IndexOf('|') > 0 &&
+                value.Split(new[] { ';' }, System.StringSplitOptions.RemoveEmptyEntries).All(v => v.IndexOf('|') > 0 && System.Guid.TryParse(v.Substring(v.IndexOf('|') + 1), out _));
+
+            /// <summary>The labels of a managed metadata value.</summary>
+            protected string[] ParseTaxonomyFieldValue(string value) =>
+                value.Split(new[] { ';' }, System.StringSplitOptions.RemoveEmptyEntries).Select(v => v.Substring(0, v.IndexOf('|'))).ToArray();
+        }
+
+        private abstract partial class ChoiceInterpretTaskBase
+        {
+            protected ChoiceInterpretTaskBase(SPFieldCache field, SPMetadataInterpreter interpreter) : base(field, interpreter) { }
+        }
+
+        private sealed partial class SPMetadataLiteral
+        {
+            public SPMetadataLiteral(SPFieldCache field, SPMetadataInterpreter interpreter) : base(field, interpreter) { }
+        }
+
+        private sealed partial class ContentTypeSetter
+        {
+            public ContentTypeSetter(SPFieldCache field, SPMetadataInterpreter interpreter) : base(field, interpreter) { }
+        }
+
+        private partial class LookupInterpreter
+        {
+            /// <summary>Resolves the value as the lookup field interpreter does and takes its result.</summary>
+            private async Task InterpretLookupAsync()
+            {
+                var lookup = new LookupFieldInterpreter(Field, Interpreter);
+                await lookup.InterpretAsync(RawValue);
+                Result = lookup.Result;
+            }
         }
 
         private abstract partial class LookupFieldInterpreterBase
