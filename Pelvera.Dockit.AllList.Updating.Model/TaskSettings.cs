@@ -31,7 +31,7 @@ namespace Pelvera.Dockit.AllList.Updating.Model
     public enum MappingOptions { FirstRowAsHeader, OneDriveForBusiness }
     public enum ItemActionOptions { NothingAction, Overwrite, AddVersion, NewUniqueItem, UpdateDocumentMetadata, UpdateDocumentMetadata_NoVer }
 
-    public class LookupSettings
+    public class LookupSettings : Dockit365.Split.DataFile.LookupDataFile
     {
         public string TemplateName { get; set; } = string.Empty;
         public MappingOptions MappingOption { get; set; }

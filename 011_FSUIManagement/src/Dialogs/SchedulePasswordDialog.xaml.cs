@@ -6,7 +6,6 @@ using FSUIManagement.NavigatePage;
 using QuanoVex;
 using System.Resources;
 
-using Pelvera.Dockit.ListTemplating.Manager;
 
 namespace FSUIManagement.Dialogs
 {

@@ -1,4 +1,3 @@
-using FSUIManagement.Controls;
 using FSUIManagement.NavigatePage;
 using System;
 using System.Collections.Generic;
@@ -9,7 +8,6 @@ using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Forms;
 using Pelvera.Dockit.Importing.Model;
-using Pelvera.Windows.Application.Data;
 using static Pelvera.Windows.Application.Logging.ErrorLog;
 using Pelvera.Windows.Application.UI;
 

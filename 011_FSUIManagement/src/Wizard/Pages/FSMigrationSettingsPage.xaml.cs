@@ -8,8 +8,6 @@ using System.Windows.Input;
 using System.Windows.Media;
 using FSUIManagement.ViewModel;
 using System.Windows.Media.Animation;
-using FSUIManagement.XMLHelper;
-using FSUIManagement.Wizard.Extension;
 using DockitMigrator;
 using FSUIManagement.MigrationSettings;
 using FSUIManagement.NavigatePage;

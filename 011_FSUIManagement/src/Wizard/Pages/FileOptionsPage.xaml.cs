@@ -7,7 +7,6 @@ using Pelvera.DMS;
 using Pelvera.DMS.AllList;
 using System.Windows.Interop;
 using Pelvera.Dockit.Importing;
-using Pelvera.SharePoint.Remoting.Import;
 
 namespace FSUIManagement.Wizard.Pages
 {

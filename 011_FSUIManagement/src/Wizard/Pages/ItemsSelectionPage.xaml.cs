@@ -12,7 +12,6 @@ using DMSHome.Pages;
 using FSUIManagement.NavigatePage;
 using Pelvera.DocKIT.Core.Settings;
 using System.Collections.ObjectModel;
-using Pelvera.DocKIT.Core.BusinessModel;
 namespace FSUIManagement.Wizard.Pages
 {
     /// <summary>

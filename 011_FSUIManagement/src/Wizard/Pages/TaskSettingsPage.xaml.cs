@@ -15,20 +15,17 @@ using DockitMigrator;
 using FSUIManagement.Dialogs;
 using FSUIManagement.NavigatePage;
 using FSUIManagement.DocKitMigration.MigrationCommon;
-using FSUIManagement.DockIT;
 using Pelvera.DocKIT.UX.ViewModel;
 using Pelvera.DMS;
 using Pelvera.Dockit.AllList;
 using Pelvera.Dockit.AllList.Updating.Model;
 using Pelvera.Dockit.Importing.Model;
-using Pelvera.Dockit.Importing.Model.FileOptions;
+using static Pelvera.Dockit.Importing.Model.FileOptions;
 using Pelvera.Windows.Application.Logging;
+using static Pelvera.Windows.Application.Logging.ErrorLog;
 using QuanoVex;
-using Pelvera.Dockit.RuleConditions;
 using System.Windows.Input;
 using Pelvera.Dockit.Utilities;
-using MigrationUserMappingListItem;
-using Pelvera.DMS.AllList.Updating;
 
 namespace FSUIManagement.Wizard.Pages
 {
