@@ -11,7 +11,7 @@ using Pelvera.XPlica;
 using SPUIManagement.SPUIPage;
 using SPUIManagement.Local;
 using Pelvera.XPlica.Exporting.Model;
-using Pelvera.DMS.Controls;
+using MappingSettings = Pelvera.DMS.Controls.MappingSettings;
 
 #endregion
 
