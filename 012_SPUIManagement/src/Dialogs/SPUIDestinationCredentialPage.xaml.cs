@@ -8,6 +8,7 @@ using Pelvera.DocKIT.UX.ViewModel;
 using Pelvera.SharePoint.Remoting.RequestManagement;
 using SPAuthenticationMode = Pelvera.SharePoint.Remoting.RequestManagement.SPAuthenticationMode;
 using StsProvider = Pelvera.SharePoint.Remoting.RequestManagement.StsProvider;
+using ProfileManagerBase = Pelvera.DMS.ProfileManagerBase;
 using Pelvera.Windows.Application;
 using Pelvera.Windows.Application.Logging;
 using Pelvera.XPlica;

@@ -18,6 +18,7 @@ namespace SPUIManagement.Properties
         public const string Indexing_Title = "Indexing Title";
         public const string LoadingConstant = "Loading...";
         public const string Maroon = "Maroon";
+        public const string UserMappingErrorMsg = "Please enter both the source and the target user.";
         public const string Name = "Name";
         public const string Navy = "Navy";
         public const string OK8 = "OK8";

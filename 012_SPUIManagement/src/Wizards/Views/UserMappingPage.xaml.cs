@@ -150,7 +150,7 @@ namespace SPUIManagement.Wizards.Views
                     }
                     else
                     {
-                        SharePointOnlineItemsViewModel.DisplayValidationErrorMsg(SPUIManagement.Resources.Resources.UserMappingErrorMsg, 2);
+                        SharePointOnlineItemsViewModel.DisplayValidationErrorMsg(Properties.Resources.UserMappingErrorMsg, 2);
                         returnValue = false;
                     }
                     
