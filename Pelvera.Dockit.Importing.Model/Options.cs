@@ -3,6 +3,7 @@ using System.Linq;
 using Pelvera.DMS.Controls;
 using Pelvera.DocKIT.Utilities.RequestManagement;
 using BreakInheritanceOptions = Pelvera.Dockit.BreakInheritanceOptions;
+using NTFSMappingOptions = Pelvera.Dockit.NTFSMappingOptions;
 
 namespace Pelvera.Dockit.Importing.Model
 {
@@ -87,7 +88,6 @@ namespace Pelvera.Dockit.Importing.Model
 
     public enum AssignmentOption { AppendToExistingPermissions, ReplaceExistingPermissions }
     public enum GrantPermissionsOption { DoNotGrantUserPermissions, ImportGrantUserPermissions }
-    public enum NTFSMappingOptions { NoPermissions, MapNTFSPermissions, Copy }
     public enum PermissionsExistingOptions { DoNothing, ImportingFromSettingSharePointPermissions }
     public enum SharePermissionsOptions { InheritPermissions, AssignUniquePermissions }
 
@@ -177,6 +177,9 @@ namespace Pelvera.Dockit
 {
     /// <summary>Which items get unique permissions when a permission mapping breaks inheritance.</summary>
     public enum BreakInheritanceOptions { ApplyToAllContents, ApplyToMatchingContentsOnly }
+
+    /// <summary>What a file-share job does with the files' NTFS permissions.</summary>
+    public enum NTFSMappingOptions { NoPermissions, MapNTFSPermissions, Copy }
 }
 
 namespace Pelvera.Dockit.Importing.Model

@@ -30,6 +30,10 @@ namespace Pelvera.Dockit.Importing.Model
         public FileOptions FileOptions { get; set; } = new FileOptions();
         public MappingMetadata MappingMetadata { get; set; } = new MappingMetadata();
         public PermissionsMappingOptions PermissionsMappingOptions { get; set; } = new PermissionsMappingOptions();
+
+        /// <summary>The permission mapping page's name for the same options.</summary>
+        [System.Xml.Serialization.XmlIgnore]
+        public PermissionsMappingOptions m_PermissionsMappingOptions => PermissionsMappingOptions;
         public IncrementalMigrationDetails IncrementalMigrationDetails { get; set; } = new IncrementalMigrationDetails();
         public ContentTypeSource DocumentContentType { get; set; } = new ContentTypeSource();
         public ContentTypeSource FolderContentType { get; set; } = new ContentTypeSource();

@@ -1,4 +1,3 @@
-using DMSHome.UserControls.File_Explorer;
 using FSUIManagement.Wizard.Pages;
 using System;
 using System.ComponentModel;
