@@ -279,6 +279,11 @@ namespace Pelvera.XPlica.Exporting.Model.SPPermissionSettings
 {
     public enum PermissionOption { IsEnabled, DoNotOverwrite, Overwrite }
     public enum PermissionOptionType { None, Both, SiteOnly, ListOnly }
+    /// <summary>The web page settings' name for overwriting roles and groups the target already has.</summary>
+    public static class updateObjectsOption
+    {
+        public const bool Overwrite = true;
+    }
 
     public class PermissionSettings
     {

@@ -51,6 +51,12 @@ namespace Pelvera.Windows.Application.Logging
     /// </summary>
     public class ErrorLog
     {
+        /// <summary>The kinds of work an error log entry is about, written as its context.</summary>
+        public static class ErrorLogQueryType
+        {
+            public const string Operation = "Operation";
+        }
+
         public static IErrorLogWriter ActiveErrorLogWriter { get; private set; }
 
         public static IErrorLogWriter CreateErrorLogWriter()

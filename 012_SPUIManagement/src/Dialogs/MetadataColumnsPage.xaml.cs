@@ -12,6 +12,7 @@ namespace SPUIManagement.Dialogs
     using Pelvera.Windows.Application.Logging;
     using Pelvera.XPlica;
     using Pelvera.XPlica.Exporting.Model;
+    using FileInfoFetcher = Pelvera.DMS.FileInfoFetcher;
     /// <summary>
     /// Interaction logic for MetadataColumnsPage.xaml
     /// </summary>
