@@ -566,7 +566,7 @@ namespace DockitControls
                                         // Besides the reserved names already checked above, the
                                         // default and unmapped profiles from PlanningUtility are
                                         // also kept.
-                                        if (!string.Equals(templateName, Pelvera.DMS.PlanningUtility.DefaultMapping, StringComparison.InvariantCultureIgnoreCase) && !string.Equals(templateName, Pelvera.DMS.PlanningUtility.Unmapped, StringComparison.InvariantCultureIgnoreCase))
+                                        if (!string.Equals(templateName, Pelvera.Dockit.Utilities.Constants.DefaultMapping, StringComparison.InvariantCultureIgnoreCase) && !string.Equals(templateName, Pelvera.Dockit.Utilities.Constants.UnMapped, StringComparison.InvariantCultureIgnoreCase))
                                         {
                                             // The profile store is written back only when Delete
                                             // reports that it removed something, so an unknown

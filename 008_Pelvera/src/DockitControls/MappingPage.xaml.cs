@@ -12,6 +12,9 @@ namespace DockitControls
   using Pelvera.XPlica;
   using static Pelvera.XPlica.TaskManagerBase;
   using MappingSettings = Pelvera.DMS.Controls.MappingSettings;
+  using Pelvera.DMS.Controls;
+  using DockitMigrator.View.DMSHome;
+  using Page = System.Windows.Controls.Page;
 
   /// <summary>
   /// Interaction logic for MappingPage.xaml
@@ -311,57 +314,57 @@ namespace DockitControls
           MappingSettings mappingSettings = MappingSettings.CreateInstance(SharedConstants.DefaultSettings, false);
 
           mappingSettings.MetadataSettings.ImportFileCreatedDate = true;
-          mappingSettings.MetadataSettings.FileCreatedDateOptions = SystemDateUpdateOptions.Sourcefile;
+          mappingSettings.MetadataSettings.FileCreatedDateOptions = (MetadataSystemDateUpdateOptions)MappingSettings.GetCommonEnumValues(SystemDateUpdateOptions.Sourcefile, 1);
           mappingSettings.MetadataSettings.FileCreatedDate = SharedConstants.FileCreatedDate;
           mappingSettings.MetadataSettings.AlternateFileCreatedDate = SharedConstants.OneNineZeroZeroOneOneZeroOneOTwelveFRirtyOne;
           mappingSettings.MetadataSettings.ImportFileModifiedDate = true;
-          mappingSettings.MetadataSettings.FileModifiedDateOptions = SystemDateUpdateOptions.Sourcefile;
+          mappingSettings.MetadataSettings.FileModifiedDateOptions = (MetadataSystemDateUpdateOptions)MappingSettings.GetCommonEnumValues(SystemDateUpdateOptions.Sourcefile, 1);
           mappingSettings.MetadataSettings.FileModifiedDate = SharedConstants.FileModifiedDate;
           mappingSettings.MetadataSettings.AlternateFileModifiedDate = SharedConstants.OneNineZeroZeroOneOneZeroOneOTwelveFRirtyOne;
 
           mappingSettings.MetadataSettings.ImportFolderCreatedDate = true;
-          mappingSettings.MetadataSettings.FolderCreatedDateOptions = SystemDateUpdateOptions.Sourcefile;
+          mappingSettings.MetadataSettings.FolderCreatedDateOptions = (MetadataSystemDateUpdateOptions)MappingSettings.GetCommonEnumValues(SystemDateUpdateOptions.Sourcefile, 1);
           mappingSettings.MetadataSettings.FolderCreatedDate = SharedConstants.FileCreatedDate;
           mappingSettings.MetadataSettings.AlternateFolderCreatedDate = SharedConstants.OneNineZeroZeroOneOneZeroOneOTwelveFRirtyOne;
           mappingSettings.MetadataSettings.ImportFolderModifiedDate = true;
-          mappingSettings.MetadataSettings.FolderModifiedDateOptions = SystemDateUpdateOptions.Sourcefile;
+          mappingSettings.MetadataSettings.FolderModifiedDateOptions = (MetadataSystemDateUpdateOptions)MappingSettings.GetCommonEnumValues(SystemDateUpdateOptions.Sourcefile, 1);
           mappingSettings.MetadataSettings.FolderModifiedDate = SharedConstants.FileModifiedDate;
           mappingSettings.MetadataSettings.AlternateFolderModifiedDate = SharedConstants.OneNineZeroZeroOneOneZeroOneOTwelveFRirtyOne;
 
           mappingSettings.MetadataSettings.ImportFileCreatedBy = true;
           mappingSettings.MetadataSettings.FileCreatedBy = SharedConstants.FileCreatedBy;
-          mappingSettings.MetadataSettings.FileCreatedByOptions = SystemUserUpdateOptions.TargetUser;
+          mappingSettings.MetadataSettings.FileCreatedByOptions = (MetadataSystemUserUpdateOptions)MappingSettings.GetCommonEnumValues(SystemUserUpdateOptions.TargetUser, 2);
           mappingSettings.MetadataSettings.AlternateFileCreatedBy = SharedConstants.OneNineZeroZeroOneOneZeroOneOTwelveFRirtyOne;
 
           mappingSettings.MetadataSettings.ImportFolderCreatedBy = true;
           mappingSettings.MetadataSettings.FolderCreatedBy = SharedConstants.FileCreatedBy;
-          mappingSettings.MetadataSettings.FolderCreatedByOptions = SystemUserUpdateOptions.TargetUser;
+          mappingSettings.MetadataSettings.FolderCreatedByOptions = (MetadataSystemUserUpdateOptions)MappingSettings.GetCommonEnumValues(SystemUserUpdateOptions.TargetUser, 2);
           mappingSettings.MetadataSettings.AlternateFolderCreatedBy = SharedConstants.OneNineZeroZeroOneOneZeroOneOTwelveFRirtyOne;
 
           mappingSettings.MetadataSettings.ImportFileModifiedBy = true;
           mappingSettings.MetadataSettings.FileModifiedBy = SharedConstants.FileModifiedBy;
-          mappingSettings.MetadataSettings.FileModifiedByOptions = SystemUserUpdateOptions.TargetUser;
+          mappingSettings.MetadataSettings.FileModifiedByOptions = (MetadataSystemUserUpdateOptions)MappingSettings.GetCommonEnumValues(SystemUserUpdateOptions.TargetUser, 2);
           mappingSettings.MetadataSettings.AlternateFileModifiedBy = SharedConstants.OneNineZeroZeroOneOneZeroOneOTwelveFRirtyOne;
 
           mappingSettings.MetadataSettings.ImportFolderModifiedBy = true;
           mappingSettings.MetadataSettings.FolderModifiedBy = SharedConstants.FileModifiedBy;
-          mappingSettings.MetadataSettings.FolderModifiedByOptions = SystemUserUpdateOptions.TargetUser;
+          mappingSettings.MetadataSettings.FolderModifiedByOptions = (MetadataSystemUserUpdateOptions)MappingSettings.GetCommonEnumValues(SystemUserUpdateOptions.TargetUser, 2);
           mappingSettings.MetadataSettings.AlternateFolderModifiedBy = SharedConstants.OneNineZeroZeroOneOneZeroOneOTwelveFRirtyOne;
 
           mappingSettings.MetadataSettings.FileContentType = SharedConstants.FileContentType;
-          mappingSettings.MetadataSettings.FileContentTypeOption = ContentTypeOptions.IfBlankorNotExists;
+          mappingSettings.MetadataSettings.FileContentTypeOption = (MetadataContentTypeOptions)MappingSettings.GetCommonEnumValues(ContentTypeOptions.IfBlankorNotExists, 3);
           mappingSettings.MetadataSettings.AlternateFileContentType = SharedConstants.OneNineZeroZeroOneOneZeroOneOTwelveFRirtyOne;
 
           mappingSettings.MetadataSettings.FolderContentType = SharedConstants.FileContentType;
-          mappingSettings.MetadataSettings.FolderContentTypeOption = ContentTypeOptions.IfBlankorNotExists;
+          mappingSettings.MetadataSettings.FolderContentTypeOption = (MetadataContentTypeOptions)MappingSettings.GetCommonEnumValues(ContentTypeOptions.IfBlankorNotExists, 3);
           mappingSettings.MetadataSettings.AlternateFolderContentType = SharedConstants.OneNineZeroZeroOneOneZeroOneOTwelveFRirtyOne;
 
           mappingSettings.MetadataSettings.CheckInComments = SharedConstants.FileCheckInComments;
-          mappingSettings.MetadataSettings.CheckInCommentOption = CheckInCommentOptions.IfBlankorNotExists;
+          mappingSettings.MetadataSettings.CheckInCommentOption = (MetadataCheckInCommentOptions)MappingSettings.GetCommonEnumValues(CheckInCommentOptions.IfBlankorNotExists, 4);
           mappingSettings.MetadataSettings.AlternateCheckInComments = SharedConstants.OneNineZeroZeroOneOneZeroOneOTwelveFRirtyOne;
 
           mappingSettings.MetadataSettings.DiscussionBoardLastUpdatedDate = SharedConstants.DiscussionBoardLastUpdatedDate;
-          mappingSettings.MetadataSettings.DiscussionBoardLastUpdatedDateOptions = SystemDateUpdateOptions.Sourcefile;
+          mappingSettings.MetadataSettings.DiscussionBoardLastUpdatedDateOptions = (MetadataSystemDateUpdateOptions)MappingSettings.GetCommonEnumValues(SystemDateUpdateOptions.Sourcefile, 1);
           mappingSettings.MetadataSettings.ImportDiscussionBoardLastUpdatedDate = true;
           mappingSettings.MetadataSettings.AlternateDiscussionBoardLastUpdatedDate = SharedConstants.OneNineZeroZeroOneOneZeroOneOTwelveFRirtyOne;
 

@@ -1,5 +1,6 @@
 using DockitControls.Model;
 using DockitControls.ViewModel;
+using ColumnMappingModel = Pelvera.DocKIT.UX.Model.ColumnMappingModel;
 using System;
 using System.CodeDom.Compiler;
 using System.ComponentModel;

@@ -8,6 +8,7 @@ using System.Windows.Documents;
 using System.Windows.Input;
 using DockitControls.Model;
 using DockitControls.ViewModel;
+using Pelvera.Dockit.UIManagement.Dialogs;
 using System.Windows.Forms.Integration;
 
 namespace DockitControls.Views

@@ -120,7 +120,7 @@ namespace DockitControls.Views
                 Border bd = sender as Border;
                 if (bd != null)
                 {
-                    var itemTag = bd.Tag as DockitControls.ViewModel.UserMappingSourceChildrenItem;
+                    var itemTag = bd.Tag as Pelvera.DocKIT.UX.ViewModel.UserMappingSourceChildrenItem;
                     if (itemTag != null)
                     {
                         (this.DataContext as SiteListTemplateViewModel).ChangeSourceItemValue(itemTag);
@@ -149,7 +149,7 @@ namespace DockitControls.Views
                 Border bd = sender as Border;
                 if (bd != null)
                 {
-                    var itemTag = bd.Tag as DockitControls.ViewModel.UserMappingSourceChildrenItem;
+                    var itemTag = bd.Tag as Pelvera.DocKIT.UX.ViewModel.UserMappingSourceChildrenItem;
                     if (itemTag != null)
                     {
                         (this.DataContext as SiteListTemplateViewModel).ChangeTargetItemValue(itemTag);

@@ -2,6 +2,7 @@
 
 using DockitControls.Model;
 using DockitControls.ViewModel;
+using UserMappingSourceChildrenItem = Pelvera.DocKIT.UX.ViewModel.UserMappingSourceChildrenItem;
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -73,7 +74,7 @@ namespace DockitControls.Views
             }
             catch (Exception ex)
             {
-                ActiveErrorLogWriter.WriteToLog(GetType(), "UserMappingListView_SelectionChanged", ex.Message);
+                ActiveErrorLogWriter.WriteToLog(GetType().Name, "UserMappingListView_SelectionChanged", ex.Message);
             }
         }
 
@@ -98,7 +99,7 @@ namespace DockitControls.Views
             }
             catch (Exception ex)
             {
-                ActiveErrorLogWriter.WriteToLog(GetType(), "Combotb_Click", ex.Message);
+                ActiveErrorLogWriter.WriteToLog(GetType().Name, "Combotb_Click", ex.Message);
             }
         }
 
@@ -177,13 +178,13 @@ namespace DockitControls.Views
                     }
                     catch (Exception ex)
                     {
-                        ActiveErrorLogWriter.WriteToLog(GetType(), "LoadTargetUsersFromSiteCollection", ex.Message);
+                        ActiveErrorLogWriter.WriteToLog(GetType().Name, "LoadTargetUsersFromSiteCollection", ex.Message);
                     }
                 }
             }
             catch (Exception ex)
             {
-                ActiveErrorLogWriter.WriteToLog(GetType(), "LoadTargetUsersFromSiteCollection", ex.Message);
+                ActiveErrorLogWriter.WriteToLog(GetType().Name, "LoadTargetUsersFromSiteCollection", ex.Message);
             }
         }
 
@@ -207,7 +208,7 @@ namespace DockitControls.Views
             }
             catch (Exception exc)
             {
-                ActiveErrorLogWriter.WriteToLog(GetType(), "CollectionViewSourceRefresh", exc.Message);
+                ActiveErrorLogWriter.WriteToLog(GetType().Name, "CollectionViewSourceRefresh", exc.Message);
             }
         }
         private void Button_Click(object sender, RoutedEventArgs e)
@@ -234,7 +235,7 @@ namespace DockitControls.Views
             }
             catch (Exception ex)
             {
-                ActiveErrorLogWriter.WriteToLog(GetType(), "Bd_MouseLeftButtonDown", ex.Message);
+                ActiveErrorLogWriter.WriteToLog(GetType().Name, "Bd_MouseLeftButtonDown", ex.Message);
             }
         }
 
@@ -264,7 +265,7 @@ namespace DockitControls.Views
             }
             catch (Exception ex)
             {
-                ActiveErrorLogWriter.WriteToLog(GetType(), "targetItemBDR_MouseLeftButtonDown", ex.Message);
+                ActiveErrorLogWriter.WriteToLog(GetType().Name, "targetItemBDR_MouseLeftButtonDown", ex.Message);
             }
         }
 
@@ -366,7 +367,7 @@ namespace DockitControls.Views
                     }
                     catch (Exception ex)
                     {
-                        ActiveErrorLogWriter.WriteToLog(GetType(), "SourceLoadClick", ex.Message);
+                        ActiveErrorLogWriter.WriteToLog(GetType().Name, "SourceLoadClick", ex.Message);
                     }
                 }
             }
