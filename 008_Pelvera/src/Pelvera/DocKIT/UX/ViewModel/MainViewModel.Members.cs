@@ -22,8 +22,8 @@ namespace Pelvera.DocKIT.UX.ViewModel
         private Visibility _bcVisiblity = Visibility.Collapsed, _spListViewVisiblity = Visibility.Collapsed, _spArrows = Visibility.Collapsed,
             _spSplitterVisibility = Visibility.Collapsed, _bdrFileSystemVisiblitiy = Visibility.Collapsed, _azureUploadIconVisiblity = Visibility.Collapsed,
             _bdrFSStatusVisiblity = Visibility.Collapsed, _bdrSPStatusVisiblity = Visibility.Collapsed, _ucrSharePoint = Visibility.Collapsed,
-            _userAccountVisible = Visibility.Collapsed, _menuComboVisible = Visibility.Collapsed, _goBackVisible = Visibility.Collapsed,
-            _listManagerTabVisibility = Visibility.Collapsed;
+            _userAccountVisible = Visibility.Collapsed, _menuComboVisible = Visibility.Collapsed, _goBackVisible = Visibility.Collapsed;
+        private bool _listManagerTabVisibility;
         private double _fsColumnDefinition;
         private string _spItemType, _windowTitle, _btnNewProjectContent;
         private double _btnNewProjectIconAngle;
@@ -40,7 +40,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         public Visibility userAccountVisible { get => _userAccountVisible; set { _userAccountVisible = value; OnPropertyChanged(); } }
         public Visibility menuComboVisible { get => _menuComboVisible; set { _menuComboVisible = value; OnPropertyChanged(); } }
         public Visibility goBackVisible { get => _goBackVisible; set { _goBackVisible = value; OnPropertyChanged(); } }
-        public Visibility ListManagerTabVisibility { get => _listManagerTabVisibility; set { _listManagerTabVisibility = value; OnPropertyChanged(); } }
+        public bool ListManagerTabVisibility { get => _listManagerTabVisibility; set { _listManagerTabVisibility = value; OnPropertyChanged(); } }
         public double FSColumnDefinition { get => _fsColumnDefinition; set { _fsColumnDefinition = value; OnPropertyChanged(); } }
         public string SPItemType { get => _spItemType; set { _spItemType = value; OnPropertyChanged(); } }
         public string windowTitle { get => _windowTitle; set { _windowTitle = value; OnPropertyChanged(); } }
@@ -62,11 +62,9 @@ namespace Pelvera.DocKIT.UX.ViewModel
         public ObservableCollection<MainViewModelMenu> LeftMenuItems { get; set; } = new ObservableCollection<MainViewModelMenu>();
         public ObservableCollection<MainViewModelMenu> userAccountItems { get; set; } = new ObservableCollection<MainViewModelMenu>();
         public ObservableCollection<TimeZoneMapping> WebTimeZoneItems { get; set; } = new ObservableCollection<TimeZoneMapping>();
+        public ObservableCollection<TimeZoneInfo> SystemTimeZones { get; set; } = new ObservableCollection<TimeZoneInfo>();
         public List<SourceCache> SourceCacheItems { get; set; } = new List<SourceCache>();
 
-        public SPConnectionViewModel SPConnectionViewModel { get; set; }
-        public ConnectionDetailViewModel ConnectionDetailsViewModel { get; set; }
-        public ColumnMappingViewModel ColumnMappingViewModel { get; set; }
         public PermissionMappingViewModel PermissionMappingVM { get; set; }
         public MetadataListViewModel MetadataListViewModel { get; set; }
         public MigrationPageViewModel PageViewModel { get; set; } = new MigrationPageViewModel();
@@ -74,33 +72,11 @@ namespace Pelvera.DocKIT.UX.ViewModel
         private DashBoardViewModel dashBoardVModel = new DashBoardViewModel();
         public DashBoardViewModel DashBoardVModel { get => dashBoardVModel; set { dashBoardVModel = value; OnPropertyChanged(); } }
 
+        /// <summary>The explorer view of the connected project.</summary>
+        public View.Explorer ExplorerView { get; set; }
+
         /// <summary>The dispatcher of the window the screens run on.</summary>
         public Dispatcher Dispatcher => Application.Current.Dispatcher;
-
-        /// <summary>Records a site the screens connected to in the recent-site list.</summary>
-        public Task AddToRecentUrl(string url, string name, JobType type)
-        {
-            return AddRecentSite(type, url, name);
-        }
-
-        /// <summary>Writes the project's column mappings to its settings folder.</summary>
-        public Task SaveMappedColumnsAsync()
-        {
-            return WriteColumnMappingMetatdaValuesAsync();
-        }
-
-        /// <summary>Writes the renaming rules the job applies to files and folders.</summary>
-        public Task SaveRenamingRules()
-        {
-            WriteRenamingRuleMetadataValues();
-            return Task.CompletedTask;
-        }
-
-        /// <summary>Writes the renaming rules before a connection starts a new job.</summary>
-        public Task SaveRenamingRulesTemplate()
-        {
-            return SaveRenamingRules();
-        }
 
         /// <summary>Writes the project's settings, which hold its site and list template choices.</summary>
         public Task SaveSiteListTemplatesAsync()
