@@ -96,7 +96,7 @@ namespace DMSHome.Pages
                                     return;
                                 }
 
-                                SPOListModel runningItem = new SPOListModel();
+                                SPOListModel runningItem = new SPOListModel(0, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, null, false, string.Empty, string.Empty, string.Empty);
                                 // The shown name is the text after the last PathSeparator. If
                                 // there is no separator, LastIndexOf gives -1, so the whole name
                                 // is used.
@@ -130,7 +130,7 @@ namespace DMSHome.Pages
                                     return;
                                 }
 
-                                SPOListModel runningItem = new SPOListModel();
+                                SPOListModel runningItem = new SPOListModel(0, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, null, false, string.Empty, string.Empty, string.Empty);
                                 runningItem.SPOListFullName = signalR.ActionItemName.Substring(signalR.ActionItemName.LastIndexOf(Strings.PathSeparator) + 1);
                                 runningItem.AddedItemsSourcePathValue = signalR.ActionSource;
                                 runningItem.AddedItemsTargetPathValue = signalR.ActionTarget;

@@ -148,3 +148,38 @@ namespace DMSHome.Pages
         internal string T(string key) { return string.Empty; }
     }
 }
+
+namespace DMSHome.Pages
+{
+    /// <summary>
+    /// Task types, stages and texts of the running jobs' reports: the figures come as
+    /// "files-folders-size" text, totals as "n Webs", "n Lists" and "n Items".
+    /// </summary>
+    internal static class Strings
+    {
+        internal const string MigrationText = "Dockit.Import";
+        internal const string SPMigrationText = "Dockit.XPlica";
+        internal const string UpdateText = "Dockit.AllList";
+        internal const string PrepareStageText = "Prepare";
+        internal const string UploadStageText = "Upload";
+        internal const string IPR_TEXT = "IPR";
+        internal const string OIPR_TEXT = "OIPR";
+        internal const string UPR_TEXT = "UPR";
+        internal const string IPRText = "In Progress";
+        internal const string COMPLETED_TEXT = "Completed";
+        internal const string RawUploadState = "Uploaded";
+        internal const string DisplayUploadState = "Migrated";
+        internal const string MINUS = "-";
+        internal const string SlashText = " / ";
+        internal const string PathSeparator = "/";
+        internal const string Files = "Files";
+        internal const string FileText = "File";
+        internal const string ItemText = "Items";
+        internal const string FolderText = "Folders";
+        internal const string TotalWebs = "Webs";
+        internal const string TotalLists = "Lists";
+        internal const string TotalItems = "Items";
+        internal const string TotalVersions = "Versions";
+        internal const string SPFormat = "{0} {1}";
+    }
+}
