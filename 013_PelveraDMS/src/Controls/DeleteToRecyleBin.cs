@@ -600,6 +600,18 @@ namespace Pelvera.DMS.Controls {
         [System.Xml.Serialization.XmlAttribute()]
         public string AlternateCheckInComments;
 
+        [System.Xml.Serialization.XmlAttribute()]
+        public bool ImportDiscussionBoardLastUpdatedDate;
+
+        [System.Xml.Serialization.XmlAttribute()]
+        public Pelvera.DMS.Controls.MetadataSystemDateUpdateOptions DiscussionBoardLastUpdatedDateOptions;
+
+        [System.Xml.Serialization.XmlAttribute()]
+        public string DiscussionBoardLastUpdatedDate;
+
+        [System.Xml.Serialization.XmlAttribute()]
+        public string AlternateDiscussionBoardLastUpdatedDate;
+
         /// <summary>
         /// Unlike OldMetadataSettings, Alternate* fields default to "" rather than "None". File and
         /// folder names start from the SetDefaultName string, so code moving values between the two
