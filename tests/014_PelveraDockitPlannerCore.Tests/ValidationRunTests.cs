@@ -5,6 +5,8 @@ using System.Linq;
 using System.Net;
 using System.Threading;
 using System.Threading.Tasks;
+using System.Data.SQLite;
+using System.Xml.XPath;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.SharePoint;
 using Pelvera.Dockit.Planner.Core.SharePoint;
@@ -16,7 +18,9 @@ namespace Pelvera.Dockit.Planner.Core.Tests
     public class ValidationRunTests : IDisposable
     {
         private const string Farm = "{\"Version\":\"16.0.0.5000\",\"Sites\":["
-            + "{\"RootWeb\":{\"Title\":\"Old team\",\"ServerRelativeUrl\":\"/sites/old\",\"LastItemModifiedDate\":\"2020-01-01T00:00:00Z\"}},"
+            + "{\"RootWeb\":{\"Title\":\"Old team\",\"ServerRelativeUrl\":\"/sites/old\",\"LastItemModifiedDate\":\"2020-01-01T00:00:00Z\","
+            + "\"Lists\":[{\"Title\":\"Docs\",\"RootFolderUrl\":\"/sites/old/Docs\",\"BaseTemplate\":101,"
+            + "\"Items\":[{\"Values\":{\"FileLeafRef\":\"a.docx\"}},{\"Values\":{\"FileLeafRef\":\"b.docx\"}}]}]}},"
             + "{\"RootWeb\":{\"Title\":\"New team\",\"ServerRelativeUrl\":\"/sites/new\"}}]}";
 
         private readonly string _folder = Path.Combine(Path.GetTempPath(), "planner-run-" + Guid.NewGuid().ToString("N"));
@@ -62,6 +66,36 @@ namespace Pelvera.Dockit.Planner.Core.Tests
             Assert.Equal("Old team", finding.Object);
             Assert.Equal("Warning", finding.Status);
             handler.CloseSQLiteConnection();
+        }
+
+        [Fact]
+        public async Task TheSourceSiteItsListsAndTheirDocumentsAreInventoried()
+        {
+            var handler = new SharePointSourceHandler(_folder, _folder);
+            SPWebCache web = await MountWebAsync("/sites/old");
+            await handler.GetWebInfoAsync(web);
+            XPathDocument found = await web.Context.GetDocumentAsync("/sites/old/_api/web/lists/getbytitle('Docs')?$select=Id", false);
+            var list = new SPListCache(web.Context, web, new Guid(found.CreateNavigator().SelectSingleNode("//d:Id", SPOnlineClaimsContext.DefaultNamespaces).Value));
+            await list.MountAsync();
+            await handler.OnPropagateEntityAsync(list, handler.Token, report => Task.CompletedTask);
+            handler.CloseSQLiteConnection();
+
+            using (var connection = new SQLiteConnection("Data Source=" + Directory.GetFiles(_folder, "*.sqlite").Single()))
+            {
+                connection.Open();
+                Assert.Equal(new[] { "Old team" }, Read(connection, "select WebTitle from SPSiteTable"));
+                Assert.Equal(new[] { "Docs" }, Read(connection, "select ListTitle from SPListTable"));
+                Assert.Equal(new[] { "a.docx", "b.docx" }, Read(connection, "select SourceAddress from SPEntityTable").Select(Path.GetFileName).OrderBy(n => n));
+            }
+        }
+
+        private static List<string> Read(SQLiteConnection connection, string sql)
+        {
+            var values = new List<string>();
+            using (var reader = new SQLiteCommand(sql, connection).ExecuteReader())
+                while (reader.Read())
+                    values.Add(reader.GetString(0));
+            return values;
         }
     }
 }

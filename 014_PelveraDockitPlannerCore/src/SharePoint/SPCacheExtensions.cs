@@ -77,8 +77,13 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
             {
                 service.Url = string.Format(ViewsService, list.ParentWeb.Url.TrimEnd('/'));
                 var result = await ViewSoapRequestHandler.GetViewCollectionAsync(service, list.ID.ToString("B"));
+                // The collection names each view; its fields come with the view's own definition.
                 foreach (var view in result.ChildNodes.OfType<XmlElement>())
-                    views.Add(new SPViewCache(view));
+                {
+                    var cache = new SPViewCache(view);
+                    cache.ViewFields = await ViewSoapRequestHandler.GetViewAsync(service, list.ID.ToString("B"), cache.Id);
+                    views.Add(cache);
+                }
             }
             return views;
         }

@@ -115,7 +115,9 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
             {
                 using (var csvReader = new DelimitedTextFileParser(_FeaturePath))
                 {
-                    csvReader.Open();
+                    // The parser tells of a file it cannot open by its result; the task faults then.
+                    if (!csvReader.Open())
+                        throw new FileNotFoundException(SharePointMigrationConstants.MountFeaturesError(), _FeaturePath);
 
                     csvReader.Columns.ForEach(column =>
                     {

@@ -101,7 +101,7 @@ namespace Pelvera.Dockit.Planner.Core.Utilities
         // Feature check.
         public const string URLInjectDocumentsViews = "{0}/_api/web/features";
         public const string ForwardSlash = "/";
-        public const string SiteActionsActivateSiteFeatureSelectContent = "//atom:entry/atom:content/m:properties";
+        public const string SiteActionsActivateSiteFeatureSelectContent = "//m:properties";
         public const string FeatureUpgraderReaderTreeItemField = "d:DefinitionId";
         public const string ValidationMissingFeature = "Feature";
         public const string StatusWarning = "Warning";

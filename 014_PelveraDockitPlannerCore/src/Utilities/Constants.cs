@@ -39,10 +39,10 @@ namespace Pelvera.Dockit.Planner.Core.Utilities
         public const string USER_INFO_LIST_FOLDERS = "/_api/web/SiteUserInfoList/RootFolder";
         public const string USER_INFO_LIST_ALL_ITEMS = "/_api/web/SiteUserInfoList/Items";
         public const string URL_TEMPLATE_LIST_SERVICE = "{0}/_vti_bin/UserGroup.asmx";
-        public const string NODE_ROOT = "/atom:entry/atom:content/m:properties/d:Id";
-        public const string NODE_ROOT_FOLDER = "/atom:entry/atom:content/m:properties/d:ServerRelativeUrl";
-        public const string NODE_NEXT_PAGE = "/atom:feed/atom:link[@rel='next']";
-        public const string NODE_ROWS = "/atom:feed/atom:entry/atom:content/m:properties";
+        public const string NODE_ROOT = "//m:properties/d:Id";
+        public const string NODE_ROOT_FOLDER = "//m:properties/d:ServerRelativeUrl";
+        public const string NODE_NEXT_PAGE = "/*[local-name()='feed']/*[local-name()='link'][@rel='next']";
+        public const string NODE_ROWS = "//m:properties";
         public const string NODE_USER = "Users";
         public const string NODE_GROUP = "Groups";
         public const string ATTRIBUTE_LIST_ID = "Id";
