@@ -7,7 +7,9 @@ using System.Threading.Tasks;
 using System.Windows;
 using System.Xml.XPath;
 using MainApp;
+using Pelvera.DocKIT.Core.Logging;
 using Pelvera.Dockit.Planner.Core.SharePoint;
+using Pelvera.Dockit.Planner.Core.Utilities;
 using SPUIManagement.Wizards.Views;
 using SPClaimsContext = Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext;
 using SPWebCache = Pelvera.DocKIT.Core.SharePoint.SPWebCache;
@@ -69,7 +71,8 @@ namespace Pelvera.Dockit.Planner.ViewModel
             SharePointStatisticsReport report = handler.StatisticsReporter;
             SPWebCache sourceWeb = connectionViewModel.SourceWebCache;
             SPWebCache targetWeb = connectionViewModel._targetWebCache;
-            string targetPath = targetWeb.Url;
+            // The checks read the target through the context's REST path, so they take its server-relative address.
+            string targetPath = targetWeb.ServerRelativeUrl;
             Func<SharePointStatisticsReport, Task> status = connectionViewModel.ReportStatusAsync;
 
             _totalSites++;
@@ -78,8 +81,24 @@ namespace Pelvera.Dockit.Planner.ViewModel
 
             if (handler.CanProceed)
             {
-                await handler.GetAcivatedSiteCollectionFeatureAsync(sourceWeb, targetPath, status);
-                await handler.GetActivatedWebFeatureAsync(sourceWeb, targetPath, status);
+                // The feature checks let their failures through, unlike the other checks; a failed one
+                // is logged and the run goes on.
+                try
+                {
+                    await handler.GetAcivatedSiteCollectionFeatureAsync(sourceWeb, targetPath, status);
+                }
+                catch (Exception ex)
+                {
+                    LogService.ActiveLogWriter.WriteError(Guid.Empty, AppGlobalConstants.CategoryCoreSharePoint, nameof(LoadValidationAsync), string.Format(AppGlobalConstants.SPSiteFeatureResolution, ex.Message));
+                }
+                try
+                {
+                    await handler.GetActivatedWebFeatureAsync(sourceWeb, targetPath, status);
+                }
+                catch (Exception ex)
+                {
+                    LogService.ActiveLogWriter.WriteError(Guid.Empty, AppGlobalConstants.CategoryCoreSharePoint, nameof(LoadValidationAsync), string.Format(AppGlobalConstants.SPWebSiteFeatureResolution, ex.Message));
+                }
             }
             if (handler.CanProceed)
             {
