@@ -89,6 +89,28 @@ namespace Pelvera.Dockit.Planner.Core.Tests
             }
         }
 
+        [Fact]
+        public async Task ACancelledScanStopsBeforeTheDocuments()
+        {
+            var handler = new SharePointSourceHandler(_folder, _folder);
+            SPWebCache web = await MountWebAsync("/sites/old");
+            XPathDocument found = await web.Context.GetDocumentAsync("/sites/old/_api/web/lists/getbytitle('Docs')?$select=Id", false);
+            var list = new SPListCache(web.Context, web, new Guid(found.CreateNavigator().SelectSingleNode("//d:Id", SPOnlineClaimsContext.DefaultNamespaces).Value));
+            await list.MountAsync();
+            handler._token.Cancel();
+            Assert.False(handler.CanProceed);
+            await handler.OnPropagateEntityAsync(list, handler.Token, report => Task.CompletedTask);
+            handler.CloseSQLiteConnection();
+
+            using (var connection = new SQLiteConnection("Data Source=" + Directory.GetFiles(_folder, "*.sqlite").Single()))
+            {
+                connection.Open();
+                // The document table may not even be made once the scan is cancelled.
+                bool hasTable = Read(connection, "select name from sqlite_master where name = 'SPEntityTable'").Any();
+                Assert.Empty(hasTable ? Read(connection, "select SourceAddress from SPEntityTable") : new List<string>());
+            }
+        }
+
         private static List<string> Read(SQLiteConnection connection, string sql)
         {
             var values = new List<string>();
