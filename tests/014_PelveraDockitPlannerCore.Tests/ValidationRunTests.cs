@@ -18,7 +18,8 @@ namespace Pelvera.Dockit.Planner.Core.Tests
     public class ValidationRunTests : IDisposable
     {
         private const string Farm = "{\"Version\":\"16.0.0.5000\",\"Sites\":["
-            + "{\"RootWeb\":{\"Title\":\"Old team\",\"ServerRelativeUrl\":\"/sites/old\",\"LastItemModifiedDate\":\"2020-01-01T00:00:00Z\","
+            + "{\"Users\":[{\"Id\":8,\"LoginName\":\"i:0#.w|standin\\\\bob\",\"Title\":\"Bob\"}],"
+            + "\"RootWeb\":{\"Title\":\"Old team\",\"ServerRelativeUrl\":\"/sites/old\",\"LastItemModifiedDate\":\"2020-01-01T00:00:00Z\","
             + "\"Lists\":[{\"Title\":\"Docs\",\"RootFolderUrl\":\"/sites/old/Docs\",\"BaseTemplate\":101,"
             + "\"Items\":[{\"Values\":{\"FileLeafRef\":\"a.docx\"}},{\"Values\":{\"FileLeafRef\":\"b.docx\"}}]}]}},"
             + "{\"RootWeb\":{\"Title\":\"New team\",\"ServerRelativeUrl\":\"/sites/new\"}}]}";
@@ -87,6 +88,23 @@ namespace Pelvera.Dockit.Planner.Core.Tests
                 Assert.Equal(new[] { "Docs" }, Read(connection, "select ListTitle from SPListTable"));
                 Assert.Equal(new[] { "a.docx", "b.docx" }, Read(connection, "select SourceAddress from SPEntityTable").Select(Path.GetFileName).OrderBy(n => n));
             }
+        }
+
+        [Fact]
+        public async Task ASourceUserTheTargetLacksIsReported()
+        {
+            var handler = new SharePointSourceHandler(_folder, _folder);
+            SPWebCache source = await MountWebAsync("/sites/old");
+            SPWebCache target = await MountWebAsync("/sites/new");
+            // The credential factory fills the principal caches after its hidden user query; here the
+            // contexts read them through their own site-user query.
+            await source.Context.GetSiteUsersAsync();
+            await target.Context.GetSiteUsersAsync();
+            await new SharePointPermissionValidation(handler).ValidateSiteUserPermissionAsync(source, target, report => Task.CompletedTask);
+
+            ValidationReport bob = Assert.Single(await handler.GetPreValidationResultsAsync(CancellationToken.None, "Users"), r => r.Object.EndsWith("bob"));
+            Assert.Equal("Failed", bob.Status);
+            handler.CloseSQLiteConnection();
         }
 
         [Fact]
