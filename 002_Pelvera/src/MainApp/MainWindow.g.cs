@@ -301,6 +301,7 @@ namespace MainApp {
         
         private void Window_Loaded(object sender, System.Windows.RoutedEventArgs e) {
             this.DataContext = this;
+            GetProjectType();
             if (_taskType == "Batch" && _projectType == Pelvera.Dockit.Planner.Core.Settings.ProjectSettings.ProjectType.SharePoint) {
                 _isSPBatchTask = true;
             } else {
