@@ -56,6 +56,15 @@ namespace Pelvera.Dockit.Planner.Core.Tests
             return web;
         }
 
+        // The list as the run mounts it: by the id its web's REST service gives.
+        private static async Task<SPListCache> MountDocsAsync(SPWebCache web)
+        {
+            XPathDocument found = await web.Context.GetDocumentAsync("/sites/old/_api/web/lists/getbytitle('Docs')?$select=Id", false);
+            var list = new SPListCache(web.Context, web, new Guid(found.CreateNavigator().SelectSingleNode("//d:Id", SPOnlineClaimsContext.DefaultNamespaces).Value));
+            await list.MountAsync();
+            return list;
+        }
+
         [Fact]
         public async Task AStaleSourceSiteIsReportedAndAFreshOneIsNot()
         {
@@ -75,9 +84,7 @@ namespace Pelvera.Dockit.Planner.Core.Tests
             var handler = new SharePointSourceHandler(_folder, _folder);
             SPWebCache web = await MountWebAsync("/sites/old");
             await handler.GetWebInfoAsync(web);
-            XPathDocument found = await web.Context.GetDocumentAsync("/sites/old/_api/web/lists/getbytitle('Docs')?$select=Id", false);
-            var list = new SPListCache(web.Context, web, new Guid(found.CreateNavigator().SelectSingleNode("//d:Id", SPOnlineClaimsContext.DefaultNamespaces).Value));
-            await list.MountAsync();
+            SPListCache list = await MountDocsAsync(web);
             await handler.OnPropagateEntityAsync(list, handler.Token, report => Task.CompletedTask);
             handler.CloseSQLiteConnection();
 
@@ -112,9 +119,7 @@ namespace Pelvera.Dockit.Planner.Core.Tests
         {
             var handler = new SharePointSourceHandler(_folder, _folder);
             SPWebCache web = await MountWebAsync("/sites/old");
-            XPathDocument found = await web.Context.GetDocumentAsync("/sites/old/_api/web/lists/getbytitle('Docs')?$select=Id", false);
-            var list = new SPListCache(web.Context, web, new Guid(found.CreateNavigator().SelectSingleNode("//d:Id", SPOnlineClaimsContext.DefaultNamespaces).Value));
-            await list.MountAsync();
+            SPListCache list = await MountDocsAsync(web);
             handler._token.Cancel();
             Assert.False(handler.CanProceed);
             await handler.OnPropagateEntityAsync(list, handler.Token, report => Task.CompletedTask);
