@@ -1153,7 +1153,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
             }
             try
             {
-                this._registry.ExecuteReaderAsync<AuditInformation>(new SQLiteCommand(strQuery), (entity) =>
+                await this._registry.ExecuteReaderAsync<AuditInformation>(new SQLiteCommand(strQuery), (entity) =>
                 {
                     try
                     {
@@ -1223,7 +1223,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
 
             try
             {
-                _registryResult.ExecuteReaderAsync<TaskHistoryInformation>(new SQLiteCommand(strQuery), (entity) =>
+                await _registryResult.ExecuteReaderAsync<TaskHistoryInformation>(new SQLiteCommand(strQuery), (entity) =>
                 {
                     try
                     {
