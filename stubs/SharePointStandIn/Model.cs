@@ -187,6 +187,13 @@ namespace SharePointStandIn
                 case "list.DefaultView": return ViewNode(n, n.List.Views.FirstOrDefault(v => v.DefaultView) ?? n.List.Views.FirstOrDefault());
                 case "list.RootFolder": return FolderNode(n, n.List.RootFolderUrl);
                 case "list.ParentWeb": case "item.ParentWeb": return WebNode(n.Site, n.Web);
+                case "list.FirstUniqueAncestorSecurableObject":
+                    {
+                        if (n.List.HasUniqueRoleAssignments) return n;
+                        var w = n.Web;
+                        while (!w.HasUniqueRoleAssignments && S.ParentOf(w) != null) w = S.ParentOf(w);
+                        return WebNode(n.Site, w);
+                    }
                 case "item.ParentList": return ListNode(n.Site, n.Web, n.List);
                 case "item.FieldValuesAsText": return Sub(n, "fieldtext", n.Key + "#FieldValuesAsText", null);
                 case "item.ContentType": return CtNode(ListNode(n.Site, n.Web, n.List), n.List.ContentTypes.FirstOrDefault(c => c.Id == Convert.ToString(n.Item.Value("ContentTypeId"))));

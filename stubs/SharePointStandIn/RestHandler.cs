@@ -276,6 +276,7 @@ namespace SharePointStandIn
                 case "rootfolder": return _m.Prop(n, "RootFolder");
                 case "defaultview": return _m.Prop(n, "DefaultView");
                 case "parentweb": return _m.Prop(n, "ParentWeb");
+                case "firstuniqueancestorsecurableobject": return _m.Prop(n, "FirstUniqueAncestorSecurableObject");
                 case "recycle": case "deleteobject": Delete(n); return null;
                 case "provisionmigrationcontainers": case "provisionmigrationqueue": case "provisiontemporaryazurecontainer":
                 case "createmigrationjob": case "createmigrationjobencrypted": case "getmigrationjobstatus": case "deletemigrationjob":

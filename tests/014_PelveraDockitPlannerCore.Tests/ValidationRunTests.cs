@@ -20,7 +20,7 @@ namespace Pelvera.Dockit.Planner.Core.Tests
         private const string Farm = "{\"Version\":\"16.0.0.5000\",\"Sites\":["
             + "{\"Users\":[{\"Id\":8,\"LoginName\":\"i:0#.w|standin\\\\bob\",\"Title\":\"Bob\"}],"
             + "\"RootWeb\":{\"Title\":\"Old team\",\"ServerRelativeUrl\":\"/sites/old\",\"LastItemModifiedDate\":\"2020-01-01T00:00:00Z\","
-            + "\"Lists\":[{\"Title\":\"Docs\",\"RootFolderUrl\":\"/sites/old/Docs\",\"BaseTemplate\":101,"
+            + "\"Lists\":[{\"Title\":\"Docs\",\"RootFolderUrl\":\"/sites/old/Docs\",\"BaseTemplate\":101,\"HasUniqueRoleAssignments\":true,"
             + "\"Items\":[{\"Values\":{\"FileLeafRef\":\"a.docx\"}},{\"Values\":{\"FileLeafRef\":\"b.docx\"}}]}]}},"
             + "{\"RootWeb\":{\"Title\":\"New team\",\"ServerRelativeUrl\":\"/sites/new\"}}]}";
 
@@ -98,7 +98,7 @@ namespace Pelvera.Dockit.Planner.Core.Tests
         }
 
         [Fact]
-        public async Task ASourceUserTheTargetLacksIsReported()
+        public async Task ASourceUserTheTargetLacksIsReportedForTheSiteAndItsUniqueList()
         {
             var handler = new SharePointSourceHandler(_folder, _folder);
             SPWebCache source = await MountWebAsync("/sites/old");
@@ -108,9 +108,11 @@ namespace Pelvera.Dockit.Planner.Core.Tests
             await source.Context.GetSiteUsersAsync();
             await target.Context.GetSiteUsersAsync();
             await new SharePointPermissionValidation(handler).ValidateSiteUserPermissionAsync(source, target, report => Task.CompletedTask);
+            await new SharePointPermissionValidation(handler).ValidateListUserPermissionAsync(await MountDocsAsync(source), source, target, report => Task.CompletedTask);
 
-            ValidationReport bob = Assert.Single(await handler.GetPreValidationResultsAsync(CancellationToken.None, "Users"), r => r.Object.EndsWith("bob"));
-            Assert.Equal("Failed", bob.Status);
+            List<ValidationReport> bob = (await handler.GetPreValidationResultsAsync(CancellationToken.None, "Users")).Where(r => r.Object.EndsWith("bob")).ToList();
+            Assert.Equal(new[] { "", "Docs" }, bob.Select(r => r.ListTitle));
+            Assert.All(bob, r => Assert.Equal("Failed", r.Status));
             handler.CloseSQLiteConnection();
         }
 
