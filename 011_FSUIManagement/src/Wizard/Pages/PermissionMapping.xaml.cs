@@ -149,7 +149,7 @@ namespace FSUIManagement.Wizard.Pages
                 // Cleared before reassigning so bindings re-evaluate even when the same view model
                 // instance is reattached.
                 permissionMapping.DataContext = null;
-                Pelvera.DMS.LicenseManagerSettings settings = mainVM._settings;
+                Pelvera.DocKIT.Core.Settings.ProjectSettings settings = mainVM._settings;
                 if (mainVM.PermissionMappingVM == null)
                 {
                     mainVM.PermissionMappingVM = new Pelvera.DocKIT.UX.ViewModel.PermissionMappingViewModel();

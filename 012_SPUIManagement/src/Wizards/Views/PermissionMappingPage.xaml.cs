@@ -214,7 +214,7 @@ namespace SPUIManagement.Wizards.Views
                     // is still saved with an empty destination.
                     if (!string.IsNullOrEmpty(obj.SourcePermissionName.Trim()))
                     {
-                        MappingPermissions map = new MappingPermissions();
+                        Pelvera.DMS.Controls.MappingPermissions map = new Pelvera.DMS.Controls.MappingPermissions();
                         map.Source = obj.SourcePermissionName.Trim();
                         map.Destination = obj.TargetPermissionName.Trim();
                         settings.PermissionsMapping.PermissionsList.Add(map);
@@ -252,7 +252,7 @@ namespace SPUIManagement.Wizards.Views
                 viewModel.MovingPage = _movingPage;
                 permissionMapping = new PermissionMappingView(true);
                 permissionMapping.DataContext = null;
-                ServerSettings _settings = viewModel._settings;
+                Pelvera.DocKIT.Core.Settings.ProjectSettings _settings = viewModel._settings;
                 // The view model lives on MainViewModel, so edits survive leaving and returning to
                 // this page; only the view is rebuilt each time.
                 if (viewModel.PermissionMappingVM == null)

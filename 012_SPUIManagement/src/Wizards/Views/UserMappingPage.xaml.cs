@@ -200,7 +200,7 @@ namespace SPUIManagement.Wizards.Views
                     // still saved, with an empty destination.
                     if (!string.IsNullOrEmpty(source.SourceName.Trim()))
                     {
-                        MappingUsers mappingUser = new MappingUsers();
+                        Pelvera.DMS.Controls.MappingUsers mappingUser = new Pelvera.DMS.Controls.MappingUsers();
                         mappingUser.Source = source.SourceName.Trim();
                         mappingUser.Destination = source.TargetName.Trim();
                         userMappingSettings.PermissionsMapping.UsersList.Add(mappingUser);
