@@ -94,6 +94,13 @@ namespace Pelvera.DocKIT.Core.Tests
                 var project = await CreateShareProjectAsync("Migrated", server.BaseUrl + "/sites/t/Shared Documents");
                 // The free storage, as a new project has it: the site provisions the package's containers and key.
                 project.AzureStorage.UseFreeAzureStorage = true;
+                // J001-14: the metadata file's Title column goes to the items' Title, as the column mapping says.
+                string readme = Path.Combine(Product.HistoriesFolderPath, "Migrated-source", "readme.txt");
+                project.MetadataFile.FilePath = Path.Combine(Product.HistoriesFolderPath, "Migrated-metadata.csv");
+                File.WriteAllText(project.MetadataFile.FilePath, "File Path,File Name,Title\n\"" + readme + "\",readme.txt,Read me first\n");
+                var mapping = new ColumnMappingSettings();
+                mapping.FolderMetadataColumns.Add(new ColumnSettings { SharePointColumn = "Title", Source = "csv", SourceColumn = "Title" });
+                await mapping.SaveAsync(project.ColumnMappingFile);
                 var cookies = new CookieContainer();
                 cookies.Add(new Uri(server.BaseUrl), new Cookie("StandInUser", "ann"));
                 using (var context = await SPOnlineClaimsContext.CreateContextAsync(server.BaseUrl + "/sites/t", cookies))
@@ -112,6 +119,8 @@ namespace Pelvera.DocKIT.Core.Tests
                     ctx.ExecuteQuery();
                     var urls = items.Select(i => (string)i["FileRef"]).OrderBy(u => u, StringComparer.Ordinal).ToArray();
                     Assert.Equal(new[] { "/sites/t/Shared Documents/Migrated-source", "/sites/t/Shared Documents/Migrated-source/Reports", "/sites/t/Shared Documents/Migrated-source/Reports/q1.csv", "/sites/t/Shared Documents/Migrated-source/readme.txt" }, urls);
+                    Assert.Equal("Read me first", items.Single(i => ((string)i["FileRef"]).EndsWith("readme.txt"))["Title"]);
+                    Assert.Null(items.Single(i => ((string)i["FileRef"]).EndsWith("q1.csv"))["Title"]);
                 }
             }
         }

@@ -134,6 +134,7 @@ namespace Pelvera.DocKIT.Core.Azure
             _statistics._currentStage = CMPackageCloudUploadStages.UploadFilesStage;
             try
             {
+                await LoadMetadataAsync().ConfigureAwait(false);
                 var storage = await ProvisionStorageAsync().ConfigureAwait(false);
                 generator = new CMPackageGenerator(this);
                 _fileUploader = new CMPackageFileUploader(this, storage.Key, storage.Value);

@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Data;
 using System.IO;
 using System.Linq;
 using System.Security.Cryptography;
@@ -25,7 +26,9 @@ namespace Pelvera.DocKIT.Core.Azure
     {
         internal CMPackageGenerator generator;
         internal CMPackageFileUploader _fileUploader;
-        internal readonly string[] _mappingColumns = new string[0];
+        /// <summary>The project's column mapping: which target column takes which metadata file column or default value.</summary>
+        internal List<ColumnSettings> _mappingColumns = new List<ColumnSettings>();
+        private MetadataFile _metadataFile;
 
         /// <summary>The client keeps the package's records.</summary>
         internal CMPackageCloudStorageClient _recordKeeper => this;
@@ -54,8 +57,79 @@ namespace Pelvera.DocKIT.Core.Azure
 
         internal Task<CMPackageGenerator> AddOrUpdateHotSpotAsync() => Task.FromResult(generator);
 
-        /// <summary>The metadata file's row for an item; the project names no metadata mapping for a file share here.</summary>
-        internal object GetMetadataRow(FileSystemInfoCache info, string sourcePath) => null;
+        /// <summary>The metadata file's row whose File Path names the item; none without a metadata file.</summary>
+        internal DataRow GetMetadataRow(FileSystemInfoCache info, string sourcePath) => _metadataFile?.GetMetadataRow(info.FullName);
+
+        /// <summary>
+        /// Reads the project's column mapping and its metadata file (a CSV file, or the named sheet
+        /// of a workbook), whose rows the package's items take their column values from.
+        /// </summary>
+        private async Task LoadMetadataAsync()
+        {
+            if (File.Exists(_project.ColumnMappingFile))
+                _mappingColumns = (await ColumnMappingSettings.LoadAsync(_project.ColumnMappingFile).ConfigureAwait(false))?.FolderMetadataColumns ?? _mappingColumns;
+            string path = _project.MetadataFile.FilePath;
+            if (string.IsNullOrWhiteSpace(path) || !File.Exists(path))
+                return;
+            var file = new MetadataFile(path, _project.MetadataFile.SheetName);
+            // A CSV file's mount answers false even when its rows are read; its rows decide.
+            if (await file.MountAsync().ConfigureAwait(false) || file.Content.Columns.Contains("File Path"))
+                _metadataFile = file;
+        }
+
+        /// <summary>
+        /// The target list that holds a target path, its columns mapped as the project says; read
+        /// once a list. None without a target site.
+        /// </summary>
+        internal async Task<SPListCache> GetTargetListCacheAsync(string targetPath)
+        {
+            if (_context == null)
+                return null;
+            Guid id;
+            string webUrl;
+            using (var ctx = _context.CreateClientContext(_context.BaseAddress.ToString()))
+            {
+                var list = ctx.Web.GetList(Uri.UnescapeDataString(new Uri(targetPath.Trim()).AbsolutePath));
+                var web = list.ParentWeb;
+                ctx.Load(list);
+                ctx.Load(web);
+                await ctx.ExecuteQueryAsync().ConfigureAwait(false);
+                id = list.Id;
+                webUrl = web.Url;
+            }
+
+            if (_allListsCache.TryGetValue(id, out var cache))
+                return cache;
+            var parentWeb = new SPWebCache(_context, new Uri(webUrl));
+            await parentWeb.MountAsync().ConfigureAwait(false);
+            cache = new SPListCache(_context, parentWeb, id);
+            await cache.MountAsync().ConfigureAwait(false);
+            cache.MapColumns(_mappingColumns, _project);
+            return _allListsCache.GetOrAdd(id, cache);
+        }
+
+        /// <summary>
+        /// The column values of an item: each mapped column takes its metadata file column from the
+        /// item's row, or else the mapping's default value.
+        /// </summary>
+        private static SPField[] GetFieldValues(CMPackageCloudUploadManifestRecord record)
+        {
+            var row = record.MetadataRow as DataRow;
+            var mapped = record.DestinationListCache?.MappedColumns;
+            if (mapped == null)
+                return new SPField[0];
+            var fields = new List<SPField>();
+            foreach (var column in mapped)
+            {
+                string value = column.Value.SourceType == MetadataSourceType.MetadataFile && row != null && row.Table.Columns.Contains(column.Value.SourceName)
+                    ? Convert.ToString(row[column.Value.SourceName]) : null;
+                if (string.IsNullOrEmpty(value))
+                    value = column.Value.DefaultValue;
+                if (!string.IsNullOrEmpty(value))
+                    fields.Add(new SPField { Name = column.Key.InternalName, Value = value, FieldId = column.Key.ID });
+            }
+            return fields.ToArray();
+        }
 
         /// <summary>A target URL below the target web as the package's manifest names it.</summary>
         internal string RelativeToWeb(string url)
@@ -88,7 +162,7 @@ namespace Pelvera.DocKIT.Core.Azure
             public string DestinationFolderPath { get; set; }
             public SPListCache DestinationListCache { get; set; }
             public object MetadataRow { get; set; }
-            public string[] MetadataMappedColumns { get; set; }
+            public List<ColumnSettings> MetadataMappedColumns { get; set; }
             public SourceItemInfo SourceItem { get; set; }
             public long Size { get; set; }
             public CMPackageInitiatorType InitiatorType { get; set; }
@@ -133,6 +207,7 @@ namespace Pelvera.DocKIT.Core.Azure
             public override async Task HandleAsync()
             {
                 var root = new FileSystemInfoCache(entity.SourcePath.TrimEnd('\\', '/'), FileAttributes.Normal);
+                targetListCache = await _client.GetTargetListCacheAsync(entity.TargetPath);
                 var options = _client._project.FolderOptions;
                 if (!root.IsDirectory)
                 {
@@ -233,6 +308,7 @@ namespace Pelvera.DocKIT.Core.Azure
                         Id = record.ManifestedItemId, ObjectType = SPObjectType.SPFolder, ObjectTypeSpecified = true, Url = url,
                         Item = new SPFolder { Id = record.ManifestedItemId, Url = url, Name = record.SourceNameLiteral.NewName, TimeCreated = item.Created.ToUniversalTime(), TimeCreatedSpecified = true, TimeLastModified = item.Modified.ToUniversalTime().ToString("s"), TimeLastModifiedSpecified = true }
                     });
+                    AddListItem(record, url, ListItemDocType.Folder);
                     Interlocked.Increment(ref _client._statistics._totalFoldersProcessed);
                     return true;
                 }
@@ -263,7 +339,22 @@ namespace Pelvera.DocKIT.Core.Azure
                     Id = record.ManifestedItemId, ObjectType = SPObjectType.SPFile, ObjectTypeSpecified = true, Url = url,
                     Item = new SPFile { Name = record.SourceNameLiteral.NewName, Url = url, FileValue = blobName, TimeCreated = item.Created.ToUniversalTime().ToString("s"), TimeCreatedSpecified = true, TimeLastModified = item.Modified.ToUniversalTime().ToString("s"), TimeLastModifiedSpecified = true }
                 });
+                AddListItem(record, url, ListItemDocType.File);
                 return true;
+            }
+
+            /// <summary>The list item of a file or folder, with the column values its mapping gives it; none when it gets no values.</summary>
+            private void AddListItem(CMPackageCloudUploadManifestRecord record, string url, ListItemDocType type)
+            {
+                var fields = GetFieldValues(record);
+                if (fields.Length == 0)
+                    return;
+                string id = Guid.NewGuid().ToString();
+                _objects.Add(new SPGenericObject
+                {
+                    Id = id, ObjectType = SPObjectType.SPListItem, ObjectTypeSpecified = true, Url = url,
+                    Item = new SPListItem { Id = id, Name = record.SourceNameLiteral.NewName, FileUrl = url, DocType = type, ParentListId = record.DestinationListCache.ID.ToString(), Fields = new SPFieldCollection { Field = fields } }
+                });
             }
         }
 

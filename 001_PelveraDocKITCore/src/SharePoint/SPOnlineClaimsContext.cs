@@ -341,6 +341,10 @@ namespace Pelvera.DocKIT.Core.SharePoint
         {
             HttpClientHandler baseHandler = new HttpClientHandler();
             baseHandler.CookieContainer = cookieContainer;
+            // The REST reads take the server's address from this cookie, as the other factory sets it.
+            var site = new Uri(url);
+            if (cookieContainer != null && cookieContainer.GetCookies(site)[Globals.DockitSPWeburl] == null)
+                cookieContainer.Add(site, new Cookie(Globals.DockitSPWeburl, site.GetLeftPart(UriPartial.Authority) + "/") { Path = "/" });
             SPOnlineClaimsContext newInstance = new SPOnlineClaimsContext(new Uri(url), baseHandler);
             await newInstance.GetFullVersion();
             return newInstance;

@@ -98,11 +98,11 @@ namespace Pelvera.DocKIT.Core
             internal const string NotMapped = "Not mapped";
             internal const string ReadOnly = "Read only";
             internal const string RelatedFieldSkipped = "Related field skipped";
-            internal const string SharePointColumnTitle = "Share point column title";
-            internal const string SharePointCreatedByColumn = "Share point created by column";
-            internal const string SharePointModifiedByColumn = "Share point modified by column";
+            internal const string SharePointColumnTitle = "Title";
+            internal const string SharePointCreatedByColumn = "Created By";
+            internal const string SharePointModifiedByColumn = "Modified By";
             internal const string SuccessfullyUpdatedChoiceField = "Successfully updated choice field";
-            internal const string Text = "Text";
+            internal const string Text = "BusinessData";
             internal const string UnableToCacheFormDigest = "Unable to cache form digest";
             internal const string UnableToIdentifyRelatedFields = "Unable to identify related fields";
             internal const string UnableToMountList = "Unable to mount list";
