@@ -8,6 +8,7 @@ using Pelvera.DocKIT.Core.Azure;
 using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.UX.View;
 using Pelvera.DocKIT.Core.SharePoint;
+using Pelvera.DocKIT.Utilities;
 using CamlQuery = Microsoft.SharePoint.Client.CamlQuery;
 using ClientContext = Microsoft.SharePoint.Client.ClientContext;
 using SharePointStandIn;
@@ -121,6 +122,50 @@ namespace Pelvera.DocKIT.Core.Tests
                     Assert.Equal(new[] { "/sites/t/Shared Documents/Migrated-source", "/sites/t/Shared Documents/Migrated-source/Reports", "/sites/t/Shared Documents/Migrated-source/Reports/q1.csv", "/sites/t/Shared Documents/Migrated-source/readme.txt" }, urls);
                     Assert.Equal("Read me first", items.Single(i => ((string)i["FileRef"]).EndsWith("readme.txt"))["Title"]);
                     Assert.Null(items.Single(i => ((string)i["FileRef"]).EndsWith("q1.csv"))["Title"]);
+                }
+            }
+        }
+
+        /// <summary>
+        /// J001-3: a library of an on-premises source site (read through the source's claims
+        /// context) goes to a library of the target site; its folder and files are read back there.
+        /// </summary>
+        [Fact]
+        public async Task ASourceSitesLibraryIsMigratedIntoTheTargetSite()
+        {
+            string farm = Path.Combine(Product.HistoriesFolderPath, "farm-onprem");
+            using (var server = StandInServer.StartOnFreePort(farm))
+            {
+                Directory.CreateDirectory(Path.Combine(farm, "files"));
+                File.WriteAllText(Path.Combine(farm, "files", "plan"), "plan");
+                File.WriteAllText(Path.Combine(farm, "files", "notes"), "notes");
+                server.Seed("{\"Sites\":[{\"RootWeb\":{\"Title\":\"Source\",\"ServerRelativeUrl\":\"/sites/s\",\"Lists\":[{\"Title\":\"Docs\",\"BaseTemplate\":101,\"RootFolderUrl\":\"/sites/s/Docs\",\"Items\":["
+                    + "{\"Values\":{\"FileLeafRef\":\"Plans\",\"FSObjType\":1}},"
+                    + "{\"Values\":{\"FileLeafRef\":\"plan.txt\",\"FileDirRef\":\"/sites/s/Docs/Plans\",\"Modified\":\"2020-03-04T05:06:07Z\"},\"ContentFile\":\"plan\",\"Size\":4},"
+                    + "{\"Values\":{\"FileLeafRef\":\"notes.txt\"},\"ContentFile\":\"notes\",\"Size\":5}]}]}},"
+                    + "{\"RootWeb\":{\"Title\":\"Target\",\"ServerRelativeUrl\":\"/sites/t\",\"Lists\":[{\"Title\":\"Documents\",\"BaseTemplate\":101,\"RootFolderUrl\":\"/sites/t/Shared Documents\"}]}}]}");
+                var project = await CreateShareProjectAsync("OnPrem", server.BaseUrl + "/sites/t/Shared Documents");
+                project.MigrationJobType = JobType.SPOnPremises;
+                project.AzureStorage.UseFreeAzureStorage = true;
+                File.WriteAllLines(project.BatchFile, new[] { "SourcePath,TargetPath", server.BaseUrl + "/sites/s/Docs," + server.BaseUrl + "/sites/t/Shared Documents" });
+                var cookies = new CookieContainer();
+                cookies.Add(new Uri(server.BaseUrl), new Cookie("StandInUser", "ann"));
+                using (var source = await SPClaimsContext.CreateContextAsync(server.BaseUrl + "/sites/s", new NetworkCredential("admin", "secret", "standin")))
+                using (var target = await SPOnlineClaimsContext.CreateContextAsync(server.BaseUrl + "/sites/t", cookies))
+                using (var client = new CMPackageCloudStorageClient(target, source, project) { ProgressReporter = new SynchronousProgress<CMPackageCloudUploadProgressReport>(r => { }) })
+                {
+                    await client.LoadEntitiesAsync();
+                    await client.ExecuteAsync();
+                    Assert.Equal(ExecutionResult.Completed, await client.CompleteExecutionAsync());
+                }
+
+                using (var ctx = new ClientContext(server.BaseUrl + "/sites/t"))
+                {
+                    var items = ctx.Web.Lists.GetByTitle("Documents").GetItems(new CamlQuery { ViewXml = "<View Scope=\"RecursiveAll\"></View>" });
+                    ctx.Load(items);
+                    ctx.ExecuteQuery();
+                    Assert.Equal(new[] { "/sites/t/Shared Documents/Plans", "/sites/t/Shared Documents/Plans/plan.txt", "/sites/t/Shared Documents/notes.txt" }, items.Select(i => (string)i["FileRef"]).OrderBy(u => u, StringComparer.Ordinal));
+                    Assert.Equal(new DateTime(2020, 3, 4, 5, 6, 7, DateTimeKind.Utc), ((DateTime)items.Single(i => (string)i["FileLeafRef"] == "plan.txt")["Modified"]).ToUniversalTime());
                 }
             }
         }

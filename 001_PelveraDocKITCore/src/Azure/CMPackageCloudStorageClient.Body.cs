@@ -139,7 +139,7 @@ namespace Pelvera.DocKIT.Core.Azure
                 generator = new CMPackageGenerator(this);
                 _fileUploader = new CMPackageFileUploader(this, storage.Key, storage.Value);
                 for (int index = 0; index < _entities.Count && CanProceed && !_evalLimitReached; index++)
-                    await new FileSystemSourceHandler(this, _entities[index]).HandleAsync().ConfigureAwait(false);
+                    await (_sourceContext != null ? (MigrationSourceHandler)new SharePointSourceHandler(this, _entities[index]) : new FileSystemSourceHandler(this, _entities[index])).HandleAsync().ConfigureAwait(false);
 
                 if (CanProceed)
                 {

@@ -13,6 +13,8 @@ using Pelvera.DocKIT.Core.Schemas.DeploymentManifest;
 using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.Core.SharePoint;
 using Pelvera.DocKIT.Core.Utilities;
+using CamlQuery = Microsoft.SharePoint.Client.CamlQuery;
+using ListItem = Microsoft.SharePoint.Client.ListItem;
 
 namespace Pelvera.DocKIT.Core.Azure
 {
@@ -270,6 +272,109 @@ namespace Pelvera.DocKIT.Core.Azure
                     LogService.ActiveLogWriter.WriteError(_client._correlationId, nameof(FileSystemSourceHandler), nameof(ProcessDirectory), info.FullName, ex.Message);
                 }
             }
+        }
+
+        /// <summary>
+        /// Walks a source SharePoint library, the entity's source being the address of the library or
+        /// of one of its folders: its folders and files go below the entity's target with the paths
+        /// they have below the source, each file's content first downloaded into the job's document
+        /// set folder; the items keep their source ids and times.
+        /// </summary>
+        public sealed class SharePointSourceHandler : MigrationSourceHandler
+        {
+            public SharePointSourceHandler(CMPackageCloudStorageClient client, CMPackageCloudImportEntity entity) : base(client, entity)
+            {
+            }
+
+            /// <summary>
+            /// The library's items are read through the source's client object model: the lists web
+            /// service that the source context's own list reads use has its address in the hidden
+            /// strings (hx).
+            /// </summary>
+            public override async Task HandleAsync()
+            {
+                targetListCache = await _client.GetTargetListCacheAsync(entity.TargetPath);
+                var source = _client._sourceContext;
+                string path = ServerRelative(entity.SourcePath);
+                var items = new List<ListItem>();
+                using (var ctx = source.CreateClientContextAsync(source.Web.Url))
+                {
+                    var found = ctx.Web.GetList(path).GetItems(new CamlQuery { ViewXml = "<View Scope=\"RecursiveAll\"></View>" });
+                    ctx.Load(found);
+                    await ctx.ExecuteQueryAsync().ConfigureAwait(false);
+                    items.AddRange(found);
+                }
+
+                string local = Path.Combine(_client._project.TimestampDocumentSetFolder, entity.SourceIndex.ToString());
+                foreach (var item in items.Where(i => IsBelow((string)i["FileRef"], path)).OrderBy(i => (string)i["FileRef"], StringComparer.Ordinal))
+                {
+                    if (!_client.CanProceed)
+                        return;
+                    string url = (string)item["FileRef"];
+                    string relative = url.Substring(path.Length + 1);
+                    try
+                    {
+                        await SendAsync(source, item, url, relative, Path.Combine(local, relative.Replace('/', Path.DirectorySeparatorChar)));
+                    }
+                    catch (Exception ex)
+                    {
+                        Interlocked.Increment(ref _client._statistics._totalErrors);
+                        LogService.ActiveLogWriter.WriteError(_client._correlationId, nameof(SharePointSourceHandler), nameof(HandleAsync), url, ex.Message);
+                    }
+                }
+            }
+
+            private async Task SendAsync(Pelvera.DocKIT.Utilities.SPClaimsContext source, ListItem item, string url, string relative, string localPath)
+            {
+                bool folder = Convert.ToInt32(item["FSObjType"]) == 1;
+                if (folder)
+                {
+                    Directory.CreateDirectory(localPath);
+                    Interlocked.Increment(ref _client._statistics._totalFolders);
+                }
+                else
+                {
+                    Directory.CreateDirectory(Path.GetDirectoryName(localPath));
+                    using (var stream = new MemoryStream())
+                    {
+                        if (!source.DownloadDocument(source.Web.Url, url, false, string.Empty, true, stream))
+                            throw new IOException(url);
+                        File.WriteAllBytes(localPath, stream.ToArray());
+                    }
+                }
+
+                var info = new FileSystemInfoCache(localPath, folder ? FileAttributes.Directory : FileAttributes.Normal);
+                int slash = relative.LastIndexOf('/');
+                string destination = entity.TargetPath.Trim() + (slash > 0 ? string.Format(Resources.DestinationPathRelativeFormat, relative.Substring(0, slash)) : string.Empty);
+                var record = new CMPackageCloudUploadManifestRecord
+                {
+                    ManifestedItemId = Guid.NewGuid().ToString(),
+                    SourceIndex = entity.SourceIndex,
+                    SourcePath = entity.SourcePath,
+                    SourceNameLiteral = info.NameLiteral,
+                    IsDirectory = folder,
+                    DestinationFolderPath = destination,
+                    DestinationListCache = targetListCache,
+                    MetadataRow = _client.GetMetadataRow(info, entity.SourcePath),
+                    MetadataMappedColumns = _client._mappingColumns,
+                    SourceItem = new SourceItemInfo(info) { Id = item.Id, Created = (DateTime)item["Created"], Modified = (DateTime)item["Modified"] },
+                    Size = info.Length,
+                    InitiatorType = CMPackageInitiatorType.PackageGenerator
+                };
+                if (await _client.generator.SendAsync(record).ConfigureAwait(false))
+                    Interlocked.Increment(ref _client.itemsCount);
+                else
+                    LogService.ActiveLogWriter.WriteWarning(_client._correlationId, nameof(SharePointSourceHandler), nameof(HandleAsync), url, Resources.StatusObjectExists);
+            }
+
+            /// <summary>An address's server-relative path, unescaped and without a trailing slash.</summary>
+            private static string ServerRelative(string url)
+            {
+                string path = Uri.TryCreate(url, UriKind.Absolute, out var uri) ? uri.AbsolutePath : url;
+                return "/" + Uri.UnescapeDataString(path).Trim('/');
+            }
+
+            private static bool IsBelow(string path, string root) => string.Equals(path, root, StringComparison.OrdinalIgnoreCase) || path.StartsWith(root.TrimEnd('/') + "/", StringComparison.OrdinalIgnoreCase);
         }
 
         /// <summary>
