@@ -33,6 +33,9 @@ namespace Pelvera.DocKIT.Core.Azure
             public DateTime Modified { get; set; }
 
             public long Size { get; set; }
+
+            /// <summary>The source list the item comes from; null for a file share item.</summary>
+            public Pelvera.DocKIT.Utilities.ISPListInfo ContainingList { get; set; }
         }
     }
 }

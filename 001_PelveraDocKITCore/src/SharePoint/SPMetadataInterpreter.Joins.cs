@@ -9,6 +9,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
         /// <summary>The full name of the source item whose metadata is interpreted.</summary>
         private string EntryFullName => azureSourceItem?.FullName ?? sourceItemInfo?.FullName;
 
+        /// <summary>The migrated item, with the source list it comes from.</summary>
+        private Azure.CMPackageCloudStorageClient.SourceItemInfo SourceItem => azureSourceItem;
+
         private partial class nv
         {
             public nv(SPFieldCache field, SPMetadataInterpreter interpreter) : base(field, interpreter) { }

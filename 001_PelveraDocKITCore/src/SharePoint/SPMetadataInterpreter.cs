@@ -96,7 +96,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 SPMetadataResult interpretedResult;
                 // Only field type 1 is merged; for every other type the original result comes back
                 // untouched.
-                if (field.TypeAsInt == 1)
+                if (field.FieldTypeKind == 1)
                 {
                     string literal = supportiveResult.Fields[0].Value;
 
@@ -127,7 +127,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                         // The message names the expected date format; it is built even when no
                         // custom format is set, in which case the format is empty.
-                        originalResult.Message = CombineMessages(string.Format(UX.View.ata.ifb(), interpreter.DateTimeFormat), addtionalmessage);
+                        originalResult.Message = interpreter.CombineMessages(string.Format(UX.View.ata.ifb(), interpreter.DateTimeFormat), addtionalmessage);
 
                         return originalResult;
                     }
@@ -186,21 +186,21 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 // This field name is checked before the job type, so it gets its own interpreter
                 // even for on-premises jobs.
                 if (string.Equals(field.InternalName, UX.View.ata.Д(), StringComparison.InvariantCultureIgnoreCase))
-                    return new InterpretLiteralUIVersionString(field, interpreter);
+                    return new InterpretLiteralText(field, interpreter);
                 // For on-premises jobs every other field goes through the legacy date-time
                 // interpreter, whatever its type.
                 if (interpreter.settings.MigrationJobType == JobType.SPOnPremises)
-                    return new InterpretLiteralLegacyDateTime(field, interpreter);
+                    return new SPMetadataLiteral(field, interpreter);
                 else if (string.Equals(field.InternalName, UX.View.ata.hoa(), StringComparison.InvariantCultureIgnoreCase))
-                    return new InterpretLiteralFileType(field, interpreter);
+                    return new InterpretLiteralText(field, interpreter);
                 else if (string.Equals(field.InternalName, UX.View.ata.lbr(), StringComparison.InvariantCultureIgnoreCase))
                 {
                     // Which keyword interpreter is used depends on the project setting, not on the
                     // field.
                     if (interpreter.settings.UseEnterpriseKeywordsAutoPropagation)
-                        return new InterpretLiteralTaxCatchAll(field, interpreter);
+                        return new SPMetadataTaxonomyRenderer(field, interpreter);
                     else
-                        return new InterpretLiteralTaxKeyword(field, interpreter);
+                        return new SPMetadataTextMultiRenderer(field, interpreter);
                 }
                 //  Literal resolver for data types
                 else
@@ -213,11 +213,11 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     else if (fieldType == UX.View.ata.iyw())
                         return new InterpretLiteralMultiLineText(field, interpreter);
                     else if (fieldType == UX.View.ata.iyx())
-                        return new InterpretLiteralUrl(field, interpreter);
+                        return new HyperLinkInterpreter(field, interpreter);
                     else if (fieldType == UX.View.ata.iyy())
-                        return new InterpretLiteralImage(field, interpreter);
+                        return new PictureInterpreter(field, interpreter);
                     else if (fieldType == UX.View.ata.hmb())
-                        return new InterpretLiteralNote(field, interpreter);
+                        return new InterpretLiteralMultiLineText(field, interpreter);
                     else if (fieldType == UX.View.ata.iyz() || fieldType == UX.View.ata.iza() || fieldType == UX.View.ata.izb())
                         return new InterpretLiteralAutoNumber(field, interpreter);
                     else if (fieldType == UX.View.ata.iwc())
@@ -225,23 +225,23 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     else if (fieldType == UX.View.ata.iyt() || fieldType == UX.View.ata.iyu() || fieldType == UX.View.ata.iyv())
                         return new InterpretLiteralDateTime(field, interpreter);
                     else if (fieldType == UX.View.ata.lbs() || fieldType == UX.View.ata.lbt())
-                        return new InterpretLiteralCounter(field, interpreter);
+                        return new InterpretLiteralAutoNumber(field, interpreter);
                     else if (fieldType == UX.View.ata.lbu())
-                        return new InterpretLiteralNumber(field, interpreter);
+                        return new InterpretLiteralAutoNumber(field, interpreter);
                     else if (fieldType == UX.View.ata.hxi())
-                        return new InterpretLiteralRatingScale(field, interpreter);
+                        return new InterpretLiteralRating(field, interpreter);
                     else if (fieldType == UX.View.ata.hxj())
-                        return new InterpretLiteralYesNo(field, interpreter);
+                        return new InterpretLiteralBoolean(field, interpreter);
                     else if (fieldType == UX.View.ata.ivu())
-                        return new InterpretLiteralTaxTerm(field, interpreter);
+                        return new SPMetadataTextSingleRenderer(field, interpreter);
                     else if (fieldType == UX.View.ata.ivv())
-                        return new InterpretLiteralTaxTermSet(field, interpreter);
+                        return new SPMetadataTextMultiRenderer(field, interpreter);
                     else if (fieldType == UX.View.ata.ivt())
-                        return new InterpretLiteralTaxHierarchy(field, interpreter);
+                        return new SPMetadataTaxonomyRenderer(field, interpreter);
                     else if (fieldType == UX.View.ata.ivs())
-                        return new InterpretLiteralMultiValuedTaxHierarchy(field, interpreter);
+                        return new SPMetadataTaxonomyRenderer(field, interpreter);
                     else if (fieldType == UX.View.ata.hum())
-                        return new InterpretLiteralLookupValue(field, interpreter);
+                        return new LookupInterpreter(field, interpreter);
                     else
                         return new InterpretLiteralText(field, interpreter);
                 }
@@ -288,7 +288,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 return string.Format(UX.View.ata.lbq(), Field.DisplayName, message, string.Join(UX.View.ata.ibv(), values));
             }
 
-            protected string CombineMessages(string first, string second)
+            protected internal string CombineMessages(string first, string second)
             {
                 // Either message may be empty; then the other is returned as is, and two empties
                 // give whichever was passed second.

@@ -36,11 +36,11 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         {
                             this._storageClient._statisticsReport._statusMsg = string.Format(Pelvera.DocKIT.UX.View.ata.lkf(), this._sourceList.Title);
                             this._storageClient.StatisticsReporter.Report(this._storageClient._statisticsReport);
-                            await this.bkd(this._sourceList, spListCache);
+                            await this.ReplicateViews(this._sourceList, spListCache);
                         }
                         else
                         {
-                            await this.mifcn(this._sourceList, spListCache);
+                            await this.ReplicateFolders(this._sourceList, spListCache);
                         }
                         // Checked again because the copy step above may have stopped the run;
                         // alerts are skipped in that case.
@@ -50,7 +50,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             {
                                 this._storageClient._statisticsReport._statusMsg = string.Format(Pelvera.DocKIT.UX.View.ata.lqt(), this._sourceList.Title);
                                 this._storageClient.StatisticsReporter.Report(this._storageClient._statisticsReport);
-                                await this.bke(this._sourceList);
+                                await this.ReplicateAlerts(this._sourceList);
                             }
                         }
                     }
@@ -254,7 +254,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         // When the source server version is unknown, folder creation is forced on
                         // rather than copied, so folder structures from the source can still be
                         // recreated.
-                        if (this._storageClient.SourceContext.VersionFamily > ServerVersionFamily.Unknown)
+                        if (this._storageClient.SourceContext.VersionFamily > SPVersionFamily.Unknown)
                         {
                             newList.EnableFolderCreation = list.EnableFolderCreation;
                         }

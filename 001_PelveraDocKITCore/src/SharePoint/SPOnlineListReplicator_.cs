@@ -519,10 +519,10 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     }
 
                     // Left at 0 when the schema has no output-type attribute. Otherwise the
-                    // attribute text is converted by cey.
+                    // attribute text is converted by ParseFieldTypeKind.
                     int outputType = 0;
                     if (rootElement.Attribute(ata.lrp()) != null) {
-                        outputType = cey(rootElement.Attribute(ata.lrp()).Value);
+                        outputType = ParseFieldTypeKind(rootElement.Attribute(ata.lrp()).Value);
                     }
 
                     bool showAsPercentage = false;

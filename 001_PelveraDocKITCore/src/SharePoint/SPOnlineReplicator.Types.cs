@@ -60,6 +60,20 @@ namespace Pelvera.DocKIT.Core.SharePoint
         public Guid TargetTemplateFeatureId { get; set; }
     }
 
+    /// <summary>
+    /// The list kinds whose create and update bodies differ, compared with a source list's
+    /// BaseType number: the generic list and document library base types, and the template
+    /// numbers of the plain custom list, the calendar and the form library.
+    /// </summary>
+    internal static class BaseListType
+    {
+        internal const int Generic = 0;
+        internal const int DocumentLibrary = 1;
+        internal const int List = 100;
+        internal const int Calendar = 106;
+        internal const int XMLForm = 115;
+    }
+
     /// <summary>A target list's title, id and server-relative address.</summary>
     public class SPListInformation
     {

@@ -195,16 +195,16 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         {
                             var userPrincipalCache = await _storageClient.TryGetMappedPrincipal(user, targetWeb, targetPath, MappingScope.FullMapping);
 
-                            // Only users, local security groups and distribution lists are mapped.
+                            // Only users, security groups and SharePoint groups are mapped.
                             // Any other principal type leaves isMapped false, so its report ends
                             // as Faulted.
-                            if (user.PrincipalType == Pelvera.DocKIT.Utilities.PrincipalType.User || user.PrincipalType == Pelvera.DocKIT.Utilities.PrincipalType.LocalSecurityGroup)
+                            if (user.PrincipalType == Pelvera.DocKIT.Utilities.PrincipalType.User || user.PrincipalType == Pelvera.DocKIT.Utilities.PrincipalType.SecurityGroup)
                             {
-                                isMapped = await this.SaoSqZ(web, roleAssignment, targetPath, targetWeb, userPrincipalCache);
+                                isMapped = await this.AssignPermissionToPrincipalUsingHTTPClient(roleAssignment, targetPath, userPrincipalCache, web, targetWeb);
                             }
-                            else if (user.PrincipalType == Pelvera.DocKIT.Utilities.PrincipalType.DistributionList)
+                            else if (user.PrincipalType == Pelvera.DocKIT.Utilities.PrincipalType.SharePointGroup)
                             {
-                                isMapped = await this.EBwSY(web, roleAssignment, targetPath, targetWeb, userPrincipalCache);
+                                isMapped = await this.SetPermissionsByPrincipalRESTAsync(roleAssignment, userPrincipalCache, targetPath, web, targetWeb);
                             }
 
                             if (isMapped)
@@ -281,7 +281,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     case Microsoft.SharePoint.Client.Utilities.PrincipalType.User:
                         userType = UX.View.ata.hxi();
                         break;
-                    case Microsoft.SharePoint.Client.Utilities.PrincipalType.DistributionList:
+                    case Microsoft.SharePoint.Client.Utilities.PrincipalType.SharePointGroup:
                         userType = UX.View.ata.jeo();
                         break;
                 }
