@@ -10,6 +10,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
     // Members the context's files read under more than one name, joined to the one that holds them.
     public partial class SPOnlineClaimsContext
     {
+        /// <summary>The role definitions of the context's web.</summary>
+        internal Task<List<SPWebCache.SPRoleCache>> GetRolesAsync() => Web.RoleDefinitions;
+
         /// <summary>Cookie headers of the sites signed in to, by site url.</summary>
         private static readonly Dictionary<string, string> CookieHeaders = new Dictionary<string, string>();
 

@@ -114,7 +114,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     });
                     // Roles are granted before any members are added. A failure in role assignment
                     // is handled inside that call and does not stop member migration.
-                    await AssignMemberSecurityGroupsAsync(roleAssignment.RoleDefinitionBindings, targetPath, targetPrincipalValue, targetWeb);
+                    await AssignRoleDefinitionsAsync(targetWeb, roleAssignment.RoleDefinitionBindings, targetPath, targetPrincipalValue);
 
                     var sourceMembers = await sourceWeb.GetMembersAsync(sourcePrincipal);
                     foreach (ISPPrincipal sourceUser in sourceMembers)
@@ -245,29 +245,28 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         // audited. Every other role, Full Control included when the target web has
                         // it, goes through the rights-string lookup below.
                         if (targetRole == SPOnlineAPIConstants.TARGETROLE_FULLCONTROL
-                            && (targetWeb.SPRoleDefinitionBindings == null
-                                || targetWeb.SPRoleDefinitionBindings.Exists(r => r.Name == SPOnlineAPIConstants.TARGETROLE_FULLCONTROL) == false))
+                            && ((await targetWeb.RoleDefinitions) == null
+                                || (await targetWeb.RoleDefinitions).Exists(r => r.Name == SPOnlineAPIConstants.TARGETROLE_FULLCONTROL) == false))
                         {
                             //Do nothing!
                         }
                         else
                         {
-                            // Every role is looked up by the name that SPUtility.GetRightsString
-                            // builds from the full-control name, the role's base permissions and
-                            // ADD, not by its own name. The match found just above is overwritten
-                            // here, so a target role with the same name as the source role is not
-                            // used unless the built name also matches it.
-                            string targetRights = SPUtility.GetRightsString(SPOnlineAPIConstants.TARGETROLE_FULLCONTROL, roleDef.BasePermissions, SPOnlineAPIConstants.ADD);
+                            // Every role is looked up by the name the project's permission mapping
+                            // gives it. The match found just above is overwritten here, so a target
+                            // role with the same name as the source role is not used unless the
+                            // mapped name also matches it.
+                            string targetRights = _storageClient.HasPermissionMapped(roleDef.Name);
                             LogService.ActiveLogWriter.WriteWarning(Guid.Empty, Constants.CAT_MIGRATE, StatusMessages.MIGRATE_SECURITIES_CURRRIGHTS_W01_3,
                                                                     new[] { targetPath, roleDef.Name, targetRights });
                             targetRoleCache = targetRoleDefs.Find(c => c.Name.Equals(targetRights, StringComparison.InvariantCultureIgnoreCase));
                             if (targetRoleCache != null)
                             {
-                                string requestContent = Newtonsoft.Json.JsonConvert.SerializeObject(new { __metadata = new { type = string.Format("{0}{1}", SPWebExtension.SPONLINE_SP_XML_PREFIX, "SP.RoleDefinitionBinding") }, RoleDefinitionId = targetRoleCache.ID });
+                                string requestContent = Newtonsoft.Json.JsonConvert.SerializeObject(new { __metadata = new { type = string.Format("{0}{1}", SPWebExtension.SPONLINE_SP_XML_PREFIX, "SP.RoleDefinitionBinding") }, RoleDefinitionId = targetRoleCache.Id });
                                 // The group id fills both the sitegroups segment and principalid.
                                 // Role definition ids come from the target context's cached roles,
                                 // so a role that is missing there never produces a request.
-                                string webRequestUrl = string.Format("{0}/_api/web/sitegroups({1})/roleassignments/addroleassignment(principalid={1},roledefid={2})", targetPath, id, targetRoleCache.ID);
+                                string webRequestUrl = string.Format("{0}/_api/web/sitegroups({1})/roleassignments/addroleassignment(principalid={1},roledefid={2})", targetPath, id, targetRoleCache.Id);
                                 using (HttpResponseMessage responseMessage = await RestApiHelper.CreateContentRequestAsync(requestContent, webRequestUrl).ConfigureAwait(false))
                                 {
                                     _storageClient.TargetContext.CacheFormDigestIfAvailable(responseMessage);

@@ -9,4 +9,10 @@ namespace Pelvera.DocKIT.Core
         internal const string TARGETROLE_FULLCONTROL = "Full Control";
         internal const string TitleXPath = "//m:properties/d:Title";
     }
+
+    internal static class SPWebExtension
+    {
+        /// <summary>What goes before a REST entity type name; the names are written whole.</summary>
+        internal const string SPONLINE_SP_XML_PREFIX = "";
+    }
 }
