@@ -106,5 +106,9 @@ namespace Pelvera.DocKIT.UX.Model
             }
         }
 
+    
+        /// <summary>The user's id in the site and the address of the user's drive.</summary>
+        public string ID { get; set; }
+        public string OneDriveLocation { get; set; }
     }
 }

@@ -969,6 +969,10 @@ namespace Pelvera.DocKIT.UX.View
             }
         }
         private string _baseTemplate = string.Empty;
+    
+        /// <summary>Whether the entry is the one chosen in the breadcrumb.</summary>
+        public bool IsSelected { get => _isSelected; set { _isSelected = value; OnPropertyChanged(); } }
+        private bool _isSelected;
     }
 
     /// <summary>

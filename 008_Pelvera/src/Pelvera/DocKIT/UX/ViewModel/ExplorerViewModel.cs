@@ -61,5 +61,17 @@ namespace Pelvera.DocKIT.UX.ViewModel
         public Visibility MetadataTabVisibility { get { return _metadataTabVisibility; } set { _metadataTabVisibility = value; OnPropertyChanged(); } }
         public Visibility CMMetadataVisibility { get { return _cmMetadataVisibility; } set { _cmMetadataVisibility = value; OnPropertyChanged(); } }
         public Visibility CMDeleteVisibility { get { return _cmDeleteVisibility; } set { _cmDeleteVisibility = value; OnPropertyChanged(); } }
+    
+        /// <summary>The breadcrumb of the SharePoint side.</summary>
+        public System.Collections.ObjectModel.ObservableCollection<View.SharePointBreadCrumbTreeItemDataModel> SharePointBreadCrumbItems { get; set; } = new System.Collections.ObjectModel.ObservableCollection<View.SharePointBreadCrumbTreeItemDataModel>();
+
+        /// <summary>The message of the last folder or library operation, shown by DisplayPopupMessage.</summary>
+        public string PopMessage { get => _popMessage; set { _popMessage = value; OnPropertyChanged(); } }
+        private string _popMessage;
+
+        public void DisplayPopupMessage()
+        {
+            System.Windows.MessageBox.Show(PopMessage);
+        }
     }
 }

@@ -63,6 +63,11 @@ namespace Pelvera.DocKIT.UX.ViewModel
         public ObservableCollection<MainViewModelMenu> userAccountItems { get; set; } = new ObservableCollection<MainViewModelMenu>();
         public ObservableCollection<TimeZoneMapping> WebTimeZoneItems { get; set; } = new ObservableCollection<TimeZoneMapping>();
         public ObservableCollection<TimeZoneInfo> SystemTimeZones { get; set; } = new ObservableCollection<TimeZoneInfo>();
+        /// <summary>The time zone applied to dates, and the site it was read from.</summary>
+        public TimeZoneInfo SelectedTimeZone { get; set; }
+        public string SelectedTimeZoneWebUrl { get; set; }
+        public string SelectedTimeZoneWebTitle { get; set; }
+        public string SelectedTimeZoneDescription { get; set; }
         public List<SourceCache> SourceCacheItems { get; set; } = new List<SourceCache>();
 
         public PermissionMappingViewModel PermissionMappingVM { get; set; }

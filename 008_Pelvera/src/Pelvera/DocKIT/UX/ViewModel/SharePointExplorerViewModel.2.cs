@@ -14,7 +14,9 @@ namespace Pelvera.DocKIT.UX.ViewModel
     public enum SharePointExplorerCategory
     {
         Office365,
-        OnPremises
+        OnPremises,
+        // The explorer's name of the SharePoint Online category.
+        SPO365 = Office365
     }
     #endregion
 
@@ -32,7 +34,10 @@ namespace Pelvera.DocKIT.UX.ViewModel
         Items,
         List,
         Other,
-        User
+        User,
+        RootSite,
+        OneDrive,
+        None
     }
     #endregion
     #region SharePointItemSubCategory

@@ -86,5 +86,19 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 OnPropertyChanged(CodeComments.LoadingMsg);
             }
         }
+    
+        /// <summary>The breadcrumb entry the list shows, and the one last added.</summary>
+        public SharePointBreadCrumbTreeItemDataModel SelectedBreadCrumbItem { get; set; }
+        public SharePointBreadCrumbTreeItemDataModel CurrentBreadCrumbItem { get; set; }
+        public System.Collections.ObjectModel.ObservableCollection<SharePointBreadCrumbTreeItemDataModel> SharePointBreadCrumbItems => BreadCrumbViewModel?.SharePointBreadCrumbItems;
+        public System.Collections.ObjectModel.ObservableCollection<SharePointBreadCrumbTreeItemDataModel> RootItems => BreadCrumbViewModel?.RootItems;
+
+        /// <summary>The list's items, under the names the list's files read them by.</summary>
+        public System.Collections.ObjectModel.ObservableCollection<SharePointItemModel> ControlItemsList => ListViewModel?.SharePointItems;
+        public System.Collections.ObjectModel.ObservableCollection<SharePointItemModel> SharePointItems => ListViewModel?.SharePointItems;
+
+        /// <summary>The main view model of the migration the explorer chooses items for.</summary>
+        public MainViewModel _sharePointMigrationViewModel;
+        public Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext _currentOnlineContext;
     }
 }
