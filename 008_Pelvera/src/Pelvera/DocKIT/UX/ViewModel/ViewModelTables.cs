@@ -30,7 +30,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         internal const string ConstODataDataFormat = "odata";
         internal const string ConstODataVerbose = "verbose";
         internal const string DOMAIN_SEPARATOR = "Domain separator";
-        internal const string DOMAIN_USER_NAME_FORMAT = "Domain user name format";
+        internal const string DOMAIN_USER_NAME_FORMAT = "{0}\\{1}";
         internal const string ENTER_TARGET_URL = "Enter target url";
         internal const string HTTP_Header_FormDigest = "X-RequestDigest";
         internal const string HTTP_Header_RequestHmthod = "X-HTTP-Method";
@@ -49,7 +49,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         internal const string SharePointApiCreateList = "/_api/web/lists";
         internal const string SharePointLibrary_Logname = "SharePoint library";
         internal const string TENANTADMINURL = "Tenantadminurl";
-        internal const string TargetSPConnectFailStatusMessage = "Target spconnect fail status message";
+        internal const string TargetSPConnectFailStatusMessage = "Could not connect to the target site {0}.";
         internal const string USER_NAME_FORMAT_HINT = "User name format hint";
     }
     internal static class CoreResHelper
@@ -100,9 +100,9 @@ namespace Pelvera.DocKIT.UX.ViewModel
     }
     internal static class UxResources
     {
-        internal const string LabelNoTenantAdminAccess = "No tenant admin access";
-        internal const string LabelNotSharepointAccount = "Not sharepoint account";
-        internal const string LabelOnlineUserValidationError = "Online user validation error";
+        internal const string LabelNoTenantAdminAccess = "The account has no tenant administrator access.";
+        internal const string LabelNotSharepointAccount = "The account cannot sign in to {0}.";
+        internal const string LabelOnlineUserValidationError = "The user could not be validated on {0}.";
         internal const string LogActionCredentialFailure = "Action credential failure";
         internal const string LogActionUpdateMainApp = "Action update main app";
         internal const string LogActionVerifyOnlineCredentials = "Action verify online credentials";
@@ -116,7 +116,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
     {
         internal const string InvalidCredentials = "Invalid credentials";
         internal const string NOTSITECOLLECTIONADMIN = "Notsitecollectionadmin";
-        internal const string SecondSitePersonalSite = "Second site personal site";
+        internal const string SecondSitePersonalSite = "The second site is a personal site.";
     }
     internal static class SharePointMigrationResource
     {
@@ -167,22 +167,22 @@ namespace Pelvera.DocKIT.UX.ViewModel
     internal static class Resources
     {
         internal const string APPINFO = "Appinfo";
-        internal const string AV_MSG_44 = "Av msg 44";
-        internal const string AV_MSG_45 = "Av msg 45";
-        internal const string AV_MSG_46 = "Av msg 46";
+        internal const string AV_MSG_44 = "The batch file has no source URL column.";
+        internal const string AV_MSG_45 = "The batch file has neither a recipient nor a destination path column.";
+        internal const string AV_MSG_46 = "A recipient column cannot be used for this job type.";
         internal const string BatchStandConsoleLoadMethodFailedMessage = "Batch stand console load method failed message";
-        internal const string BtnText = "Btn text";
-        internal const string Delimiter = "Delimiter";
+        internal const string BtnText = "Verify";
+        internal const string Delimiter = "--";
         internal const string License = "License";
         internal const string Management = "Management";
         internal const string ModelLogAreaName = "Model log area name";
-        internal const string NotApplicable = "Not applicable";
-        internal const string ObjectsCountDefault = "Objects count default";
-        internal const string Percentage = "Percentage";
+        internal const string NotApplicable = "N/A";
+        internal const string ObjectsCountDefault = "0";
+        internal const string Percentage = "0%";
         internal const string SPExplorerVM = "Spexplorer vm";
         internal const string SharepointExplorerVM = "Sharepoint explorer vm";
-        internal const string TableItemsHeaderText = "Table items header text";
-        internal const string Zero = "Zero";
+        internal const string TableItemsHeaderText = "Items";
+        internal const string Zero = "0";
         internal const string _0122002506 = "0122002506";
         internal const string _01220025063 = "01220025063";
         internal const string msgErrorCalculateSingleItem = "Error calculate single item";
@@ -192,7 +192,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         internal const string strGettingGrantSitePermission = "Getting grant site permission";
         internal const string strLoadingMsgUserPersonalSite = "Loading msg user personal site";
         internal const string strSharePointExplorer = "Share point explorer";
-        internal const string strTotalItems_Text = "Total items text";
+        internal const string strTotalItems_Text = "Total items: {0}";
     }
     internal static class Resource
     {
