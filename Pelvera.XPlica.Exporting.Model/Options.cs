@@ -8,6 +8,8 @@ using Pelvera.DocKIT.Utilities.RequestManagement;
 namespace Pelvera.XPlica.Exporting.Model
 {
     public enum IncrementalModes { None, SinceLastMigration, DateRange }
+    /// <summary>How a job runs: on its own, or as a federated task kept up to date by incremental updates.</summary>
+    public enum TaskModes { NORMAL_TASK, FEDERATED_TASK }
     public enum ChangedTypes { LastDays, ModifiedOnDateRange }
     public enum MetadataOptions { None, FromExternalFile }
     public enum MappingOptions { FirstRowAsHeader, OneDriveForBusiness }
@@ -23,7 +25,7 @@ namespace Pelvera.XPlica.Exporting.Model
     }
 
     /// <summary>The metadata file, mapping templates and user lookup of a job.</summary>
-    public class Lookup
+    public class Lookup : IDataFilePageable
     {
         public string MetadataFile { get; set; } = string.Empty;
         public string MetadataSheet { get; set; } = string.Empty;
@@ -41,7 +43,7 @@ namespace Pelvera.XPlica.Exporting.Model
         public bool UseInternalNameForMapping { get; set; }
         public MappingOptions MappingOption { get; set; }
         public MetadataOptions MetadataOption { get; set; }
-        public UserIDQueryType MetadataUserIDQueryType { get; set; }
+        public Pelvera.SharePoint.Remoting.RequestManagement.UserIDQueryType MetadataUserIDQueryType { get; set; }
 
         /// <summary>The rows of the metadata file last checked.</summary>
         [XmlIgnore]
@@ -53,6 +55,11 @@ namespace Pelvera.XPlica.Exporting.Model
             recordCount = CsvPageReader.CountRecords(fileName);
             ContentTable = CsvPageReader.ReadPage(fileName, 0, (int)recordCount);
             return ContentTable.Columns.Count > 0;
+        }
+
+        public void ReadPage(int startIndex, int count)
+        {
+            ContentTable = CsvPageReader.ReadPage(FileName, startIndex, count);
         }
     }
 
@@ -227,6 +234,8 @@ namespace Pelvera.XPlica.Exporting.Model.ItemOptions
     public class ItemOptions
     {
         public ExistingItemSettingsOptions Option { get; set; }
+        /// <summary>The template an incremental update of the job refers to.</summary>
+        public string ReferenceTemplateName { get; set; } = string.Empty;
     }
 }
 
