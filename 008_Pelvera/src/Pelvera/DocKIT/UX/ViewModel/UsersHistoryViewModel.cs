@@ -12,7 +12,6 @@ using Pelvera.DocKIT.Core.Azure;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.UX.Model;
 using SPUIManagement.Wizards.Views;
-using SourceOptions = Pelvera.SPListMigrator.Abstractions.Model.SourceOptions;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {
