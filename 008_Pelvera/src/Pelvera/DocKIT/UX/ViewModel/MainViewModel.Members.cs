@@ -125,6 +125,23 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 page.MainTabControl.SelectedIndex = index;
         }
 
+        private string _validationErrorMsg;
+
+        /// <summary>The validation message the page shows for a few seconds.</summary>
+        public string ValidationErrorMsg { get => _validationErrorMsg; set { _validationErrorMsg = value; OnPropertyChanged(); } }
+
+        /// <summary>Shows a message in the page's error panel in place of its home panel.</summary>
+        public void DisplayErrorDetailsView(string message)
+        {
+            if ((Application.Current?.MainWindow as DockitMigrator.MainWindow)?.MainFrame.Content is View.MainPage page)
+            {
+                page.HomePanel.Visibility = Visibility.Collapsed;
+                page.ErrorContainer.Children.Clear();
+                page.ErrorContainer.Children.Add(new System.Windows.Controls.TextBlock { Text = message, TextWrapping = TextWrapping.Wrap });
+                page.ErrorPanel.Visibility = Visibility.Visible;
+            }
+        }
+
         /// <summary>Gives the screens back their controls once a job has stopped.</summary>
         private void ResetProgressIndicatorProperties()
         {

@@ -247,6 +247,14 @@ namespace Pelvera.DocKIT.UX.ViewModel
         internal const string GetUserInformationRequestKeyFullName = "atom:content/m:properties/d:Title";
         internal const string GetUserInformationRequestKeyWorkEmail = "atom:content/m:properties/d:Email";
     }
+    internal static class CultureStrings
+    {
+        internal const string General = "General";
+        internal const string Error = "Error";
+        internal const string Information = "Information";
+        internal const string FileException = "File exception";
+        internal const string EvalMessageForAllowExecutive = "This evaluation copy does not run jobs.";
+    }
     internal static class ResourceConstants
     {
         internal const string SelectMenu = "Select";
