@@ -21,6 +21,9 @@ namespace Pelvera.DocKIT.Core.Settings
         MigrateToOneDrivePersonalSite = PersonalSite,
         // Permission-only job on lists (four stages) and the scheduled job with a scheduler stage.
         ListPermission = OfflineCleanUp + 1,
+        // The settings screens' name of the permission-only job.
+        [System.Xml.Serialization.XmlIgnore]
+        MigratePermissions = ListPermission,
         Timer,
         // SharePoint to SharePoint Online; it keeps its source site in the recent source list.
         SP2SPO,

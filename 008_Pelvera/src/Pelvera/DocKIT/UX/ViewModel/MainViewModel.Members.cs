@@ -71,6 +71,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         public List<SourceCache> SourceCacheItems { get; set; } = new List<SourceCache>();
 
         public PermissionMappingViewModel PermissionMappingVM { get; set; }
+        public RenamingRulesViewModel RenamingRulesViewModel { get; set; }
         public MetadataListViewModel MetadataListViewModel { get; set; }
         public MigrationPageViewModel PageViewModel { get; set; } = new MigrationPageViewModel();
 
@@ -140,6 +141,13 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 page.ErrorContainer.Children.Add(new System.Windows.Controls.TextBlock { Text = message, TextWrapping = TextWrapping.Wrap });
                 page.ErrorPanel.Visibility = Visibility.Visible;
             }
+        }
+
+        /// <summary>Shows the dashboard of the saved projects with their runs read again.</summary>
+        public void DisplayDashBoardView()
+        {
+            DashBoardVModel.EnumerateJobs();
+            ShowMainTab(0);
         }
 
         /// <summary>Gives the screens back their controls once a job has stopped.</summary>

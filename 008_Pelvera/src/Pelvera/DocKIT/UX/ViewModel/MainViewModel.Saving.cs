@@ -7,6 +7,12 @@ namespace Pelvera.DocKIT.UX.ViewModel
     {
         public ColumnMappingViewModel ColumnMappingViewModel { get; set; }
 
+        /// <summary>Shows the connected project's explorer again.</summary>
+        public void LoadExplorer(object param)
+        {
+            RefreshExplorerTitle();
+        }
+
         /// <summary>Records a site the screens connected to in the recent-site list.</summary>
         public Task AddToRecentUrl(string url, string name, JobType type)
         {

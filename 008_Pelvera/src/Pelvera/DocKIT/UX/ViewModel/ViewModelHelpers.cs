@@ -103,4 +103,11 @@ namespace Pelvera.DocKIT.UX.ViewModel
         /// </summary>
         public int _baseTemplate;
     }
+
+    /// <summary>A project on the home list: its name and its site.</summary>
+    public class HomeItem
+    {
+        public string ProjectName { get; set; }
+        public string SiteName { get; set; }
+    }
 }

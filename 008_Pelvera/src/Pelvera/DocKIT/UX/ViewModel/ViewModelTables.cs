@@ -255,6 +255,17 @@ namespace Pelvera.DocKIT.UX.ViewModel
         internal const string FileException = "File exception";
         internal const string EvalMessageForAllowExecutive = "This evaluation copy does not run jobs.";
     }
+    /// <summary>Names of the connection details' bound properties, for change notices.</summary>
+    internal static class DataBindPropertyNames
+    {
+        internal const string pathSuccessIconVisible = "pathSuccessIconVisible";
+        internal const string pathFailedIconVisible = "pathFailedIconVisible";
+        internal const string siteTitle = "siteTitle";
+        internal const string loginUserName = "loginUserName";
+        internal const string connectionDetailsVisble = "connectionDetailsVisble";
+        internal const string connectionDetailsBtnContent = "connectionDetailsBtnContent";
+        internal const string statusMsg = "statusMsg";
+    }
     internal static class ResourceConstants
     {
         internal const string SelectMenu = "Select";
@@ -272,6 +283,9 @@ namespace Pelvera.DocKIT.UX.ViewModel
         internal const string ERROR_CATEGORY = "Error";
         // What the encoded characters of SharePoint names (_x0023_, _x0026_) are renamed back to.
         internal const string Hash = "#";
+        internal const string RenamingRulesNodeName = "RenamingRules_Settings.xml";
+        internal const string EventSource_Connection = "Connection";
+        internal const string EDSC_GenericsErrors = "Saving the renaming rules failed";
         internal const string And = "&";
     }
     /// <summary>Report kinds a log entry is filed under.</summary>
