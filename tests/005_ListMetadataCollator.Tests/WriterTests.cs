@@ -84,5 +84,66 @@ namespace ListMetadataCollator.Tests
                 Assert.Equal(CellValues.Number, size.DataType.Value);
             }
         }
+            // A field the item lacks gives an empty cell; whole numbers lose leading zeros; encoded
+        // names are decoded; text is trimmed before it is quoted.
+        [Theory]
+        [InlineData(null, "\"\"")]
+        [InlineData("007", "\"7\"")]
+        [InlineData("Q1_x0020_Plan", "\"Q1 Plan\"")]
+        [InlineData("  Plan  ", "\"Plan\"")]
+        public void CsvCellValueIsNormalisedBeforeItIsQuoted(string title, string cell)
+        {
+            string path = Path.Combine(_folder, "Docs.CSV");
+            var fields = new List<string> { "Title" };
+            var writer = new CsvFileWriter("Docs", new CsvMetadataExtractor(), fields, fields, path);
+            writer.CreateDocument(path, fields, fields);
+            var values = new Dictionary<string, string>();
+            if (title != null) values.Add("Title", title);
+            writer.WriteRowsInSheet(new Dictionary<string, Dictionary<string, string>> { { "1", values } });
+            writer.Closewriter();
+
+            Assert.Equal(cell + ",", File.ReadAllLines(path).Single());
+        }
+
+        // An item whose values could not be read writes no row, and the next item's row follows on
+        // directly, in both formats.
+        [Fact]
+        public void ItemWithoutValuesWritesNoRowInEitherFormat()
+        {
+            var rows = new Dictionary<string, Dictionary<string, string>> { { "Report", Row("1.0", "Report", "", "1")["Report"] }, { "Broken", null }, { "Plan", Row("1.0", "Plan", "", "2")["Plan"] } };
+
+            string csv = Path.Combine(_folder, "Docs.CSV");
+            var csvWriter = new CsvFileWriter("Docs", new CsvMetadataExtractor(), _fields, _display, csv);
+            csvWriter.CreateDocument(csv, _fields, _display);
+            csvWriter.WriteRowsInSheet(rows);
+            csvWriter.Closewriter();
+            Assert.Equal(new[] { "Report", "Plan" }, File.ReadAllLines(csv).Select(l => l.Split(',')[1].Trim('"')));
+
+            string xlsx = Path.Combine(_folder, "Docs.XLSX");
+            var extractor = new XlsxMetadataExtractor { _fileName = xlsx };
+            extractor.CreateDocument();
+            var xlsxWriter = new XlsxFileWriter("Docs", extractor, _fields, _display);
+            xlsxWriter.CreateNewWorkSheetPartForLibrary();
+            xlsxWriter.WriteColumnsInSheet();
+            xlsxWriter.WriteRowsInSheet(rows);
+            xlsxWriter.CloseWriter();
+            extractor.CloseDocument();
+            using (var doc = SpreadsheetDocument.Open(xlsx, false))
+            {
+                var data = doc.WorkbookPart.WorksheetParts.Single().Worksheet.Descendants<Row>().Skip(1).Select(r => r.Elements<Cell>().ElementAt(1)).ToList();
+                Assert.Equal(new[] { "B2", "B3" }, data.Select(c => c.CellReference.Value));
+                Assert.Equal(new[] { "Report", "Plan" }, data.Select(c => c.CellValue.Text));
+            }
+        }
+
+        // Column letters: one letter up to Z, then two, the first counting the rounds of 26.
+        [Theory]
+        [InlineData(25, "Z")]
+        [InlineData(26, "AA")]
+        [InlineData(52, "BA")]
+        public void XlsxColumnIndexGivesItsLetters(int index, string letters)
+        {
+            Assert.Equal(letters, new XlsxMetadataExtractor().GetExcelColumnName(index));
+        }
     }
 }
