@@ -119,5 +119,58 @@ namespace Pelvera.FSMetaX.Tests
                 Assert.Equal("b.doc", second[1].Elements<Cell>().ElementAt(1).CellValue.Text);
             }
         }
+            // A report that cannot be made (a network share that is not there, a folder that is gone)
+        // is reported to the export page as false instead of throwing, in every format.
+        [Theory]
+        [InlineData("CSV")]
+        [InlineData("TXT")]
+        [InlineData("XLSX")]
+        public void ReportThatCannotBeCreatedIsReportedAsFalse(string format)
+        {
+            string missing = Path.Combine(_root, "gone", "report." + format);
+            switch (format)
+            {
+                case "CSV":
+                    string share = @"\\nohost-" + Guid.NewGuid().ToString("N") + @"\share\report.CSV";
+                    Assert.False(new CsvFileWriter(share, new CsvMetadataExtractor(), _columns, share).CreateDocument(share, _columns));
+                    break;
+                case "TXT":
+                    Assert.False(new TxtFileWriter(missing, new CsvMetadataExtractor(), _columns, missing).CreateDocument(missing, _columns));
+                    break;
+                default:
+                    Assert.False(new XlsxMetadataExtractor { _fileName = missing }.CreateDocument());
+                    break;
+            }
+        }
+
+        // A file that lacks one property keeps its later values under their own columns: CSV
+        // writes an empty cell, XLSX leaves the cell out but addresses the next by its column.
+        [Fact]
+        public void MissingPropertyKeepsLaterValuesInTheirColumns()
+        {
+            var row = new Dictionary<string, Dictionary<string, string>> { { "row", new Dictionary<string, string> { { "Path", "a.txt" }, { "Size", "005" } } } };
+
+            string csv = Path.Combine(_root, "report.CSV");
+            var writer = new CsvFileWriter(csv, new CsvMetadataExtractor(), _columns, csv);
+            writer.CreateDocument(csv, _columns);
+            writer.WriteRowsInSheet(row);
+            writer.Closewriter();
+            Assert.Equal("=\"a.txt\",=\"\",=\"5\",", File.ReadAllLines(csv).Single());
+
+            string xlsx = Path.Combine(_root, "report.XLSX");
+            var extractor = new XlsxMetadataExtractor { _fileName = xlsx };
+            extractor.CreateDocument();
+            extractor.CreateNewWorkSheetPartForLibrary("Data");
+            extractor.WriteColumnsInSheet(_columns);
+            extractor.WriteRowsInSheet(_columns, row);
+            extractor.CloseWriter();
+            extractor.CloseDocument();
+            using (var doc = SpreadsheetDocument.Open(xlsx, false))
+            {
+                var cells = doc.WorkbookPart.WorksheetParts.Single().Worksheet.Descendants<Row>().Last().Elements<Cell>().ToList();
+                Assert.Equal(new[] { "A2", "C2" }, cells.Select(c => c.CellReference.Value));
+                Assert.Equal("5", cells[1].CellValue.Text);
+            }
+        }
     }
 }
