@@ -131,5 +131,32 @@ namespace Pelvera.Dockit.Services15.Tests
             Assert.Equal("i:0#.w|CONTOSO\\ann", site.OwnerLoginName);
             Assert.NotEqual(String.Empty, new SPMetadataUpdaterService().CreateSiteCollection(webApplicationUrl, "/sites/hr", "HR", "People", 1033, "STS#0", "CONTOSO\\ann", "Ann", "ann@contoso.test"));
         }
+            // A solution name that leaves the server's temporary folder is refused before anything is
+        // written there or added to the farm.
+        [Fact]
+        public void SolutionNameOutsideTheTemporaryFolderIsRefused()
+        {
+            OpenWeb(NewWebApplicationUrl());
+            String name = "../escape-" + Guid.NewGuid().ToString("N") + ".wsp";
+            var service = new SPMetadataUpdaterService();
+
+            Assert.ThrowsAny<Exception>(() => service.SaveWSPDocument(Encoding.UTF8.GetBytes("package"), name));
+            Assert.ThrowsAny<Exception>(() => service.GetWSPDocument(name));
+            Assert.False(File.Exists(Path.Combine(Path.GetTempPath(), name)));
+            Assert.DoesNotContain(name, service.GetFeaturesList());
+        }
+
+        // Overwrite check-in checks a checked-out document in; a document nobody has checked out
+        // is reported as a fault.
+        [Fact]
+        public void OverwriteCheckIn_ChecksInACheckedOutDocumentAndFaultsOtherwise()
+        {
+            SPWeb web = OpenWeb(NewWebApplicationUrl());
+            var service = new SPMetadataUpdaterService();
+
+            Assert.True(service.OverwriteCheckIn("/sites/team/Docs/out.txt", "done"));
+            Assert.Equal(SPFile.SPCheckOutType.None, web.GetFile("/sites/team/Docs/out.txt").CheckOutType);
+            Assert.Throws<System.Web.Services.Protocols.SoapException>(() => service.OverwriteCheckIn("/sites/team/Docs/in.txt", "done"));
+        }
     }
 }
