@@ -84,7 +84,8 @@ namespace ListMetadataCollator.Tests
                 Assert.Equal(CellValues.Number, size.DataType.Value);
             }
         }
-            // A field the item lacks gives an empty cell; whole numbers lose leading zeros; encoded
+
+        // A field the item lacks gives an empty cell; whole numbers lose leading zeros; encoded
         // names are decoded; text is trimmed before it is quoted.
         [Theory]
         [InlineData(null, "\"\"")]

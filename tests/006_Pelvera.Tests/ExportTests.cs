@@ -119,7 +119,8 @@ namespace Pelvera.FSMetaX.Tests
                 Assert.Equal("b.doc", second[1].Elements<Cell>().ElementAt(1).CellValue.Text);
             }
         }
-            // A report that cannot be made (a network share that is not there, a folder that is gone)
+
+        // A report that cannot be made (a network share that is not there, a folder that is gone)
         // is reported to the export page as false instead of throwing, in every format.
         [Theory]
         [InlineData("CSV")]

@@ -131,7 +131,8 @@ namespace Pelvera.Dockit.Services15.Tests
             Assert.Equal("i:0#.w|CONTOSO\\ann", site.OwnerLoginName);
             Assert.NotEqual(String.Empty, new SPMetadataUpdaterService().CreateSiteCollection(webApplicationUrl, "/sites/hr", "HR", "People", 1033, "STS#0", "CONTOSO\\ann", "Ann", "ann@contoso.test"));
         }
-            // A solution name that leaves the server's temporary folder is refused before anything is
+
+        // A solution name that leaves the server's temporary folder is refused before anything is
         // written there or added to the farm.
         [Fact]
         public void SolutionNameOutsideTheTemporaryFolderIsRefused()
@@ -157,6 +158,23 @@ namespace Pelvera.Dockit.Services15.Tests
             Assert.True(service.OverwriteCheckIn("/sites/team/Docs/out.txt", "done"));
             Assert.Equal(SPFile.SPCheckOutType.None, web.GetFile("/sites/team/Docs/out.txt").CheckOutType);
             Assert.Throws<System.Web.Services.Protocols.SoapException>(() => service.OverwriteCheckIn("/sites/team/Docs/in.txt", "done"));
+        }
+
+        // Without an item address a new item is added to the list; with one, that item is saved.
+        // Either way the saved item's address comes back.
+        [Theory]
+        [InlineData(false)]
+        [InlineData(true)]
+        public void AddOrUpdateListItem_AddsWithoutAnItemUrlAndSavesTheGivenItemOtherwise(Boolean existing)
+        {
+            SPWeb web = OpenWeb(NewWebApplicationUrl());
+            Int32 before = web.Lists["Tasks"].Items.Count;
+            String itemUrl = existing ? web.Lists["Tasks"].Items[0].Url : String.Empty;
+
+            String saved = new SPMetadataUpdaterService().AddOrUpdateListItem("/sites/team/Lists/Tasks", null, itemUrl, false, null, new Details { UpdateType = SPMetadataUpdaterService.SPMetadataUpdateType.UpdateNone });
+
+            Assert.Equal(existing ? before : before + 1, web.Lists["Tasks"].Items.Count);
+            Assert.Equal(existing ? itemUrl : web.Lists["Tasks"].Items[before].Url, saved);
         }
     }
 }
