@@ -150,7 +150,7 @@ namespace SPUIManagement.Wizards.Views
                     }
                     else
                     {
-                        SharePointOnlineItemsViewModel.DisplayValidationErrorMsg(SPUIManagement.Resources.Resources.UserMappingErrorMsg, 2);
+                        SharePointOnlineItemsViewModel.DisplayValidationErrorMsg(Properties.Resources.UserMappingErrorMsg, 2);
                         returnValue = false;
                     }
                     
@@ -200,7 +200,7 @@ namespace SPUIManagement.Wizards.Views
                     // still saved, with an empty destination.
                     if (!string.IsNullOrEmpty(source.SourceName.Trim()))
                     {
-                        MappingUsers mappingUser = new MappingUsers();
+                        Pelvera.DMS.Controls.MappingUsers mappingUser = new Pelvera.DMS.Controls.MappingUsers();
                         mappingUser.Source = source.SourceName.Trim();
                         mappingUser.Destination = source.TargetName.Trim();
                         userMappingSettings.PermissionsMapping.UsersList.Add(mappingUser);
