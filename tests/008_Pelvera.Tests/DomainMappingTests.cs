@@ -9,23 +9,8 @@ namespace DockitMigrator.Tests
 {
     // J008-8: a domain mapping template edited on the mapping page is saved, without its blank
     // entry row, as the template's file in the user data folder's domain mapping folder.
-    public class DomainMappingTests : IDisposable
+    public class DomainMappingTests : TaskDataFolderTest
     {
-        private readonly string _folder = Path.Combine(Path.GetTempPath(), "map008-" + Guid.NewGuid().ToString("N"));
-        private readonly string _previous;
-
-        public DomainMappingTests()
-        {
-            _previous = Pelvera.XPlica.ConfigurationManager.ProductConfig.CommonUserDataPath;
-            Pelvera.XPlica.ConfigurationManager.ProductConfig.CommonUserDataPath = _folder;
-        }
-
-        public void Dispose()
-        {
-            Pelvera.XPlica.ConfigurationManager.ProductConfig.CommonUserDataPath = _previous;
-            if (Directory.Exists(_folder)) Directory.Delete(_folder, true);
-        }
-
         [Fact]
         public void SavingANewTemplateWritesItsCompleteRowsToTheDomainMappingFile()
         {

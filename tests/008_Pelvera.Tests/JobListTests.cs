@@ -9,24 +9,8 @@ namespace DockitMigrator.Tests
 {
     // J008-14: a file-share job saved by its wizard is found in the tasks folder the job list
     // scans, read back with its type and description, and the list's delete removes it.
-    [Collection("user data folder")]
-    public class JobListTests : IDisposable
+    public class JobListTests : TaskDataFolderTest
     {
-        private readonly string _folder = Path.Combine(Path.GetTempPath(), "jobs008-" + Guid.NewGuid().ToString("N"));
-        private readonly string _previous;
-
-        public JobListTests()
-        {
-            _previous = Pelvera.XPlica.ConfigurationManager.ProductConfig.CommonUserDataPath;
-            Pelvera.XPlica.ConfigurationManager.ProductConfig.CommonUserDataPath = _folder;
-        }
-
-        public void Dispose()
-        {
-            Pelvera.XPlica.ConfigurationManager.ProductConfig.CommonUserDataPath = _previous;
-            if (Directory.Exists(_folder)) Directory.Delete(_folder, true);
-        }
-
         [Fact]
         public void SavedJobIsScannedReadBackAndDeleted()
         {

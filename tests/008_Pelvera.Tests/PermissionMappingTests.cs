@@ -10,24 +10,8 @@ namespace DockitMigrator.Tests
 {
     // J008-8: a permission mapping template edited on the mapping page is saved with its complete
     // rows only, and opening it again shows those rows and one empty row to add to.
-    [Collection("user data folder")]
-    public class PermissionMappingTests : IDisposable
+    public class PermissionMappingTests : TaskDataFolderTest
     {
-        private readonly string _folder = Path.Combine(Path.GetTempPath(), "perm008-" + Guid.NewGuid().ToString("N"));
-        private readonly string _previous;
-
-        public PermissionMappingTests()
-        {
-            _previous = Pelvera.XPlica.ConfigurationManager.ProductConfig.CommonUserDataPath;
-            Pelvera.XPlica.ConfigurationManager.ProductConfig.CommonUserDataPath = _folder;
-        }
-
-        public void Dispose()
-        {
-            Pelvera.XPlica.ConfigurationManager.ProductConfig.CommonUserDataPath = _previous;
-            if (Directory.Exists(_folder)) Directory.Delete(_folder, true);
-        }
-
         [Fact]
         public void SavedTemplateOpensWithItsCompleteRows()
         {
