@@ -44,7 +44,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
             // trip on this one context.
             var context = new ClientContext(targetPath);
 
-            var contentTypes = web.ContentTypes;
+            var contentTypes = new System.Collections.Generic.List<ISPContentTypeInfo>();
+            await web.GetContentTypesAsync(contentType => { contentTypes.Add(contentType); return Task.CompletedTask; }, _storageClient.Token);
 
             var spOWeb = context.Web;
 
@@ -112,7 +113,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                 ProgressReport.SourceIndex = 1;
 
-                ProgressReport.ObjectType = FileSystemObjectType.ContentType;
+                ProgressReport.ObjectType = Azure.FileSystemObjectType.ContentType;
 
                 ProgressReport.TargetPath = targetPath;
 
@@ -403,7 +404,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                     roleCreationInfo.Name = s.Name;
 
-                    roleCreationInfo.Order = s.Order;
+                    roleCreationInfo.Order = Convert.ToInt32(s.Order);
 
                     foreach (SPPermissionKindInfo PermissionKind in s.BasePermissionKindInfo.ToList())
 

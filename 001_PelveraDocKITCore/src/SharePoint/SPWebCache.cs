@@ -149,7 +149,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
         /// Holds one permission role. Built-in role types get localized titles and descriptions
         /// from resources; any other type takes its text from the server response.
         /// </summary>
-        public sealed class SPRoleCache
+        public sealed partial class SPRoleCache
         {
             public string Id;
             public string Title;
