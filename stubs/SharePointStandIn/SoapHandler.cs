@@ -1,4 +1,4 @@
-// Stand-in for SharePoint's classic SOAP web services (/_vti_bin/Lists.asmx, Webs, SiteData, Versions, Views,
+// Stand-in for SharePoint's classic SOAP web services (/_vti_bin/Lists.asmx, Webs, SiteData, Versions, Views, Workflow,
 // UserGroup, TaxonomyClientService, People, Authentication and the agent service): each action is answered from the
 // stand-in server's data in the documented SharePoint XML shapes (list data as rs:data/z:row with ows_ attributes).
 using System;
@@ -265,6 +265,10 @@ namespace SharePointStandIn
                                 E("AnonymousViewListItems", "false"), E("ReadSecurity", "1"), E("Permissions", "")),
                             E("vProperties", l.Fields.Select(f => E("_sProperty", E("Name", f.InternalName), E("Title", f.Title), E("Type", f.TypeAsString)))) };
                     }
+                // ---- Workflow.asmx: the associations of the list that holds the item ----
+                case "workflow.GetWorkflowDataForItem":
+                    return Result(method, E("WorkflowData", E("TemplateData", E("WorkflowTemplates", List(P("item")).WorkflowAssociations.Select(w =>
+                        E("WorkflowTemplate", new XAttribute("Name", w.Key), E("WorkflowTemplateIdSet", new XAttribute("BaseId", w.Value))))))));
                 // ---- Versions.asmx ----
                 case "versions.GetVersions":
                     {

@@ -89,6 +89,8 @@ namespace SharePointStandIn
         public List<ContentTypeData> ContentTypes { get; set; } = new List<ContentTypeData>();
         public List<ItemData> Items { get; set; } = new List<ItemData>();
         public Dictionary<string, string> RootFolderProperties { get; set; } = new Dictionary<string, string>();
+        // The list's workflow associations: name, and the id of the workflow template each is built on.
+        public Dictionary<string, string> WorkflowAssociations { get; set; } = new Dictionary<string, string>();
         public int NextItemId { get; set; } = 1;
     }
 

@@ -20,7 +20,7 @@ namespace Pelvera.Dockit.Planner.Core.Tests
         private const string Farm = "{\"Version\":\"16.0.0.5000\",\"Sites\":["
             + "{\"Users\":[{\"Id\":8,\"LoginName\":\"i:0#.w|standin\\\\bob\",\"Title\":\"Bob\"}],"
             + "\"RootWeb\":{\"Title\":\"Old team\",\"ServerRelativeUrl\":\"/sites/old\",\"LastItemModifiedDate\":\"2020-01-01T00:00:00Z\","
-            + "\"Lists\":[{\"Title\":\"Docs\",\"RootFolderUrl\":\"/sites/old/Docs\",\"BaseTemplate\":101,\"HasUniqueRoleAssignments\":true,"
+            + "\"Lists\":[{\"Title\":\"Docs\",\"RootFolderUrl\":\"/sites/old/Docs\",\"BaseTemplate\":101,\"HasUniqueRoleAssignments\":true,\"WorkflowAssociations\":{\"Approval\":\"ContentApprovalFeature\"},"
             + "\"Items\":[{\"Values\":{\"FileLeafRef\":\"a.docx\"}},{\"Values\":{\"FileLeafRef\":\"b.docx\"}}]}]}},"
             + "{\"RootWeb\":{\"Title\":\"New team\",\"ServerRelativeUrl\":\"/sites/new\"}}]}";
 
@@ -113,6 +113,26 @@ namespace Pelvera.Dockit.Planner.Core.Tests
             List<ValidationReport> bob = (await handler.GetPreValidationResultsAsync(CancellationToken.None, "Users")).Where(r => r.Object.EndsWith("bob")).ToList();
             Assert.Equal(new[] { "", "Docs" }, bob.Select(r => r.ListTitle));
             Assert.All(bob, r => Assert.Equal("Failed", r.Status));
+            handler.CloseSQLiteConnection();
+        }
+
+        [Fact]
+        public async Task ASourceListWorkflowWhoseFeatureTheTargetLacksIsReported()
+        {
+            var handler = new SharePointSourceHandler(_folder, _folder);
+            SPWebCache source = await MountWebAsync("/sites/old");
+            await new WorkflowValidation(handler).ValidateWorkflowsAsyc(source, await MountWebAsync("/sites/new"), await MountDocsAsync(source));
+
+            // The check stores its finding through a call it does not await: the store is read beside it.
+            var found = new List<string>();
+            for (int i = 0; i < 50 && found.Count == 0; i++, await Task.Delay(100))
+                try
+                {
+                    using (var connection = new SQLiteConnection("Data Source=" + Directory.GetFiles(_folder, "*.sqlite").Single()))
+                        found = Read(connection.OpenAndReturn(), "select ListTitle || ': ' || Object from ValidatorTable where Category = 'Workflows'");
+                }
+                catch (SQLiteException) { }
+            Assert.Equal(new[] { "Docs: ContentApproval (ContentApprovalFeature)" }, found);
             handler.CloseSQLiteConnection();
         }
 

@@ -13,6 +13,8 @@ using SPListCache = Pelvera.DocKIT.Core.SharePoint.SPListCache;
 using SPContentTypeCache = Pelvera.DocKIT.Core.SharePoint.SPContentTypeCache;
 using ISoapWebRequestConfigurator = Pelvera.DocKIT.Utilities.SoapServiceHandlers.ISoapWebRequestConfigurator;
 using ViewManagement = Pelvera.DocKIT.Utilities.ViewManagement;
+using Workflow = Pelvera.DocKIT.Utilities.WorkflowManagement.Workflow;
+using SPWorkflow = Pelvera.DocKIT.Utilities.SPWorkflow;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint
 {
@@ -25,6 +27,8 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         private const string ListsService = "{0}/_vti_bin/Lists.asmx";
         private const string ViewsService = "{0}/_vti_bin/Views.asmx";
         private const string VersionsService = "{0}/_vti_bin/Versions.asmx";
+        private const string WorkflowService = "{0}/_vti_bin/Workflow.asmx";
+        private const string WorkflowNamespace = "http://schemas.microsoft.com/sharepoint/soap/workflow/";
         private const string WebContentTypesQuery = "{0}/_api/web/contenttypes?$select=Name,StringId,SchemaXml";
         private const string ListByTitleQuery = "{0}/_api/web/lists/getbytitle('{1}')?$select=Id";
         private const int ItemPageSize = 500;
@@ -86,6 +90,23 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                 }
             }
             return views;
+        }
+
+        /// <summary>
+        /// The workflow associations of the list, as the Workflow service gives them for its root folder.
+        /// </summary>
+        internal static async Task<List<SPWorkflow>> GetListWorkflowAsync(this SPListCache caller, SPListCache list, SPClaimsContext context)
+        {
+            XmlNode result;
+            using (var service = new Workflow())
+            {
+                ((ISoapWebRequestConfigurator)context).Configure(service);
+                service.Url = string.Format(WorkflowService, list.ParentWeb.Url.TrimEnd('/'));
+                result = await Task.Run(() => service.GetWorkflowDataForItem(list.AbsoluteUrl));
+            }
+            var names = new XmlNamespaceManager(result.OwnerDocument.NameTable);
+            names.AddNamespace("wf", WorkflowNamespace);
+            return result.SelectNodes("//wf:TemplateData/wf:WorkflowTemplates/wf:WorkflowTemplate", names).Cast<XmlNode>().Select(n => new SPWorkflow(n)).ToList();
         }
 
         /// <summary>

@@ -96,28 +96,29 @@ namespace Pelvera.Dockit.Planner.Core.Utilities
         public const string LastModifiedValidationRemarks1 = "The site ";
         public const string LastModifiedValidationRemarks2 = " has not been modified in the last 30 days.";
 
-        // Built-in workflows by name, and the features each one needs.
+        // Built-in workflows by name, and the features each one needs (by feature id, as the
+        // activated-feature scans and the feature names read them).
         public const string WorkflowActionsId = "WorkflowActions";
         public const string WorkflowActionsFeatureId = "WorkflowActionsFeature";
-        public const string WorkflowActionsDependencyFeatureId = "WorkflowActionsDependencyFeature";
+        public const string WorkflowActionsDependencyFeatureId = "0af5989a-3aea-4519-8ab0-85d91abe39ff";
         public const string DropOffId = "DropOff";
         public const string DropOffFeatureId = "DropOffFeature";
         public const string ContentApprovalId = "ContentApproval";
         public const string ContentApprovalFeatureId = "ContentApprovalFeature";
-        public const string ContentApprovalDependencyFeatureId = "ContentApprovalDependencyFeature";
+        public const string ContentApprovalDependencyFeatureId = "02464c6a-9d07-4f30-ba04-e9035cf54392";
         public const string CollectFeedbackId = "CollectFeedback";
         public const string CollectFeedbackFeatureId = "CollectFeedbackFeature";
         public const string CollectSignaturesId = "CollectSignatures";
         public const string CollectSignaturesFeatureId = "CollectSignaturesFeature";
-        public const string CollectSignaturesDependencyFeatureId = "CollectSignaturesDependencyFeature";
+        public const string CollectSignaturesDependencyFeatureId = "6c09612b-46af-4b2f-8dfc-59185c962a29";
         public const string DisposalId = "Disposal";
         public const string DisposalFeatureId = "DisposalFeature";
-        public const string DisposalDependencyFeatureId = "DisposalDependencyFeature";
+        public const string DisposalDependencyFeatureId = "c85e5759-f323-4efb-b548-443d2216efb5";
         public const string IssueTrackingId = "IssueTracking";
         public const string IssueTrackingFeatureId = "IssueTrackingFeature";
         public const string TranslationId = "Translation";
         public const string TranslationFeatureId = "TranslationFeature";
-        public const string TranslationDependencyFeatureId = "TranslationDependencyFeature";
+        public const string TranslationDependencyFeatureId = "c6561405-ea03-40a9-a57f-f25472942a22";
         public const string ApprovalId = "Approval";
         public const string ApprovalFeatureId = "ApprovalFeature";
         public const string NewsletterId = "Newsletter";
@@ -126,7 +127,7 @@ namespace Pelvera.Dockit.Planner.Core.Utilities
         public const string ReimbursementFeatureId = "ReimbursementFeature";
         public const string UpgradeId = "Upgrade";
         public const string UpgradeFeatureId = "UpgradeFeature";
-        public const string UpgradeDependencyFeatureId = "UpgradeDependencyFeature";
+        public const string UpgradeDependencyFeatureId = "c845ed8d-9ce5-448c-bd3e-ea71350ce45b";
 
         // Planner window: connecting the source. A saved profile or the signed-in account needs
         // no typed password; its box holds the placeholder, tagged with Password.

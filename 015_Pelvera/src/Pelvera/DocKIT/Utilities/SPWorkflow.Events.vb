@@ -21,6 +21,11 @@ Namespace Pelvera.DocKIT.Utilities
         Private Class [Enum] : Inherits WorkflowEventNames
         End Class
 
+        ''' <summary>A workflow association of a list, read from its template node alone.</summary>
+        Public Sub New(ByVal associationNode As System.Xml.XmlNode)
+            Me._xmlData = associationNode
+        End Sub
+
         ''' <summary>
         ''' The id of the workflow template the association is built on (the BaseId of its
         ''' WorkflowTemplateIdSet), or an empty string without an association node.

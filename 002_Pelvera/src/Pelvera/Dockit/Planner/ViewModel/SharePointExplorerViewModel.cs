@@ -121,6 +121,7 @@ namespace Pelvera.Dockit.Planner.ViewModel
                 await new SharePointFieldsValidation(handler).GetListFieldsAsync(list, sourceWeb, targetWeb, status);
                 await new SharePointPermissionValidation(handler).ValidateListUserPermissionAsync(list, sourceWeb, targetWeb, status);
                 await new SharePointViewValidation(handler).ValidateListView(list, context, targetWeb);
+                await new WorkflowValidation(handler).ValidateWorkflowsAsyc(sourceWeb, targetWeb, list);
             }
 
             report.IsColumnValidationCompleted = true;
