@@ -18,11 +18,11 @@ namespace Pelvera.Dockit.Planner.Core.Tests
     public class ValidationRunTests : IDisposable
     {
         private const string Farm = "{\"Version\":\"16.0.0.5000\",\"Sites\":["
-            + "{\"Users\":[{\"Id\":8,\"LoginName\":\"i:0#.w|standin\\\\bob\",\"Title\":\"Bob\"}],"
+            + "{\"Users\":[{\"Id\":8,\"LoginName\":\"i:0#.w|standin\\\\bob\",\"Title\":\"Bob\"}],\"Groups\":[{\"Id\":3,\"Title\":\"Team\"},{\"Id\":4,\"Title\":\"Old readers\"}],"
             + "\"RootWeb\":{\"Title\":\"Old team\",\"ServerRelativeUrl\":\"/sites/old\",\"LastItemModifiedDate\":\"2020-01-01T00:00:00Z\","
             + "\"Lists\":[{\"Title\":\"Docs\",\"RootFolderUrl\":\"/sites/old/Docs\",\"BaseTemplate\":101,\"HasUniqueRoleAssignments\":true,\"WorkflowAssociations\":{\"Approval\":\"ContentApprovalFeature\"},"
             + "\"Items\":[{\"Values\":{\"FileLeafRef\":\"a.docx\"}},{\"Values\":{\"FileLeafRef\":\"b.docx\"}}]}]}},"
-            + "{\"RootWeb\":{\"Title\":\"New team\",\"ServerRelativeUrl\":\"/sites/new\"}}]}";
+            + "{\"Groups\":[{\"Id\":5,\"Title\":\"Team\"}],\"RootWeb\":{\"Title\":\"New team\",\"ServerRelativeUrl\":\"/sites/new\"}}]}";
 
         private readonly string _folder = Path.Combine(Path.GetTempPath(), "planner-run-" + Guid.NewGuid().ToString("N"));
         private readonly StandInServer _server;
@@ -98,7 +98,7 @@ namespace Pelvera.Dockit.Planner.Core.Tests
         }
 
         [Fact]
-        public async Task ASourceUserTheTargetLacksIsReportedForTheSiteAndItsUniqueList()
+        public async Task SourcePrincipalsTheTargetLacksAreReportedForTheSiteAndItsUniqueList()
         {
             var handler = new SharePointSourceHandler(_folder, _folder);
             SPWebCache source = await MountWebAsync("/sites/old");
@@ -110,9 +110,12 @@ namespace Pelvera.Dockit.Planner.Core.Tests
             await new SharePointPermissionValidation(handler).ValidateSiteUserPermissionAsync(source, target, report => Task.CompletedTask);
             await new SharePointPermissionValidation(handler).ValidateListUserPermissionAsync(await MountDocsAsync(source), source, target, report => Task.CompletedTask);
 
-            List<ValidationReport> bob = (await handler.GetPreValidationResultsAsync(CancellationToken.None, "Users")).Where(r => r.Object.EndsWith("bob")).ToList();
+            List<ValidationReport> found = await handler.GetPreValidationResultsAsync(CancellationToken.None, "Users");
+            List<ValidationReport> bob = found.Where(r => r.Object.EndsWith("bob")).ToList();
             Assert.Equal(new[] { "", "Docs" }, bob.Select(r => r.ListTitle));
             Assert.All(bob, r => Assert.Equal("Failed", r.Status));
+            // A group is looked up on the target by its name: the one the target has too is not reported.
+            Assert.Equal(new[] { "Old readers", "Old readers" }, found.Where(r => r.Status == "Failed" && (r.Object == "Old readers" || r.Object == "Team")).Select(r => r.Object));
             handler.CloseSQLiteConnection();
         }
 

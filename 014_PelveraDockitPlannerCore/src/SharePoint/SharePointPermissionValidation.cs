@@ -473,7 +473,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                             {
                                 try
                                 {
-                                    document = await targetWeb.Context.GetDocumentAsync(string.Format(SPResources.Rest_SPGroup, targetWeb.Url, memberName), false);
+                                    document = await targetWeb.Context.GetDocumentAsync(string.Format(SPResources.Rest_SPGroup, targetWeb.ServerRelativeUrl.TrimEnd('/'), memberName), false);
                                 }
                                 catch (Exception e)
                                 {
@@ -486,7 +486,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                 else if (string.Equals(principalType, SPResources.PrincipalType_SharePointGroup, StringComparison.InvariantCultureIgnoreCase) ||
                         string.Equals(principalType, SPResources.PrincipalType_AADGroup, StringComparison.InvariantCultureIgnoreCase))
                 {
-                    document = await targetWeb.Context.GetDocumentAsync(string.Format(SPResources.Rest_SPGroup, targetWeb.Url, memberName), false);
+                    document = await targetWeb.Context.GetDocumentAsync(string.Format(SPResources.Rest_SPGroup, targetWeb.ServerRelativeUrl.TrimEnd('/'), memberName), false);
                 }
 
             }
