@@ -568,6 +568,8 @@ namespace Pelvera.DocKIT.Core.Azure
                 await WriteAsync("DockitActivity.log", r.ActivityDate.ToString("s"), r.SourceIndex, r.ContainerIndex, r.WebID, r.UniqueID, r.Path, r.ObjectType, r.BlobName, r.TargetPath, r.ContentMD5, r.Size, r.Status, r.Remarks, r.ActionResult);
             }
 
+            internal void WriteActivity(CMPackageCloudUploadProgressReport r) => WriteActivityAsync(r).GetAwaiter().GetResult();
+
             internal async Task WriteAsync(string fileName, params object[] values)
             {
                 var line = string.Join(",", values.Select(v => "\"" + Convert.ToString(v)?.Replace("\"", "\"\"") + "\"")) + Environment.NewLine;

@@ -72,6 +72,15 @@ namespace Pelvera.DocKIT.Core.Azure
             return mapped;
         }
 
+        /// <summary>
+        /// Ends a replication step. The step's audit and activity lines are appended to the job's
+        /// logs as each is registered, so nothing is left waiting to be committed.
+        /// </summary>
+        internal Task CommitRegistryAsync(object entry = null) => Task.CompletedTask;
+
+        /// <summary>The activity log the replicators write their progress reports into.</summary>
+        internal ReplicatorAudit _tracker => _replicatorAudit;
+
         private JObject _exclusions;
 
         /// <summary>

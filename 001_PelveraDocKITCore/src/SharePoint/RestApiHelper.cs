@@ -244,6 +244,10 @@ namespace Pelvera.DocKIT.Core.SharePoint
         }
 
 
+        /// <summary>The address a content request to the given path goes to: the path taken from the current context's address.</summary>
+        public static string GetContentAPIEndPoint(string requestUri) =>
+            new Uri(SPOnlineClaimsContext.CurrentContext.BaseAddress, requestUri).ToString();
+
         /// <summary>
         /// Uses the shared current context and returns the raw response. The caller owns it and
         /// must dispose it.

@@ -98,26 +98,16 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     // now replicate the permission the list..
                     await list.GetListRoleAssignmentsUsingAgentAsync(async obj =>
                     {
-                        // The field-reuse flag is kept as a string per list id and parsed here; a
-                        // missing key or a value other than "True"/"False" throws and lands in the
-                        // catch as a fault.
-                        var siteSupportsFieldReuse = this._storageClient._spoFieldCache[this._listid];
-                        if (bool.Parse(siteSupportsFieldReuse) is false)
-                        {
-                            await CreatePermissionAtTargetWithoutFieldReuseAsync(list, obj, targetPath);
-                        }
-                        else
-                        {
-                            await CreatePermissionAtTargetAsync(list, obj, targetPath);
-                        }
+                        // Each source role assignment is granted to its mapped principal on the
+                        // target list; principals that cannot be mapped are collected.
+                        await CopyRoleAssignmentAsync(obj, unresolvedUsers, list, targetPath, progressReport);
                     }, this._storageClient.Token);
 
                     // Registry entries from the permission copy are committed only after every
                     // role assignment has been processed.
                     await this._storageClient.CommitRegistryAsync(null);
 
-                    // unresolvedUsers is never filled in this method, so with the shown code
-                    // nothing is appended here.
+                    // The principals that could not be mapped are named in the list's remarks.
                     this._remarks += (unresolvedUsers.Count > 0) ? string.Format(Labels.PCLoMJKheQBEADUhCbAYbHVeaNEJ, string.Join(Labels.PCLoMJbWBgDUV, unresolvedUsers)) : "";
 
                     #region Progress Reporting

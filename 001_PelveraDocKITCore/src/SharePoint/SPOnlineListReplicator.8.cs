@@ -148,7 +148,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                     // id sent below comes from this collection. A mapped role name
                                     // is usable only when a definition with exactly that name
                                     // (case-sensitive ==) exists here.
-                                    var roleDefinitions = await Web.RoleDefinitions.ConfigureAwait(false);
+                                    var roleDefinitions = await targetWeb.RoleDefinitions.ConfigureAwait(false);
 
                                     var targetID = 0;
                                     var targetUser = String.Empty;
@@ -304,7 +304,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                         // Unresolved names are joined with the SPACE separator and appended once
                         // per list. Nothing is added when every member resolved.
-                        LogEntries = LogEntries + ((unresolvedUsers.Count > 0) ? String.Format(Resources_Migration.MigrateListPermission_UnresolvedUsers, String.Join(Globalization.SPACE, unresolvedUsers)) : "");
+                        _remarks = _remarks + ((unresolvedUsers.Count > 0) ? String.Format(Resources_Migration.MigrateListPermission_UnresolvedUsers, String.Join(Globalization.SPACE, unresolvedUsers)) : "");
 
                         progressReport.PercentageCompleted = 100;
                         progressReport.UploadState = CMPackageCloudUploadState.Completed;
@@ -323,11 +323,11 @@ namespace Pelvera.DocKIT.Core.SharePoint
             catch (Exception ex)
             {
                 // Any failure outside the per-member handlers marks the whole list as Faulted and
-                // appends a generic note to LogEntries. The per-member reports already sent are
+                // appends a generic note to _remarks. The per-member reports already sent are
                 // left as they are.
                 LogService.ActiveLogWriter.WriteError(Guid.Empty, Resources_Logs.Category_Error, Resources_Logs.ExceptionMessage, new string[] { ex.Message });
                 progressReport.UploadState = CMPackageCloudUploadState.Faulted;
-                LogEntries = LogEntries + Resources_Reports.ListLevelSecurity_ExceptionMessage;
+                _remarks = _remarks + Resources_Reports.ListLevelSecurity_ExceptionMessage;
             }
             finally
             {

@@ -74,6 +74,17 @@ namespace Pelvera.DocKIT.Core.SharePoint
         internal const int XMLForm = 115;
     }
 
+    internal static class ReplicatorTraceExtensions
+    {
+        /// <summary>A log line whose correlation id is given as text; text that is no id writes an empty one.</summary>
+        internal static void WriteLine(this Pelvera.DocKIT.Core.Logging.ILogWriter writer, string correlationId, string moduleName, string methodName, params string[] messages) =>
+            writer.WriteLine(Guid.TryParse(correlationId, out var id) ? id : Guid.Empty, moduleName, methodName, messages);
+
+        /// <summary>A trace line: the category and method, then the text with its arguments filled in.</summary>
+        internal static string LogService_ActiveLogWriter_WriteLine(this string format, string category, string method, params string[] args) =>
+            string.Join(" ", category, method, args.Length == 0 ? format : string.Format(format, args));
+    }
+
     /// <summary>A target list's title, id and server-relative address.</summary>
     public class SPListInformation
     {
