@@ -112,23 +112,30 @@ namespace Pelvera.DocKIT.Core.Azure
 
         /// <summary>
         /// The column values of an item: each mapped column takes its metadata file column from the
-        /// item's row, or else the mapping's default value.
+        /// item's row, or else the mapping's default value; the metadata interpreter reads each value
+        /// for its column, and a value it finds invalid is logged and left out.
         /// </summary>
-        private static SPField[] GetFieldValues(CMPackageCloudUploadManifestRecord record)
+        private SPField[] GetFieldValues(CMPackageCloudUploadManifestRecord record)
         {
             var row = record.MetadataRow as DataRow;
             var mapped = record.DestinationListCache?.MappedColumns;
             if (mapped == null)
                 return new SPField[0];
             var fields = new List<SPField>();
+            var interpreter = new SPMetadataInterpreter(_context, record.DestinationListCache, record.SourceItem, _project, null, null, this);
             foreach (var column in mapped)
             {
                 string value = column.Value.SourceType == MetadataSourceType.MetadataFile && row != null && row.Table.Columns.Contains(column.Value.SourceName)
                     ? Convert.ToString(row[column.Value.SourceName]) : null;
                 if (string.IsNullOrEmpty(value))
                     value = column.Value.DefaultValue;
-                if (!string.IsNullOrEmpty(value))
-                    fields.Add(new SPField { Name = column.Key.InternalName, Value = value, FieldId = column.Key.ID });
+                if (string.IsNullOrEmpty(value))
+                    continue;
+                var result = interpreter.GetResultAsync(column.Key, value).GetAwaiter().GetResult();
+                if (result.Status == SPMetadataStatus.Valid || result.Status == SPMetadataStatus.Warning)
+                    fields.AddRange(result.Fields.Where(f => !string.IsNullOrEmpty(f.Value)));
+                else
+                    LogService.ActiveLogWriter.WriteWarning(_correlationId, nameof(CMPackageGenerator), nameof(GetFieldValues), record.SourceItem.FullName, result.Message);
             }
             return fields.ToArray();
         }
@@ -451,7 +458,7 @@ namespace Pelvera.DocKIT.Core.Azure
             /// <summary>The list item of a file or folder, with the column values its mapping gives it; none when it gets no values.</summary>
             private void AddListItem(CMPackageCloudUploadManifestRecord record, string url, ListItemDocType type)
             {
-                var fields = GetFieldValues(record);
+                var fields = _client.GetFieldValues(record);
                 if (fields.Length == 0)
                     return;
                 string id = Guid.NewGuid().ToString();
