@@ -293,6 +293,9 @@ namespace Pelvera.DocKIT.Core.Azure
             {
             }
 
+            /// <summary>The source library as the source's list reads give it; null when they cannot read it.</summary>
+            private Pelvera.DocKIT.Utilities.ISPListInfo sourceList;
+
             /// <summary>
             /// The library's items are read through the source's client object model: the lists web
             /// service that the source context's own list reads use has its address in the hidden
@@ -306,10 +309,13 @@ namespace Pelvera.DocKIT.Core.Azure
                 var items = new List<ListItem>();
                 using (var ctx = source.CreateClientContextAsync(source.Web.Url))
                 {
-                    var found = ctx.Web.GetList(path).GetItems(new CamlQuery { ViewXml = "<View Scope=\"RecursiveAll\"></View>" });
+                    var list = ctx.Web.GetList(path);
+                    var found = list.GetItems(new CamlQuery { ViewXml = "<View Scope=\"RecursiveAll\"></View>" });
+                    ctx.Load(list, l => l.Id);
                     ctx.Load(found);
                     await ctx.ExecuteQueryAsync().ConfigureAwait(false);
                     items.AddRange(found);
+                    sourceList = await source.Web.GetListAsync(list.Id.ToString()).ConfigureAwait(false);
                 }
 
                 string local = Path.Combine(_client._project.TimestampDocumentSetFolder, entity.SourceIndex.ToString());
@@ -364,7 +370,7 @@ namespace Pelvera.DocKIT.Core.Azure
                     DestinationListCache = targetListCache,
                     MetadataRow = _client.GetMetadataRow(info, entity.SourcePath),
                     MetadataMappedColumns = _client._mappingColumns,
-                    SourceItem = new SourceItemInfo(info) { Id = item.Id, Created = (DateTime)item["Created"], Modified = (DateTime)item["Modified"] },
+                    SourceItem = new SourceItemInfo(info) { Id = item.Id, Created = (DateTime)item["Created"], Modified = (DateTime)item["Modified"], ContainingList = sourceList },
                     Size = info.Length,
                     InitiatorType = CMPackageInitiatorType.PackageGenerator
                 };
