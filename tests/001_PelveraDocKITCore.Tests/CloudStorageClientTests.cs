@@ -98,7 +98,9 @@ namespace Pelvera.DocKIT.Core.Tests
                 // J001-14: the metadata file's Title column goes to the items' Title, as the column mapping says.
                 string readme = Path.Combine(Product.HistoriesFolderPath, "Migrated-source", "readme.txt");
                 project.MetadataFile.FilePath = Path.Combine(Product.HistoriesFolderPath, "Migrated-metadata.csv");
-                File.WriteAllText(project.MetadataFile.FilePath, "File Path,File Name,Title\n\"" + readme + "\",readme.txt,Read me first\n");
+                // The value is longer than a text column holds: the metadata interpreter keeps its first 255 characters.
+                string title = "Read me first" + new string('!', 250);
+                File.WriteAllText(project.MetadataFile.FilePath, "File Path,File Name,Title\n\"" + readme + "\",readme.txt," + title + "\n");
                 var mapping = new ColumnMappingSettings();
                 mapping.FolderMetadataColumns.Add(new ColumnSettings { SharePointColumn = "Title", Source = "csv", SourceColumn = "Title" });
                 await mapping.SaveAsync(project.ColumnMappingFile);
@@ -120,7 +122,7 @@ namespace Pelvera.DocKIT.Core.Tests
                     ctx.ExecuteQuery();
                     var urls = items.Select(i => (string)i["FileRef"]).OrderBy(u => u, StringComparer.Ordinal).ToArray();
                     Assert.Equal(new[] { "/sites/t/Shared Documents/Migrated-source", "/sites/t/Shared Documents/Migrated-source/Reports", "/sites/t/Shared Documents/Migrated-source/Reports/q1.csv", "/sites/t/Shared Documents/Migrated-source/readme.txt" }, urls);
-                    Assert.Equal("Read me first", items.Single(i => ((string)i["FileRef"]).EndsWith("readme.txt"))["Title"]);
+                    Assert.Equal(title.Substring(0, 255), items.Single(i => ((string)i["FileRef"]).EndsWith("readme.txt"))["Title"]);
                     Assert.Null(items.Single(i => ((string)i["FileRef"]).EndsWith("q1.csv"))["Title"]);
                 }
             }
