@@ -19,6 +19,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
         /// <summary>The features active on the target web, and those activated since.</summary>
         private readonly List<string> vfvWGZ = new List<string>();
 
+        /// <summary>True for a web whose target entity keeps no name of its own.</summary>
+        public bool IsSpecialWebs { get; set; }
+
         public SPOnlineSiteReplicator(CMPackageCloudStorageClient storageClient)
         {
             _storageClient = storageClient;

@@ -39,8 +39,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
         private List<VT.ISPFieldInfo> _siteFields;
         private string _targetWebUrl;
         /// <summary>
-        /// Replicates one web, then its optional parts, in this order: file links, site and folder
-        /// permissions, views, and content types. Each optional part runs only if the project
+        /// Replicates one web, then its optional parts, in this order: site permissions
+        /// and content types. Each optional part runs only if the project
         /// settings allow it. The progress report is emitted once, in the finally block.
         /// </summary>
         public async Task<ReplicationResult> ReplicateWebToWebApps(VT.SPWebInfo web, string targetPath, CMPackageCloudImportEntity entity)
@@ -51,7 +51,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             progReport.ProjectName = _storageClient.Project.Name;
             progReport.UniqueID = Guid.NewGuid();
             progReport.WebID = Guid.Empty;
-            progReport.BlobName = string.Format(Pelvera.DocKIT.UX.View.res.hna, web.Title, Pelvera.DocKIT.UX.View.res.ksd);
+            progReport.BlobName = string.Format(Pelvera.DocKIT.UX.View.ata.hna(), web.Title, Pelvera.DocKIT.UX.View.ata.ksd());
             progReport.Path = web.Url;
             progReport.SourceIndex = 1;
             progReport.ObjectType = VC.Azure.FileSystemObjectType.Web;
@@ -67,7 +67,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 // so no progress report is written and the registry is not committed.
                 LogService.Trace(() =>
                 {
-                    LogService.ActiveLogWriter.WriteLine(_storageClient.CorrelationID, res.jbl, res.ljg, targetPath, res.ljj);
+                    LogService.ActiveLogWriter.WriteLine(_storageClient.CorrelationID, ata.jbl(), ata.ljg(), targetPath, ata.ljj());
                 });
                 progReport.PercentageCompleted = 0;
                 progReport.UploadState = CMPackageCloudUploadState.Cancelled;
@@ -82,10 +82,10 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 {
                     // For special webs the entity name stays empty. A web at the root path takes
                     // its title as its name. Any other web takes the last URL segment as its name.
-                    webEntityName = new Uri(web.Url).LocalPath == res.И ? web.Title : web.Url.Substring(web.Url.LastIndexOf('/') + 1);
+                    webEntityName = new Uri(web.Url).LocalPath == ata.И() ? web.Title : web.Url.Substring(web.Url.LastIndexOf('/') + 1);
                 }
 
-                ReplicationResult siteResult = await ReplicateSite(web, targetPath, webEntityName, entity);
+                ReplicationResult siteResult = await ProceedAsync(targetPath, web, webEntityName, entity);
                 result.Remarks = siteResult.Remarks;
                 result.StatusMessage = siteResult.StatusMessage;
 
@@ -98,7 +98,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     this._storageClient.StatisticsReporter.Report(this._storageClient._statisticsReport);
                     LogService.Trace(() =>
                     {
-                        LogService.ActiveLogWriter.WriteLine(Guid.Empty, res.jbl, res.ljg, web.Url, targetPath, res.ljt);
+                        LogService.ActiveLogWriter.WriteLine(Guid.Empty, ata.jbl(), ata.ljg(), web.Url, targetPath, ata.ljt());
                     });
                     Interlocked.Increment(ref _storageClient._statisticsReport._totalSites);
                     this._storageClient.StatisticsReporter.Report(this._storageClient._statisticsReport);
@@ -109,7 +109,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     progReport.WebID = currentWebId;
                     progReport.UniqueID = currentWebId;
                     progReport.ActionResult = 1;
-                    progReport.Status = res.lje;
+                    progReport.Status = ata.lje();
                     progReport.UploadState = CMPackageCloudUploadState.InProgress;
 
                     // Each target web gets its own log folder under the run's timestamp folder.
@@ -126,7 +126,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     {                    
                         LogService.Trace(() =>
                         {
-                            LogService.ActiveLogWriter.WriteLine(this._storageClient.CorrelationID, res.jbl, res.ljg, targetPath, res.ljj);
+                            LogService.ActiveLogWriter.WriteLine(this._storageClient.CorrelationID, ata.jbl(), ata.ljg(), targetPath, ata.ljj());
                         });
                         progReport.PercentageCompleted = 0;
                         progReport.UploadState = CMPackageCloudUploadState.Cancelled;
@@ -136,42 +136,38 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                     if (Product.Project.SiteElement.Features)
                     {
-                        _storageClient._statisticsReport._statusMsg = string.Format(res.ljk, web.Title);
-                        _storageClient._statisticsReport._replicationText = string.Format(res.ljl);
+                        _storageClient._statisticsReport._statusMsg = string.Format(ata.ljk(), web.Title);
+                        _storageClient._statisticsReport._replicationText = string.Format(ata.ljl());
                         _storageClient.StatisticsReporter.Report(_storageClient._statisticsReport);
-                        await CreateFileLinks(web, currentWebUrl);
-                        await CreateFavoriteFileLinks(web, currentWebUrl);
                     }
 
                     if (Product.Project.SiteElement.Permission)
                     {
-                        _storageClient._statisticsReport._statusMsg = string.Format(res.ljm, web.Title);
-                        _storageClient._statisticsReport._replicationText = string.Format(res.ljn);
+                        _storageClient._statisticsReport._statusMsg = string.Format(ata.ljm(), web.Title);
+                        _storageClient._statisticsReport._replicationText = string.Format(ata.ljn());
                         _storageClient.StatisticsReporter.Report(_storageClient._statisticsReport);
-                        await CreateSitePermissions(web, targetPath);
-                        // MOSS2007 sources use a different folder permission path from later
-                        // versions.
-                        if (web.Context.VersionFamily == VT.SPVersionFamily.MOSS2007)
+                        await ReplicateWebPermissions(web, targetPath);
+                        // SharePoint 2007 sources, which have no client object model, copy their
+                        // permission levels; later versions go through the client object model.
+                        if (web.Context.VersionFamily == VT.SPVersionFamily.SharePoint2007)
                         {
-                            await CreateFolderLevelPermissions(web, currentWebUrl);
+                            await ReplicateSitePermission(web, currentWebUrl);
                         }
                         else
                         {
-                            await CreatFolderPermissions(web, currentWebUrl);
+                            await replicatePermissions(web, currentWebUrl);
                         }
                     }
-                    _storageClient._statisticsReport._statusMsg = string.Format(res.ljo, web.Title);
-                    _storageClient._statisticsReport._replicationText = string.Format(res.ljp);
+                    _storageClient._statisticsReport._statusMsg = string.Format(ata.ljo(), web.Title);
+                    _storageClient._statisticsReport._replicationText = string.Format(ata.ljp());
                     _storageClient.StatisticsReporter.Report(_storageClient._statisticsReport);
 
-                    // Views are replicated whatever the project settings say.
-                    await CreateViews(web, currentWebUrl);
                     if (Product.Project.SiteElement.ContentType)
                     {
-                        _storageClient._statisticsReport._statusMsg = string.Format(res.ljq, web.Title);
-                        _storageClient._statisticsReport._replicationText = string.Format(res.ljr);
+                        _storageClient._statisticsReport._statusMsg = string.Format(ata.ljq(), web.Title);
+                        _storageClient._statisticsReport._replicationText = string.Format(ata.ljr());
                         _storageClient.StatisticsReporter.Report(_storageClient._statisticsReport);
-                        await CreateSubliteContentTypes(web, currentWebUrl);
+                        await replicateContentTypes(web, currentWebUrl);
                     }
 
                     // The status text is cleared so the reporter does not keep showing the last
@@ -198,20 +194,20 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         ListId = Guid.Empty,
                         SourceUrl = web.Url,
                         TargetUrl = targetPath,
-                        Action = res.liz,
+                        Action = ata.liz(),
                         Object = web.Title,
-                        Status = Pelvera.DocKIT.UX.View.res.ύ,
-                        Remarks = string.IsNullOrWhiteSpace(result.Remarks) ? res.ljs : result.Remarks,
-                        Category = res.hnw
+                        Status = Pelvera.DocKIT.UX.View.ata.ύ(),
+                        Remarks = string.IsNullOrWhiteSpace(result.Remarks) ? ata.ljs() : result.Remarks,
+                        Category = ata.hnw()
                     });
                 }
             }
             catch (Exception e)
             {
-                LogService.ActiveLogWriter.WriteError(_storageClient.CorrelationID, res.jbl, res.ljg, e.Message);
+                LogService.ActiveLogWriter.WriteError(_storageClient.CorrelationID, ata.jbl(), ata.ljg(), e.Message);
                 // The error text is appended to the field rather than replacing it, so messages
                 // build up across calls on this instance.
-                _errorMessage += e.Message;
+                _exceptionInfo += e.Message;
                 progReport.UploadState = CMPackageCloudUploadState.Faulted; ;
             }
             finally
@@ -219,7 +215,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 // This runs on success, failure and the second cancellation path, so every call
                 // that reached the try block reports once. The statistics category and title are
                 // reset here as well.
-                progReport.Remarks = _errorMessage;
+                progReport.Remarks = _exceptionInfo;
                 _storageClient.ProgressReporter.Report(progReport);
                 _storageClient._tracker.WriteActivity(progReport);
 
@@ -255,7 +251,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 catch (Exception ex)
                 {
                     roleInfo = null;
-                    LogService.ActiveLogWriter.WriteError(Guid.Empty, res.jbl, res.mie, name, ex.Message);
+                    LogService.ActiveLogWriter.WriteError(Guid.Empty, ata.jbl(), ata.mie(), name, ex.Message);
                 }
                 if (roleInfo == null)
                 {
@@ -264,7 +260,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             }
             catch (SoapException se)
             {
-                LogService.ActiveLogWriter.WriteError(Guid.Empty, res.jbl, res.mie, name, se.Message, se.Detail.InnerText);
+                LogService.ActiveLogWriter.WriteError(Guid.Empty, ata.jbl(), ata.mie(), name, se.Message, se.Detail.InnerText);
                 throw new RemotingException(se.Detail.InnerText);
             }
             finally
@@ -345,7 +341,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             }
             catch (Exception ex)
             {
-                LogService.ActiveLogWriter.WriteError(Guid.Empty, res.jbl, res.mie, ex.Message, roldef.Name);
+                LogService.ActiveLogWriter.WriteError(Guid.Empty, ata.jbl(), ata.mie(), ex.Message, roldef.Name);
                 errorMessage = ex.Message;
             }
         }
@@ -364,7 +360,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             }
             catch (Exception ex)
             {
-                LogService.ActiveLogWriter.WriteLine(this._storageClient.CorrelationID, res.jbl, res.mis, targetPath, Id, ex.Message);
+                LogService.ActiveLogWriter.WriteLine(this._storageClient.CorrelationID, ata.jbl(), ata.mis(), targetPath, Id.ToString(), ex.Message);
             }
         }
         private async Task CreateCrossRef(List<VT.ISPRoleDefinition> roleDefCollection, string targetPath, int Id, SPWebCache targetWeb)
@@ -373,13 +369,13 @@ namespace Pelvera.DocKIT.Core.SharePoint
             {
                 // FirstOrDefault returns null when no definition has this id, and the exception
                 // that follows is caught below.
-                VT.ISPRoleDefinition roleDef = roleDefCollection.Where(c => c.Id == Id).FirstOrDefault();
+                VT.ISPRoleDefinition roleDef = roleDefCollection.Where(c => c.ID == Id.ToString()).FirstOrDefault();
                 targetWeb.Context.CreateClientContext().Load(roleDef);
                 await Task.Factory.StartNew(() => targetWeb.Context.CreateClientContext().ExecuteQuery());
             }
             catch (Exception ex)
             {
-                LogService.ActiveLogWriter.WriteLine(this._storageClient.CorrelationID, res.jbl, res.mis, targetPath, Id, ex.Message);
+                LogService.ActiveLogWriter.WriteLine(this._storageClient.CorrelationID, ata.jbl(), ata.mis(), targetPath, Id.ToString(), ex.Message);
             }
         }
 

@@ -438,5 +438,22 @@ namespace Pelvera.DocKIT.UX.View
         internal static string ў() => string.Empty;
         internal static string Ґ() => string.Empty;
         internal static string Қ() => string.Empty;
+        internal static string ljt() => string.Empty;
+        internal static string ljg() => string.Empty;
+        internal static string lje() => string.Empty;
+        internal static string ljj() => string.Empty;
+        internal static string ljk() => string.Empty;
+        internal static string ljl() => string.Empty;
+        internal static string ljm() => string.Empty;
+        internal static string ljn() => string.Empty;
+        internal static string ljo() => string.Empty;
+        internal static string ljp() => string.Empty;
+        internal static string ljq() => string.Empty;
+        internal static string ljr() => string.Empty;
+        internal static string liz() => string.Empty;
+        internal static string ljs() => string.Empty;
+        internal static string mie() => string.Empty;
+        internal static string ksd() => string.Empty;
+        internal static string И() => string.Empty;
     }
 }
