@@ -1,7 +1,9 @@
 Imports System.IO
 Imports System.Threading
 
-' The task scheduler stand-in keeps its tasks in TASK_SCHEDULER_FOLDER, a fresh folder per test.
+' The task scheduler stand-in keeps its tasks in TASK_SCHEDULER_FOLDER, a fresh folder per test;
+' the variable is process-wide, so the classes that set it share one collection and never run at once.
+<Collection("TaskScheduler folder")>
 Public Class ScheduleTaskSettingsTests
     Implements IDisposable
 

@@ -560,10 +560,6 @@ Public Class ScheduleTaskSettings
             mblnEnableSchedule = CType(value, Boolean)
         End Set
     End Property
-    ''' <summary>
-    ''' Backed by blnRunOnlyWhereUserIsLoggedOn, a field separate from the Friend
-    ''' blnRunOnlyWhenUserIsLoggedOn. Setting one does not change the other.
-    ''' </summary>
     Public Property RunOnlyWhenUserIsLoggedOn() As Boolean
         Get
             Return CType(blnRunOnlyWhereUserIsLoggedOn, Boolean)

@@ -141,7 +141,7 @@ Module mMain
             ' objScheduleSettings.
             If objRegisterPrincipal.LogonType = _TASK_LOGON_TYPE.TASK_LOGON_INTERACTIVE_TOKEN Then
                 '560 – Run Only When User is Logged In
-                objScheduleSettings.blnRunOnlyWhenUserIsLoggedOn = True
+                objScheduleSettings.RunOnlyWhenUserIsLoggedOn = True
             End If
             '570 – Windows user account 
             objScheduleSettings.strUserName = objRegisterPrincipal.UserId
