@@ -36,5 +36,24 @@ namespace Pelvera.DMS.Tests
 
             Assert.False(new CharacterMapping(false).Exists("Old"));
         }
+
+        // A second rule for the same characters is ignored; a cleared profile takes new rules.
+        [Fact]
+        public void RepeatedRuleIsIgnoredAndClearedProfileRefills()
+        {
+            var mapping = new CharacterMapping(false);
+            mapping.Add("A");
+            mapping.Add("A", "#", "_");
+            mapping.Add("A", "#", "x");
+            mapping.Add("B");
+            mapping.Add("B", "&", "and");
+            mapping.Clear("B");
+            mapping.Add("B", "+", "plus");
+            mapping.Save(false);
+
+            var read = new CharacterMapping(false);
+            Assert.Equal("_", Assert.Single(read.Mappings("A"))["Replace"]);
+            Assert.Equal("+", Assert.Single(read.Mappings("B"))["Chars"]);
+        }
     }
 }
