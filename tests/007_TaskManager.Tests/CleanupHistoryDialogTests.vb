@@ -67,4 +67,23 @@ Public Class CleanupHistoryDialogTests
         Assert.True(Directory.Exists(recent))
     End Sub
 
+    ' A retain count that is not a number is refused with a message and removes nothing.
+    <Fact>
+    Public Sub RetainCountThatIsNoNumberRemovesNothing()
+        Directory.CreateDirectory(Path.Combine(DmsTaskManager.TasksFolderPath, "Import A"))
+        Dim manager As New DmsTaskManager()
+        Dim run = AddRun(manager.TaskHistoryTable, "Import A", #3/1/2030 10:00#)
+        manager.Dataset.WriteXml(Path.Combine(DmsTaskManager.TaskHistoryFolderPath, "History.xml"))
+
+        Using dialog As New Global.TaskManager.Dialogs.CleanupHistoryDialog()
+            dialog.Show()
+            Field(Of RadioButton)(dialog, "rdbRetainByRuns").Checked = True
+            Field(Of TextBox)(dialog, "txtRetainByRuns").Text = ""
+            Assert.Equal(1, MessagesShownBy(Sub() Click(dialog, "cmdCleanup_Click")))
+            dialog.Close()
+        End Using
+        Assert.True(Directory.Exists(run))
+        Assert.Single(New DmsTaskManager().TaskHistoryTable.Rows)
+    End Sub
+
 End Class

@@ -24,4 +24,30 @@ Public Class CopyTaskDialogTests
         Assert.Equal("http://127.0.0.1:8080/sites/docs", copy.Site.URL)
         Assert.True(File.Exists(Path.Combine(Pelvera.DMS.TaskManager.TasksFolderPath, "Shares B", "report.csv")))
     End Sub
+
+    ' A copy is refused, with a message, for an empty name, the source's own name in any case, a
+    ' name that leaves the tasks folder, a task that exists, or a scheduled source with no run-as account.
+    <Theory>
+    <InlineData("", False)>
+    <InlineData("shares a", False)>
+    <InlineData("a..b", False)>
+    <InlineData("Existing", False)>
+    <InlineData("Shares B", True)>
+    Public Sub BadCopyIsRefused(name As String, scheduled As Boolean)
+        Call New Pelvera.Dockit.Importing.Model.TaskSettings("Shares A", "Dockit.Import").Save(False)
+        Call New Pelvera.Dockit.Importing.Model.TaskSettings("Existing", "Dockit.Import").Save(False)
+        If scheduled Then
+            Dim schedule As New QuanoVex.ScheduleTaskSettings With {.ScheduleTaskName = "Shares A", .UserName = "tester", .RunOnlyWhenUserIsLoggedOn = True,
+                .Triggers = New List(Of QuanoVex.ScheduleTrigger), .Actions = New List(Of QuanoVex.ScheduleTaskAction)}
+            Assert.True(schedule.SaveSettings(""))
+        End If
+
+        Using dialog As New Global.TaskManager.Dialogs.CopyTaskDialog("Shares A", "Dockit.Import")
+            dialog.Show()
+            Field(Of TextBox)(dialog, "txtDestinationName").Text = name
+            Assert.Equal(1, MessagesShownBy(Sub() Click(dialog, "cmdOK_Click")))
+            Assert.NotEqual(DialogResult.OK, dialog.DialogResult)
+        End Using
+        Assert.False(Pelvera.DMS.TaskManager.IsTaskExists("Shares B"))
+    End Sub
 End Class

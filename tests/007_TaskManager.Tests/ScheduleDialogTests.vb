@@ -28,4 +28,48 @@ Public Class ScheduleDialogTests
         Assert.True(File.Exists(Path.Combine(taskFolder, "ScheduleDetails.xml")))
     End Sub
 
+    Private Shared Function OpenDialog() As Global.TaskManager.CreateScheduleTaskDialog
+        Directory.CreateDirectory(Path.Combine(Pelvera.DMS.TaskManager.TasksFolderPath, "Import A"))
+        Dim dialog As New Global.TaskManager.CreateScheduleTaskDialog("Import A", "Import")
+        dialog.ScheduleSettings.UserName = Field(Of TextBox)(dialog, "txtRunAs").Text
+        dialog.ScheduleSettings.Password = "secret"
+        Return dialog
+    End Function
+
+    ' A saved schedule reopens on its own kind: kinds up to monthly by their number, later ones one
+    ' place lower, as both monthly kinds share one entry.
+    <Theory>
+    <InlineData(1)>
+    <InlineData(3)>
+    <InlineData(5)>
+    Public Sub ReopenedScheduleShowsItsKind(index As Integer)
+        Using dialog = OpenDialog()
+            Field(Of ComboBox)(dialog, "cmbScheduledTask").SelectedIndex = index
+            Field(Of CheckBox)(dialog, "chkFri").Checked = True
+            Click(dialog, "cmdOK_Click")
+            Assert.Equal(DialogResult.OK, dialog.DialogResult)
+        End Using
+
+        Using dialog As New Global.TaskManager.CreateScheduleTaskDialog("Import A", "Import")
+            dialog.Show()
+            Application.DoEvents()
+            Assert.Equal(index, Field(Of ComboBox)(dialog, "cmbScheduledTask").SelectedIndex)
+        End Using
+    End Sub
+
+    ' A weekly schedule with no day chosen is refused with a message and nothing is registered.
+    <Fact>
+    Public Sub WeeklyScheduleWithoutDaysIsRefused()
+        Using dialog = OpenDialog()
+            dialog.Show()
+            Field(Of ComboBox)(dialog, "cmbScheduledTask").SelectedIndex = 1
+            For Each day In {"chkMon", "chkTue", "chkWed", "chkThu", "chkFri", "chkSat", "chkSun"}
+                Field(Of CheckBox)(dialog, day).Checked = False
+            Next
+            Assert.Equal(1, MessagesShownBy(Sub() Click(dialog, "cmdOK_Click")))
+            Assert.NotEqual(DialogResult.OK, dialog.DialogResult)
+        End Using
+        Assert.False(New ScheduleTaskSettings().IsTaskExists("Import A"))
+    End Sub
+
 End Class
