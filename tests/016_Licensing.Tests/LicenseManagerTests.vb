@@ -15,4 +15,34 @@ Public Class LicenseManagerTests
         Assert.False(manager.HasExpiry)
     End Sub
 
+    ' A licence file that cannot be read back is reported to the user, not thrown, and leaves
+    ' the product unlicensed.
+    <Fact>
+    Public Sub CorruptLicenceFileIsReportedAndLeavesTheProductUnlicensed()
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "licence-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        Dim licenceFile As String = Path.Combine(folder, "licence.dat")
+        File.WriteAllText(licenceFile, "not a licence")
+        Dim manager As New LicenseManager()
+        manager.ApplicationName = "Dockit"
+        manager.BuildLicensePath(licenceFile)
+
+        Dim licensed As Boolean = True
+        Dim shown As Integer = 0
+        Using timer As New Timer With {.Interval = 100}
+            AddHandler timer.Tick, Sub()
+                                       For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList()
+                                           shown += 1
+                                           box.Close()
+                                       Next
+                                   End Sub
+            timer.Start()
+            manager.LoadLicenseData(0, "Dockit", licenceFile, String.Empty, String.Empty)
+            licensed = manager.IsLicensed
+        End Using
+        Assert.False(licensed)
+        Assert.True(shown >= 1)
+        Directory.Delete(folder, True)
+    End Sub
+
 End Class
