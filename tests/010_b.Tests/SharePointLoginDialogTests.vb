@@ -25,4 +25,53 @@ Public Class SharePointLoginDialogTests
         Assert.Equal("secret", ProfileManagerBase.GetNetworkCredential("CONTOSO\ann").Password)
     End Sub
 
+    Private Shared Sub ClickOk(dialog As d.SharePointLoginDialog)
+        GetType(d.SharePointLoginDialog).GetMethod("OKButton_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(dialog, {dialog, EventArgs.Empty})
+    End Sub
+
+    ' A missing user name, a name ending in a separator, or a missing password is refused with a
+    ' message: the dialog stays open and nothing is stored.
+    <Theory>
+    <InlineData("", "secret")>
+    <InlineData("CONTOSO\", "secret")>
+    <InlineData("CONTOSO\ann", "")>
+    Public Sub BadLoginIsRefused(user As String, password As String)
+        ProfileManagerBase.ProfilesFilePath = Path.Combine(Path.GetTempPath(), "profiles-" & Guid.NewGuid().ToString("N") & ".xml")
+        Dim shown = 0
+        Using dialog As New d.SharePointLoginDialog(), timer As New Timer With {.Interval = 100}
+            dialog.Show()
+            dialog.ProfileList.Text = user
+            dialog.PasswordTextBox.Text = password
+            AddHandler timer.Tick, Sub()
+                                       For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList()
+                                           shown += 1
+                                           box.Close()
+                                       Next
+                                   End Sub
+            timer.Start()
+            ClickOk(dialog)
+            Assert.NotEqual(DialogResult.OK, dialog.DialogResult)
+        End Using
+        Assert.Equal(1, shown)
+        Assert.Empty(ProfileManagerBase.GetProfiles(False))
+    End Sub
+
+    ' A picked profile shows its password masked and keeps it on OK; a retyped password replaces it.
+    <Theory>
+    <InlineData(Nothing, "secret")>
+    <InlineData("changed", "changed")>
+    Public Sub PickedProfileKeepsOrReplacesItsPassword(typed As String, stored As String)
+        ProfileManagerBase.ProfilesFilePath = Path.Combine(Path.GetTempPath(), "profiles-" & Guid.NewGuid().ToString("N") & ".xml")
+        ProfileManagerBase.AddProfile("CONTOSO\ann", "secret")
+
+        Using dialog As New d.SharePointLoginDialog()
+            dialog.Show()
+            dialog.ProfileList.SelectedIndex = dialog.ProfileList.FindStringExact("CONTOSO\ann")
+            If typed IsNot Nothing Then dialog.PasswordTextBox.Text = typed
+            ClickOk(dialog)
+            Assert.Equal(DialogResult.OK, dialog.DialogResult)
+        End Using
+        Assert.Equal(stored, ProfileManagerBase.GetNetworkCredential("CONTOSO\ann").Password)
+    End Sub
+
 End Class
