@@ -5,6 +5,8 @@ using System.Linq;
 using System.Net;
 using System.Threading;
 using System.Threading.Tasks;
+using System.Data.SQLite;
+using System.Xml.XPath;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.SharePoint;
 using Pelvera.Dockit.Planner.Core.SharePoint;
@@ -16,8 +18,11 @@ namespace Pelvera.Dockit.Planner.Core.Tests
     public class ValidationRunTests : IDisposable
     {
         private const string Farm = "{\"Version\":\"16.0.0.5000\",\"Sites\":["
-            + "{\"RootWeb\":{\"Title\":\"Old team\",\"ServerRelativeUrl\":\"/sites/old\",\"LastItemModifiedDate\":\"2020-01-01T00:00:00Z\"}},"
-            + "{\"RootWeb\":{\"Title\":\"New team\",\"ServerRelativeUrl\":\"/sites/new\"}}]}";
+            + "{\"Users\":[{\"Id\":8,\"LoginName\":\"i:0#.w|standin\\\\bob\",\"Title\":\"Bob\"}],\"Groups\":[{\"Id\":3,\"Title\":\"Team\"},{\"Id\":4,\"Title\":\"Old readers\"}],"
+            + "\"RootWeb\":{\"Title\":\"Old team\",\"ServerRelativeUrl\":\"/sites/old\",\"LastItemModifiedDate\":\"2020-01-01T00:00:00Z\","
+            + "\"Lists\":[{\"Title\":\"Docs\",\"RootFolderUrl\":\"/sites/old/Docs\",\"BaseTemplate\":101,\"HasUniqueRoleAssignments\":true,\"WorkflowAssociations\":{\"Approval\":\"ContentApprovalFeature\"},"
+            + "\"Items\":[{\"Values\":{\"FileLeafRef\":\"a.docx\"}},{\"Values\":{\"FileLeafRef\":\"b.docx\"}}]}]}},"
+            + "{\"Groups\":[{\"Id\":5,\"Title\":\"Team\"}],\"RootWeb\":{\"Title\":\"New team\",\"ServerRelativeUrl\":\"/sites/new\"}}]}";
 
         private readonly string _folder = Path.Combine(Path.GetTempPath(), "planner-run-" + Guid.NewGuid().ToString("N"));
         private readonly StandInServer _server;
@@ -51,6 +56,15 @@ namespace Pelvera.Dockit.Planner.Core.Tests
             return web;
         }
 
+        // The list as the run mounts it: by the id its web's REST service gives.
+        private static async Task<SPListCache> MountDocsAsync(SPWebCache web)
+        {
+            XPathDocument found = await web.Context.GetDocumentAsync("/sites/old/_api/web/lists/getbytitle('Docs')?$select=Id", false);
+            var list = new SPListCache(web.Context, web, new Guid(found.CreateNavigator().SelectSingleNode("//d:Id", SPOnlineClaimsContext.DefaultNamespaces).Value));
+            await list.MountAsync();
+            return list;
+        }
+
         [Fact]
         public async Task AStaleSourceSiteIsReportedAndAFreshOneIsNot()
         {
@@ -62,6 +76,96 @@ namespace Pelvera.Dockit.Planner.Core.Tests
             Assert.Equal("Old team", finding.Object);
             Assert.Equal("Warning", finding.Status);
             handler.CloseSQLiteConnection();
+        }
+
+        [Fact]
+        public async Task TheSourceSiteItsListsAndTheirDocumentsAreInventoried()
+        {
+            var handler = new SharePointSourceHandler(_folder, _folder);
+            SPWebCache web = await MountWebAsync("/sites/old");
+            await handler.GetWebInfoAsync(web);
+            SPListCache list = await MountDocsAsync(web);
+            await handler.OnPropagateEntityAsync(list, handler.Token, report => Task.CompletedTask);
+            handler.CloseSQLiteConnection();
+
+            using (var connection = new SQLiteConnection("Data Source=" + Directory.GetFiles(_folder, "*.sqlite").Single()))
+            {
+                connection.Open();
+                Assert.Equal(new[] { "Old team" }, Read(connection, "select WebTitle from SPSiteTable"));
+                Assert.Equal(new[] { "Docs" }, Read(connection, "select ListTitle from SPListTable"));
+                Assert.Equal(new[] { "a.docx", "b.docx" }, Read(connection, "select SourceAddress from SPEntityTable").Select(Path.GetFileName).OrderBy(n => n));
+            }
+        }
+
+        [Fact]
+        public async Task SourcePrincipalsTheTargetLacksAreReportedForTheSiteAndItsUniqueList()
+        {
+            var handler = new SharePointSourceHandler(_folder, _folder);
+            SPWebCache source = await MountWebAsync("/sites/old");
+            SPWebCache target = await MountWebAsync("/sites/new");
+            // The credential factory fills the principal caches after its hidden user query; here the
+            // contexts read them through their own site-user query.
+            await source.Context.GetSiteUsersAsync();
+            await target.Context.GetSiteUsersAsync();
+            await new SharePointPermissionValidation(handler).ValidateSiteUserPermissionAsync(source, target, report => Task.CompletedTask);
+            await new SharePointPermissionValidation(handler).ValidateListUserPermissionAsync(await MountDocsAsync(source), source, target, report => Task.CompletedTask);
+
+            List<ValidationReport> found = await handler.GetPreValidationResultsAsync(CancellationToken.None, "Users");
+            List<ValidationReport> bob = found.Where(r => r.Object.EndsWith("bob")).ToList();
+            Assert.Equal(new[] { "", "Docs" }, bob.Select(r => r.ListTitle));
+            Assert.All(bob, r => Assert.Equal("Failed", r.Status));
+            // A group is looked up on the target by its name: the one the target has too is not reported.
+            Assert.Equal(new[] { "Old readers", "Old readers" }, found.Where(r => r.Status == "Failed" && (r.Object == "Old readers" || r.Object == "Team")).Select(r => r.Object));
+            handler.CloseSQLiteConnection();
+        }
+
+        [Fact]
+        public async Task ASourceListWorkflowWhoseFeatureTheTargetLacksIsReported()
+        {
+            var handler = new SharePointSourceHandler(_folder, _folder);
+            SPWebCache source = await MountWebAsync("/sites/old");
+            await new WorkflowValidation(handler).ValidateWorkflowsAsyc(source, await MountWebAsync("/sites/new"), await MountDocsAsync(source));
+
+            // The check stores its finding through a call it does not await: the store is read beside it.
+            var found = new List<string>();
+            for (int i = 0; i < 50 && found.Count == 0; i++, await Task.Delay(100))
+                try
+                {
+                    using (var connection = new SQLiteConnection("Data Source=" + Directory.GetFiles(_folder, "*.sqlite").Single()))
+                        found = Read(connection.OpenAndReturn(), "select ListTitle || ': ' || Object from ValidatorTable where Category = 'Workflows'");
+                }
+                catch (SQLiteException) { }
+            Assert.Equal(new[] { "Docs: ContentApproval (ContentApprovalFeature)" }, found);
+            handler.CloseSQLiteConnection();
+        }
+
+        [Fact]
+        public async Task ACancelledScanStopsBeforeTheDocuments()
+        {
+            var handler = new SharePointSourceHandler(_folder, _folder);
+            SPWebCache web = await MountWebAsync("/sites/old");
+            SPListCache list = await MountDocsAsync(web);
+            handler._token.Cancel();
+            Assert.False(handler.CanProceed);
+            await handler.OnPropagateEntityAsync(list, handler.Token, report => Task.CompletedTask);
+            handler.CloseSQLiteConnection();
+
+            using (var connection = new SQLiteConnection("Data Source=" + Directory.GetFiles(_folder, "*.sqlite").Single()))
+            {
+                connection.Open();
+                // The document table may not even be made once the scan is cancelled.
+                bool hasTable = Read(connection, "select name from sqlite_master where name = 'SPEntityTable'").Any();
+                Assert.Empty(hasTable ? Read(connection, "select SourceAddress from SPEntityTable") : new List<string>());
+            }
+        }
+
+        private static List<string> Read(SQLiteConnection connection, string sql)
+        {
+            var values = new List<string>();
+            using (var reader = new SQLiteCommand(sql, connection).ExecuteReader())
+                while (reader.Read())
+                    values.Add(reader.GetString(0));
+            return values;
         }
     }
 }

@@ -98,11 +98,11 @@ namespace Pelvera.DocKIT.Core
             internal const string NotMapped = "Not mapped";
             internal const string ReadOnly = "Read only";
             internal const string RelatedFieldSkipped = "Related field skipped";
-            internal const string SharePointColumnTitle = "Share point column title";
-            internal const string SharePointCreatedByColumn = "Share point created by column";
-            internal const string SharePointModifiedByColumn = "Share point modified by column";
+            internal const string SharePointColumnTitle = "Title";
+            internal const string SharePointCreatedByColumn = "Created By";
+            internal const string SharePointModifiedByColumn = "Modified By";
             internal const string SuccessfullyUpdatedChoiceField = "Successfully updated choice field";
-            internal const string Text = "Text";
+            internal const string Text = "BusinessData";
             internal const string UnableToCacheFormDigest = "Unable to cache form digest";
             internal const string UnableToIdentifyRelatedFields = "Unable to identify related fields";
             internal const string UnableToMountList = "Unable to mount list";
@@ -263,14 +263,8 @@ namespace Pelvera.DocKIT.Core
             internal const string MsgLobInstanceNotFound = "Msg lob instance not found";
             internal const string MsgLogFieldNotPopulated = "Msg log field not populated";
             internal const string MsgNotFountItemInLookup = "Msg not fount item in lookup";
-            internal static class MsgPopulateFieldLookupValues
-            {
-                internal static string AddFormatInfo() => string.Empty;
-            }
-            internal static class MsgRetriveFieldValue
-            {
-                internal static string AddFormatInfo() => string.Empty;
-            }
+            internal const string MsgPopulateFieldLookupValues = "Looking up the value {3} in the field {2} of the list {1} on the web {0}";
+            internal const string MsgRetriveFieldValue = "The value {3} in the field {2} of the list {1} on the web {0} is the item {4}";
             internal const string MsgSPFieldNotPopulated = "Msg spfield not populated";
             internal const string MsgSharePointMetadataInterpreter_LookupFieldCrossSite = "Msg share point metadata interpreter lookup field cross site";
             internal const string MsgSharePointMetadataInterpreter_LookupValidationAggregateException = "Msg share point metadata interpreter lookup validation aggregate exception";
