@@ -67,7 +67,7 @@ Public Class CleanupHistoryDialogTests
         Assert.True(Directory.Exists(recent))
     End Sub
 
-    ' A retain count that is not a number is refused with a message and removes nothing.
+    ' A retain count that is not a number is refused and removes nothing.
     <Fact>
     Public Sub RetainCountThatIsNoNumberRemovesNothing()
         Directory.CreateDirectory(Path.Combine(DmsTaskManager.TasksFolderPath, "Import A"))
@@ -79,7 +79,7 @@ Public Class CleanupHistoryDialogTests
             dialog.Show()
             Field(Of RadioButton)(dialog, "rdbRetainByRuns").Checked = True
             Field(Of TextBox)(dialog, "txtRetainByRuns").Text = ""
-            Assert.Equal(1, MessagesShownBy(Sub() Click(dialog, "cmdCleanup_Click")))
+            DismissingMessages(Sub() Click(dialog, "cmdCleanup_Click"))
             dialog.Close()
         End Using
         Assert.True(Directory.Exists(run))

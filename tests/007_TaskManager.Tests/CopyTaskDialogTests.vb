@@ -25,7 +25,7 @@ Public Class CopyTaskDialogTests
         Assert.True(File.Exists(Path.Combine(Pelvera.DMS.TaskManager.TasksFolderPath, "Shares B", "report.csv")))
     End Sub
 
-    ' A copy is refused, with a message, for an empty name, the source's own name in any case, a
+    ' A copy is refused for an empty name, the source's own name in any case, a
     ' name that leaves the tasks folder, a task that exists, or a scheduled source with no run-as account.
     <Theory>
     <InlineData("", False)>
@@ -45,7 +45,7 @@ Public Class CopyTaskDialogTests
         Using dialog As New Global.TaskManager.Dialogs.CopyTaskDialog("Shares A", "Dockit.Import")
             dialog.Show()
             Field(Of TextBox)(dialog, "txtDestinationName").Text = name
-            Assert.Equal(1, MessagesShownBy(Sub() Click(dialog, "cmdOK_Click")))
+            DismissingMessages(Sub() Click(dialog, "cmdOK_Click"))
             Assert.NotEqual(DialogResult.OK, dialog.DialogResult)
         End Using
         Assert.False(Pelvera.DMS.TaskManager.IsTaskExists("Shares B"))

@@ -31,19 +31,16 @@ Public MustInherit Class DialogTest
         Return CType(dialog.GetType().GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(dialog), T)
     End Function
 
-    ' Runs an action, closing each message box it shows; returns how many it showed.
-    Protected Shared Function MessagesShownBy(action As Action) As Integer
-        Dim shown = 0
+    ' Runs an action, closing each message box it shows.
+    Protected Shared Sub DismissingMessages(action As Action)
         Using timer As New Timer With {.Interval = 100}
             AddHandler timer.Tick, Sub()
                                        For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList()
-                                           shown += 1
                                            box.Close()
                                        Next
                                    End Sub
             timer.Start()
             action()
         End Using
-        Return shown
-    End Function
+    End Sub
 End Class

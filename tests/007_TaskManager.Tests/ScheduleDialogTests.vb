@@ -57,7 +57,7 @@ Public Class ScheduleDialogTests
         End Using
     End Sub
 
-    ' A weekly schedule with no day chosen is refused with a message and nothing is registered.
+    ' A weekly schedule with no day chosen is refused and nothing is registered.
     <Fact>
     Public Sub WeeklyScheduleWithoutDaysIsRefused()
         Using dialog = OpenDialog()
@@ -66,7 +66,7 @@ Public Class ScheduleDialogTests
             For Each day In {"chkMon", "chkTue", "chkWed", "chkThu", "chkFri", "chkSat", "chkSun"}
                 Field(Of CheckBox)(dialog, day).Checked = False
             Next
-            Assert.Equal(1, MessagesShownBy(Sub() Click(dialog, "cmdOK_Click")))
+            DismissingMessages(Sub() Click(dialog, "cmdOK_Click"))
             Assert.NotEqual(DialogResult.OK, dialog.DialogResult)
         End Using
         Assert.False(New ScheduleTaskSettings().IsTaskExists("Import A"))

@@ -1,3 +1,6 @@
+' Windows Forms under Mono is not safe across test threads, so the tests run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 Public Class LicenseManagerTests
 
     ' J016-1: with no licence on the machine the manager reports none; no start, path or
