@@ -75,4 +75,29 @@ Public Class ScheduleRuleTests
         Assert.Equal(loggedOn, New ScheduleTaskSettings().LoadScheduleSettings("Logon").RunOnlyWhenUserIsLoggedOn)
     End Sub
 
+    ' Importing a schedule file registers the task it names, keeping its logon choice; a missing
+    ' or unreadable file registers nothing and reports False without throwing.
+    <Theory>
+    <InlineData("exported", True)>
+    <InlineData("missing", False)>
+    <InlineData("corrupt", False)>
+    Public Sub ImportedFileRegistersItsTask(kind As String, registered As Boolean)
+        Dim file = Path.Combine(_folder, "import.xml")
+        Dim settings = Task("Imported", Daily())
+        settings.RunOnlyWhenUserIsLoggedOn = False
+        settings.DoNotStorePassword = True
+        Assert.True(settings.SaveSettings(""))
+        Directory.CreateDirectory(_folder)
+        If kind = "exported" Then settings.SaveTaskSettingsToXMLFile(file)
+        If kind = "corrupt" Then IO.File.WriteAllText(file, "<TaskSettings><Registration>")
+        settings.DeleteTask("Imported")
+
+        Assert.Equal(registered, New ScheduleTaskSettings().ImportTaskSettingsFromFileAndSave(file, ""))
+        Assert.Equal(registered, New ScheduleTaskSettings().IsTaskExists("Imported"))
+        If registered Then
+            Dim xml = XDocument.Load(Path.Combine(_folder, "Imported.xml"))
+            Assert.Equal("S4U", xml.Descendants().First(Function(e) e.Name.LocalName = "LogonType").Value)
+        End If
+    End Sub
+
 End Class
