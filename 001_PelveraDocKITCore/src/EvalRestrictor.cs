@@ -9,7 +9,7 @@ namespace Pelvera.DocKIT.Core
     /// allow more bytes than were consumed. Open loads the statistics for the run and Close saves
     /// what the run consumed.
     /// </summary>
-    public static class EvalRestrictor
+    public static partial class EvalRestrictor
     {
         private static ProductStatisticsManager _statistics;
 

@@ -475,7 +475,7 @@ using SPUIManagement.Wizards.Views;
 
                     // Each template column has its own try block, so one malformed entry is
                     // skipped and the remaining columns still load.
-                    foreach (MappingColumns mappingColumn in mappingSettings.ColumnMapping.columns)
+                    foreach (MappingColumns mappingColumn in mappingSettings.ColumnMapping.Columns)
                     {
                         try
                         {
@@ -534,85 +534,85 @@ using SPUIManagement.Wizards.Views;
         /// other option value returns current unchanged, which carries the type forward from the
         /// previous row.
         /// </summary>
-        private static string GetValueType(NameOptions option, string current)
+        private static string GetValueType(MetadataNameOptions option, string current)
         {
             switch (option)
             {
-                case NameOptions.MetadataFile:
+                case MetadataNameOptions.MetadataFile:
                     return StringTable.MetadataFileValueType();
-                case NameOptions.SpecificValue:
+                case MetadataNameOptions.UseSpecified:
                     return StringTable.SpecificValueType();
-                case NameOptions.Function:
+                case MetadataNameOptions.Usefunction:
                     return StringTable.FunctionValueType();
-                case NameOptions.DestinationDefault:
+                case MetadataNameOptions.None:
                     return StringTable.DestinationDefaultValueType();
                 default:
                     return current;
             }
         }
 
-        private static string GetValueType(SystemDateUpdateOptions option, string current)
+        private static string GetValueType(MetadataSystemDateUpdateOptions option, string current)
         {
             switch (option)
             {
-                case SystemDateUpdateOptions.DestinationDefault:
+                case MetadataSystemDateUpdateOptions.None:
                     return StringTable.DestinationDefaultValueType();
-                case SystemDateUpdateOptions.MetadataFile:
+                case MetadataSystemDateUpdateOptions.MetadataFile:
                     return StringTable.MetadataFileValueType();
-                case SystemDateUpdateOptions.Function:
+                case MetadataSystemDateUpdateOptions.Usefunction:
                     return StringTable.FunctionValueType();
-                case SystemDateUpdateOptions.SpecificValue:
+                case MetadataSystemDateUpdateOptions.UseSpecified:
                     return StringTable.SpecificValueType();
                 default:
                     return current;
             }
         }
 
-        private static string GetValueType(SystemUserUpdateOptions option, string current)
+        private static string GetValueType(MetadataSystemUserUpdateOptions option, string current)
         {
             switch (option)
             {
-                case SystemUserUpdateOptions.DestinationDefault:
+                case MetadataSystemUserUpdateOptions.None:
                     return StringTable.DestinationDefaultValueType();
-                case SystemUserUpdateOptions.SpecificValue:
+                case MetadataSystemUserUpdateOptions.UseSpecified:
                     return StringTable.SpecificValueType();
-                case SystemUserUpdateOptions.Function:
+                case MetadataSystemUserUpdateOptions.Usefunction:
                     return StringTable.FunctionValueType();
-                case SystemUserUpdateOptions.MetadataFile:
+                case MetadataSystemUserUpdateOptions.MetadataFile:
                     return StringTable.MetadataFileValueType();
                 default:
                     return current;
             }
         }
 
-        private static string GetValueType(ContentTypeOptions option, string current)
+        private static string GetValueType(MetadataContentTypeOptions option, string current)
         {
             switch (option)
             {
-                case ContentTypeOptions.DestinationDefault:
+                case MetadataContentTypeOptions.None:
                     return StringTable.DestinationDefaultValueType();
-                case ContentTypeOptions.SpecificValue:
+                case MetadataContentTypeOptions.UseSpecified:
                     return StringTable.SpecificValueType();
-                case ContentTypeOptions.MetadataFile:
+                case MetadataContentTypeOptions.MetadataFile:
                     return StringTable.MetadataFileValueType();
-                case ContentTypeOptions.Function:
+                case MetadataContentTypeOptions.Usefunction:
                     return StringTable.FunctionValueType();
                 default:
                     return current;
             }
         }
 
-        private static string GetValueType(CheckInCommentOptions option, string current)
+        private static string GetValueType(MetadataCheckInCommentOptions option, string current)
         {
             switch (option)
             {
-                case CheckInCommentOptions.DestinationDefault:
+                case MetadataCheckInCommentOptions.None:
                     return StringTable.DestinationDefaultValueType();
-                case CheckInCommentOptions.Function:
+                case MetadataCheckInCommentOptions.Usefunction:
                     return StringTable.FunctionValueType();
-                case CheckInCommentOptions.MetadataFile:
+                case MetadataCheckInCommentOptions.MetadataFile:
                     return StringTable.MetadataFileValueType();
-                case CheckInCommentOptions.SpecificValue:
+                case MetadataCheckInCommentOptions.UseSpecified:
                     return StringTable.SpecificValueType();
                 default:
                     return current;
