@@ -1,0 +1,39 @@
+using System.Collections.Generic;
+using System.IO;
+using System.Threading;
+using System.Threading.Tasks;
+using Pelvera.DocKIT.Core;
+using Pelvera.DocKIT.Core.Settings;
+using Pelvera.DocKIT.Core.Utilities;
+using Xunit;
+
+namespace DockitMigrator.Tests
+{
+    public class ValidationTests : UserDataFolderTest
+    {
+        /// <summary>
+        /// J008-9: the validation screen's run checks the project's batch file once for each chosen
+        /// check: the names check fails on a file name SharePoint refuses, the URL check passes.
+        /// </summary>
+        [Fact]
+        public async Task EachChosenCheckReportsItsOutcome()
+        {
+            Product.InitializeLoggingService();
+            var project = new ProjectSettings { Name = "Checked" };
+            await project.SaveAsync();
+            string share = Path.Combine(_data, "share");
+            Directory.CreateDirectory(share);
+            File.WriteAllText(Path.Combine(share, "q#2.csv"), "a");
+            File.WriteAllLines(project.BatchFile, new[] { "SourcePath,TargetPath", share + ",https://tenant.example/sites/t/Shared Documents" });
+
+            var results = new Dictionary<ValidatorType, bool>();
+            bool completed = false;
+            var service = new ValidatorService(project, new List<ValidatorType> { ValidatorType.ValidNames, ValidatorType.UrlLength }, null, null, new CancellationTokenSource());
+            await service.StartAsync(r => results[r.ValidatorType] = r.IsSucceed, () => completed = true);
+
+            Assert.True(completed);
+            Assert.False(results[ValidatorType.ValidNames]);
+            Assert.True(results[ValidatorType.UrlLength]);
+        }
+    }
+}
