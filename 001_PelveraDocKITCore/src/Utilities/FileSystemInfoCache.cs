@@ -7,7 +7,7 @@ namespace Pelvera.DocKIT.Core.Utilities
     /// A file or folder of a migration source, read once from the disk: the attributes given
     /// are used when the entry cannot be read (an absent path counts as a file).
     /// </summary>
-    public class FileSystemInfoCache
+    public partial class FileSystemInfoCache
     {
         public FileSystemInfoCache(string path, FileAttributes attributes)
         {
