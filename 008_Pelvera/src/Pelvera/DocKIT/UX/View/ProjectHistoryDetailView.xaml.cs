@@ -22,6 +22,7 @@ namespace Pelvera.DocKIT.UX.View
     using Pelvera.DocKIT.UX.Model;
     using Pelvera.DocKIT.UX.ViewModel;
     using Pelvera.DocKIT.Utilities.RequestManagement;
+    using ProfileManagerBase = Pelvera.DMS.ProfileManagerBase;
 
     /// <summary>
     /// Interaction logic for ProjectHistoryDetailView.xaml

@@ -20,6 +20,7 @@ using Pelvera.DocKIT.UX.ViewModel;
 using Pelvera.DocKIT.Utilities;
 using Pelvera.DocKIT.Utilities.RequestManagement;
 using Pelvera.DocKIT.Core.Utilities;
+using ProfileManagerBase = Pelvera.DMS.ProfileManagerBase;
 
 namespace Pelvera.DocKIT.UX.View
 {

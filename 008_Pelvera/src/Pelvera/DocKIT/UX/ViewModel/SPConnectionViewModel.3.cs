@@ -10,6 +10,7 @@ using Pelvera.DocKIT.Utilities;
 using Pelvera.DocKIT.Utilities.RequestManagement;
 using Pelvera.DocKIT.UX.View;
 using SPUIManagement.Wizards.Views;
+using ProfileManagerBase = Pelvera.DMS.ProfileManagerBase;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {

@@ -11,6 +11,7 @@ using Pelvera.DocKIT.Utilities;
 using Pelvera.DocKIT.UX.View;
 using SPUIManagement.Wizards.Views;
 using static Pelvera.DocKIT.Core.Logging.LogService;
+using ProfileManagerBase = Pelvera.DMS.ProfileManagerBase;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {

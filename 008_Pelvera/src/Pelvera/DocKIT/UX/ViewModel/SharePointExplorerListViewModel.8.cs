@@ -29,7 +29,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
 				if (!siteUrl.StartsWith(context.Web.Url))
 				{
 					context.Dispose();
-					global::System.Net.ICredentials networkCredential = global::Pelvera.DocKIT.Core.Utilities.ProfileManagerBase.GetNetworkCredential(this._parentViewModel._settings.profileManager.SourceProfileName.Trim());
+					global::System.Net.ICredentials networkCredential = global::Pelvera.DMS.ProfileManagerBase.GetNetworkCredential(this._parentViewModel._settings.profileManager.SourceProfileName.Trim());
 					context = await SPClaimsContext.CreateContextAsync(siteUrl, networkCredential);
 					// The newest breadcrumb entry takes the reconnected web's ID, so it matches
 					// the site now loaded; this assumes the breadcrumb list is not empty, or the

@@ -18,6 +18,7 @@ using Pelvera.DocKIT.UX.View;
 using DockitMigrator.View.DMSHome;
 using SPUIManagement.Wizards.Views;
 using Task = System.Threading.Tasks.Task;
+using ProfileManagerBase = Pelvera.DMS.ProfileManagerBase;
 #endregion
 namespace Pelvera.DocKIT.UX.ViewModel
 {
