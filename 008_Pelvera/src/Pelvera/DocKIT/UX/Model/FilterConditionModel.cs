@@ -3,6 +3,7 @@ using System.Collections.ObjectModel;
 using Pelvera.DocKIT.UX.ViewModel;
 using System.Windows;
 using SPUIManagement.Wizards.Views;
+using PropertyValue = Pelvera.DocKIT.UX.Model.Constant_Tabs;
 
 namespace Pelvera.DocKIT.UX.Model
 {
