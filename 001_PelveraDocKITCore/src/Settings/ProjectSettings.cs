@@ -15,7 +15,7 @@ namespace Pelvera.DocKIT.Core.Settings
 {
     [Serializable]
     [XmlType("ProjectSettings", Namespace = "http://schemas.pelvera.com/dockit365/projectsettings/")]
-    public class ProjectSettings
+    public partial class ProjectSettings
     {
         public  static string VALIDATION_FOLDER_NAME = "Validations";
         public readonly static string PROJECT_FILE_NAME = "Project.pset";

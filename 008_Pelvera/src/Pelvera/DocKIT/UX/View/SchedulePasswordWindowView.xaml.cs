@@ -43,7 +43,7 @@ namespace Pelvera.DocKIT.UX.View
             {
                 // The stored key is the trimmed text, so "abc " typed in both boxes is saved as
                 // "abc". Cancel never writes the key, so any earlier value stays.
-                PublicUtilities.Instance.ScheduleMoveClause.Key = this.txtPassword.Password.Trim();
+                Pelvera.DocKIT.Core.Settings.ProjectSettings.Password.Key = this.txtPassword.Password.Trim();
                 this.Close();
             }
         }
