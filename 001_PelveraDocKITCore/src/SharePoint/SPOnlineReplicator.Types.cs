@@ -60,6 +60,31 @@ namespace Pelvera.DocKIT.Core.SharePoint
         public Guid TargetTemplateFeatureId { get; set; }
     }
 
+    /// <summary>
+    /// The list kinds whose create and update bodies differ, compared with a source list's
+    /// BaseType number: the generic list and document library base types, and the template
+    /// numbers of the plain custom list, the calendar and the form library.
+    /// </summary>
+    internal static class BaseListType
+    {
+        internal const int Generic = 0;
+        internal const int DocumentLibrary = 1;
+        internal const int List = 100;
+        internal const int Calendar = 106;
+        internal const int XMLForm = 115;
+    }
+
+    internal static class ReplicatorTraceExtensions
+    {
+        /// <summary>A log line whose correlation id is given as text; text that is no id writes an empty one.</summary>
+        internal static void WriteLine(this Pelvera.DocKIT.Core.Logging.ILogWriter writer, string correlationId, string moduleName, string methodName, params string[] messages) =>
+            writer.WriteLine(Guid.TryParse(correlationId, out var id) ? id : Guid.Empty, moduleName, methodName, messages);
+
+        /// <summary>A trace line: the category and method, then the text with its arguments filled in.</summary>
+        internal static string LogService_ActiveLogWriter_WriteLine(this string format, string category, string method, params string[] args) =>
+            string.Join(" ", category, method, args.Length == 0 ? format : string.Format(format, args));
+    }
+
     /// <summary>A target list's title, id and server-relative address.</summary>
     public class SPListInformation
     {
