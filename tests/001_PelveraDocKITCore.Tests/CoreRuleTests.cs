@@ -4,6 +4,7 @@ using System.Linq;
 using System.Threading.Tasks;
 using DocumentFormat.OpenXml.Packaging;
 using DocumentFormat.OpenXml.Spreadsheet;
+using Pelvera.DocKIT.Core.Azure;
 using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.Core.SharePoint;
 using Pelvera.DocKIT.Stats;
@@ -57,6 +58,20 @@ namespace Pelvera.DocKIT.Core.Tests
             Assert.False(other.Lock());
             holder.Release();
             Assert.False(File.Exists(holder.ProjectLockFile));
+        }
+
+        // J001-8: a verification whose migration log is not there does not mount and lists
+        // nothing.
+        [Fact]
+        public async Task AVerificationWithoutItsMigrationLogDoesNotMount()
+        {
+            string folder = Path.Combine(folders.Root, "unverified");
+            Directory.CreateDirectory(folder);
+            using (var verifier = new FileSystemSourcePostMigrationVerifier(null, new ProjectSettings { Name = "Unverified" }, Path.Combine(folder, "Migration.log")))
+            {
+                Assert.False(await verifier.MountAsync());
+            }
+            Assert.Empty(Directory.GetFiles(folder));
         }
 
         // J001-12: data units last while the allowance is above the bytes consumed; an unlimited
