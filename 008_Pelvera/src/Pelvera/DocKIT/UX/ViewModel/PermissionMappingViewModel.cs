@@ -1,9 +1,84 @@
+using System.Collections.Generic;
+using System.Collections.ObjectModel;
+using System.Linq;
+using System.Windows;
+using Pelvera.DMS.Controls;
+using Pelvera.DocKIT.UX.Model;
 using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {
-    /// <summary>The permission mapping screen's view model, kept on the main view model.</summary>
+    /// <summary>
+    /// The permission mapping screen's view model, kept on the main view model: each source
+    /// permission level with the target level it becomes, read from and written to a template.
+    /// </summary>
     public partial class PermissionMappingViewModel : ViewModelBase
     {
+        private Visibility _permissionErrorMsgVisibility = Visibility.Collapsed;
+        private string _templateName = string.Empty;
+        private bool _isSPTemplate;
+        private bool _isO365Template;
+
+        public ObservableCollection<PermissionMappingModel> PermissionItems { get; } = new ObservableCollection<PermissionMappingModel>();
+
+        public MainViewModel MainViewModel { get; set; }
+        public bool MigratePermission { get; set; }
+        public bool MapDependentsToo { get; set; }
+        public Visibility O365Visibility { get; set; }
+
+        public Visibility PermissionErrorMsgVisibility
+        {
+            get { return _permissionErrorMsgVisibility; }
+            set { _permissionErrorMsgVisibility = value; OnPropertyChanged(); }
+        }
+
+        public void Clear()
+        {
+            PermissionItems.Clear();
+        }
+
+        /// <summary>
+        /// Reads the rows of a permission mapping template: a SharePoint job's template from the
+        /// XPlica mapping folder, a file-share job's from the DMS mapping folder; then the empty row.
+        /// </summary>
+        public void Load(string templateName, bool isSPTemplate, bool isDomainFile, bool isO365Template)
+        {
+            _templateName = templateName ?? string.Empty;
+            _isSPTemplate = isSPTemplate;
+            _isO365Template = isO365Template;
+            LoadPermissionsFromXML();
+        }
+
+        /// <summary>Adds the rows of the template last loaded, then the empty row new ones are typed in.</summary>
+        public void LoadPermissionsFromXML()
+        {
+            foreach (MappingPermissions permission in Permissions(_templateName))
+            {
+                PermissionItems.Add(new PermissionMappingModel { SourcePermissionName = permission.Source, TargetPermissionName = permission.Destination, CanEdit = true });
+            }
+            if (PermissionItems.All(i => !string.IsNullOrEmpty(i.SourcePermissionName)))
+                PermissionItems.Add(new PermissionMappingModel { SourcePermissionName = string.Empty, TargetPermissionName = string.Empty, CanEdit = true, IsLastItem = true });
+        }
+
+        private List<MappingPermissions> Permissions(string templateName)
+        {
+            if (string.IsNullOrEmpty(templateName))
+                return new List<MappingPermissions>();
+            return _isSPTemplate
+                ? Pelvera.XPlica.UserMappingSettings.CreateInstance(templateName, false, false, true, _isO365Template).PermissionsMapping.PermissionsList
+                : PermissionsMappingSettings.CreateInstance(templateName, false, false, _isO365Template).PermissionsMapping.PermissionsList;
+        }
+
+        /// <summary>Writes the rows that have both a source and a target permission as the template of that name.</summary>
+        public void SaveAsTemplate(string templateName)
+        {
+            var settings = Pelvera.XPlica.UserMappingSettings.CreateInstance(templateName, false, false, true, _isO365Template);
+            settings.TemplateName = templateName;
+            settings.PermissionsMapping.PermissionsList.Clear();
+            settings.PermissionsMapping.PermissionsList.AddRange(PermissionItems
+                .Where(i => !string.IsNullOrWhiteSpace(i.SourcePermissionName) && !string.IsNullOrWhiteSpace(i.TargetPermissionName))
+                .Select(i => new MappingPermissions { Source = i.SourcePermissionName.Trim(), Destination = i.TargetPermissionName.Trim() }));
+            settings.Save(false, false, true);
+        }
     }
 }

@@ -1,4 +1,7 @@
 using System;
+using System.Collections.Generic;
+using System.Linq;
+using Pelvera.DMS.Controls;
 using System.Collections.ObjectModel;
 using System.Threading.Tasks;
 using System.Windows;
@@ -34,6 +37,48 @@ namespace Pelvera.DocKIT.UX.ViewModel
         {
             get { return _isConnectionAvailable; }
             set { _isConnectionAvailable = value; OnPropertyChanged(); }
+        }
+
+        private Visibility _userErrorMsgVisibility = Visibility.Collapsed;
+        private bool _isO365Template;
+
+        public MainViewModel _mainViewModel;
+        public Visibility O365Visibility { get; set; }
+
+        public Visibility UserErrorMsgVisibility
+        {
+            get { return _userErrorMsgVisibility; }
+            set { _userErrorMsgVisibility = value; OnPropertyChanged(); }
+        }
+
+        /// <summary>
+        /// Reads the rows of a user mapping template: a SharePoint job's template from the XPlica
+        /// mapping folder, a file-share job's from the DMS mapping folder; then the empty row.
+        /// </summary>
+        public void Load(string templateName, bool isSPTemplate, bool isDomainFile, bool isO365Template)
+        {
+            _isO365Template = isO365Template;
+            List<MappingUsers> users = string.IsNullOrEmpty(templateName) ? new List<MappingUsers>()
+                : isSPTemplate ? Pelvera.XPlica.UserMappingSettings.CreateInstance(templateName, true, false, false, isO365Template).PermissionsMapping.UsersList
+                : PermissionsMappingSettings.CreateInstance(templateName, true, false, isO365Template).PermissionsMapping.UsersList;
+            foreach (MappingUsers user in users)
+            {
+                UserMappingItems.Add(new UserMappingModel { SourceName = user.Source, TargetName = user.Destination, CanEdit = true });
+            }
+            if (UserMappingItems.All(i => !string.IsNullOrEmpty(i.SourceName)))
+                UserMappingItems.Add(new UserMappingModel { SourceName = string.Empty, TargetName = string.Empty, CanEdit = true, IsLastItem = true });
+        }
+
+        /// <summary>Writes the rows that name both users as the user mapping template of that name.</summary>
+        public void SaveAsTemplate(string templateName)
+        {
+            var settings = Pelvera.XPlica.UserMappingSettings.CreateInstance(templateName, true, false, false, _isO365Template);
+            settings.TemplateName = templateName;
+            settings.PermissionsMapping.UsersList.Clear();
+            settings.PermissionsMapping.UsersList.AddRange(UserMappingItems
+                .Where(i => !string.IsNullOrWhiteSpace(i.SourceName) && !string.IsNullOrWhiteSpace(i.TargetName))
+                .Select(i => new MappingUsers { Source = i.SourceName.Trim(), Destination = i.TargetName.Trim() }));
+            settings.Save(true, false, false);
         }
     }
 }
