@@ -14,7 +14,8 @@ namespace Pelvera.DocKIT.UX.ViewModel
     /// </summary>
     public partial class PermissionMappingViewModel : ViewModelBase
     {
-        private Visibility _permissionErrorMsgVisibility = Visibility.Collapsed;
+        // Kept as a number so the view model loads where the WPF assemblies do not.
+        private int _permissionErrorMsgVisibility = (int)Visibility.Collapsed;
         private string _templateName = string.Empty;
         private bool _isSPTemplate;
         private bool _isO365Template;
@@ -24,12 +25,13 @@ namespace Pelvera.DocKIT.UX.ViewModel
         public MainViewModel MainViewModel { get; set; }
         public bool MigratePermission { get; set; }
         public bool MapDependentsToo { get; set; }
-        public Visibility O365Visibility { get; set; }
+        private int _o365Visibility;
+        public Visibility O365Visibility { get { return (Visibility)_o365Visibility; } set { _o365Visibility = (int)value; } }
 
         public Visibility PermissionErrorMsgVisibility
         {
-            get { return _permissionErrorMsgVisibility; }
-            set { _permissionErrorMsgVisibility = value; OnPropertyChanged(); }
+            get { return (Visibility)_permissionErrorMsgVisibility; }
+            set { _permissionErrorMsgVisibility = (int)value; OnPropertyChanged(); }
         }
 
         public void Clear()

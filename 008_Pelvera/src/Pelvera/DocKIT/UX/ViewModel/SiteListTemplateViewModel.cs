@@ -17,7 +17,8 @@ namespace Pelvera.DocKIT.UX.ViewModel
     /// </summary>
     public class SiteListTemplateViewModel : ViewModelBase
     {
-        private Visibility _siteListErrorMsgVisibility = Visibility.Collapsed;
+        // Kept as a number so the view model loads where the WPF assemblies do not.
+        private int _siteListErrorMsgVisibility = (int)Visibility.Collapsed;
 
         public ProjectSettings _projectSettings;
 
@@ -28,8 +29,8 @@ namespace Pelvera.DocKIT.UX.ViewModel
 
         public Visibility SiteListErrorMsgVisibility
         {
-            get { return _siteListErrorMsgVisibility; }
-            set { _siteListErrorMsgVisibility = value; OnPropertyChanged(); }
+            get { return (Visibility)_siteListErrorMsgVisibility; }
+            set { _siteListErrorMsgVisibility = (int)value; OnPropertyChanged(); }
         }
 
         public SiteListTemplateViewModel(ProjectSettings projectSettings)

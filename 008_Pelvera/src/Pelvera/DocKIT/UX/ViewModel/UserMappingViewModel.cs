@@ -39,16 +39,18 @@ namespace Pelvera.DocKIT.UX.ViewModel
             set { _isConnectionAvailable = value; OnPropertyChanged(); }
         }
 
-        private Visibility _userErrorMsgVisibility = Visibility.Collapsed;
+        // Kept as a number so the view model loads where the WPF assemblies do not.
+        private int _userErrorMsgVisibility = (int)Visibility.Collapsed;
         private bool _isO365Template;
 
         public MainViewModel _mainViewModel;
-        public Visibility O365Visibility { get; set; }
+        private int _o365Visibility;
+        public Visibility O365Visibility { get { return (Visibility)_o365Visibility; } set { _o365Visibility = (int)value; } }
 
         public Visibility UserErrorMsgVisibility
         {
-            get { return _userErrorMsgVisibility; }
-            set { _userErrorMsgVisibility = value; OnPropertyChanged(); }
+            get { return (Visibility)_userErrorMsgVisibility; }
+            set { _userErrorMsgVisibility = (int)value; OnPropertyChanged(); }
         }
 
         /// <summary>
