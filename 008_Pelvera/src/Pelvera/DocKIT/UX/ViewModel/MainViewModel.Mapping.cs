@@ -1,3 +1,5 @@
+using System.Linq;
+
 namespace Pelvera.DocKIT.UX.ViewModel
 {
     public partial class MainViewModel
@@ -7,5 +9,21 @@ namespace Pelvera.DocKIT.UX.ViewModel
 
         /// <summary>The site and list template mapping of the SharePoint job being edited.</summary>
         public SiteListTemplateViewModel SiteandListTemplateViewModel { get; set; }
+
+        /// <summary>True when two user mapping rows name the same source user.</summary>
+        public bool HasDuplicateUsers()
+        {
+            return UserMappingVM != null && UserMappingVM.UserMappingItems
+                .Where(i => !string.IsNullOrWhiteSpace(i.SourceName))
+                .GroupBy(i => i.SourceName.Trim().ToLowerInvariant()).Any(g => g.Count() > 1);
+        }
+
+        /// <summary>True when two permission mapping rows name the same source permission level.</summary>
+        public bool HasDuplicatePermissions()
+        {
+            return PermissionMappingVM != null && PermissionMappingVM.PermissionItems
+                .Where(i => !string.IsNullOrWhiteSpace(i.SourcePermissionName))
+                .GroupBy(i => i.SourcePermissionName.Trim().ToLowerInvariant()).Any(g => g.Count() > 1);
+        }
     }
 }

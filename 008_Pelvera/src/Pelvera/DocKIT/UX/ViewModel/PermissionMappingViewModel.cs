@@ -1,6 +1,8 @@
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.Linq;
+using System.Threading;
+using System.Windows.Input;
 using System.Windows;
 using Pelvera.DMS.Controls;
 using Pelvera.DocKIT.UX.Model;
@@ -19,6 +21,19 @@ namespace Pelvera.DocKIT.UX.ViewModel
         private string _templateName = string.Empty;
         private bool _isSPTemplate;
         private bool _isO365Template;
+
+        private PermissionMappingModel _selected;
+
+        public PermissionMappingViewModel()
+        {
+            SelectedCurrentItemCommand = new RelayCommand(item => _selected = item as PermissionMappingModel);
+        }
+
+        /// <summary>Picks the row the permission pickers act on.</summary>
+        public ICommand SelectedCurrentItemCommand { get; }
+
+        /// <summary>Cancels the loading of the rows' permission levels.</summary>
+        public CancellationTokenSource ChildrenCancelToken { get; set; } = new CancellationTokenSource();
 
         public ObservableCollection<PermissionMappingModel> PermissionItems { get; } = new ObservableCollection<PermissionMappingModel>();
 
@@ -81,6 +96,36 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 .Where(i => !string.IsNullOrWhiteSpace(i.SourcePermissionName) && !string.IsNullOrWhiteSpace(i.TargetPermissionName))
                 .Select(i => new MappingPermissions { Source = i.SourcePermissionName.Trim(), Destination = i.TargetPermissionName.Trim() }));
             settings.Save(false, false, true);
+        }
+
+        /// <summary>Reads the rows of the template last loaded again.</summary>
+        public void Load()
+        {
+            Clear();
+            LoadPermissionsFromXML();
+        }
+
+        /// <summary>Adds the empty row new mappings are typed in, unless there is one.</summary>
+        public void AddNewItem()
+        {
+            if (PermissionItems.All(i => !string.IsNullOrEmpty(i.SourcePermissionName)))
+                PermissionItems.Add(new PermissionMappingModel { SourcePermissionName = string.Empty, TargetPermissionName = string.Empty, CanEdit = true, IsLastItem = true });
+        }
+
+        /// <summary>The selected row takes the source permission picked for it.</summary>
+        public void ChangeSourcePermission(SourcePermission source)
+        {
+            if (_selected == null) return;
+            _selected.SourcePermissionName = source.Source;
+            _selected.SourceGroup = source.SourceGroup;
+            AddNewItem();
+        }
+
+        /// <summary>The selected row takes the target permission levels checked for it, joined by ';'.</summary>
+        public void ChangeTargetPermissionName()
+        {
+            if (_selected == null) return;
+            _selected.TargetPermissionName = string.Join(";", _selected.TargetItems.Where(t => t.IsPermissionChecked).Select(t => t.Target));
         }
     }
 }

@@ -20,6 +20,8 @@ namespace Pelvera.DocKIT.UX.ViewModel
         // Kept as a number so the view model loads where the WPF assemblies do not.
         private int _siteListErrorMsgVisibility = (int)Visibility.Collapsed;
 
+        private UserMappingModel _selected;
+
         public ProjectSettings _projectSettings;
 
         /// <summary>The template the rows were read from.</summary>
@@ -70,6 +72,29 @@ namespace Pelvera.DocKIT.UX.ViewModel
             Directory.CreateDirectory(Path.GetDirectoryName(file));
             settings.SaveAsync(file).GetAwaiter().GetResult();
             SiteListTemplateFile = templateName;
+        }
+
+        public void ChangeSelectedItem(UserMappingModel item)
+        {
+            _selected = item;
+        }
+
+        /// <summary>The selected row (else the empty last row) takes the source template picked for it.</summary>
+        public void ChangeSourceItemValue(UserMappingSourceChildrenItem child)
+        {
+            UserMappingModel row = _selected ?? UserMappingItems.LastOrDefault();
+            if (row == null) return;
+            row.SourceName = child.SourceName;
+            if (UserMappingItems.All(i => !string.IsNullOrEmpty(i.SourceName)))
+                UserMappingItems.Add(new UserMappingModel { SourceName = string.Empty, TargetName = string.Empty, CanEdit = true, IsLastItem = true });
+        }
+
+        /// <summary>The selected row (else the empty last row) takes the target template picked for it.</summary>
+        public void ChangeTargetItemValue(UserMappingSourceChildrenItem child)
+        {
+            UserMappingModel row = _selected ?? UserMappingItems.LastOrDefault();
+            if (row == null) return;
+            row.TargetName = child.TargetName;
         }
     }
 }

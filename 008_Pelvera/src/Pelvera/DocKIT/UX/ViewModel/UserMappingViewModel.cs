@@ -42,6 +42,13 @@ namespace Pelvera.DocKIT.UX.ViewModel
         // Kept as a number so the view model loads where the WPF assemblies do not.
         private int _userErrorMsgVisibility = (int)Visibility.Collapsed;
         private bool _isO365Template;
+        private string _templateName = string.Empty;
+        private bool _isSPTemplate;
+        private UserMappingModel _selected;
+
+        /// <summary>The users found on the source and target sites, offered for the selected row.</summary>
+        public ObservableCollection<UserMappingSourceChildrenItem> SourceChildrenItems { get; } = new ObservableCollection<UserMappingSourceChildrenItem>();
+        public ObservableCollection<UserMappingSourceChildrenItem> TargetChildrenItems { get; } = new ObservableCollection<UserMappingSourceChildrenItem>();
 
         public MainViewModel _mainViewModel;
         private int _o365Visibility;
@@ -60,6 +67,8 @@ namespace Pelvera.DocKIT.UX.ViewModel
         public void Load(string templateName, bool isSPTemplate, bool isDomainFile, bool isO365Template)
         {
             _isO365Template = isO365Template;
+            _templateName = templateName ?? string.Empty;
+            _isSPTemplate = isSPTemplate;
             List<MappingUsers> users = string.IsNullOrEmpty(templateName) ? new List<MappingUsers>()
                 : isSPTemplate ? Pelvera.XPlica.UserMappingSettings.CreateInstance(templateName, true, false, false, isO365Template).PermissionsMapping.UsersList
                 : PermissionsMappingSettings.CreateInstance(templateName, true, false, isO365Template).PermissionsMapping.UsersList;
@@ -81,6 +90,48 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 .Where(i => !string.IsNullOrWhiteSpace(i.SourceName) && !string.IsNullOrWhiteSpace(i.TargetName))
                 .Select(i => new MappingUsers { Source = i.SourceName.Trim(), Destination = i.TargetName.Trim() }));
             settings.Save(true, false, false);
+        }
+
+        /// <summary>Reads the rows of the template last loaded again.</summary>
+        public void Load()
+        {
+            UserMappingItems.Clear();
+            Load(_templateName, _isSPTemplate, false, _isO365Template);
+        }
+
+        public void ChangeSelectedItem(UserMappingModel item)
+        {
+            _selected = item;
+        }
+
+        /// <summary>The selected row (else the empty last row) takes the source user picked for it.</summary>
+        public void ChangeSourceItemValue(UserMappingSourceChildrenItem child)
+        {
+            UserMappingModel row = _selected ?? UserMappingItems.LastOrDefault();
+            if (row == null) return;
+            row.SourceID = child.SourceID;
+            row.SourceName = child.SourceName;
+            row.SourceLoginName = child.SourceLoginName;
+            row.SourceEmail = child.SourceEmail;
+            if (UserMappingItems.All(i => !string.IsNullOrEmpty(i.SourceName)))
+                UserMappingItems.Add(new UserMappingModel { SourceName = string.Empty, TargetName = string.Empty, CanEdit = true, IsLastItem = true });
+        }
+
+        /// <summary>The selected row (else the empty last row) takes the target user picked for it.</summary>
+        public void ChangeTargetItemValue(UserMappingSourceChildrenItem child)
+        {
+            UserMappingModel row = _selected ?? UserMappingItems.LastOrDefault();
+            if (row == null) return;
+            row.TargetID = child.TargetID;
+            row.TargetName = child.TargetName;
+            row.TargetLoginName = child.TargetLoginName;
+            row.TargetEmail = child.TargetEmail;
+        }
+
+        public void ClearChildren()
+        {
+            SourceChildrenItems.Clear();
+            TargetChildrenItems.Clear();
         }
     }
 }
