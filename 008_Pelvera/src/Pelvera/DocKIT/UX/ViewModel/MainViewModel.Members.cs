@@ -63,9 +63,15 @@ namespace Pelvera.DocKIT.UX.ViewModel
         public ObservableCollection<MainViewModelMenu> userAccountItems { get; set; } = new ObservableCollection<MainViewModelMenu>();
         public ObservableCollection<TimeZoneMapping> WebTimeZoneItems { get; set; } = new ObservableCollection<TimeZoneMapping>();
         public ObservableCollection<TimeZoneInfo> SystemTimeZones { get; set; } = new ObservableCollection<TimeZoneInfo>();
+        /// <summary>The time zone applied to dates, and the site it was read from.</summary>
+        public TimeZoneInfo SelectedTimeZone { get; set; }
+        public string SelectedTimeZoneWebUrl { get; set; }
+        public string SelectedTimeZoneWebTitle { get; set; }
+        public string SelectedTimeZoneDescription { get; set; }
         public List<SourceCache> SourceCacheItems { get; set; } = new List<SourceCache>();
 
         public PermissionMappingViewModel PermissionMappingVM { get; set; }
+        public RenamingRulesViewModel RenamingRulesViewModel { get; set; }
         public MetadataListViewModel MetadataListViewModel { get; set; }
         public MigrationPageViewModel PageViewModel { get; set; } = new MigrationPageViewModel();
 
@@ -118,6 +124,30 @@ namespace Pelvera.DocKIT.UX.ViewModel
         {
             if ((Application.Current?.MainWindow as DockitMigrator.MainWindow)?.MainFrame.Content is View.MainPage page)
                 page.MainTabControl.SelectedIndex = index;
+        }
+
+        private string _validationErrorMsg;
+
+        /// <summary>The validation message the page shows for a few seconds.</summary>
+        public string ValidationErrorMsg { get => _validationErrorMsg; set { _validationErrorMsg = value; OnPropertyChanged(); } }
+
+        /// <summary>Shows a message in the page's error panel in place of its home panel.</summary>
+        public void DisplayErrorDetailsView(string message)
+        {
+            if ((Application.Current?.MainWindow as DockitMigrator.MainWindow)?.MainFrame.Content is View.MainPage page)
+            {
+                page.HomePanel.Visibility = Visibility.Collapsed;
+                page.ErrorContainer.Children.Clear();
+                page.ErrorContainer.Children.Add(new System.Windows.Controls.TextBlock { Text = message, TextWrapping = TextWrapping.Wrap });
+                page.ErrorPanel.Visibility = Visibility.Visible;
+            }
+        }
+
+        /// <summary>Shows the dashboard of the saved projects with their runs read again.</summary>
+        public void DisplayDashBoardView()
+        {
+            DashBoardVModel.EnumerateJobs();
+            ShowMainTab(0);
         }
 
         /// <summary>Gives the screens back their controls once a job has stopped.</summary>

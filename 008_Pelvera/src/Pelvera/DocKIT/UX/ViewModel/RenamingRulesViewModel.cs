@@ -3,6 +3,7 @@ using System.Data;
 using System.Linq;
 using Pelvera.DMS;
 using Pelvera.DocKIT.Core.SharePoint;
+using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.UX.Model;
 using SPUIManagement.Wizards.Views;
 using TaskSettings = Pelvera.Dockit.Importing.Model.TaskSettings;
@@ -10,27 +11,44 @@ using TaskSettings = Pelvera.Dockit.Importing.Model.TaskSettings;
 namespace Pelvera.DocKIT.UX.ViewModel
 {
     /// <summary>
-    /// A file-share task's renaming rules: the characters found in file and folder names and what
-    /// replaces them, kept as the task's character mapping profile, with the longest names allowed.
+    /// The renaming rules screen: the longest file and folder names the job keeps, held in a
+    /// project's file and folder settings; for a file-share task also the characters found in
+    /// names and what replaces them, kept as the task's character mapping profile.
     /// </summary>
     public class RenamingRulesViewModel : ViewModelBase
     {
+        private readonly ProjectSettings _settings;
         private readonly bool _isO365Template;
         private int _maxAllowedFileNameLength;
         private int _maxAllowedFolderNameLength;
 
         public ObservableCollection<RenamingRulesModel> RenamingRules { get; } = new ObservableCollection<RenamingRulesModel>();
 
+        public RenamingRulesViewModel(ProjectSettings settings)
+        {
+            _settings = settings;
+        }
+
         public int MaxAllowedFileNameLength
         {
-            get { return _maxAllowedFileNameLength; }
-            set { _maxAllowedFileNameLength = value; OnPropertyChanged(); }
+            get { return _settings != null ? _settings.FileSettings.MaxAllowedFileNameLength : _maxAllowedFileNameLength; }
+            set
+            {
+                if (_settings != null) _settings.FileSettings.MaxAllowedFileNameLength = value;
+                else _maxAllowedFileNameLength = value;
+                OnPropertyChanged();
+            }
         }
 
         public int MaxAllowedFolderNameLength
         {
-            get { return _maxAllowedFolderNameLength; }
-            set { _maxAllowedFolderNameLength = value; OnPropertyChanged(); }
+            get { return _settings != null ? _settings.FolderOptions.MaxAllowedFolderNameLength : _maxAllowedFolderNameLength; }
+            set
+            {
+                if (_settings != null) _settings.FolderOptions.MaxAllowedFolderNameLength = value;
+                else _maxAllowedFolderNameLength = value;
+                OnPropertyChanged();
+            }
         }
 
         /// <summary>Reads the rules of the task's character mapping profile and its name limits.</summary>
