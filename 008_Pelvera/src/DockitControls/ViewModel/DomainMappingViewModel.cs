@@ -398,7 +398,7 @@ namespace DockitControls.ViewModel
         /// If the first row already has lists, they are copied from it. Otherwise they come from
         /// MappingCollection.GetDomains.
         /// </summary>
-        private void LoadChildren()
+        internal void LoadChildren()
         {
             try
             {

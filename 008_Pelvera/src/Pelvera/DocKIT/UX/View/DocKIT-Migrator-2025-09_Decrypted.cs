@@ -23,9 +23,9 @@ namespace Pelvera.DocKIT.UX.View
                 // null then.
                 if (this.treeview != null && this.treeview.SelectedItem != null)
                 {
-                    Pelvera.DocKIT.UX.ViewModel.DomainMappingViewModel viewModel = this.DataContext as Pelvera.DocKIT.UX.ViewModel.DomainMappingViewModel;
+                    DockitControls.ViewModel.DomainMappingViewModel viewModel = this.DataContext as DockitControls.ViewModel.DomainMappingViewModel;
                     if (viewModel != null)
-                        viewModel.ChangeSelectedItem(this.treeview.SelectedItem as Pelvera.DocKIT.UX.Model.DomainMappingModel);
+                        viewModel.ChangeSelectedItem(this.treeview.SelectedItem as DockitControls.Model.DomainMappingModel);
                 }
             }
             catch (Exception Exp)
@@ -53,7 +53,7 @@ namespace Pelvera.DocKIT.UX.View
                 {
                     mainPage.migrationPopup.Children.Clear();
                 }
-                var domainMappingViewModel = this.DataContext as Pelvera.DocKIT.UX.ViewModel.DomainMappingViewModel;
+                var domainMappingViewModel = this.DataContext as DockitControls.ViewModel.DomainMappingViewModel;
                 // Only rows with both a source and a target name that are not blank become
                 // template entries. Half-filled rows are left out of the template.
                 var selectedDomains = domainMappingViewModel.DomainMappingItems.Where(domain => !string.IsNullOrWhiteSpace(domain.SourceDomainName) && 
@@ -100,7 +100,7 @@ namespace Pelvera.DocKIT.UX.View
                 {
                     mainPage.migrationPopup.Children.Clear();
                 }
-                var domainMappingViewModel = this.DataContext as Pelvera.DocKIT.UX.ViewModel.DomainMappingViewModel;
+                var domainMappingViewModel = this.DataContext as DockitControls.ViewModel.DomainMappingViewModel;
                 // This uses the same job-type rule as Save as Template, so templates are filtered
                 // consistently with how they were saved.
                 if (mainPage._mainViewModel.IsNewJob)
@@ -131,7 +131,7 @@ namespace Pelvera.DocKIT.UX.View
             {
                 if (this.treeview != null)
                 {
-                    Pelvera.DocKIT.UX.ViewModel.DomainMappingViewModel viewmodel = this.DataContext as Pelvera.DocKIT.UX.ViewModel.DomainMappingViewModel;
+                    DockitControls.ViewModel.DomainMappingViewModel viewmodel = this.DataContext as DockitControls.ViewModel.DomainMappingViewModel;
                     if (viewmodel != null)
                     {
                         // Cancel the running child load before swapping in a new source, so
@@ -159,7 +159,7 @@ namespace Pelvera.DocKIT.UX.View
         {
             try
             {
-                Pelvera.DocKIT.UX.ViewModel.DomainMappingViewModel domainMappingViewModel = this.DataContext as Pelvera.DocKIT.UX.ViewModel.DomainMappingViewModel;
+                DockitControls.ViewModel.DomainMappingViewModel domainMappingViewModel = this.DataContext as DockitControls.ViewModel.DomainMappingViewModel;
                 if (domainMappingViewModel != null)
                 {
                     // This static flag is shared by every view that reads
@@ -184,8 +184,8 @@ namespace Pelvera.DocKIT.UX.View
                 var border = sender as System.Windows.Controls.Border;
                 if (border != null)
                 {
-                    var domainMapping = border.Tag as Pelvera.DocKIT.UX.Model.DomainMappingModel;
-                    var viewmodel = this.DataContext as Pelvera.DocKIT.UX.ViewModel.DomainMappingViewModel;
+                    var domainMapping = border.Tag as DockitControls.Model.DomainMappingModel;
+                    var viewmodel = this.DataContext as DockitControls.ViewModel.DomainMappingViewModel;
                     // The clicked row's target is copied only when a row is already selected.
                     // Otherwise the click does nothing.
                     if (domainMapping != null && viewmodel != null && viewmodel.SelectedDomain != null)
@@ -236,7 +236,7 @@ namespace Pelvera.DocKIT.UX.View
             {
                 if (sender is System.Windows.Controls.TextBox textBox && !string.IsNullOrWhiteSpace(textBox.Text))
                 {
-                    if (this.DataContext is Pelvera.DocKIT.UX.Model.DomainMappingModel model)
+                    if (this.DataContext is DockitControls.Model.DomainMappingModel model)
                     {
                     }
                 }

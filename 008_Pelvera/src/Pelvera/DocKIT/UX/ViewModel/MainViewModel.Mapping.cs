@@ -22,5 +22,13 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 .Where(i => !string.IsNullOrWhiteSpace(i.SourcePermissionName))
                 .GroupBy(i => i.SourcePermissionName.Trim().ToLowerInvariant()).Any(g => g.Count() > 1);
         }
+
+        /// <summary>True when two domain mapping rows name the same source domain.</summary>
+        public bool HasDuplicateDomains()
+        {
+            return ExplorerViewModel != null && ExplorerViewModel.SourceVsTargetDoamin
+                .Where(i => !string.IsNullOrWhiteSpace(i.SourceDomainName))
+                .GroupBy(i => i.SourceDomainName.Trim().ToLowerInvariant()).Any(g => g.Count() > 1);
+        }
     }
 }
