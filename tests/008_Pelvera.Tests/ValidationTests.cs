@@ -3,6 +3,7 @@ using System.IO;
 using System.Threading;
 using System.Threading.Tasks;
 using Pelvera.DocKIT.Core;
+using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.Core.Utilities;
 using Xunit;
@@ -18,22 +19,30 @@ namespace DockitMigrator.Tests
         [Fact]
         public async Task EachChosenCheckReportsItsOutcome()
         {
+            LogService.CloseLogWriter();
             Product.InitializeLoggingService();
-            var project = new ProjectSettings { Name = "Checked" };
-            await project.SaveAsync();
-            string share = Path.Combine(_data, "share");
-            Directory.CreateDirectory(share);
-            File.WriteAllText(Path.Combine(share, "q#2.csv"), "a");
-            File.WriteAllLines(project.BatchFile, new[] { "SourcePath,TargetPath", share + ",https://tenant.example/sites/t/Shared Documents" });
+            try
+            {
+                var project = new ProjectSettings { Name = "Checked" };
+                await project.SaveAsync();
+                string share = Path.Combine(_data, "share");
+                Directory.CreateDirectory(share);
+                File.WriteAllText(Path.Combine(share, "q#2.csv"), "a");
+                File.WriteAllLines(project.BatchFile, new[] { "SourcePath,TargetPath", share + ",https://tenant.example/sites/t/Shared Documents" });
 
-            var results = new Dictionary<ValidatorType, bool>();
-            bool completed = false;
-            var service = new ValidatorService(project, new List<ValidatorType> { ValidatorType.ValidNames, ValidatorType.UrlLength }, null, null, new CancellationTokenSource());
-            await service.StartAsync(r => results[r.ValidatorType] = r.IsSucceed, () => completed = true);
+                var results = new Dictionary<ValidatorType, bool>();
+                bool completed = false;
+                var service = new ValidatorService(project, new List<ValidatorType> { ValidatorType.ValidNames, ValidatorType.UrlLength }, null, null, new CancellationTokenSource());
+                await service.StartAsync(r => results[r.ValidatorType] = r.IsSucceed, () => completed = true);
 
-            Assert.True(completed);
-            Assert.False(results[ValidatorType.ValidNames]);
-            Assert.True(results[ValidatorType.UrlLength]);
+                Assert.True(completed);
+                Assert.False(results[ValidatorType.ValidNames]);
+                Assert.True(results[ValidatorType.UrlLength]);
+            }
+            finally
+            {
+                LogService.CloseLogWriter();
+            }
         }
     }
 }
