@@ -14,6 +14,8 @@ namespace Pelvera.DocKIT.UX.View
         }
 
         public string Name { get; }
+        /// <summary>The file name the screen compares to keep a file from being listed twice.</summary>
+        public string MDFileName => Name;
         public string Path { get; }
         public string Extension { get; }
         public ImageSource Icon { get; }

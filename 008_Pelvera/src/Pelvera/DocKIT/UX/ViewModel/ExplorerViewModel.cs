@@ -60,6 +60,11 @@ namespace Pelvera.DocKIT.UX.ViewModel
         public bool IsLibraryEnabled { get { return _isLibraryEnabled; } set { _isLibraryEnabled = value; OnPropertyChanged(); } }
         public Visibility MetadataTabVisibility { get { return _metadataTabVisibility; } set { _metadataTabVisibility = value; OnPropertyChanged(); } }
         public Visibility CMMetadataVisibility { get { return _cmMetadataVisibility; } set { _cmMetadataVisibility = value; OnPropertyChanged(); } }
+
+        private Visibility _spDragDrpContentVisiblity = Visibility.Visible;
+
+        /// <summary>The hint to drop a metadata file, hidden once a file is chosen.</summary>
+        public Visibility SPDragDrpContentVisiblity { get { return _spDragDrpContentVisiblity; } set { _spDragDrpContentVisiblity = value; OnPropertyChanged(); } }
         public Visibility CMDeleteVisibility { get { return _cmDeleteVisibility; } set { _cmDeleteVisibility = value; OnPropertyChanged(); } }
     
         /// <summary>The breadcrumb of the SharePoint side.</summary>

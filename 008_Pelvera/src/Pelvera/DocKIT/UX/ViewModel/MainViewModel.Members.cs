@@ -54,6 +54,9 @@ namespace Pelvera.DocKIT.UX.ViewModel
         public string EndOfSPPath { get; set; }
         public bool IsSPConnected { get; set; }
         public bool IsSPOConnected { get; set; }
+        /// <summary>Whether the open project has changes not saved yet, and whether its metadata file gave columns.</summary>
+        public bool IsEdited { get; set; }
+        public bool IsMetadataColumns { get; set; }
 
         /// <summary>The recent source and target sites, read from the projects folder.</summary>
         public RecentSiteUrl RecentSiteUrl { get; set; }
