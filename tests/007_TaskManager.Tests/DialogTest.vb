@@ -30,4 +30,17 @@ Public MustInherit Class DialogTest
     Protected Shared Function Field(Of T)(dialog As Form, name As String) As T
         Return CType(dialog.GetType().GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(dialog), T)
     End Function
+
+    ' Runs an action, closing each message box it shows.
+    Protected Shared Sub DismissingMessages(action As Action)
+        Using timer As New Timer With {.Interval = 100}
+            AddHandler timer.Tick, Sub()
+                                       For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList()
+                                           box.Close()
+                                       Next
+                                   End Sub
+            timer.Start()
+            action()
+        End Using
+    End Sub
 End Class
