@@ -58,6 +58,11 @@ namespace Pelvera.DocKIT.Core.Settings
         DocumentLibraryWithFilesAndFolders,
         // Batch jobs: one line per user's drive, or one line per source and destination.
         Users,
-        Jobs
+        Jobs,
+        // The mapping screens' names of the SharePoint Online to SharePoint Online job.
+        [System.Xml.Serialization.XmlIgnore]
+        SPO_To_SPO = SP2SPO,
+        [System.Xml.Serialization.XmlIgnore]
+        OfficeToO365 = SP2SPO
     }
 }

@@ -18,7 +18,9 @@ namespace Pelvera.DocKIT.UX.ViewModel
         Office365,
         OneDrive,
         SPOnPremises,
-        NULL
+        NULL,
+        // SharePoint Online to SharePoint Online, whose site and list templates may become job templates.
+        OfficeToO365
     }
     #endregion
 
