@@ -58,6 +58,8 @@ namespace Pelvera.DocKIT.Core.Settings
         DocumentLibraryWithFilesAndFolders,
         // Batch jobs: one line per user's drive, or one line per source and destination.
         Users,
-        Jobs
+        Jobs,
+        // The job that looks for duplicate files; it is validated like a file share job.
+        DuplicateFinder
     }
 }

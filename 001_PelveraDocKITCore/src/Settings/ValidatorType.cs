@@ -74,5 +74,38 @@ namespace Pelvera.DocKIT.Core.Settings
 
         [Description("Validate the dependencies of the webs and lists")]
         SPODependents = 19,
+
+        [Description("Check the source location")]
+        SourceContainer = 20,
+
+        [Description("Check the source documents")]
+        SourceDocuments = 21,
+
+        [Description("Check the permissions of the source items")]
+        Permissions = 22,
+
+        [Description("Check the source folders")]
+        SourceFolders = 23,
+
+        [Description("Check the taxonomy values in target")]
+        TaxonomyValidation = 24,
+
+        [Description("Check the source file path length")]
+        SourceFilePathLength = 25,
+
+        [Description("Check the source folder path length")]
+        SourceFolderPathLength = 26,
+
+        [Description("Check the integrity of the documents")]
+        DocumentIntegrity = 27,
+
+        [Description("Check the destination location")]
+        DestinationContainer = 28,
+
+        [Description("Check the destination's support of the mapping")]
+        DestinationMappingSupport = 29,
+
+        [Description("Check the destination's support of the content types")]
+        DestinationContentTypeSupport = 30,
     }
 }

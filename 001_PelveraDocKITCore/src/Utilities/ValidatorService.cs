@@ -12,7 +12,7 @@ using Pelvera.DocKIT.Core.SharePoint;
 namespace Pelvera.DocKIT.Core.Utilities
 {
     /// <summary>The outcome of one check of a validation run.</summary>
-    public class ValidatorResult
+    public partial class ValidatorResult
     {
         public ValidatorType ValidatorType { get; set; }
         public bool IsSucceed { get; set; }

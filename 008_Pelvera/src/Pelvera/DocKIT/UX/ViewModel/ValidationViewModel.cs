@@ -19,6 +19,8 @@ using DockitMigrator.View.DMSHome;
 using SPUIManagement.Wizards.Views;
 using Task = System.Threading.Tasks.Task;
 using ProfileManagerBase = Pelvera.DMS.ProfileManagerBase;
+using MainPage = Pelvera.DocKIT.UX.View.MainPage;
+using BatchFile = Pelvera.DocKIT.Core.Azure.BatchFile;
 #endregion
 namespace Pelvera.DocKIT.UX.ViewModel
 {
@@ -281,7 +283,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                                                                 // cookie session.
                                                                 if (credentialDialog.SPAuth == 2)
                                                                 {
-                                                                    context._authenticationMode = Pelvera.DocKIT.Utilities.RequestManagement.SPAuthenticationMode.Online;
+                                                                    context._authenticationMode = Pelvera.DocKIT.Utilities.RequestManagement.SPAuthenticationMode.MsOnlineWithCredentials;
                                                                     context._credentials = credentials;
                                                                 }
                                                             }
