@@ -59,6 +59,8 @@ namespace Pelvera.DocKIT.Core.Settings
         // Batch jobs: one line per user's drive, or one line per source and destination.
         Users,
         Jobs,
+        // The job that looks for duplicate files; it is validated like a file share job.
+        DuplicateFinder,
         // The mapping screens' names of the SharePoint Online to SharePoint Online job.
         [System.Xml.Serialization.XmlIgnore]
         SPO_To_SPO = SP2SPO,
