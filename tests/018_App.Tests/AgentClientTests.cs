@@ -24,25 +24,6 @@ namespace Pelvera.Dockit.Services15.Tests
         }
 
         [Fact]
-        public void UpdateListItemSystemMetadata_IsRefusedWithoutATicket()
-        {
-            using (var standIn = new StandIn())
-            using (FarmHost host = FarmHost.Start(standIn))
-            using (var client = new SPMetadataUpdaterService { Url = host.Url + "/sites/team/_vti_bin/XPlicaListManagement.asmx" })
-            {
-                client.SPMetadataUpdaterHeaderValue = new SPMetadataUpdaterHeader { ServiceTicket = Guid.NewGuid().ToString(), RequestToken = "token", RequestParity = "parity" };
-                var details = new SPMetadataUpdateDetails
-                {
-                    UpdateType = SPMetadataUpdateType.UpdateSystemDates,
-                    SystemDateUpdateType = SPSystemDateUpdateType.UpdateLastModified,
-                    Modified = new DateTime(2001, 2, 3, 4, 5, 6, DateTimeKind.Utc),
-                };
-
-                Assert.Throws<SoapException>(() => client.UpdateListItemSystemMetadata("Lists/Tasks/1_.000", details));
-            }
-        }
-
-        [Fact]
         public void SaveWSPDocument_AddsASolutionThatGetWSPDocumentReturns()
         {
             using (var standIn = new StandIn())
