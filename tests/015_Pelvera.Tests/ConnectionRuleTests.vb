@@ -33,9 +33,8 @@ Public Class ConnectionRuleTests
         Return SPClaimsContext.CreateContextAsync(_server.BaseUrl & path, New NetworkCredential("admin", "secret", "standin")).Result
     End Function
 
-    ' Each major version takes its own branch; a major number the rule does not name counts as 2003.
+    ' Each older major version takes its own branch (16 is checked where the context first connects); a major number the rule does not name counts as 2003.
     <Theory>
-    <InlineData("16.0.0.4327", SPVersionFamily.SharePoint2016)>
     <InlineData("15.0.0.4569", SPVersionFamily.SharePoint2013)>
     <InlineData("14.0.0.7015", SPVersionFamily.SharePoint2010)>
     <InlineData("12.0.0.6421", SPVersionFamily.SharePoint2007)>
