@@ -5,9 +5,9 @@ namespace App
 {
     using System;
 
-    internal static class ProductService
+    public static class ProductService
     {
-        internal static String GetCalibrator(String parity)
+        public static String GetCalibrator(String parity)
         {
             throw new InvalidOperationException("The licence service is not available.");
         }
