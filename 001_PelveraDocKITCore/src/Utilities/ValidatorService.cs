@@ -92,7 +92,7 @@ namespace Pelvera.DocKIT.Core.Utilities
                         succeeded = false;
                         LogService.ActiveLogWriter.WriteError(Guid.Empty, nameof(ValidatorService), nameof(StartAsync), type.ToString(), ex.Message);
                     }
-                    onResult?.Invoke(new ValidatorResult { ValidatorType = type, IsSucceed = succeeded });
+                    onResult?.Invoke(new ValidatorResult { ValidatorType = type, IsSucceed = succeeded, UserInfo = user });
                 }
             }
             finally

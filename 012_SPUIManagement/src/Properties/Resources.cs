@@ -59,9 +59,8 @@ namespace SPUIManagement.Properties
         public const string FieldName = "Enter a field name.";
         public const string RadioText_Str = "Single line of text";
 
-        /// <summary>Hidden table of the settings hub: its strings are not in the program's files.</summary>
-        // Hidden table: its texts are not in the project. Each member stands for its own name, so the
-        // settings hub's case labels stay distinct; no text is decoded or supplied.
+        /// <summary>Hidden table of the settings hub: its texts are not in the project. Each member stands
+        /// for its own name only so that the hub's case labels stay distinct; no text is decoded or supplied.</summary>
         public static class classReplacement
         {
             public const string bk = nameof(bk);

@@ -5,13 +5,13 @@ namespace Pelvera.DocKIT.Core
     {
         internal static class LogConstants
         {
-            internal const string CoreUtilitiesCateogy = "Core utilities cateogy";
-            internal const string UtilitesNameSpace = "Utilites name space";
+            internal const string CoreUtilitiesCateogy = "";
+            internal const string UtilitesNameSpace = "";
         }
         internal static class LogMessages
         {
-            internal const string FileSystemHelper_17 = "File system helper";
-            internal const string FileSystemHelper_18 = "File system helper";
+            internal const string FileSystemHelper_17 = "";
+            internal const string FileSystemHelper_18 = "";
         }
         internal static string hwr() => string.Empty;
         internal static string hyy() => string.Empty;

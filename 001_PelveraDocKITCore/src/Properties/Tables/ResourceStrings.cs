@@ -3,12 +3,12 @@ namespace Pelvera.DocKIT.UX.View
 {
     internal static partial class ResourceStrings
     {
-        internal const string PleaseEnterCrossFarm = "Please enter cross farm";
-        internal const string PleaseEnterCrossFarmTarget = "Please enter cross farm target";
-        internal const string PleaseEnterCrossTenant = "Please enter cross tenant";
-        internal const string PleaseEnterOneDriveAdmin = "Please enter one drive admin";
-        internal const string txtAuthenticationFailed = "Txt authentication failed";
-        internal const string txtEnterUsernamePassword = "Txt enter username password";
-        internal const string txtUsingDefaultCredentails = "Txt using default credentails";
+        internal const string PleaseEnterCrossFarm = "Enter the credentials of the source farm.";
+        internal const string PleaseEnterCrossFarmTarget = "Enter the credentials of the target farm.";
+        internal const string PleaseEnterCrossTenant = "Enter the credentials of the other tenant.";
+        internal const string PleaseEnterOneDriveAdmin = "Enter the credentials of a OneDrive administrator.";
+        internal const string txtAuthenticationFailed = "Authentication failed.";
+        internal const string txtEnterUsernamePassword = "Enter a user name and a password.";
+        internal const string txtUsingDefaultCredentails = "The default credentials are used.";
     }
 }
