@@ -109,7 +109,7 @@ namespace Pelvera.DocKIT.UX.View
                 // dropdown does not enumerate again.
                 if (item.State == BreadCrumbItemState.UnLoaded)
                 {
-                    if (item.BreadCrumbCategory == FileShareCategory.Directory)
+                    if (item.BreadCrumbCategory == FileShareCategory.LocalShare)
                     {
                         // The computer node lists local drives instead of directory contents.
                         if (string.Equals(item.FilePath, Constants.COMPUTER_PATH))
@@ -153,7 +153,7 @@ namespace Pelvera.DocKIT.UX.View
                 // The view model trail is updated first, and only then does the explorer list
                 // move.
                 await viewModel.AddBreadCrumbItem(item);
-                if (item.BreadCrumbCategory == FileShareCategory.Directory)
+                if (item.BreadCrumbCategory == FileShareCategory.LocalShare)
                 {
                     NavigateDirectoryToMainListView(item.FilePath);
                 }
@@ -378,7 +378,7 @@ namespace Pelvera.DocKIT.UX.View
                 if (item != null)
                 {
                     Task.Run(() => viewModel.EnumurateBreadCrumbItems(item.FilePath));
-                    if (item.BreadCrumbCategory == FileShareCategory.Directory)
+                    if (item.BreadCrumbCategory == FileShareCategory.LocalShare)
                     {
                         NavigateDirectoryToMainListView(item.FilePath);
                     }
@@ -482,7 +482,7 @@ namespace Pelvera.DocKIT.UX.View
                 var viewModel = this.DataContext as BreadCrumbTreeItem;
                 ShowBreadCrumbListView();
                 await viewModel.AddBreadCrumbTail(item);
-                if (item.BreadCrumbCategory == FileShareCategory.Directory)
+                if (item.BreadCrumbCategory == FileShareCategory.LocalShare)
                 {
                     NavigateDirectoryToMainListView(item.FilePath);
                 }
@@ -804,7 +804,7 @@ namespace Pelvera.DocKIT.UX.View
                     viewModel.CurrentbreadCrumbTreeItem = items.LastOrDefault();
                     BreadCrumbTreeItemDataModel item = items.LastOrDefault();
                     Task.Run(() => viewModel.EnumurateNavigationStackItems(items));
-                    if (item.BreadCrumbCategory == FileShareCategory.Directory)
+                    if (item.BreadCrumbCategory == FileShareCategory.LocalShare)
                     {
                         NavigateDirectoryToMainListView(item.FilePath);
                     }
@@ -1036,7 +1036,7 @@ namespace Pelvera.DocKIT.UX.View
 
                     var viewModel = sharepointViewModel.ExplorerVM.ListViewModel;
                     var explorer = sharepointViewModel.ExplorerVM.ListViewModel.MainViewModel.ExplorerView;
-                    if (viewModel.ExplorerCategory == ExplorerCategory.SharePointOnline)
+                    if (viewModel.ExplorerCategory == SharePointExplorerCategory.Office365)
                     {
                         // This expects the online explorer host to hold the SharePoint explorer as
                         // its first child.
@@ -1087,7 +1087,7 @@ namespace Pelvera.DocKIT.UX.View
 
                     var viewModel = sharepointViewModel.ExplorerVM.ListViewModel;
                     var explorer = sharepointViewModel.ExplorerVM.ListViewModel.MainViewModel.ExplorerView;
-                    if (viewModel.ExplorerCategory == ExplorerCategory.SharePointOnline)
+                    if (viewModel.ExplorerCategory == SharePointExplorerCategory.Office365)
                     {
                         var onpremExplorer = explorer.SharePointOnlineExplorer.Children[0] as SharePointExplorer;
                         onpremExplorer.ExplorerVM.NavigateSharePointItem(listItem);
@@ -1117,7 +1117,7 @@ namespace Pelvera.DocKIT.UX.View
                     {
                         // Only entries tagged as breadcrumb entries are appended. Any other root
                         // entry rebuilds the trail from the root list up to itself.
-                        if (item.RootCategory == SharePointRootCategory.BreadCrumb)
+                        if (item.RootCategory == RootItemCategory.Other)
                         {
                             // The item is added to the breadcrumb before it is made current. The
                             // explorer is then refreshed from that current item.
@@ -1259,7 +1259,7 @@ namespace Pelvera.DocKIT.UX.View
                     };
                     // Online sites navigate through the breadcrumb route, while on-premises sites
                     // reload their existing items.
-                    if (viewModel.ExplorerVM.ListViewModel.ExplorerCategory == ExplorerCategory.SharePointOnline)
+                    if (viewModel.ExplorerVM.ListViewModel.ExplorerCategory == SharePointExplorerCategory.Office365)
                     {
                         viewModel.ExplorerVM.ListViewModel.NavigateByBreadCrumb(listItem);
                     }
@@ -1301,7 +1301,7 @@ namespace Pelvera.DocKIT.UX.View
                         LoginName = item.LoginName,
                         PersonalUrl = item.PersonalUrl
                     };
-                    if (viewModel.ExplorerVM.ListViewModel.ExplorerCategory == ExplorerCategory.SharePointOnline)
+                    if (viewModel.ExplorerVM.ListViewModel.ExplorerCategory == SharePointExplorerCategory.Office365)
                     {
                         var explorer = viewModel.ExplorerVM.ListViewModel.MainViewModel.ExplorerView;
                         var onlineExplorer = explorer.SharePointOnlineExplorer.Children[0] as SharePointExplorer;
@@ -1351,7 +1351,7 @@ namespace Pelvera.DocKIT.UX.View
                             LoginName = item.LoginName,
                             PersonalUrl = item.PersonalUrl
                         };
-                        if (viewModel.ExplorerVM.ListViewModel.ExplorerCategory == ExplorerCategory.SharePointOnline)
+                        if (viewModel.ExplorerVM.ListViewModel.ExplorerCategory == SharePointExplorerCategory.Office365)
                         {
                             var explorer = viewModel.ExplorerVM.ListViewModel.MainViewModel.ExplorerView;
                             var onlineExplorer = explorer.SharePointOnlineExplorer.Children[0] as SharePointExplorer;

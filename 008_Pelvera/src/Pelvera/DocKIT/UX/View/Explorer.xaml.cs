@@ -12,6 +12,8 @@ namespace Pelvera.DocKIT.UX.View
         /// <summary>The right-hand panel under the names the screens read it by.</summary>
         public System.Windows.Controls.Grid ExplorerPanel => Explorer_ViewColumn;
         public System.Windows.Controls.Grid explorerViewGrid => Explorer_ViewColumn;
+        public System.Windows.Controls.Grid SharePointOnlineExplorer => Explorer_ViewColumn;
+        public System.Windows.Controls.Grid SharePointOnPremisesExplorer => Explorer_ViewColumn;
 
         public Explorer()
         {

@@ -22,6 +22,8 @@ namespace Pelvera.DocKIT.UX.View
         public FileShareListViewModel _sourceViewModel;
         /// <summary>The explorer's list, under the name the main view model reads it by.</summary>
         public SharePointExplorerListView FolderList_ListView => ListView;
+        /// <summary>The explorer's view model, which is its data context.</summary>
+        public SharePointExplorerViewModel ExplorerVM => DataContext as SharePointExplorerViewModel;
         #endregion Public Attributes
 
         #region Constructor

@@ -278,7 +278,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         internal const string GuiLogSource = "DocKIT Migrator";
         internal const string UpgradeUtility = "Upgrade utility";
     }
-    internal static class Constants
+    internal static partial class Constants
     {
         internal const string ERROR_CATEGORY = "Error";
         // What the encoded characters of SharePoint names (_x0023_, _x0026_) are renamed back to.
