@@ -11,6 +11,7 @@ using Pelvera.DocKIT.Core.Logging;
 using Pelvera.Dockit.Planner.Core.Utilities;
 using SPClaimsContext = Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext;
 using SPListCache = Pelvera.DocKIT.Core.SharePoint.SPListCache;
+using ListFieldCache = Pelvera.DocKIT.Core.SharePoint.SPFieldCache;
 
 namespace Pelvera.Dockit.Planner.Core.SharePoint
 {
@@ -48,11 +49,11 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         private string _bcsField;
         private readonly Lazy<string> _propertyNameInitializer;
         private readonly Lazy<List<string>> _choicesInitializer;
-        private readonly Lazy<SPFieldCache> _relatedFieldInitializer;
+        private readonly Lazy<ListFieldCache> _relatedFieldInitializer;
         private readonly XPathNavigator _navigator;
         private readonly SPListCache _parentList;
         private readonly ConcurrentDictionary<string, int> _unresolvedChoiceLiterals;
-        private readonly Lazy<List<SPFieldCache>> _secondaryFieldInitializer;
+        private readonly Lazy<List<ListFieldCache>> _secondaryFieldInitializer;
         private SPClaimsContext _context;
         private bool _doesVersionAffect;
         private bool _fillInChoice;
@@ -206,7 +207,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                 {
                     LogService.ActiveLogWriter.WriteLine(Guid.Empty, SPConstants.LOG_CATEGORY, SPConstants.LOG_ACTION, "Enterprise", InternalName, FieldType);
                 }
-                _relatedFieldInitializer = new Lazy<SPFieldCache>(() =>
+                _relatedFieldInitializer = new Lazy<ListFieldCache>(() =>
                 {
                     var relatedFieldId = _navigator.SelectSingleNode(SPConstants.XPATH__ELEMENT__RELATED, SPClaimsContext.DefaultNamespaces).EnsureAvailability(SPConstants.XPATH__ATTRIBUTE__RELATED).GetNodeValueOrEmpty();
                     // The related field is looked up in the parent list, so this initializer needs
@@ -219,7 +220,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
             // also fills the LobEntity and BdcField properties.
             if (FieldType.Equals(SPConstants.FIELDTYPE_LOB))
             {
-                _relatedFieldInitializer = new Lazy<SPFieldCache>(() =>
+                _relatedFieldInitializer = new Lazy<ListFieldCache>(() =>
                 {
                     var xml = XElement.Parse(_navigator.SelectSingleNode(SPConstants.XPATH__ELEMENT__DISPLAYNAME, SPClaimsContext.DefaultNamespaces).Value);
                     var primaryName = xml.Attribute(SPConstants.ATTRIBUTE_NAME).Value;
@@ -228,14 +229,14 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                     BdcField = xml.Attribute(SPConstants.ATTRIBUTE_LOB_FIELD).Value;
                     return _parentList.GetFieldByInternalName(primaryName);
                 });
-                _secondaryFieldInitializer = new Lazy<List<SPFieldCache>>(() =>
+                _secondaryFieldInitializer = new Lazy<List<ListFieldCache>>(() =>
                 {
                     var xml = XElement.Parse(_navigator.SelectSingleNode(SPConstants.XPATH__ELEMENT__DISPLAYNAME, SPClaimsContext.DefaultNamespaces).Value);
                     // The secondary attribute is URL-decoded and then split on spaces, dropping
                     // empty entries. For example, "A%20B" becomes "A B", which yields ["A", "B"].
                     // Names with no matching cached field are skipped without notice.
                     var names = HttpUtility.UrlDecode(xml.Attribute(SPConstants.ATTRIBUTE_SECONDARY).Value).Split(new[] { ' ' }, StringSplitOptions.RemoveEmptyEntries);
-                    var fields = new List<SPFieldCache>();
+                    var fields = new List<ListFieldCache>();
                     foreach (var secondaryName in names)
                     {
                         // The match is an ordinal, case-sensitive comparison of internal names.
@@ -503,12 +504,12 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         /// This throws NullReferenceException for types other than taxonomy and LOB, and also for
         /// the REST-only constructor, because the initializer is never assigned.
         /// </summary>
-        internal SPFieldCache RelatedFieldCache => _relatedFieldInitializer.Value;
+        internal ListFieldCache RelatedFieldCache => _relatedFieldInitializer.Value;
         /// <summary>
         /// This is assigned only for LOB columns through the parent-list constructor. For other
         /// types it is null.
         /// </summary>
-        internal List<SPFieldCache> SecondaryFields => _secondaryFieldInitializer.Value;
+        internal List<ListFieldCache> SecondaryFields => _secondaryFieldInitializer.Value;
         internal string PropertyName => _propertyNameInitializer.Value;
         internal List<string> Choices => _choicesInitializer.Value;
         internal bool FillInChoice => _fillInChoice;
