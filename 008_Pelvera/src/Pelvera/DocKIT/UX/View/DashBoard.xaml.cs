@@ -20,6 +20,7 @@ using Pelvera.DocKIT.Core.Orchestration;
 using Pelvera.DocKIT.Core.Azure;
 using System.ComponentModel;
 using System.Threading;
+using DMSHome.Pages;
 
 namespace Pelvera.DocKIT.UX.View
 {

@@ -31,6 +31,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         public DashBoardViewModel()
         {
             GetProjectSettings = new RelayCommand(param => LoadProjectSettings(param as DashBoardModel), param => param is DashBoardModel);
+            GetJobDetailsCommand = new RelayCommand(GetProjectDetails, param => param is DashBoardModel);
         }
 
         public CancellationTokenSource CancelTokenForJobs { get; set; } = new CancellationTokenSource();
@@ -43,6 +44,9 @@ namespace Pelvera.DocKIT.UX.ViewModel
 
         /// <summary>Loads the chosen project's saved settings.</summary>
         public ICommand GetProjectSettings { get; }
+
+        /// <summary>Opens the chosen project's details.</summary>
+        public ICommand GetJobDetailsCommand { get; }
 
         /// <summary>The settings of the project last opened through <see cref="GetProjectSettings"/>.</summary>
         public ProjectSettings SelectedProjectSettings { get; private set; }
@@ -99,6 +103,29 @@ namespace Pelvera.DocKIT.UX.ViewModel
             if (SelectedJob == row) SelectedJob = null;
         }
 
+        /// <summary>
+        /// Makes the given row the selected job; a saved project also has its settings read back,
+        /// a new one starts with none.
+        /// </summary>
+        public void GetProjectDetails(object item)
+        {
+            DashBoardModel project = item as DashBoardModel;
+            if (project == null) return;
+            SelectedJobName = project.ProjectName;
+            if (project.IsNewProject)
+            {
+                SelectedJob = project;
+                SelectedProjectSettings = null;
+            }
+            else LoadProjectSettings(project);
+        }
+
+        /// <summary>Starts a new job of the chosen <see cref="GrdMigrationType"/>.</summary>
+        public void GetViewToNewJob()
+        {
+            GetProjectDetails(new DashBoardModel { ProjectName = View.DashBoarConstants.NEWPROJECT, IsNewProject = true });
+        }
+
         private void LoadProjectSettings(DashBoardModel project)
         {
             if (project == null) return;
@@ -133,7 +160,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                         SiteName = settings.SiteName,
                         TargetURL = settings.Url,
                         JobType = settings.MigrationJobType,
-                        ProjectFilePath = file,
+                        ProjectFilePath = folder,
                         CreatedDate = Directory.GetCreationTime(folder),
                         ModifiedDate = File.GetLastWriteTime(file)
                     });
