@@ -123,7 +123,6 @@ namespace Pelvera.DMS
                     bool startQuote = false;
                     bool addValue = false;
 
-                    char prevChar = '\0';
                     List<string> _tempValues = new List<string>();
 
                     string _entityValue = string.Empty;
@@ -139,23 +138,15 @@ namespace Pelvera.DMS
 
                         if (eleChar == '\"')
                         {
-                            // For a quote followed by another quote, the first of the pair does
-                            // nothing. The second is seen with prevChar equal to a quote, and
-                            // inside quotes it adds one literal quote. So the input "a""b" gives
-                            // a"b.
-                            if (!(i < totalLen - 1 && _line[i + 1] == eleChar))
+                            // Inside quotes a doubled quote adds one literal quote and both are
+                            // consumed, so "a""b" gives a"b and "say ""hi""" still closes.
+                            if (startQuote && i < totalLen - 1 && _line[i + 1] == eleChar)
                             {
-                                if (prevChar != eleChar)
-                                    startQuote = !startQuote;
-
-                                else if (startQuote)
-                                {
-                                    if (string.IsNullOrEmpty(_entityValue))
-                                        _entityValue = eleChar.ToString();
-                                    else
-                                        _entityValue += eleChar.ToString();
-                                }
+                                _entityValue += eleChar.ToString();
+                                i++; entityLength++;
                             }
+                            else
+                                startQuote = !startQuote;
                         }
                         else if (eleChar.ToString() == delimiter)
                         {
@@ -190,8 +181,6 @@ namespace Pelvera.DMS
                             _entityValue = string.Empty;
                             addValue = false;
                         }
-
-                        prevChar = eleChar;
                     }
 
                     entityValues = _tempValues.ToArray();

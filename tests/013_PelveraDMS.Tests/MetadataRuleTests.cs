@@ -9,6 +9,7 @@ namespace Pelvera.DMS.Tests
         // A quoted field keeps a doubled quote as one quote; an unquoted line is split and each value trimmed.
         [Theory]
         [InlineData("a.doc,\"say \"\"hi\"\" now\",x", new[] { "a.doc", "say \"hi\" now", "x" })]
+        [InlineData("\"say \"\"hi\"\"\",x", new[] { "say \"hi\"", "x" })]
         [InlineData(" a.doc , Alpha ,ann", new[] { "a.doc", "Alpha", "ann" })]
         public void LineIsSplitIntoFields(string line, string[] fields)
         {
