@@ -18,6 +18,14 @@ namespace Pelvera.DocKIT.UX.View
     {
         private readonly object _lock = new object();
 
+        public BreadCrumbTreeItem()
+        {
+            // The trail and the roots are filled off the UI thread.
+            System.Windows.Data.BindingOperations.EnableCollectionSynchronization(BreadCrumbTreeItems, _lock);
+            System.Windows.Data.BindingOperations.EnableCollectionSynchronization(RootItems, _lock);
+            System.Windows.Data.BindingOperations.EnableCollectionSynchronization(AutoFillItems, _lock);
+        }
+
         /// <summary>The explorer list the breadcrumb moves.</summary>
         public FileShareListViewModel FileShareVM { get; set; }
 
