@@ -3,17 +3,7 @@ Imports System.IO
 ' Rules a saved schedule rests on: duration text, day-of-month masks and the logon choice.
 <Collection("TaskScheduler folder")>
 Public Class ScheduleRuleTests
-    Implements IDisposable
-
-    Private ReadOnly _folder As String = Path.Combine(Path.GetTempPath(), "sched-" & Guid.NewGuid().ToString("N"))
-
-    Public Sub New()
-        Environment.SetEnvironmentVariable("TASK_SCHEDULER_FOLDER", _folder)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        If Directory.Exists(_folder) Then Directory.Delete(_folder, True)
-    End Sub
+    Inherits SchedulerFolderTest
 
     Private Shared Function Task(name As String, trigger As ScheduleTrigger) As ScheduleTaskSettings
         Dim settings As New ScheduleTaskSettings With {.ScheduleTaskName = name, .UserName = "tester", .EnableSchedule = True, .RunOnlyWhenUserIsLoggedOn = True}

@@ -1,21 +1,9 @@
 Imports System.IO
 Imports System.Threading
 
-' The task scheduler stand-in keeps its tasks in TASK_SCHEDULER_FOLDER, a fresh folder per test;
-' the variable is process-wide, so the classes that set it share one collection and never run at once.
 <Collection("TaskScheduler folder")>
 Public Class ScheduleTaskSettingsTests
-    Implements IDisposable
-
-    Private ReadOnly _folder As String = Path.Combine(Path.GetTempPath(), "sched-" & Guid.NewGuid().ToString("N"))
-
-    Public Sub New()
-        Environment.SetEnvironmentVariable("TASK_SCHEDULER_FOLDER", _folder)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        If Directory.Exists(_folder) Then Directory.Delete(_folder, True)
-    End Sub
+    Inherits SchedulerFolderTest
 
     Private Shared Function NewSettings(name As String, command As String, arguments As String, trigger As ScheduleTrigger) As ScheduleTaskSettings
         Dim settings As New ScheduleTaskSettings With {.ScheduleTaskName = name, .ScheduleTaskDescription = "nightly import", .Author = "tester",
