@@ -9,23 +9,17 @@ using Xunit;
 
 namespace Pelvera.Dockit.Planner.Core.Tests
 {
-    public class HubTests : IDisposable
+    public class HubTests : LogFolderTest
     {
-        private readonly string _folder = Path.Combine(Path.GetTempPath(), "planner-hub-" + Guid.NewGuid().ToString("N"));
-
         public HubTests()
         {
-            Directory.CreateDirectory(_folder);
-            LogService.CloseLogWriter();
-            LogService.CreateLogWriter(_folder, "Planner", new Dictionary<string, string>());
             Pelvera.DocKIT.Core.Product.CommonApplicationDataFolderPath = _folder;
         }
 
-        public void Dispose()
+        public override void Dispose()
         {
             Topology.Delete();
-            LogService.CloseLogWriter();
-            try { Directory.Delete(_folder, true); } catch { }
+            base.Dispose();
         }
 
         [Fact]

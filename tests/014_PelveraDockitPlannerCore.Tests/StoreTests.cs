@@ -10,23 +10,8 @@ using Xunit;
 
 namespace Pelvera.Dockit.Planner.Core.Tests
 {
-    public class StoreTests : IDisposable
+    public class StoreTests : LogFolderTest
     {
-        private readonly string _folder = Path.Combine(Path.GetTempPath(), "planner-store-" + Guid.NewGuid().ToString("N"));
-
-        public StoreTests()
-        {
-            Directory.CreateDirectory(_folder);
-            LogService.CloseLogWriter();
-            LogService.CreateLogWriter(_folder, "Planner", new Dictionary<string, string>());
-        }
-
-        public void Dispose()
-        {
-            LogService.CloseLogWriter();
-            try { Directory.Delete(_folder, true); } catch { }
-        }
-
         [Fact]
         public async Task FindingsAndHistoryAreReadBackFromTheStore()
         {

@@ -15,7 +15,7 @@ using Xunit;
 
 namespace Pelvera.Dockit.Planner.Core.Tests
 {
-    public class ValidationRunTests : IDisposable
+    public class ValidationRunTests : LogFolderTest
     {
         private const string Farm = "{\"Version\":\"16.0.0.5000\",\"Sites\":["
             + "{\"Users\":[{\"Id\":8,\"LoginName\":\"i:0#.w|standin\\\\bob\",\"Title\":\"Bob\"}],\"Groups\":[{\"Id\":3,\"Title\":\"Team\"},{\"Id\":4,\"Title\":\"Old readers\"}],"
@@ -29,18 +29,14 @@ namespace Pelvera.Dockit.Planner.Core.Tests
 
         public ValidationRunTests()
         {
-            Directory.CreateDirectory(_folder);
-            LogService.CloseLogWriter();
-            LogService.CreateLogWriter(_folder, "Planner", new Dictionary<string, string>());
             _server = StandInServer.StartOnFreePort(Path.Combine(_folder, "farm"));
             _server.Seed(Farm);
         }
 
-        public void Dispose()
+        public override void Dispose()
         {
             _server.Dispose();
-            LogService.CloseLogWriter();
-            try { Directory.Delete(_folder, true); } catch { }
+            base.Dispose();
         }
 
         // The contexts come from the cookie factory, as after a sign-in: the credential factory stops at its
