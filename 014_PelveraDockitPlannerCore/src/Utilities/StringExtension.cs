@@ -4,7 +4,7 @@ namespace Pelvera.Dockit.Planner.Core.Utilities
     using System.ComponentModel;
     using System.Reflection;
 
-    internal static class StringExtension
+    public static class StringExtension
     {
         /// <summary>
         /// Makes an SQL string literal by doubling single quotes, e.g. O'Neil becomes 'O''Neil'.

@@ -12,6 +12,7 @@ using System.Collections.ObjectModel;
 using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.Core.SharePoint;
 using Pelvera.DocKIT.Core.Utilities;
+using static Pelvera.Dockit.Planner.Core.Utilities.StringExtension;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.UX.Model;
 using Pelvera.DocKIT.UX.View;
