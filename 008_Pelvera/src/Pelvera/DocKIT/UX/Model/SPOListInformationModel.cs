@@ -22,5 +22,8 @@ namespace Pelvera.DocKIT.UX.Model
         public string TargetUrl { get; set; }
         public string Status { get; set; }
         public string Remarks { get; set; }
+        public string SourceListID { get; set; }
+        public string SourceListBaseType { get; set; }
+        public string BaseTemplate { get; set; }
     }
 }

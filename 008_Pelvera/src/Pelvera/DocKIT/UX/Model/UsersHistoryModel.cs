@@ -33,5 +33,9 @@ namespace Pelvera.DocKIT.UX.Model
         public string Status { get; set; }
         public string StartTime { get; set; }
         public string EndTime { get; set; }
+        public string SourceListID { get; set; }
+        public string SourceListBaseType { get; set; }
+        /// <summary>The row's icon.</summary>
+        public object JobType { get; set; }
     }
 }

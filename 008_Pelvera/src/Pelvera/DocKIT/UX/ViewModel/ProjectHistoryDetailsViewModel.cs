@@ -25,6 +25,11 @@ namespace Pelvera.DocKIT.UX.ViewModel
 
         public JobUserType JobUserType { get; set; }
 
+        /// <summary>The run's error and ignored file counts.</summary>
+        public long TotalErrors { get; set; }
+        public long TotalFilesIgnored { get; set; }
+        public string ErrorsCount { get; set; }
+
         /// <summary>The run's manifest folder, beside its logs in the history folder.</summary>
         public string MainFestFolderPath
         {

@@ -133,11 +133,11 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 // GetListMigrationStatisticsAsync running.
                 if (!string.IsNullOrWhiteSpace(migrationStatisticsPath))
                 {
-                    allSites.AddRange(await this.GetListMigrationStatisticsAsync(siteInfo, isSelectedSite));
+                    allSites.AddRange(await this.GetUserHistoryDetailsFromXMLAsync(siteInfo, isSelectedSite));
                 }
                 else
                 {
-                    await this.GetListMigrationStatisticsAsync(siteInfo, isSelectedSite);
+                    await this.GetUserHistoryDetailsFromXMLAsync(siteInfo, isSelectedSite);
                 }
             }
             if (!string.IsNullOrWhiteSpace(migrationStatisticsPath))
@@ -222,7 +222,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
 
                             // Sub-site rows are built in every view but only added to the list
                             // outside the users-audit view.
-                            if (this.ViewCategory != ViewCategory.UsersAudit)
+                            if (this.ViewCategory != SPOItemClassification.Library)
                             {
                                 this.UserHistoryItems.Add(item);
                             }

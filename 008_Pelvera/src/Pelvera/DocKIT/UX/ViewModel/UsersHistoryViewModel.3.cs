@@ -11,6 +11,7 @@ using System.Web;
 using System.Windows;
 using Pelvera.DocKIT.Core;
 using Pelvera.DocKIT.UX.Model;
+using Pelvera.DocKIT.UX.View;
 using Pelvera.DocKIT.Core.Azure;
 using Pelvera.DocKIT.Core.Logging;
 using SPUIManagement.Wizards.Views;
@@ -71,7 +72,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                     }
                     // Only rows for the selected site reach the visible collection, and never in
                     // the ItemsAndSite view. Every row always goes into _allUserHistoryItems.
-                    if (isSelectedSite && ViewCategory != ReportTypeView.ItemsAndSite)
+                    if (isSelectedSite && ViewCategory != SPOItemClassification.Library)
                     {
                         UserHistoryItems.Add(usersHistoryModel);
                     }

@@ -11,6 +11,7 @@ using Pelvera.DocKIT.Core;
 using Pelvera.DocKIT.Core.Azure;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.UX.Model;
+using Pelvera.DocKIT.UX.View;
 using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.ViewModel
@@ -26,7 +27,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
             try
             {
                 await RetrieveHistoryRecordAsync(siteInfo);
-                await RetriveAllSiteInformationAsync(siteInfo);
+                await RetrieveListHistoryAsync(siteInfo);
                 await BindReplicationAuditValues(siteInfo);
 
             }
@@ -53,7 +54,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                     // Each list's history lives under the history folder, then AzureJobHistory,
                     // then the target web id, then the list id. Both the history file and the
                     // details lookup use this folder.
-                    var timestampfolderpath = Path.Combine(_jobHistoryTimeStampFolderPath, Constants.Constants.ApplicationNames.AzureJobHistory, siteInfo.TargetWebId.ToString(), list.ListId.ToString());
+                    var timestampfolderpath = Path.Combine(_jobHistoryTimeStampFolderPath, Constants.ApplicationNames.AzureJobHistory, siteInfo.TargetWebId.ToString(), list.ListId.ToString());
                     var jobhistoryPath = Path.Combine(timestampfolderpath, "JobHistory.xml");
                     var UserHistorymodel = new UsersHistoryModel();
 
@@ -376,12 +377,12 @@ namespace Pelvera.DocKIT.UX.ViewModel
                     await Application.Current.Dispatcher.BeginInvoke(new Action(() =>
                     {
 
-                        BitmapImage icon = new BitmapImage(new Uri(Constants.Constants.ApplicationIcon.SiteIconPath16));
+                        BitmapImage icon = new BitmapImage(new Uri(Constants.ApplicationIcon.SiteIconPath16));
                         UserHistoryModel.JobType = icon;
                     }));
-                    // Site rows are added only for the LIST category. For other categories, the
+                    // Site rows are added only in a site's view. In the other views, the
                     // rows are built but never shown.
-                    if (ViewCategory == ImportHistoryViewCategory.LIST)
+                    if (ViewCategory == SPOItemClassification.Site)
                     {
                         await Application.Current.Dispatcher.BeginInvoke(new Action(() =>
                         {
