@@ -2,7 +2,7 @@
 namespace Pelvera.DocKIT.Core
 {
     /// <summary>Keys of the "key:value,key:value" payload that Cryptographer splits.</summary>
-    public static class AppConstants
+    public static partial class AppConstants
     {
         internal const string JobRunID = "JobRunID";
         internal const string IV = "IV";
