@@ -8,7 +8,6 @@ using System.Windows.Media.Animation;
 using System.Windows.Shapes;
 using System.Windows.Threading;
 using Pelvera.DocKIT.UX.ViewModel;
-using DocKIT = Pelvera.DocKIT.ServiceBase;
 using System.IO.Ports;
 using System.IO;
 using System.Xml.Serialization;

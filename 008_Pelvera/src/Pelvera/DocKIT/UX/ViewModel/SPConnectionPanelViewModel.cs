@@ -11,7 +11,7 @@ using SPUIManagement.Wizards.Views;
 namespace Pelvera.DocKIT.UX.ViewModel
 {
     /// <summary>The connection panel of a new job: source and target addresses and sign-in.</summary>
-    public class SPConnectionPanelViewModel : ViewModelBase
+    public partial class SPConnectionPanelViewModel : ViewModelBase
     {
         private bool _isUIEnableMode = true;
         private string _spConnectionErrorMsg = string.Empty;

@@ -212,7 +212,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                             // decision made there.
                             credentialdialog.OnSuccess = async () =>
                             {
-                                if (await LoadSharePointOnlineContext(credentialdialog) == true)
+                                if (await ValidateTarget(credentialdialog) == true)
                                 {
                                     // Reload the settings from the main view model, because the
                                     // context loader may have replaced them; later explorer setup
@@ -225,7 +225,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                                 credentialdialog.Close();
                                 return true;
                             };
-                            LoadSPCredentialDialog(credentialdialog);
+                            ShowCredentialDialog(credentialdialog);
                         }
                         finally
                         {
@@ -248,7 +248,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                         {
                             credentialdialog.OnSuccess = async () =>
                             {
-                                if (await LoadOneDriveUserContext(credentialdialog) == true)
+                                if (await ValidateGlobalSiteConnection(credentialdialog) == true)
                                 {
                                     _settings = _mainViewModel._settings;
                                     isConnected = true;
@@ -257,7 +257,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                                 credentialdialog.Close();
                                 return true;
                             };
-                            LoadSPCredentialDialog(credentialdialog);
+                            ShowCredentialDialog(credentialdialog);
                         }
                         finally
                         {
@@ -282,16 +282,16 @@ namespace Pelvera.DocKIT.UX.ViewModel
                         {
                             credentialdialog.OnSuccess = async () =>
                             {
-                                if (await LoadOneDriveUsersContext(credentialdialog) == true)
+                                if (await VerifyCredentialsInternalAsync(credentialdialog) == true)
                                 {
                                     _settings = _mainViewModel._settings;
                                     isConnected = true;
-                                    CreateMultipleUserOneDriveExplorer();
+                                    CreateContextExplorer();
                                 }
                                 credentialdialog.Close();
                                 return true;
                             };
-                            LoadSPCredentialDialog(credentialdialog);
+                            ShowCredentialDialog(credentialdialog);
                         }
                         finally
                         {
@@ -305,10 +305,10 @@ namespace Pelvera.DocKIT.UX.ViewModel
                     {
                         // The on-premises path sets the job type only after a successful connect,
                         // so a failed attempt leaves the settings from the previous job unchanged.
-                        if (await OnPremSiteConnect())
+                        if (await ConnectSourceSP())
                         {
                             isConnected = true;
-                            _settings.SourceSite.UserName = txtSPUsernameData;
+                            _settings.SourceSite.UserName = _sourceUserName;
                             _settings.MigrationJobType = JobType.OnPremiseSharePoint;
                             _settings.MigrationJobUserType = JobUserType.Single;
                             CreateOnPremisesExplorer();

@@ -73,7 +73,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
 				_mainViewModel._settings.profileManager.TargetProfileName = _mainViewModel._settings.profileManager.TargetProfileName.Trim();
 				// Modern sign-in keeps no user name or password, so no profile is stored and the
 				// profile name is cleared.
-				if (_mainViewModel._settings.profileManager.TargetAuthenticationMode != SPAuthenticationMode.Modern)
+				if (_mainViewModel._settings.profileManager.TargetAuthenticationMode != SPAuthenticationMode.ForAccessToken)
 				{
 					_targetUserName = userName;
 					ProfileManagerBase.AddProfile(userName, password);
@@ -138,7 +138,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
 				_mainViewModel._settings.profileManager.SourceAuthenticationMode = (SPAuthenticationMode)credentialDialog.SPAuth;
 				_mainViewModel._settings.profileManager.SourceProfileName = credentialDialog.ProfileText;
 				_mainViewModel._settings.profileManager.SourceProfileName = _mainViewModel._settings.profileManager.SourceProfileName.Trim();
-				if (_mainViewModel._settings.profileManager.SourceAuthenticationMode != SPAuthenticationMode.Modern)
+				if (_mainViewModel._settings.profileManager.SourceAuthenticationMode != SPAuthenticationMode.ForAccessToken)
 				{
 					_sourceUserName = userName;
 					ProfileManagerBase.AddProfile(userName, password);
@@ -173,14 +173,14 @@ namespace Pelvera.DocKIT.UX.ViewModel
 			{
 				// ConnectSiteContext must succeed first because IsSiteAdmin and Web are read from
 				// _context below.
-				if (!(await ConnectSiteContext()))
+				if (!(await VerifyOnlineCredentialsInternalAsync()))
 				{
 					return false;
 				}
 				if (_context.IsSiteAdmin)
 				{
 					LogService.ActiveLogWriter.WriteLine(Guid.Empty, "DisplayValidationErrorMsg", "Source site collection admin validated", new string[2] { "Source", _context.Web.Url });
-					await _mainViewModel.AddToRecentUrl(_context.Web.Url, _context.Web.Title, JobType.MigrationWithMetadataCollator);
+					await _mainViewModel.AddRecentSite(JobType.MigrationWithMetadataCollator, _context.Web.Url, _context.Web.Title);
 					return true;
 				}
 				SharePointOnlineItemsViewModel.DisplayValidationErrorMsg(StringResources.NOTSITECOLLECTIONADMIN);
@@ -230,7 +230,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
 				if (_context.IsSiteAdmin)
 				{
 					LogService.ActiveLogWriter.WriteLine(Guid.Empty, "DisplayValidationErrorMsg", "Source personal site admin validated", new string[2] { "Source", _context.Web.Url });
-					await _mainViewModel.AddToRecentUrl(_context.Web.Url, _context.Web.Title, JobType.TenantMigrationWithMetadataCollator);
+					await _mainViewModel.AddRecentSite(JobType.TenantMigrationWithMetadataCollator, _context.Web.Url, _context.Web.Title);
 					return true;
 				}
 				SharePointOnlineItemsViewModel.DisplayValidationErrorMsg(StringResources.NOTSITECOLLECTIONADMIN);
@@ -253,7 +253,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
 			try
 			{
 				_settings.MigrationJobType = JobType.MigrationWithAddOnly;
-				_settings.MigrationJobUserType = Pelvera.DocKIT.Core.Settings.JobUserType.Normal;
+				_settings.MigrationJobUserType = Pelvera.DocKIT.Core.Settings.JobUserType.CurrentUser;
 				_mainViewModel.ConnectionDetailsViewModel.connectionDetailsVisble = Visibility.Collapsed;
 				_mainViewModel.IsSPConnected = false;
 				_mainViewModel.IsSPOConnected = false;
@@ -264,11 +264,11 @@ namespace Pelvera.DocKIT.UX.ViewModel
 				// mode; otherwise the trimmed name preselects the stored profile.
 				if (string.IsNullOrWhiteSpace(_settings.profileManager.SourceProfileName.Trim()))
 				{
-					credentialdialog = new CredentialDialog(SPOSiteConnectionUrl, _settings.MigrationJobType, _settings.profileManager.SourceAuthenticationMode, Pelvera.DocKIT.UX.View.MigrationEnvironmentTypes.Source, "", isNew: true);
+					credentialdialog = new CredentialDialog(SPOSiteConnectionUrl, _settings.MigrationJobType, _settings.profileManager.SourceAuthenticationMode, Pelvera.DocKIT.UX.View.MigrationEnvironmentTypes.Source, "", showdialog: true);
 				}
 				else
 				{
-					credentialdialog = new CredentialDialog(SPOSiteConnectionUrl, _settings.MigrationJobType, _settings.profileManager.SourceAuthenticationMode, Pelvera.DocKIT.UX.View.MigrationEnvironmentTypes.Source, _settings.profileManager.SourceProfileName.Trim(), isNew: false);
+					credentialdialog = new CredentialDialog(SPOSiteConnectionUrl, _settings.MigrationJobType, _settings.profileManager.SourceAuthenticationMode, Pelvera.DocKIT.UX.View.MigrationEnvironmentTypes.Source, _settings.profileManager.SourceProfileName.Trim(), showdialog: false);
 				}
 				credentialdialog.ErrorMessagePanelVisisbility = Visibility.Collapsed;
 				// Runs each time the dialog reports success. Returning false keeps the dialog open
@@ -282,7 +282,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
 						// SourceSiteName is stored on it.
 						_settings = _mainViewModel._settings;
 						isConnected = true;
-						await _mainViewModel.AddToRecentUrl(_spContext.Web.Url, _spContext.Web.Title, JobType.MigrationWithAddOnly);
+						await _mainViewModel.AddRecentSite(JobType.MigrationWithAddOnly, _spContext.Web.Url, _spContext.Web.Title);
 						_settings.SourceSiteName = _spContext.Web.Title;
 						credentialdialog.Close();
 						return true;
@@ -294,7 +294,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
 					credentialdialog.ErrorMessagePanelVisisbility = Visibility.Visible;
 					return false;
 				};
-				ConnectAndValidateCSOMForSPConnection(credentialdialog);
+				ShowCredentialDialog(credentialdialog);
 				// isConnected is only set inside OnSuccess, so this result holds true only if the
 				// dialog call ran that callback before returning; if the callback has not
 				// finished, this returns false even for good sign-ins.

@@ -26,7 +26,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         {
             try
             {
-                var result = await OpenCredentialDialog(credentialDialog);
+                var result = await ValidateTarget(credentialDialog);
                 if (result)
                 {
                     var userType = _context.Web.WebTemplate;
@@ -54,7 +54,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                     // The site is added to the recent list only after the tenant-admin check
                     // passes, and always under the file-share-to-online job type, whatever job is
                     // being configured.
-                    await _mainViewModel.AddToRecentUrl(_context.Web.Url, _context.Web.Title, JobType.FileShareOnlineSharepoint);
+                    await _mainViewModel.AddRecentSite(JobType.FileShareOnlineSharepoint, _context.Web.Url, _context.Web.Title);
                     return true;
                 }
                 else
@@ -254,7 +254,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                         // The OneDrive checkbox and OneDrive loading apply only to
                         // file-share-to-online jobs run for OneDrive users;
                         // file-share-to-file-share jobs also take the Office 365 load.
-                        if (this._settings.MigrationJobType == JobType.FileShareOnlineSharepoint && this._settings.MigrationJobUserType == JobUserType.OneDrive)
+                        if (this._settings.MigrationJobType == JobType.FileShareOnlineSharepoint && this._settings.MigrationJobUserType == JobUserType.MultipleUsers)
                         {
                             explorerView.OneDriveCheckbox.Visibility = Visibility.Visible;
                             spExplorer.LoadOneDrive(_context, SharePointExplorerCategory.Office365);

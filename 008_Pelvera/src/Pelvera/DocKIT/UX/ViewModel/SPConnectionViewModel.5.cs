@@ -19,7 +19,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         /// <summary>  
         /// Method to Create online Client Explorer  
         /// </summary>  
-        private async void CreateClientExplorerLoad(View.CredentialDialog credentialDialog)
+        public async void CreateOffice365Explorer(View.CredentialDialog credentialDialog)
         {
             // The method is async void, so no caller can observe its exceptions. Everything must
             // stay inside this try; an exception escaping it would go unlogged.
@@ -36,7 +36,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 explorerViewModel._projectSettings = _settings;
                 // The site is recorded in recent connections before the explorer opens. A failure
                 // later in the load still leaves it in the list.
-                await _mainViewModel.AddToRecentUrl(_context.Web.Url, _context.Web.Title, JobType.Migration);
+                await _mainViewModel.AddRecentSite(JobType.Migration, _context.Web.Url, _context.Web.Title);
                 explorerViewModel.mainViewModel = _mainViewModel;
                 explorerViewModel._currentOnlineContext = _context;
                 // A credential dialog means the explorer navigates through that dialog. A null
@@ -44,7 +44,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 if (credentialDialog != null)
                     await explorerViewModel.NavigateToExplorer(_context, credentialDialog);
                 else
-                    await LoadExplorerAsync(explorerViewModel);
+                    await UpdateMainApp(explorerViewModel);
             }
             catch (Exception ex)
             {
@@ -79,7 +79,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 // The OneDrive user list is replaced with an empty one, so users from an earlier
                 // connection do not carry over into this site.
                 _mainViewModel.OneDriveUsers = new System.Collections.Generic.List<OneDriveUsersModel>();
-                await _mainViewModel.AddToRecentUrl(_context.Web.Url, _context.Web.Title, JobType.Migration);
+                await _mainViewModel.AddRecentSite(JobType.Migration, _context.Web.Url, _context.Web.Title);
                 explorerViewModel.mainViewModel = _mainViewModel;
                 explorerViewModel._projectSettings = _settings;
                 _mainViewModel.TabHeader = _spConnectionPanelViewModel.projectName;
@@ -110,7 +110,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 explorerViewModel.CMDeleteVisibility = Visibility.Collapsed;
                 _mainViewModel.TabHeader = _spConnectionPanelViewModel.projectName;
 
-                await LoadExplorerAsync(explorerViewModel);
+                await UpdateMainApp(explorerViewModel);
 
             }
             catch (Exception ex)
@@ -128,7 +128,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         /// <summary>
         /// Method for to Load Explorer
         /// </summary>
-        private async void CreateExplorerLoad()
+        public async void CreateOnPremisesExplorer()
         {
             try
             {
@@ -136,9 +136,9 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 await InitializeJobsAsync();
                 // Here the explorer view model is built before Product.Project is set, unlike the
                 // other two loaders.
-                ExplorerViewModel explorerViewModel = await CreateExplorerViewModelAsync();
+                ExplorerViewModel explorerViewModel = await CreateExplorer();
                 Product.Project = _settings;
-                await LoadExplorerAsync(explorerViewModel);
+                await UpdateMainApp(explorerViewModel);
             }
             catch (Exception ex)
             {

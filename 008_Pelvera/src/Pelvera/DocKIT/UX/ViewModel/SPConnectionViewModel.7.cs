@@ -71,7 +71,7 @@ using SPUIManagement.Wizards.Views;
             }
             else if (TypeOfMigration == MigrationType.SPOnPremises)
             {
-                if (await ValidateOnPremses())
+                if (await ConnectSourceSP())
                 {
                     isConnected = true;
                     _settings.MigrationJobType = JobType.SPOnPremises;
@@ -104,7 +104,7 @@ using SPUIManagement.Wizards.Views;
         // changes only the captured local, not the value LogonToProject already returned.
         async Task<bool> OnLoginSuccess()
         {
-            if (await BtnSPLoadClickEvent(credentialdialog))
+            if (await ValidateTarget(credentialdialog))
             {
                 // Settings are reloaded from the main view model after a successful load, so later
                 // steps work on its copy rather than the one this method started with.
@@ -120,22 +120,22 @@ using SPUIManagement.Wizards.Views;
 
         async Task<bool> OnLoginSuccessForOneDrive()
         {
-            if (await BtnSPLoadClickEvent(credentialdialog))
+            if (await ValidateTarget(credentialdialog))
             {
                 _settings = _mainViewModel._settings;
                 isConnected = true;
-                await LoadODTree();
+                await LoadSPSiteTree();
             }
             credentialdialog.Close();
             return true;
         }
         async Task<bool> OnLoginSuccessForMultiOneDrive()
         {
-            if (await BtnSPLoadClickEvent(credentialdialog))
+            if (await ValidateTarget(credentialdialog))
             {
                 _settings = _mainViewModel._settings;
                 isConnected = true;
-                await LoadODTree();
+                await LoadSPSiteTree();
             }
             credentialdialog.Close();
             return true;
@@ -235,13 +235,13 @@ using SPUIManagement.Wizards.Views;
         explorerViewModel.CurrentSiteUrl = _context.Web.Url;
         // The target site is recorded as a Move job; a source context, when present, is recorded
         // separately as an on-premises job.
-        await _mainViewModel.AddToRecentUrl(_context.Web.Url, _context.Web.Title, JobType.Move);
+        await _mainViewModel.AddRecentSite(JobType.Move, _context.Web.Url, _context.Web.Title);
         if(_spContext != null)
         {
             spContextContainer._spContext = _spContext;
             explorerViewModel.SourceSiteName = _spContext.Web.Title;
             explorerViewModel.SourceUrl = _spContext.Web.Url;
-            await _mainViewModel.AddToRecentUrl(_spContext.Web.Url, _spContext.Web.Title, JobType.SPOnPremises);
+            await _mainViewModel.AddRecentSite(JobType.SPOnPremises, _spContext.Web.Url, _spContext.Web.Title);
         }            
         return explorerViewModel;
     }

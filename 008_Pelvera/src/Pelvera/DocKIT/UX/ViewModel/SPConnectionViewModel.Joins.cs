@@ -1,4 +1,11 @@
+using System;
+using System.Collections.Generic;
+using System.Windows;
+using System.Threading.Tasks;
 using Pelvera.DocKIT.Core.Settings;
+using Pelvera.DocKIT.Core.SharePoint;
+using Pelvera.DocKIT.UX.Model;
+using Pelvera.DocKIT.Utilities;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {
@@ -9,5 +16,63 @@ namespace Pelvera.DocKIT.UX.ViewModel
 
         /// <summary>The settings of the project being connected.</summary>
         public ProjectSettings _projectSettings => _settings;
+
+        /// <summary>The target site's context, under the name the site migration options read.</summary>
+        public SPOnlineClaimsContext _sptargetContext => _context;
+
+        /// <summary>The user names signed in with, kept for the source site's settings.</summary>
+        string _sourceUserName = string.Empty;
+        string _targetUserName = string.Empty;
+        string _connectedUserName = string.Empty;
+
+        /// <summary>Whether the renaming rule templates are reloaded once the target explorer is built.</summary>
+        bool fbd;
+
+        /// <summary>An existing job is being edited rather than a new one connected.</summary>
+        public bool _isJobSelected => _mainViewModel != null && _mainViewModel.ProjectLoginState == MainViewModel.ProjectState.EditMode;
+
+        /// <summary>Raised once the main page shows the new explorer.</summary>
+        public event EventHandler MainAppUpdated;
+
+        void OnMainAppUpdated()
+        {
+            MainAppUpdated?.Invoke(this, EventArgs.Empty);
+        }
+
+        /// <summary>SharePoint 2007 sites can't be a source: the same rule as the source connection panel.</summary>
+        bool ValidateSp()
+        {
+            return _spContext.VersionFamily != SPVersionFamily.SharePoint2007;
+        }
+
+        /// <summary>The file share source's cached items belong to the previous connection.</summary>
+        void ReadyForFileExplorerSrc()
+        {
+            _mainViewModel.SourceCacheItems = new List<SourceCache>();
+        }
+
+        /// <summary>The saved jobs are listed again, so the new job's name is checked against them.</summary>
+        Task InitializeJobsAsync()
+        {
+            return Application.Current.Dispatcher.BeginInvoke((Action)(() => _mainViewModel.DashBoardVModel.EnumerateJobs())).Task;
+        }
+
+        /// <summary>The job's schedule is read by the settings screen when it opens; nothing is read before the explorer.</summary>
+        Task InitializeSchedulesAsync()
+        {
+            return Task.CompletedTask;
+        }
+
+        /// <summary>The selected job's settings become the main view model's.</summary>
+        public void LoadFinalSettings()
+        {
+            _mainViewModel._settings = _settings;
+        }
+
+        /// <summary>The user mapping screen lists its users again with the new connection.</summary>
+        void RunUserMapping()
+        {
+            _mainViewModel.UserMappingVM.Load();
+        }
     }
 }

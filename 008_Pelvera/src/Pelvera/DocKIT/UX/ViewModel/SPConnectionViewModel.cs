@@ -103,7 +103,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                         // failed-validation branch below sets it back to true itself.
                         _spConnectionPanelViewModel.IsUIEnableMode = false;
 
-                        ConnectToSite();
+                        Connect();
                     }
                     else
                     {
