@@ -11,6 +11,7 @@ using Pelvera.DocKIT.Core.Utilities;
 using Pelvera.DocKIT.Utilities;
 using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.Utilities.RequestManagement;
+using ProfileManagerBase = Pelvera.DMS.ProfileManagerBase;
 
 namespace DockitMigrator.View.Planner
 {
@@ -378,7 +379,7 @@ namespace DockitMigrator.View.Planner
             // This block runs last, so when a user name was passed in, the mode is not OAuth and
             // showdialog was false, it replaces both the profile text and the authentication index
             // set above.
-            if (!string.IsNullOrWhiteSpace(_userName) && _authenticationMode != SPAuthenticationMode.OAuth && !closeCloseWindow)
+            if (!string.IsNullOrWhiteSpace(_userName) && _authenticationMode != SPAuthenticationMode.ForAccessToken && !closeCloseWindow)
             {
                 ProfileCombo.Text = _userName;
                 AuthenticationCombo.SelectedIndex = (int)_authenticationMode;
@@ -471,7 +472,7 @@ namespace DockitMigrator.View.Planner
                 // This cast relies on the combo item order matching the SPAuthenticationMode
                 // values: 0 Others, 1 Active Directory, 2 Claims, 3 Current User.
                 SPAuthenticationMode authenticationMode = (SPAuthenticationMode)AuthenticationCombo.SelectedIndex;
-                if (authenticationMode == SPAuthenticationMode.ActiveDirectory)
+                if (authenticationMode == SPAuthenticationMode.Forms)
                 {
                     // The cookie is requested with the credentials that CurrentCredentials
                     // resolves at this moment. Those credentials are resolved a second time just
@@ -491,7 +492,7 @@ namespace DockitMigrator.View.Planner
                     if (credential.UserName != "" && credential.Password != "")
                         Result = true;
                 }
-                else if (authenticationMode == SPAuthenticationMode.Others)
+                else if (authenticationMode == SPAuthenticationMode.Windows)
                 {
                     NetworkCredential credential = (NetworkCredential)CurrentCredentials;
 

@@ -42,7 +42,7 @@ namespace Pelvera.DocKIT.UX.View
                         if (isAzureStorage)
                         {
                             _page._mainViewModel.SPConnectionViewModel._spConnectionViewModel.UrlErrorMsg =
-                                MainViewModel._resourceManager.GetString("vmPleaseEnterUrl");
+                                Pelvera.DocKIT.UX.Properties.Resources.vmPleaseEnterUrl;
 
                             _page._mainViewModel.SPConnectionViewModel._jobDetailsViewModel.ErrorMsg =
                                 string.Empty;
@@ -103,7 +103,7 @@ namespace Pelvera.DocKIT.UX.View
                     spConnectionPanelViewModel.TypeOfMigration = migrationType;
                     // Only OneDrive shows the migration tools grid; None and on-premises both hide
                     // it.
-                    if (migrationType == MigrationType.None)
+                    if (migrationType == MigrationType.NULL)
                     {
                         grdMigrationToolsWindow.Visibility = Visibility.Collapsed;
                     }
@@ -214,16 +214,16 @@ namespace Pelvera.DocKIT.UX.View
                             return;
                         }
                         // MigrationType.None maps to an on-premises job run as the current user.
-                        if (spConnectionViewModel.TypeOfMigration == MigrationType.None)
+                        if (spConnectionViewModel.TypeOfMigration == MigrationType.NULL)
                         {
-                            spConnectionViewModel._settings.MigrationJobType = JobType.SPOnPremise;
+                            spConnectionViewModel._settings.MigrationJobType = JobType.SPOnPremises;
                             spConnectionViewModel._settings.MigrationJobUserType = JobUserType.CurrentUser;
                         }
                         else if (spConnectionViewModel.TypeOfMigration == MigrationType.OneDrive)
                         {
                             // OneDrive maps to an MTUser job; any user type other than CurrentUser
                             // is saved as MultipleUsers.
-                            spConnectionViewModel._settings.MigrationJobType = JobType.MTUser;
+                            spConnectionViewModel._settings.MigrationJobType = JobType.OneDrive;
                                 if (spConnectionViewModel.TypeOfUser == MigrationUserType.CurrentUser)
                                 {
                                     spConnectionViewModel._settings.MigrationJobUserType = JobUserType.CurrentUser;

@@ -14,6 +14,7 @@ using System.Collections.ObjectModel;
 using Pelvera.DocKIT.Core.SharePoint;
 using System.Security;
 using System.Security.Cryptography;
+using ProfileManagerBase = Pelvera.DMS.ProfileManagerBase;
 
 
 namespace Pelvera.DocKIT.UX.View
@@ -117,7 +118,7 @@ namespace Pelvera.DocKIT.UX.View
                         // Trim is applied after assignment. Text is never null for an editable
                         // ComboBox, so this cannot throw.
                         spConnectionViewModel._settings.profileManager.SourceProfileName = spConnectionViewModel._settings.profileManager.SourceProfileName.Trim();
-                        if (spConnectionViewModel._settings.profileManager.SourceAuthenticationMode != SPAuthenticationMode.Anonymous)
+                        if (spConnectionViewModel._settings.profileManager.SourceAuthenticationMode != SPAuthenticationMode.None)
                         {
                             ProfileManagerBase.AddProfile(_userName, _password);
                         }
@@ -140,7 +141,7 @@ namespace Pelvera.DocKIT.UX.View
                             // mask text or the still-set tag means the stored secret is left as it
                             // is. A failure here is logged but does not undo a connection that has
                             // already succeeded.
-                            if (spConnectionViewModel._settings.profileManager.SourceAuthenticationMode != SPAuthenticationMode.Anonymous && !string.IsNullOrWhiteSpace(txtPass_pwd.Password) && !string.Equals(txtPass_pwd.Password.ToString(), SR.S_Conn_PwdMask, StringComparison.InvariantCultureIgnoreCase) && !string.Equals(txtPass_pwd.Tag.ToString(), SR.S_Conn_EnableClearSrcPwd, StringComparison.InvariantCultureIgnoreCase))
+                            if (spConnectionViewModel._settings.profileManager.SourceAuthenticationMode != SPAuthenticationMode.None && !string.IsNullOrWhiteSpace(txtPass_pwd.Password) && !string.Equals(txtPass_pwd.Password.ToString(), SR.S_Conn_PwdMask, StringComparison.InvariantCultureIgnoreCase) && !string.Equals(txtPass_pwd.Tag.ToString(), SR.S_Conn_EnableClearSrcPwd, StringComparison.InvariantCultureIgnoreCase))
                             {
                                 ProfileManagerBase.UpdateProfile(_userName, _password);
                             }
@@ -264,7 +265,7 @@ namespace Pelvera.DocKIT.UX.View
                     SPAuthenticationMode SourceAuthenticationMode = (SPAuthenticationMode)this.cmb_Authen_Options.SelectedIndex;
                     switch (SourceAuthenticationMode)
                     {
-                        case SPAuthenticationMode.Anonymous:
+                        case SPAuthenticationMode.None:
                             break;
                         default:
                             if (txtS_conn_username.Text == "")
@@ -301,7 +302,7 @@ namespace Pelvera.DocKIT.UX.View
                     SPAuthenticationMode SourceAuthenticationMode = (SPAuthenticationMode)this.cmb_Authen_Options.SelectedIndex;
                     switch (SourceAuthenticationMode)
                     {
-                        case SPAuthenticationMode.LiveID:
+                        case SPAuthenticationMode.MSOnline:
                          {
                         // The cast throws InvalidCastException if the getter returns
                         // DefaultCredentials, because that is not a NetworkCredential. The outer
@@ -342,7 +343,7 @@ namespace Pelvera.DocKIT.UX.View
                             }
                             break;
                         }
-                        case SPAuthenticationMode.NTLM:
+                        case SPAuthenticationMode.Ntlm:
                         {
                             NetworkCredential nwCredential = (NetworkCredential)this.SourceCredential;
                             // NTLM profiles are stored as a domain-qualified name using the

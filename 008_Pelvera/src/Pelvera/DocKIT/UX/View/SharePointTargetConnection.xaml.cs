@@ -18,6 +18,7 @@ using Pelvera.DocKIT.UX.ViewModel;
 using Pelvera.DocKIT.Core.SharePoint;
 using Pelvera.DocKIT.Utilities;
 using Pelvera.DocKIT.Utilities.RequestManagement;
+using ProfileManagerBase = Pelvera.DMS.ProfileManagerBase;
 using Application = System.Windows.Application;
 using ComboBox = System.Windows.Controls.ComboBox;
 
@@ -124,7 +125,7 @@ namespace Pelvera.DocKIT.UX.View
                     viewModel._settings.profileManager.TargetProfileName = cmbUserName.Text;
 
                     // If user wants to create profile for the target, the profile will be created here.
-                    if (viewModel._settings.profileManager.TargetAuthenticationMode != SPAuthenticationMode.OAuth)
+                    if (viewModel._settings.profileManager.TargetAuthenticationMode != SPAuthenticationMode.ForAccessToken)
                     {
 
                         ProfileManagerBase.AddProfile(_userName, _password);
@@ -148,7 +149,7 @@ namespace Pelvera.DocKIT.UX.View
                         // present: not empty, not the mask text, and with the mask tag cleared by
                         // a password change. This check reads the source authentication mode, not
                         // the target.
-                        if (viewModel._settings.profileManager.SourceAuthenticationMode != SPAuthenticationMode.OAuth && !String.IsNullOrWhiteSpace(txtPassword.Password) && !String.Equals(txtPassword.Password, CommonConstants.MASK_PASSWORD, StringComparison.InvariantCultureIgnoreCase) && !String.Equals(txtPassword.Tag.ToString(), CommonConstants.MASK_PASSWORD_TAG, StringComparison.InvariantCultureIgnoreCase))
+                        if (viewModel._settings.profileManager.SourceAuthenticationMode != SPAuthenticationMode.ForAccessToken && !String.IsNullOrWhiteSpace(txtPassword.Password) && !String.Equals(txtPassword.Password, CommonConstants.MASK_PASSWORD, StringComparison.InvariantCultureIgnoreCase) && !String.Equals(txtPassword.Tag.ToString(), CommonConstants.MASK_PASSWORD_TAG, StringComparison.InvariantCultureIgnoreCase))
                         {
                             ProfileManagerBase.UpdateProfile(_userName, _password);
                         }
@@ -223,11 +224,11 @@ namespace Pelvera.DocKIT.UX.View
                         // For federated sign-in the context also keeps the entered credentials and
                         // the mode. A failure here is only logged, so the cookie-based context is
                         // still used.
-                        if (viewModel._settings.profileManager.TargetAuthenticationMode == SPAuthenticationMode.FederatedIDCRL)
+                        if (viewModel._settings.profileManager.TargetAuthenticationMode == SPAuthenticationMode.MSOnline)
                         {
                             try
                             {
-                                viewModel._context._authenticationMode = SPAuthenticationMode.FederatedIDCRL;
+                                viewModel._context._authenticationMode = SPAuthenticationMode.MSOnline;
                                 viewModel._context._credentials = EnteredCredentials;
                             }catch(Exception ex)
                             {
@@ -255,13 +256,13 @@ namespace Pelvera.DocKIT.UX.View
                     viewModel._settings.profileManager.TargetProfileName = viewModel._settings.profileManager.TargetProfileName.Trim();
 
                     // If user wants to create profile for the target, the profile will be created here.
-                    if (viewModel._settings.profileManager.TargetAuthenticationMode != SPAuthenticationMode.OAuth)
+                    if (viewModel._settings.profileManager.TargetAuthenticationMode != SPAuthenticationMode.ForAccessToken)
                     {
 
                         ProfileManagerBase.AddProfile(_userName, _password);
                         try
                         {
-                            if (viewModel._settings.profileManager.SourceAuthenticationMode != SPAuthenticationMode.OAuth && !String.IsNullOrWhiteSpace(txtPassword.Password) && !String.Equals(txtPassword.Password.ToString(), CommonConstants.MASK_PASSWORD, StringComparison.InvariantCultureIgnoreCase) && !String.Equals(txtPassword.Tag.ToString(), CommonConstants.MASK_PASSWORD_TAG, StringComparison.InvariantCultureIgnoreCase))
+                            if (viewModel._settings.profileManager.SourceAuthenticationMode != SPAuthenticationMode.ForAccessToken && !String.IsNullOrWhiteSpace(txtPassword.Password) && !String.Equals(txtPassword.Password.ToString(), CommonConstants.MASK_PASSWORD, StringComparison.InvariantCultureIgnoreCase) && !String.Equals(txtPassword.Tag.ToString(), CommonConstants.MASK_PASSWORD_TAG, StringComparison.InvariantCultureIgnoreCase))
                             {
                                 ProfileManagerBase.UpdateProfile(_userName, _password);
                             }
@@ -296,7 +297,7 @@ namespace Pelvera.DocKIT.UX.View
                     // A SharePoint Online migration refuses the tenant admin site. OneDrive needs
                     // a personal site for an individual user and the tenant admin site for any
                     // other user type.
-                    if (viewModel.TypeOfMigration == MigrationType.SharePointOnline)
+                    if (viewModel.TypeOfMigration == MigrationType.Office365)
                     {
                         if (viewModel._mainViewModel.UserType == MainViewModel.SiteUserType.TENANTADMIN)
                         {
@@ -309,7 +310,7 @@ namespace Pelvera.DocKIT.UX.View
                     }
                     else if (viewModel.TypeOfMigration == MigrationType.OneDrive)
                     {
-                        if (viewModel.TypeOfUser == UserType.IndividualUser)
+                        if (viewModel.TypeOfUser == MigrationUserType.CurrentUser)
                         {
                             if (viewModel._mainViewModel.UserType != MainViewModel.SiteUserType.PERSONAL)
                             {
@@ -463,7 +464,7 @@ namespace Pelvera.DocKIT.UX.View
                     // The combo box index is cast straight to SPAuthenticationMode, so the item
                     // order in the XAML must match the enum order.
                     SPAuthenticationMode SPAuthenticationMode = (SPAuthenticationMode)cmbAuthenticationMode.SelectedIndex;
-                    if (SPAuthenticationMode == SPAuthenticationMode.FederatedIDCRL)
+                    if (SPAuthenticationMode == SPAuthenticationMode.MSOnline)
                     {
                         // The cast assumes EnteredCredentials built a NetworkCredential. If it
                         // fell back to the process's default credentials, the cast throws and the
@@ -486,7 +487,7 @@ namespace Pelvera.DocKIT.UX.View
                             return true;
                         }
                     }
-                    else if (SPAuthenticationMode == SPAuthenticationMode.FBA)
+                    else if (SPAuthenticationMode == SPAuthenticationMode.Forms)
                     {
                         System.Net.Cookie cookie = SPClaimsContext.GetCookie(prevTargetSite, SPAuthenticationMode, EnteredCredentials);
 

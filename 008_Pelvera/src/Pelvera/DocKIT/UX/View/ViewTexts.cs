@@ -29,7 +29,7 @@ namespace Pelvera.DocKIT.UX.View
     }
 
     /// <summary>Messages of the schedule password window.</summary>
-    internal static class MessageConstants
+    internal static partial class MessageConstants
     {
         internal const string PASSWORD_ENTER_PASSWORD = "Please enter the password.";
         internal const string PASSWORD_ENTER_CONFIRM_PASSWORD = "Please confirm the password.";
