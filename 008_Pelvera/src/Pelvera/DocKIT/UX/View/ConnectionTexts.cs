@@ -57,3 +57,28 @@ namespace Pelvera.DocKIT.UX.Properties
         internal const string vmAssumeMultipleOneDriveURL = "The URL of the tenant's OneDrive host, for example https://tenant-my.sharepoint.com";
     }
 }
+
+namespace Pelvera.DocKIT.UX.View
+{
+    /// <summary>Job name rules and log names of the job details panel.</summary>
+    internal static class TrialModeRemarks
+    {
+        internal const string BlankStringValidationMessage = "Please enter the job name.";
+        internal const string CharactersInJobNameValidationMessage = "The job name can't be {0} or hold any of these characters: \\ / : * ? \" < > |";
+        internal const string EnterupToDefaultErrorMessage = "Enter up to 100 characters.";
+        internal const string ReservedFileExtensions = "a reserved name";
+        // Names SharePoint keeps for its own pages.
+        internal const string PublishingPage = "Pages";
+        internal const string WikiPage = "SitePages";
+        internal const string MappingTabHeader = "New Job";
+        internal const string SourceMethodName_PropertyMappingCompleteView = "JobDetailsView";
+        internal const string FirstCatchExceptionMsg_PropertyMappingCompleteView = "Updating the validation messages failed";
+        internal const string SecondCatchExceptionMsg_PropertyMappingCompleteView = "Updating the tab header failed";
+    }
+
+    /// <summary>Where the job details panel's layout is kept.</summary>
+    internal static class ExtendedPropertyWindowConstants
+    {
+        internal const string JobDetailsViewXamlFilePath = "/DockIT_Migrator;component/extendedpropertywindow/jobdetailsview.xaml";
+    }
+}
