@@ -20,6 +20,7 @@ using Pelvera.DocKIT.UX.View;
 using System.Diagnostics.Contracts;
 using System.Security.Principal;
 using Pelvera.SharePoint.Remoting;
+using Pelvera.DocKIT.Core.Logging;
 using System.Diagnostics.Contracts;
 #pragma warning disable 1591
 
@@ -182,7 +183,7 @@ namespace DockitMigrator.View {
             this.Loaded -= Page_Load;
             this.SPOLivePanel.RadioOnline.Visibility = Visibility.Collapsed;
             this.SPOLivePanel.RadioOnline_Source.Visibility = Visibility.Collapsed;
-            this.SPOLivePanel.comboConnectionType.SelectedIndex = 2;
+            this.SPOLivePanel.cmb_Authen_Options.SelectedIndex = 2;
         }
 
         private async void btnSelect_Operation_Click(object sender, RoutedEventArgs e) {

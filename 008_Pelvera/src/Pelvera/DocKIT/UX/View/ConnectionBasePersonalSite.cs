@@ -62,7 +62,7 @@ namespace Pelvera.DocKIT.UX.View
                     {
                         spConnectionViewModel._settings.MigrationJobType = Pelvera.DocKIT.Core.Settings.JobType.MigrateToOneDrivePersonalSite;
 
-                        switch (spConnectionViewModel.TargetTypeOfUser)
+                        switch (spConnectionViewModel.TypeOfUser)
                         {
                             case MigrationUserType.MultipleUsers:
                                 spConnectionViewModel._settings.MigrationJobUserType = Pelvera.DocKIT.Core.Settings.JobUserType.MultipleUsers;
@@ -98,7 +98,7 @@ namespace Pelvera.DocKIT.UX.View
                     // only when the target was freshly validated as personal OneDrive.
                     spConnectionViewModel._settings.MigrationJobType = Pelvera.DocKIT.Core.Settings.JobType.MigrateToOneDrivePersonalSite;
 
-                    switch (spConnectionViewModel.TargetTypeOfUser)
+                    switch (spConnectionViewModel.TypeOfUser)
                     {
                         case MigrationUserType.MultipleUsers:
                             spConnectionViewModel._settings.MigrationJobUserType = Pelvera.DocKIT.Core.Settings.JobUserType.MultipleUsers;
@@ -116,7 +116,7 @@ namespace Pelvera.DocKIT.UX.View
             {
                 // Any failure, including a null main window or data context, is only logged, so
                 // the click just appears to do nothing.
-                Pelvera.Windows.Logging.LogService.ActiveLogWriter.WriteError(Guid.NewGuid(), bcv.ugw(), bcv.ous(), ex.Message);
+                Pelvera.DocKIT.Core.Logging.LogService.ActiveLogWriter.WriteError(Guid.NewGuid(), bcv.ugw(), bcv.ous(), ex.Message);
             }
         }
 
@@ -142,20 +142,20 @@ namespace Pelvera.DocKIT.UX.View
                     {
                         if (string.Equals(radioBtnName, bcv.syt(), StringComparison.InvariantCultureIgnoreCase))
                         {
-                            spConnectionPanelviewModel._spConnectionViewModel.TargetTypeOfUser = MigrationUserType.CurrentUser;
-                            TargetConnection.dlg.Text = bcv.prw();
+                            spConnectionPanelviewModel._spConnectionViewModel.TypeOfUser = MigrationUserType.CurrentUser;
+                            TargetConnection.lblTargetLibraryPath.Text = bcv.prw();
                         }
                         else if (string.Equals(radioBtnName, bcv.syu(), StringComparison.InvariantCultureIgnoreCase))
                         {
-                            spConnectionPanelviewModel._spConnectionViewModel.TargetTypeOfUser = MigrationUserType.MultipleUsers;
-                            TargetConnection.dlg.Text = bcv.syv();
+                            spConnectionPanelviewModel._spConnectionViewModel.TypeOfUser = MigrationUserType.MultipleUsers;
+                            TargetConnection.lblTargetLibraryPath.Text = bcv.syv();
                         }
                     }
                 }
             }
             catch (Exception ex)
             {
-                Pelvera.Windows.Logging.LogService.ActiveLogWriter.WriteError(Guid.Empty, bcv.ppw(), bcv.syw(), ex.Message);
+                Pelvera.DocKIT.Core.Logging.LogService.ActiveLogWriter.WriteError(Guid.Empty, bcv.ppw(), bcv.syw(), ex.Message);
             }
         }
 

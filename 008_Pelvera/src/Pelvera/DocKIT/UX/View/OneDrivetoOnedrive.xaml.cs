@@ -35,7 +35,7 @@ namespace Pelvera.DocKIT.UX.View {
             SourceConnection.DataContext = window._spConnectionViewModel;
             // Index 3 is set by position, so this line is tied to the order of items in the source
             // authentication combo box.
-            SourceConnection.AuthenticationTypeComboBox.SelectedIndex = 3;
+            SourceConnection.cmb_Authen_Options.SelectedIndex = 3;
 
             ////Hide Extra Control panel
             SourceConnection.AdditionalOptionsPanel.Visibility = Visibility.Collapsed;
@@ -76,20 +76,20 @@ namespace Pelvera.DocKIT.UX.View {
                         if (string.Equals(btnName, Pelvera.DocKIT.Core.Properties.Resources.TargetCurrentUserRadioButtonName, StringComparison.InvariantCultureIgnoreCase))
                         {
                             //Master current user target settings
-                            window._spConnectionViewModel.TargetTypeOfUser = MigrationUserType.CurrentUser;
+                            window._spConnectionViewModel.TypeOfUser = MigrationUserType.CurrentUser;
                             // The user type on the view model and the info text on the panel are
                             // set together, so they always agree with each other.
-                            TargetConnection.UserTypeTextBlock.Text = Pelvera.DocKIT.Core.Properties.Resources.CurrentUserInfoText;
+                            TargetConnection.lblTargetLibraryPath.Text = Pelvera.DocKIT.Core.Properties.Resources.CurrentUserInfoText;
                         }
 
                         //Validate Master Multiple Users Radio Button Checked
                         else if (string.Equals(btnName, Pelvera.DocKIT.Core.Properties.Resources.TargetMultipleUsersRadioButtonName, StringComparison.InvariantCultureIgnoreCase))
                         {
                             //Multiple user validation settings
-                            window._spConnectionViewModel.TargetTypeOfUser = MigrationUserType.MultipleUsers;
+                            window._spConnectionViewModel.TypeOfUser = MigrationUserType.MultipleUsers;
                             // A button name that matches neither resource string leaves both the
                             // user type and the info text as they were.
-                            TargetConnection.UserTypeTextBlock.Text = Pelvera.DocKIT.Core.Properties.Resources.MultipleUsersInfoText;
+                            TargetConnection.lblTargetLibraryPath.Text = Pelvera.DocKIT.Core.Properties.Resources.MultipleUsersInfoText;
                         }
                     }
                 }

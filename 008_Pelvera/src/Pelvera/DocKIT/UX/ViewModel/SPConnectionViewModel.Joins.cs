@@ -20,6 +20,14 @@ namespace Pelvera.DocKIT.UX.ViewModel
         /// <summary>The target site's context, under the name the site migration options read.</summary>
         public SPOnlineClaimsContext _sptargetContext => _context;
 
+        /// <summary>Whether the source's own files or several users' files are migrated.</summary>
+        MigrationUserType _sourceTypeOfUser;
+        public MigrationUserType SourceTypeOfUser
+        {
+            get { return _sourceTypeOfUser; }
+            set { _sourceTypeOfUser = value; OnPropertyChanged("SourceTypeOfUser"); }
+        }
+
         /// <summary>The user names signed in with, kept for the source site's settings.</summary>
         string _sourceUserName = string.Empty;
         string _targetUserName = string.Empty;
