@@ -59,7 +59,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
             _mainViewModel.SourceCacheItems = new List<SourceCache>();
         }
 
-        /// <summary>The saved jobs are listed again, so the new job's name is checked against them.</summary>
+        /// <summary>The saved jobs are listed again before the new job's explorer opens.</summary>
         Task InitializeJobsAsync()
         {
             return Application.Current.Dispatcher.BeginInvoke((Action)(() => _mainViewModel.DashBoardVModel.EnumerateJobs())).Task;
