@@ -20,6 +20,9 @@ namespace Pelvera.DocKIT.UX.View
         /// </summary>
         public MainViewModel _mainViewModel;
 
+        /// <summary>The explorer's list, under the name the batch panel reads it by.</summary>
+        public FileShareListView ListView => FileShareListViewControl;
+
         #endregion Public Fields
 
         #region Public Methods
@@ -41,8 +44,8 @@ namespace Pelvera.DocKIT.UX.View
                 FileShareBreadCrumb.Load();
                 // Requires _mainViewModel and its _settings to be assigned before Load; a null
                 // here is caught and logged as a connection error.
-                if (this._mainViewModel._settings.MigrationJobType == JobType.DocumentListMigration ||
-                    this._mainViewModel._settings.MigrationJobType == JobType.FullListMigration)
+                if (this._mainViewModel._settings.MigrationJobType == JobType.DocumentLibraryWithFilesAndFolders ||
+                    this._mainViewModel._settings.MigrationJobType == JobType.ListMigration)
                 {
                     // The site-and-list explore link is hidden for both list migration job types
                     // and shown for every other job type.

@@ -24,6 +24,12 @@ namespace Pelvera.DocKIT.UX.View
         public SharePointExplorerListView FolderList_ListView => ListView;
         /// <summary>The explorer's view model, which is its data context.</summary>
         public SharePointExplorerViewModel ExplorerVM => DataContext as SharePointExplorerViewModel;
+        /// <summary>The breadcrumb and the list, under the names the view models read them by.</summary>
+        public BreadCrumbControl _vBreadCrumb => BreadCrumb;
+        public BreadCrumbControl BreadCrumbControl => BreadCrumb;
+        public SharePointExplorerListView _vSharePointItemsList => ListView;
+        public SharePointExplorerListView ExplorerListControl => ListView;
+        public SharePointExplorerListView SharePointExplorerList => ListView;
         #endregion Public Attributes
 
         #region Constructor

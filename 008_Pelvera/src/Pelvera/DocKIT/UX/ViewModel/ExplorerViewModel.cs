@@ -12,7 +12,7 @@ using SPUIManagement.Wizards.Views;
 namespace Pelvera.DocKIT.UX.ViewModel
 {
     /// <summary>The explorer screen: the source tree and list beside the target SharePoint tree and list, and the mappings made between them.</summary>
-    public class ExplorerViewModel : ViewModelBase
+    public partial class ExplorerViewModel : ViewModelBase
     {
         private string _siteName;
         private string _url;

@@ -45,7 +45,7 @@ using SPUIManagement.Wizards.Views;
                 // are loaded into it.
                 await PopulateSitesFromSPRootAsync(context, isRoot);
 
-                await PopulateItemsFromSite(context.Web.Url, context, false);
+                await LoadSubSitesAndLists(context.Web.Url, context, false);
             }
             catch (Exception e)
             {
@@ -59,7 +59,7 @@ using SPUIManagement.Wizards.Views;
             {
                 _currentOnlineContext = context;
                 await PopulateSitesFromSPRootAsync(context, true);
-                _sharePointExplorerViewModel.LoadingMsg = Pelvera.DocKIT.Language.LanguageSelection.Default.Resources.msgloading;
+                _sharePointExplorerViewModel.LoadingMsg = DockLoc.GetLocResource(AllListEnumKeys.SP_Text_LoadingUsers);
                 BitmapImage userImage = null;
                 BitmapImage UnavailuserImage = null;
                 // Both images are created on the dispatcher thread and awaited, so they belong to
@@ -159,7 +159,7 @@ using SPUIManagement.Wizards.Views;
             await Addsitestojobinrootlevelandlibrary();
 
             await FileProperties.DisplaySharePointItemsCount(_sharePointItems.Count);
-            await CalculateItemsForOneDriveUsers();
+            DisplayImportCount();
         }
 
 

@@ -224,7 +224,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                         // Lists and libraries are loaded at the same time as subsites, both from
                         // the container's _spContext. If either one fails, the catch below logs
                         // it.
-                        await Task.WhenAll(this.GetListsAndLibraries(context.Web, context.Web.Url, isRoot), this.GetSubSites(context.Web, context.Web.Url, isRoot));
+                        await Task.WhenAll(this.FetchListsAsync(context.Web, context.Web.Url, isRoot), this.EnumerateSites(context.Web, isRoot));
 
                     }
                 }

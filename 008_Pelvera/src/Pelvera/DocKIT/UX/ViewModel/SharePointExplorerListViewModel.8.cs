@@ -60,8 +60,8 @@ namespace Pelvera.DocKIT.UX.ViewModel
 					// below.
 					await global::System.Threading.Tasks.Task.WhenAll(new global::System.Threading.Tasks.Task[]
 					{
-						this.LoadListsAsync(webInfo, webInfo.Url, isRoot),
-						this.LoadSubSitesAsync(webInfo, webInfo.Url, isRoot)
+						this.FetchListsAsync(webInfo, webInfo.Url, isRoot),
+						this.EnumerateSites(webInfo, isRoot)
 					});
 				}
 				context = null;
@@ -129,14 +129,14 @@ namespace Pelvera.DocKIT.UX.ViewModel
 					breadCrumbItem.Icon = webIcon;
 				}), new object[0]);
 				// The first entry gets index 0; later entries take the last entry's index plus
-				// one, with a missing index counted as 0, so an index of 2 gives 3.
+				// one, so an index of 2 gives 3.
 				if (this._breadCrumbViewModel.SharePointBreadCrumbItems.Count == 0)
 				{
 					breadCrumbItem.SelectedIndex = this._breadCrumbViewModel.SharePointBreadCrumbItems.Count;
 				}
 				else
 				{
-					int num = this._breadCrumbViewModel.SharePointBreadCrumbItems.Select((SharePointBreadCrumbTreeItemDataModel _) => _.SelectedIndex ?? 0).LastOrDefault<int>();
+					int num = this._breadCrumbViewModel.SharePointBreadCrumbItems.Select((SharePointBreadCrumbTreeItemDataModel _) => _.SelectedIndex).LastOrDefault<int>();
 					num++;
 					breadCrumbItem.SelectedIndex = num;
 				}

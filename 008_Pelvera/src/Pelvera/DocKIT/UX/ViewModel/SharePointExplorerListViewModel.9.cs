@@ -1,3 +1,6 @@
+using Folder = Microsoft.SharePoint.Client.Folder;
+using ServerException = Microsoft.SharePoint.Client.ServerException;
+
 namespace Pelvera.DocKIT.UX.ViewModel
 {
     using System;
@@ -223,7 +226,7 @@ using SPUIManagement.Wizards.Views;
         {
             try
             {
-                await this._sharePointExplorerViewModel.AddItems(info, webUrl, listGuid);
+                await this.AddListItemAsync(info, listGuid, webUrl);
             }
             catch (ServerException ex)
             {
@@ -257,15 +260,16 @@ using SPUIManagement.Wizards.Views;
                         BitmapImage bitmapImageDocIcon = null;
                         await Application.Current.Dispatcher.BeginInvoke((Action)(() => { bitmapImageDocIcon = new BitmapImage(new Uri(DockImageLocator.SP_File)); }));
 
-                        Folder nextFolder = this._sharePointExplorerViewModel.SelectedBreadCrumbItem._spContextContainer._spContext.Web.GetFolder(this._sharePointExplorerViewModel.SelectedBreadCrumbItem.ServerRelativeUrl);
+                        var clientContext = this._sharePointExplorerViewModel._spContextContainer._spContext.CreateClientContextAsync(this._sharePointExplorerViewModel.SelectedBreadCrumbItem.SiteUrl);
+                        Folder nextFolder = clientContext.Web.GetFolderByServerRelativeUrl(this._sharePointExplorerViewModel.SelectedBreadCrumbItem.ServerRelativeUrl);
 
                         // The folder, its subfolders and its files are queued together and fetched
-                        // in one ExecuteQueryRetry round trip.
-                        this._sharePointExplorerViewModel.SelectedBreadCrumbItem._spContextContainer._spContext.Load(nextFolder);
+                        // in one ExecuteQuery round trip.
+                        clientContext.Load(nextFolder);
 
-                        this._sharePointExplorerViewModel.SelectedBreadCrumbItem._spContextContainer._spContext.Load(nextFolder.Folders);
-                        this._sharePointExplorerViewModel.SelectedBreadCrumbItem._spContextContainer._spContext.Load(nextFolder.Files);
-                        this._sharePointExplorerViewModel.SelectedBreadCrumbItem._spContextContainer._spContext.ExecuteQueryRetry();
+                        clientContext.Load(nextFolder.Folders);
+                        clientContext.Load(nextFolder.Files);
+                        clientContext.ExecuteQuery();
 
                         // Folders named "Forms" are left out by exact name, so they are never
                         // listed or added as breadcrumb children.

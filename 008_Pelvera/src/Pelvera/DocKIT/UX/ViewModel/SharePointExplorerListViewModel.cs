@@ -85,7 +85,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 // this, the displayed count could miss items still being parsed.
                 await Task.WhenAll(subSitesTask, listsTask);
 
-                await Utilities.FileProperties.DisplaySharePointItemsCount(this.FCWcO.Count);
+                await FileProperties.DisplaySharePointItemsCount(this.FCWcO.Count);
 
                 await this.SwitchLocation();
 
@@ -155,7 +155,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
 
 
                 // This runs after both parses, so the count covers subsites and lists alike.
-                await Utilities.FileProperties.DisplaySharePointItemsCount(this.FCWcO.Count);
+                await FileProperties.DisplaySharePointItemsCount(this.FCWcO.Count);
 
                 await this.SwitchLocation();
 
@@ -202,7 +202,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                     this.MainViewModel.SelectedTimeZoneDescription = this.CurrentWebTimeZoneDescription;
                     // Trailing slashes are trimmed so joining the web URL with the mapping path
                     // does not produce a double slash.
-                    this.MainViewModel.SelectedTimeZoneWebUrl = string.Format(Properties.Resources.ValidationErrorTimeZone_Line, WebCache.Url.TrimEnd('/'), Constants.TIMEZONE_MAPPING_URL);
+                    this.MainViewModel.SelectedTimeZoneWebUrl = string.Format("{0}/{1}", WebCache.Url.TrimEnd('/'), Constants.TIMEZONE_MAPPING_URL);
                     this.MainViewModel.SelectedTimeZoneWebTitle = WebCache.Title;
                 }
             }
@@ -255,10 +255,10 @@ namespace Pelvera.DocKIT.UX.ViewModel
 
                 if (current != null)
                 {
-                    // Queued items are matched by the string form of ListGUID against the user ID.
+                    // Queued items are matched by the string form of their list ID against the user ID.
                     // This is an exact, case-sensitive comparison, so the ID must be in the same
                     // Guid text format.
-                    List<ItemsToImportModel> selecteditems = items.Where(i => i.ListGUID.ToString() == user.ID).ToList();
+                    List<ItemsToImportModel> selecteditems = items.Where(i => i.ContainingListID.ToString() == user.ID).ToList();
 
                     // With zero matches the entry stays blank. For example, three queued items for
                     // a user give TotalItems "3".

@@ -100,5 +100,28 @@ namespace Pelvera.DocKIT.UX.ViewModel
         /// <summary>The main view model of the migration the explorer chooses items for.</summary>
         public MainViewModel _sharePointMigrationViewModel;
         public Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext _currentOnlineContext;
+
+        /// <summary>
+        /// Opens an item chosen in the breadcrumb: a site shows its sub-sites and lists, a user
+        /// its drive, a list or folder its files. Online items are read through REST, on-premises
+        /// ones through the web services.
+        /// </summary>
+        public void EnumurateCurrentSharePointItem(SharePointItemModel item)
+        {
+            if (ListViewModel.ExplorerCategory == SharePointExplorerCategory.OnPremises)
+            {
+                ListViewModel.LoadExistingOnPremisesItems(item);
+            }
+            else
+            {
+                ListViewModel.NavigateByBreadCrumb(item);
+            }
+        }
+
+        /// <summary>Goes to the breadcrumb entry that was chosen, as opening it does.</summary>
+        public void NavigateSharePointItem(SharePointItemModel item)
+        {
+            EnumurateCurrentSharePointItem(item);
+        }
     }
 }
