@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.Globalization;
 using System.IO;
@@ -56,19 +57,14 @@ namespace Pelvera.DocKIT.UX.ViewModel
         {
             try
             {
-                var directory = new DirectoryInfo(path);
-                var items = directory.GetDirectories()
-                    .Where(d => (d.Attributes & FileAttributes.Hidden) == 0)
-                    .OrderBy(d => d.Name, StringComparer.CurrentCultureIgnoreCase)
-                    .Select(d => new FSListModel(d.FullName, d.Name, string.Empty, d.LastWriteTime.ToString(CultureInfo.CurrentCulture), string.Empty, null))
-                    .Concat(directory.GetFiles()
-                    .Where(f => (f.Attributes & FileAttributes.Hidden) == 0)
-                    .OrderBy(f => f.Name, StringComparer.CurrentCultureIgnoreCase)
-                    .Select(f => new FSListModel(f.FullName, f.Name, f.Extension, f.LastWriteTime.ToString(CultureInfo.CurrentCulture), f.Length.ToString(CultureInfo.CurrentCulture), null)))
+                var items = FileShareFolder.GetEntries(path)
+                    .Select(entry => entry is FileInfo file
+                        ? new FSListModel(file.FullName, file.Name, file.Extension, file.LastWriteTime.ToString(CultureInfo.CurrentCulture), file.Length.ToString(CultureInfo.CurrentCulture), null)
+                        : new FSListModel(entry.FullName, entry.Name, string.Empty, entry.LastWriteTime.ToString(CultureInfo.CurrentCulture), string.Empty, null))
                     .ToList();
                 FileShareItems.Clear();
                 foreach (var item in items) FileShareItems.Add(item);
-                CurrentPath = directory.FullName;
+                CurrentPath = new DirectoryInfo(path).FullName;
             }
             catch (Exception ex)
             {
@@ -86,6 +82,23 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 item.NetWorkType = networkItem.NetWorkType;
                 item.NetWorkFolderPath = networkItem.FullPath;
             }
+        }
+    }
+
+    /// <summary>What the file share list shows of a folder.</summary>
+    public static class FileShareFolder
+    {
+        /// <summary>A folder's visible subfolders by name, then its visible files by name.</summary>
+        public static List<FileSystemInfo> GetEntries(string path)
+        {
+            var directory = new DirectoryInfo(path);
+            return directory.GetDirectories().Cast<FileSystemInfo>()
+                .Where(d => (d.Attributes & FileAttributes.Hidden) == 0)
+                .OrderBy(d => d.Name, StringComparer.CurrentCultureIgnoreCase)
+                .Concat(directory.GetFiles()
+                    .Where(f => (f.Attributes & FileAttributes.Hidden) == 0)
+                    .OrderBy(f => f.Name, StringComparer.CurrentCultureIgnoreCase))
+                .ToList();
         }
     }
 }

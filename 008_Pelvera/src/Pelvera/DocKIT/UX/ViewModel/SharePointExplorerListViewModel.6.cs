@@ -33,8 +33,8 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 await Task.Run(async () =>
                 {
                     ItemsToImportModel importItemToUpdate = new ItemsToImportModel();
-                    importItemToUpdate.targetUrl = string.Empty;
-                    // Sites and subsites add nothing, and their targetUrl stays empty.
+                    importItemToUpdate.TargetPath = string.Empty;
+                    // Sites and subsites add nothing, and their target path stays empty.
                     if (targetItem.ItemCategory != SharePointItemCategory.Site && targetItem.ItemCategory != SharePointItemCategory.SubSite)
                     {
                         string currentWeb = string.Empty;
@@ -70,13 +70,13 @@ namespace Pelvera.DocKIT.UX.ViewModel
                             string targetFileRelativeUrl = targetServerRelativeUrl.Substring(currentLibraryRelativeUrl.Length);
                             targetLibraryRelativeUrl = string.Format(@"{0}/{1}", targetLibraryRelativeUrl.TrimStart('/').TrimEnd('/'), targetFileRelativeUrl.TrimStart('/').TrimEnd('/'));
                         }
-                        importItemToUpdate.targetUrl = BuildTargetUrl(currentWeb, targetLibraryRelativeUrl);
+                        importItemToUpdate.TargetPath = BuildTargetUrl(currentWeb, targetLibraryRelativeUrl);
 
                         if (_sharePointExplorerViewModel._sharePointMigrationViewModel.ImportItems != null && _sharePointExplorerViewModel._sharePointMigrationViewModel.ImportItems.Count > 0)
                         {
                             // Matching ignores case and a trailing slash, so "…/Docs/" and
                             // "…/docs" are the same target.
-                            var filleredImportItems = _sharePointExplorerViewModel._sharePointMigrationViewModel.ImportItems.Where(a => string.Equals(a.TargetPath.TrimEnd('/'), importItemToUpdate.targetUrl.TrimEnd('/'), StringComparison.InvariantCultureIgnoreCase));
+                            var filleredImportItems = _sharePointExplorerViewModel._sharePointMigrationViewModel.ImportItems.Where(a => string.Equals(a.TargetPath.TrimEnd('/'), importItemToUpdate.TargetPath.TrimEnd('/'), StringComparison.InvariantCultureIgnoreCase));
                             foreach (ItemsToImportModel item in filleredImportItems)
                             {
                                 var sharePointItem = new SharePointItemModel();
@@ -166,7 +166,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 // stack is updated.
                 _sharePointExplorerViewModel.CurrentBreadCrumbItem = breadCrumbItem;
                 _sharePointExplorerViewModel.SharePointBreadCrumbItems.Add(breadCrumbItem);
-                await _sharePointExplorerViewModel.AddNavigationStackItems();
+                await _sharePointExplorerViewModel.BreadCrumbViewModel.AddNavigationStackItems();
             }
             catch (Exception ex)
             {
@@ -211,7 +211,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                     {
                         // Any state not handled above, such as an active site, loads the items at
                         // once.
-                        GetUserItems(UserItem);
+                        FillUserPersonalSites(UserItem);
                     }
                     
                 }
@@ -238,7 +238,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                     // The timer is stopped before the items load, so a later tick cannot load them
                     // again.
                     onedriveSchedulerTimer.Stop();
-                    GetUserItems(UserItem);
+                    FillUserPersonalSites(UserItem);
                 }
             }
             catch (Exception ex)

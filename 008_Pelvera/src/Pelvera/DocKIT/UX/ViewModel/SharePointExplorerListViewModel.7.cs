@@ -178,7 +178,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 {
                     // new Guid throws on a malformed ListGuid. The catch below logs it and leaves
                     // TotalItems unchanged.
-                    string rootFolder = await this.GetTargetServerRelativeUrl(this._currentOnlineContext, new Guid(currentItem.ListGuid), currentItem.SiteUrl);
+                    string rootFolder = await this._sharePointExplorerViewModel.GetTargetServerRelativeUrl(this._currentOnlineContext, new Guid(currentItem.ListGuid), currentItem.SiteUrl);
 
                     targetUrl = BuildTargetUrl(currentItem.SiteUrl, rootFolder);
                 }

@@ -186,16 +186,14 @@ namespace Pelvera.DocKIT.UX.ViewModel
             }
         }
 
-        private async Task<XPathNodeIterator> GetSubSitesFromSharePoint(string url, SPOnlineClaimsContext context)
+        private Task<XPathNodeIterator> GetSubSitesFromSharePoint(string url, SPOnlineClaimsContext context)
         {
-            XPathDocument document = await context.GetDocumentAsync(url.TrimEnd('/') + CoreResHelper.SubWebCancelCAMLQuery, true);
-            return document.CreateNavigator().Select(CoreResHelper.WebRoot, SPOnlineClaimsContext.DefaultNamespaces);
+            return SharePointExplorerQueries.GetSubSitesAsync(context, url);
         }
 
-        private async Task<XPathNodeIterator> GetListsFromSharePoint(string url, SPOnlineClaimsContext context)
+        private Task<XPathNodeIterator> GetListsFromSharePoint(string url, SPOnlineClaimsContext context)
         {
-            XPathDocument document = await context.GetDocumentAsync(url.TrimEnd('/') + CoreResHelper.SiteAndListCancelCAMLQuery, true);
-            return document.CreateNavigator().Select(CoreResHelper.WebRoot, SPOnlineClaimsContext.DefaultNamespaces);
+            return SharePointExplorerQueries.GetListsAsync(context, url);
         }
 
         /// <summary>Adds each sub-site of the REST answer to the list and under the last breadcrumb entry.</summary>
@@ -310,18 +308,18 @@ namespace Pelvera.DocKIT.UX.ViewModel
             return new Uri(siteUrl).GetLeftPart(UriPartial.Authority) + "/" + (serverRelativeUrl ?? string.Empty).Trim('/');
         }
 
-        /// <summary>The path of a list's root folder, read from the site by the list's ID.</summary>
-        private async Task<string> GetTargetServerRelativeUrl(SPOnlineClaimsContext context, Guid listId, string siteUrl)
-        {
-            XPathDocument document = await context.GetDocumentAsync(string.Format("{0}/_api/web/lists(guid'{1}')/RootFolder", siteUrl.TrimEnd('/'), listId), true);
-            return document.CreateNavigator().SelectSingleNode("//d:ServerRelativeUrl", SPOnlineClaimsContext.DefaultNamespaces)?.Value ?? string.Empty;
-        }
-
         /// <summary>The drive's path below its host, whether the item holds it as a path or a full address.</summary>
         private static string GetServerRelativeUrlWithoutSiteUrl(SharePointItemModel item)
         {
             string url = item.ServerRelativeUrl ?? string.Empty;
             return url.StartsWith("http", StringComparison.InvariantCultureIgnoreCase) ? new Uri(url).AbsolutePath : url;
+        }
+
+        /// <summary>Empties the list while a user's drive is looked up.</summary>
+        private void PrepareUserItemsLoading()
+        {
+            SharePointItems.Clear();
+            _sharePointExplorerViewModel.LoadingMsg = DockLoc.GetLocResource(AllListEnumKeys.SP_Text_LoadingItems);
         }
 
         /// <summary>Empties the list before a list's or folder's files are loaded into it.</summary>

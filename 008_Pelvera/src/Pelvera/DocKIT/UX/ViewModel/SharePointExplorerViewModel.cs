@@ -1,8 +1,12 @@
 #region Namespaces
 
+using System;
 using System.Collections.Generic;
+using System.Threading.Tasks;
+using System.Xml.XPath;
 using Pelvera.DocKIT.Core;
 using Pelvera.DocKIT.Core.Logging;
+using Pelvera.DocKIT.Core.SharePoint;
 using Pelvera.DocKIT.UX.View;
 using Pelvera.DocKIT.Utilities;
 using System.Windows;
@@ -118,10 +122,45 @@ namespace Pelvera.DocKIT.UX.ViewModel
             }
         }
 
+        /// <summary>The path of a list's root folder, read from the site by the list's ID.</summary>
+        public System.Threading.Tasks.Task<string> GetTargetServerRelativeUrl(Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext context, System.Guid listId, string siteUrl)
+        {
+            return SharePointExplorerQueries.GetListRootFolderAsync(context, listId, siteUrl);
+        }
+
         /// <summary>Goes to the breadcrumb entry that was chosen, as opening it does.</summary>
         public void NavigateSharePointItem(SharePointItemModel item)
         {
             EnumurateCurrentSharePointItem(item);
+        }
+    }
+
+    /// <summary>The explorer's reads of a SharePoint Online site through its REST service.</summary>
+    public static class SharePointExplorerQueries
+    {
+        /// <summary>The site's sub-sites, one entry each.</summary>
+        public static Task<XPathNodeIterator> GetSubSitesAsync(SPOnlineClaimsContext context, string siteUrl)
+        {
+            return SelectEntriesAsync(context, siteUrl, CoreResHelper.SubWebCancelCAMLQuery);
+        }
+
+        /// <summary>The site's visible lists, one entry each, with their root folders.</summary>
+        public static Task<XPathNodeIterator> GetListsAsync(SPOnlineClaimsContext context, string siteUrl)
+        {
+            return SelectEntriesAsync(context, siteUrl, CoreResHelper.SiteAndListCancelCAMLQuery);
+        }
+
+        /// <summary>The path of a list's root folder, read from the site by the list's ID.</summary>
+        public static async Task<string> GetListRootFolderAsync(SPOnlineClaimsContext context, Guid listId, string siteUrl)
+        {
+            XPathDocument document = await context.GetDocumentAsync(string.Format("{0}/_api/web/lists(guid'{1}')/RootFolder", new Uri(siteUrl).AbsolutePath.TrimEnd('/'), listId), true);
+            return document.CreateNavigator().SelectSingleNode("//d:ServerRelativeUrl", SPOnlineClaimsContext.DefaultNamespaces)?.Value ?? string.Empty;
+        }
+
+        private static async Task<XPathNodeIterator> SelectEntriesAsync(SPOnlineClaimsContext context, string siteUrl, string query)
+        {
+            XPathDocument document = await context.GetDocumentAsync(new Uri(siteUrl).AbsolutePath.TrimEnd('/') + query, true);
+            return document.CreateNavigator().Select(CoreResHelper.WebRoot, SPOnlineClaimsContext.DefaultNamespaces);
         }
     }
 }
