@@ -196,7 +196,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                                 namedListSpecified = string.Format("{0}/SPModernUI/CustomPages/CreateItem.aspx?ListName={1}&Content-Type=Folder&FolderName={2}", targetItem.ServerRelativeUrl, listName,folderName);
                             }
                             // Any status other than 201 (Created) counts as failure.
-                            var response = await RestServiceMethodReturnStatusCode(siteURL, namedListSpecified, webUrl);
+                            var response = await CreateFolder(namedListSpecified, webUrl, siteURL);
                             if (response != 201)
                             {
                                 this.ExplorerViewModel.PopMessage = LocalSharePointResourceLoader.GetLocalResource("SPMigratorFolderCreationFailed");
@@ -264,7 +264,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                             siteURL = this._currentOnlineContext.Web.Url;
                         // baseType is passed on unchanged, so it selects the kind of list to
                         // create. A 201 response is the only success.
-                        var response = await RestServiceMethodbaseTypeForList(libraryName, baseType, siteURL);
+                        var response = await CreateNewList(libraryName, baseType, siteURL);
                         if (response != 201)
                         {
                             this.ExplorerViewModel.PopMessage = LocalSharePointResourceLoader.GetLocalResource("SPMigratorCreateDocumentLibFailureMessage");

@@ -32,14 +32,14 @@ namespace Pelvera.DocKIT.UX.ViewModel
          {
             // Both the source and target paths must match, ignoring case. Only the first match is
             // removed, so a duplicate queue entry stays behind.
-            var itemsToImportModel = ItemsToImportModel.ImportItems.Where(a => string.Equals(sharepointItem.SourceUrl, a.FilePath, StringComparison.InvariantCultureIgnoreCase) && string.Equals(sharepointItem.TargetUrl, a.TargetPath, StringComparison.InvariantCultureIgnoreCase)).FirstOrDefault();
+            var itemsToImportModel = MainViewModel.ImportItems.Where(a => string.Equals(sharepointItem.SourceUrl, a.FilePath, StringComparison.InvariantCultureIgnoreCase) && string.Equals(sharepointItem.TargetUrl, a.TargetPath, StringComparison.InvariantCultureIgnoreCase)).FirstOrDefault();
 
             // When no queued entry matches, the item is left in the view and the dirty flag is not
             // set.
             if (itemsToImportModel != null)
             {
                SharePointItems.Remove(sharepointItem);
-               ItemsToImportModel.ImportItems.Remove(itemsToImportModel);
+               MainViewModel.ImportItems.Remove(itemsToImportModel);
                // Marks the online items view as changed so that the queue removal is picked up.
                SharePointOnlineItemsViewModel._isDirty = true;
             }
@@ -149,7 +149,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
             endPointUri = string.Format(CommonConstants.SharePointApiCreateFolderPath, path, title.Quoted());
          }
 
-         using (var response = await MKColAsync(string.Empty, endPointUri))
+         using (var response = await MKColAsync(endPointUri))
          {
             statusCode = Convert.ToInt32(response.StatusCode);
          }

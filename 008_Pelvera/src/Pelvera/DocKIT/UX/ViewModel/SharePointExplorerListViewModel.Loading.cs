@@ -401,5 +401,24 @@ namespace Pelvera.DocKIT.UX.ViewModel
             }
             _sourceIconCaches.Remove(cache);
         }
+        /// <summary>
+        /// Deletes a list (named by its title), a folder or a file from the site; true when the
+        /// site took the delete.
+        /// </summary>
+        private async Task<bool> DeleteSharePointItems(SharePointItemModel item)
+        {
+            string resource = item.ItemCategory == SharePointItemCategory.List ? "lists/GetByTitle('{0}')"
+                : item.ItemCategory == SharePointItemCategory.Folder ? "GetFolderByServerRelativeUrl('{0}')"
+                : "GetFileByServerRelativeUrl('{0}')";
+            string uri = item.SiteUrl.TrimEnd('/') + "/_api/web/" + string.Format(resource, item.ServerRelativeUrl.Replace("'", "''"));
+            var request = new System.Net.Http.HttpRequestMessage(System.Net.Http.HttpMethod.Post, uri);
+            request.Headers.Add(CommonConstants.HTTP_Header_FormDigest, (await _currentOnlineContext.GetContextInformationAsync()).FormDigestValue);
+            request.Headers.Add(CommonConstants.HTTP_Header_RequestHmthod, "DELETE");
+            request.Headers.Add("IF-MATCH", "*");
+            using (var response = await _currentOnlineContext.SendAsync(request))
+            {
+                return response.IsSuccessStatusCode;
+            }
+        }
     }
 }

@@ -37,6 +37,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         private SharePointBreadCrumbControlViewModel tJDpSZ => BreadCrumbViewModel;
         private SharePointBreadCrumbControlViewModel sharePointExplorerTreeItemDataModel => BreadCrumbViewModel;
         private SharePointBreadCrumbControlViewModel _SharePointBreadCrumbViewModel => BreadCrumbViewModel;
+        private SharePointBreadCrumbControlViewModel breadCrumbVM => BreadCrumbViewModel;
 
         /// <summary>The sites, lists, folders, files or users the list shows.</summary>
         public ObservableCollection<SharePointItemModel> SharePointItems { get; set; } = new ObservableCollection<SharePointItemModel>();

@@ -26,6 +26,27 @@ namespace Pelvera.DocKIT.UX.ViewModel
         internal const string TIMEZONE_MAPPING_URL = "_layouts/15/regionalsetng.aspx";
     }
 
+    /// <summary>The kinds of item a new path in a library is made as.</summary>
+    internal static class DataConstants
+    {
+        internal const string File_Type = "File";
+        internal const string Folder_Type = "Folder";
+    }
+
+    /// <summary>The explorer list's questions and its delete messages.</summary>
+    internal static class MessageStrings
+    {
+        internal const string M005_DeleteSelectedItemMsg = "Delete the selected item from SharePoint?";
+    }
+
+    internal static class BusinessStrings
+    {
+        internal const string BS0780_DlgBox_LoadingMessage_Text = "Deleting...";
+        internal const string M009_DeleteErrorMsg = "The item could not be deleted.";
+        internal const string BS1337_MessageExplorerDelete_ErrorMsg = "Deleting a SharePoint item failed";
+        internal const string BS1338_CheckConfirmDeleteErrorMsg = "Removing a queued item failed";
+    }
+
     /// <summary>The explorer list's loading and count texts.</summary>
     internal static class AllListEnumKeys
     {
