@@ -186,8 +186,7 @@ namespace Pelvera.DocKIT.UX.View
             {
                 // File filters are refreshed before folder filters. If the DataContext is not the
                 // view model, nothing is refreshed.
-                filterFolder.ReFreshFileFilters();
-                filterFolder.ReFreshFolderFilters();
+                _ = filterFolder.RefreshFiltersAsync();
             }
         }
 

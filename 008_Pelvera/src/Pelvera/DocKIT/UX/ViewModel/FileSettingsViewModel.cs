@@ -41,7 +41,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         /// </summary>
         private char[] _invalidPathChars
         {
-            get { return TextConstants.InvalidCharacters.ToCharArray(); }
+            get { return Pelvera.DocKIT.Core.Utilities.FileSystemHelper.InvalidCharacters; }
         }
         private RelayCommand _projectConfigurationCommand;
 
@@ -125,7 +125,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         /// <returns>true if it has, false otherwise</returns>
         public bool DoesContainInvalidCharacters(string name)
         {
-            // True when at least one character of TextConstants.InvalidCharacters occurs in name.
+            // True when at least one character of FileSystemHelper.InvalidCharacters occurs in name.
             // An empty name gives false, and a null name throws.
             return !(name.IndexOfAny(_invalidPathChars) == -1);
         }

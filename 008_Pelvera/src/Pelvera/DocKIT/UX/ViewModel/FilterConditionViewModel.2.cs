@@ -28,7 +28,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 if (isFromFile && _projectSettings.FileFilters != null &&
                     (_projectSettings.FileFilters.Count > 0 || _projectSettings.FolderFilters.Count > 0))
                 {
-                    await BindMappingColumnsFromProject();
+                    await ReloadFilters();
                     // Re-enabled here because LoadMappingColumns turns refresh off and never turns
                     // it back on.
                     IsRefreshEnabled = true;
@@ -52,10 +52,10 @@ namespace Pelvera.DocKIT.UX.ViewModel
                                 itemColumn.SharePointColumn = item.SharePointColumn;
                                 // Each visible column gets its own default, operator and property
                                 // lists, so these are built once per row.
-                                itemColumn.DefaultColumns = await AddDefaultMetadataColumns();
-                                itemColumn.OperatorValues = await FilterConditionOperatorColumns();
-                                var metaDatas = await ColumnMappingMethods();
-                                itemColumn.FilePropertyColumns = await CreateFilePropertyColumns();
+                                itemColumn.DefaultColumns = await GetExportDefaultColumns();
+                                itemColumn.OperatorValues = await GetOperators();
+                                var metaDatas = await getFilterColumnsDocModeFilderMode();
+                                itemColumn.FilePropertyColumns = await GetFileColumn();
                                 // Bound collections are changed on the UI thread. Metadata entries
                                 // come after the file property columns, in the order they were
                                 // returned.
@@ -87,7 +87,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         /// Replaces the grid contents with saved filters. Clearing and adding both go through the
         /// dispatcher, so the clear finishes before any row is added.
         /// </summary>
-        private async Task LoadMappingColumns(List<FilterConditionModel> fileFilters,
+        public async Task UpdateEditValues(List<FilterConditionModel> fileFilters,
             List<FilterConditionModel> folderFilters)
         {
             try
@@ -96,8 +96,6 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 {
                     IsRefreshEnabled = false;
                     MappingFileColumns.Clear();
-                    // This list is cleared, but file filters are loaded into MappingFileColumns.
-                    FilterFileColumns.Clear();
                     FilterFolderColumns.Clear();
                 });
                 foreach (var item in fileFilters)
@@ -121,7 +119,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
             // This is null when nothing matches. Remove then returns false instead of throwing.
             var isNew = MappingFileColumns
                 .Where(a => a.SourceColumn.Trim() ==
-                            PropertySetup.ActualFilePropertiesLeft.ColumnActualName.Trim() &&
+                            SelectedColumnMappingItem.SourceColumn.Trim() &&
                             a.IsVisible == false)
                 .FirstOrDefault();
             await Application.Current.Dispatcher.BeginInvoke(() => { MappingFileColumns.Remove(isNew); });
@@ -130,7 +128,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 var isNewMetadataFileTableColumns = MetadataFileTableColumns
                     .Where(a =>
                         a.SourceColumn.Trim() ==
-                        PropertySetup.ActualFilePropertiesLeft.ColumnActualName.Trim() &&
+                        SelectedColumnMappingItem.SourceColumn.Trim() &&
                         a.IsVisible == false)
                     .FirstOrDefault();
 
@@ -154,7 +152,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
             var isNew = FilterFolderColumns
                 .Where(a =>
                     a.SourceColumn.Trim() ==
-                    PropertySetup.ActualFilePropertiesLeft.ColumnActualName.Trim() && a.IsVisible == false)
+                    SelectedColumnMappingItem.SourceColumn.Trim() && a.IsVisible == false)
                 .FirstOrDefault();
             await Application.Current.Dispatcher.BeginInvoke(() => { FilterFolderColumns.Remove(isNew); });
             if (MetadataFileTableColumns != null)
@@ -162,7 +160,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 var isNewMetadataFileTableColumns = MetadataFileTableColumns
                     .Where(a =>
                         a.SourceColumn.Trim() ==
-                        PropertySetup.ActualFilePropertiesLeft.ColumnActualName.Trim() &&
+                        SelectedColumnMappingItem.SourceColumn.Trim() &&
                         a.IsVisible == false)
                     .FirstOrDefault();
 

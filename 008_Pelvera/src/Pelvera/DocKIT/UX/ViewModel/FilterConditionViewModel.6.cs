@@ -18,7 +18,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         /// <summary>
         /// Load Filter List
         /// </summary>
-        public async Task LoadFilterWhereConditionList()
+        public async Task LoadFileFiltersInViewMode()
         {
             try
             {
@@ -42,9 +42,9 @@ namespace Pelvera.DocKIT.UX.ViewModel
                         // at a time and each add is awaited, so every row gets the count of rows
                         // already present: 0, 1, 2 and so on, matching its position.
                         defalutColumn.RowIndex = this.MappingFileColumns.Count;
-                        defalutColumn.MetadataColumns = await MetadataColumnsCollection();
-                        defalutColumn.FilePropertyColumns = await FilePropertyCollection();
-                        defalutColumn.OperatorValues = await FilterOperatorCollection();
+                        defalutColumn.MetadataColumns = await getFilterColumnsDocModeFilderMode();
+                        defalutColumn.FilePropertyColumns = await GetFileColumn();
+                        defalutColumn.OperatorValues = await GetOperators();
                         // The saved property type sets Source, TypeOfValue and Category alike.
                         defalutColumn.Source = item.PropertyTypeValue;
                         defalutColumn.TypeOfValue = item.PropertyTypeValue;
@@ -109,7 +109,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                         // The row is added only after all of its fields and lists are filled.
                         // Binding therefore sees a complete row, and the collection changes only
                         // on the UI thread.
-                        await App.Current.Dispatcher.BeginInvoke(
+                        await Application.Current.Dispatcher.BeginInvoke(
                              new Action(() =>
                              {
                                  this.MappingFileColumns.Add(defalutColumn);
@@ -134,7 +134,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         /// <summary>
         /// Load Filter Where Condition List Async
         /// </summary>
-        public async Task LoadFilterWhereConditionListAsync()
+        public async Task ReLoadFileFilters()
         {
             try
             {
@@ -151,9 +151,9 @@ namespace Pelvera.DocKIT.UX.ViewModel
                         defalutColumn.OperatorValue = item.Operator;
                         defalutColumn.ConnectorValue = item.LogicalOperator;
                         defalutColumn.RowIndex = this.MappingFileColumns.Count;
-                        defalutColumn.MetadataColumns = await MetadataColumnsCollection();
-                        defalutColumn.FilePropertyColumns = await FilePropertyCollection();
-                        defalutColumn.OperatorValues = await FilterOperatorCollection();
+                        defalutColumn.MetadataColumns = await getFilterColumnsDocModeFilderMode();
+                        defalutColumn.FilePropertyColumns = await GetFileColumn();
+                        defalutColumn.OperatorValues = await GetOperators();
                         defalutColumn.Source = item.PropertyTypeValue;
                         defalutColumn.TypeOfValue = item.PropertyTypeValue;
                         defalutColumn.Category = item.PropertyTypeValue;
@@ -200,7 +200,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                         }
                         // The finished row is appended on the UI thread. Awaiting the add keeps
                         // the RowIndex of the next row equal to its position.
-                        await App.Current.Dispatcher.BeginInvoke(
+                        await Application.Current.Dispatcher.BeginInvoke(
                              new Action(() =>
                              {
                                  this.MappingFileColumns.Add(defalutColumn);
@@ -220,13 +220,13 @@ namespace Pelvera.DocKIT.UX.ViewModel
         /// <summary>
         /// Load Folder Filter Where Condition List Async
         /// </summary>
-        public async Task LoadFolderFilterWhereConditionListAsync()
+        public async Task LoadFolderFiltersInViewMode()
         {
             try
             {
                 // Unlike the file lists, this method does no text, numeric or date classification
                 // and adds no date picker. Rows keep only the shared operator list.
-                foreach (var item in _projectSettings.FileFilters)
+                foreach (var item in _projectSettings.FolderFilters)
                 {
                     try
                     {
@@ -237,12 +237,10 @@ namespace Pelvera.DocKIT.UX.ViewModel
                         defalutColumn.TargetColumn = item.Value;
                         defalutColumn.OperatorValue = item.Operator;
                         defalutColumn.ConnectorValue = item.LogicalOperator;
-                        // RowIndex here is read from MappingFileColumns, while the rows are added
-                        // to FilterFolderColumns.
-                        defalutColumn.RowIndex = this.MappingFileColumns.Count;
-                        defalutColumn.MetadataColumns = await MetadataColumnsCollection();
-                        defalutColumn.FilePropertyColumns = await FilePropertyCollection();
-                        defalutColumn.OperatorValues = await FilterOperatorCollection();
+                        defalutColumn.RowIndex = this.FilterFolderColumns.Count;
+                        defalutColumn.MetadataColumns = await getFilterColumnsDocModeFilderMode();
+                        defalutColumn.FilePropertyColumns = await GetFileColumn();
+                        defalutColumn.OperatorValues = await GetOperators();
                         defalutColumn.Source = item.PropertyTypeValue;
                         defalutColumn.TypeOfValue = item.PropertyTypeValue;
                         defalutColumn.Category = item.PropertyTypeValue;
@@ -262,7 +260,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                         {
                             defalutColumn.ConnectorIndex = 1;
                         }
-                        await App.Current.Dispatcher.BeginInvoke(
+                        await Application.Current.Dispatcher.BeginInvoke(
                              new Action(() =>
                              {
                                  // Folder rows go into FilterFolderColumns, not
@@ -301,9 +299,9 @@ namespace Pelvera.DocKIT.UX.ViewModel
                         defalutColumn.OperatorValue = item.Operator;
                         defalutColumn.ConnectorValue = item.LogicalOperator;
                         defalutColumn.RowIndex = this.MappingFileColumns.Count;
-                        defalutColumn.MetadataColumns = await MetadataColumnsCollection();
-                        defalutColumn.FilePropertyColumns = await FilePropertyCollection();
-                        defalutColumn.OperatorValues = await FilterOperatorCollection();
+                        defalutColumn.MetadataColumns = await getFilterColumnsDocModeFilderMode();
+                        defalutColumn.FilePropertyColumns = await GetFileColumn();
+                        defalutColumn.OperatorValues = await GetOperators();
 
                         defalutColumn.Source = item.PropertyTypeValue;
                         defalutColumn.TypeOfValue = item.PropertyTypeValue;

@@ -11,7 +11,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
 {
     public partial class FilterConditionViewModel : ViewModelBase
     {
-        private async Task OpenFolderFilters()
+        public async Task ReLoadFolderFilters()
         {
             MetadataFileProperties fileProperties = new MetadataFileProperties();
             foreach (FilterCondition fol in _projectSettings.FolderFilters)
@@ -28,10 +28,10 @@ namespace Pelvera.DocKIT.UX.ViewModel
                     defalutColumn.ConnectorValue = fol.LogicalOperator;
                     // RowIndex is the row count before this row is added, so rows are numbered 0,
                     // 1, 2 in the order of the saved folder filters.
-                    defalutColumn.RowIndex = MappingFileColumns.Count;
-                    defalutColumn.MetadataColumns = await GetMetadataColumns();
-                    defalutColumn.FilePropertyColumns = await GetFilePropertyColumns();
-                    defalutColumn.OperatorValues = await GetOperatorValues();
+                    defalutColumn.RowIndex = FilterFolderColumns.Count;
+                    defalutColumn.MetadataColumns = await getFilterColumnsDocModeFilderMode();
+                    defalutColumn.FilePropertyColumns = await GetFileColumn();
+                    defalutColumn.OperatorValues = await GetOperators();
                     defalutColumn.Source = fol.PropertyTypeValue;
                     defalutColumn.TypeOfValue = fol.PropertyTypeValue;
                     defalutColumn.Category = fol.PropertyTypeValue;
@@ -71,12 +71,11 @@ namespace Pelvera.DocKIT.UX.ViewModel
                             if (isExist == null) defalutColumn.OperatorValues.Add(metadata);
                         }));
                     }
-                    // The selected operator is matched on LogicalConnector, not on Operator; when
-                    // no entry has that SourceColumn the selection stays null.
-                    defalutColumn.OperatorSelectedItem = defalutColumn.OperatorValues.FirstOrDefault(o => o.SourceColumn == fol.LogicalConnector);
+                    // When no entry has the saved operator as its SourceColumn the selection stays null.
+                    defalutColumn.OperatorSelectedItem = defalutColumn.OperatorValues.FirstOrDefault(o => o.SourceColumn == fol.Operator);
                     // Only a case-insensitive match on And gives index 0; any other connector,
                     // including null, gives index 1.
-                    if (String.Equals(defalutColumn.ConnectorValue, Constants.And, StringComparison.InvariantCultureIgnoreCase))
+                    if (String.Equals(defalutColumn.ConnectorValue, Core.Constants.String.LogicalAnd, StringComparison.InvariantCultureIgnoreCase))
                     {
                         defalutColumn.ConnectorIndex = 0;
                     }
@@ -84,12 +83,12 @@ namespace Pelvera.DocKIT.UX.ViewModel
                     {
                         defalutColumn.ConnectorIndex = 1;
                     }
-                    // The row joins the bound MappingFileColumns collection on the UI thread and
+                    // The row joins the bound FilterFolderColumns collection on the UI thread and
                     // only after its operator values are complete, so the view never shows a
                     // half-built row.
                     await Application.Current.Dispatcher.BeginInvoke(new Action(() =>
                     {
-                        MappingFileColumns.Add(defalutColumn);
+                        FilterFolderColumns.Add(defalutColumn);
                     }));
                 }
                 catch (Exception ex)

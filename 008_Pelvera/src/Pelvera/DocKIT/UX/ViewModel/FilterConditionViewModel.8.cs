@@ -38,14 +38,14 @@ namespace Pelvera.DocKIT.UX.ViewModel
                         {
                             await Application.Current.Dispatcher.BeginInvoke(new System.Action(() =>
                             {
-                                metadataColumn.MapColumnsOperator = jw();
+                                metadataColumn.SelectedItemValue = jw();
                             }));
                         }
                         else
                         {
                             await Application.Current.Dispatcher.BeginInvoke(new System.Action(() =>
                             {
-                                metadataColumn.MapColumnsOperator = kb();
+                                metadataColumn.SelectedItemValue = kb();
                             }));
                         }
                     }
@@ -61,14 +61,14 @@ namespace Pelvera.DocKIT.UX.ViewModel
                         {
                             await Application.Current.Dispatcher.BeginInvoke(new System.Action(() =>
                             {
-                                fileProperty.MapColumnsOperator = jw();
+                                fileProperty.SelectedItemValue = jw();
                             }));
                         }
                         else
                         {
                             await Application.Current.Dispatcher.BeginInvoke(new System.Action(() =>
                             {
-                                fileProperty.MapColumnsOperator = kb();
+                                fileProperty.SelectedItemValue = kb();
                             }));
                         }
                     }
@@ -102,7 +102,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 {
                     await Application.Current.Dispatcher.BeginInvoke(new System.Action(() =>
                     {
-                        item.SelectedOperator = FilterOperators.First();
+                        item.OperatorSelectedItem = FilterOperators.First();
                     }));
                 }
             }

@@ -21,9 +21,9 @@ namespace Pelvera.DocKIT.UX.ViewModel
             {
                 try
                 {
-                    item.MetadataColumns = await GetMetadataColumns();
-                    item.FilePropertyColumns = await GetFilePropertyColumns();
-                    item.OperatorValues = await GetOperatorCondition();
+                    item.MetadataColumns = await getFilterColumnsDocModeFilderMode();
+                    item.FilePropertyColumns = await GetFileColumn();
+                    item.OperatorValues = await GetOperators();
                     // Numeric matching is case-sensitive, but date matching lowercases the source
                     // column first. A null SourceColumn throws here, and the outer catch logs it
                     // for that row.
@@ -83,9 +83,9 @@ namespace Pelvera.DocKIT.UX.ViewModel
             {
                 try
                 {
-                    item.MetadataColumns = await GetMetadataColumns();
-                    item.FilePropertyColumns = await GetFilterColumns();
-                    item.OperatorValues = await GetOperatorCondition();
+                    item.MetadataColumns = await getFilterColumnsDocModeFilderMode();
+                    item.FilePropertyColumns = await GetFolderColumn();
+                    item.OperatorValues = await GetOperators();
                     if (!metdataProperties.NumericFilterValues.Contains(item.SourceColumn) && !metdataProperties.DateFilterValues.Contains(item.SourceColumn.ToLower()))
                     {
                         foreach (var propertyText in metdataProperties.OperatorTextValues)
@@ -129,7 +129,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
             // would throw on Trim.
             foreach (var filterCondition in MappingFileColumns.Where(a => a.Source != MigratorConstants.UNUSED && a.Source.Trim() != string.Empty))
             {
-                filterCondition.OperatorValues = await GetOperatorCondition();
+                filterCondition.OperatorValues = await GetOperators();
             }
         }
     }

@@ -1,0 +1,9 @@
+// Hidden string accessors the filter screen calls; the table they read is not in the program, so each returns an empty string.
+namespace c
+{
+    internal sealed partial class awx
+    {
+        internal static string jw() { return string.Empty; }
+        internal static string kb() { return string.Empty; }
+    }
+}
