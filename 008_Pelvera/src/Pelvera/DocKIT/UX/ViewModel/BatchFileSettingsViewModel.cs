@@ -147,34 +147,34 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 // a second time can leave more than one option set.
                 if (jobSettings != null && jobSettings.SiteMigrationOption != null)
                 {
-                    if (jobSettings.SiteMigrationOption.MigrationOption == SiteOption.Create)
+                    if (jobSettings.SiteMigrationOption.MigrationOption == SiteOption.CreateAsSubSite)
                     {
                         this.CreateSite = true;
                     }
-                    else if (jobSettings.SiteMigrationOption.MigrationOption == SiteOption.Merge)
+                    else if (jobSettings.SiteMigrationOption.MigrationOption == SiteOption.MergeSite)
                     {
                         this.MergeSite = true;
 
                         // The list handling under a merge is only read when the site option is
                         // Merge. In every other case OverwriteSite keeps its default of true.
-                        if (jobSettings.SiteMigrationOption.ListMigrationOption == ListMigrationOption.Overwrite)
+                        if (jobSettings.SiteMigrationOption.ListMigrationOption == ListMigrationOption.DeleteAndCreate)
                         {
                             this.OverwriteSite = true;
                         }
 
-                        else if (jobSettings.SiteMigrationOption.ListMigrationOption == ListMigrationOption.Leave)
+                        else if (jobSettings.SiteMigrationOption.ListMigrationOption == ListMigrationOption.LeaveAsIs)
                         {
                             this.LeaveSite = true;
                         }
 
-                        else if (jobSettings.SiteMigrationOption.ListMigrationOption == ListMigrationOption.Retain)
+                        else if (jobSettings.SiteMigrationOption.ListMigrationOption == ListMigrationOption.MergeSite)
                         {
                             this.RetainSite = true;
                         }
                         
                     }
 
-                    else if (jobSettings.SiteMigrationOption.MigrationOption == SiteOption.Replace)
+                    else if (jobSettings.SiteMigrationOption.MigrationOption == SiteOption.DeleteAndCreate)
                     {
                         this.ReplaceSite = true;
                     }
@@ -183,17 +183,17 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 // The list options are read on their own, apart from the site options above.
                 if (jobSettings != null && jobSettings.ListMigrationOption != null)
                 {
-                    if (jobSettings.ListMigrationOption.MigrationOption == ListMigrationOption.Overwrite)
+                    if (jobSettings.ListMigrationOption.MigrationOption == ListMigrationOption.DeleteAndCreate)
                     {
                         this.ReplaceList = true;
                     }
 
-                    else if (jobSettings.ListMigrationOption.MigrationOption == ListMigrationOption.Retain)
+                    else if (jobSettings.ListMigrationOption.MigrationOption == ListMigrationOption.MergeSite)
                     {
                         this.MergeList = true;
                     }
 
-                    else if (jobSettings.SiteMigrationOption.MigrationOption == SiteOption.Replace)
+                    else if (jobSettings.SiteMigrationOption.MigrationOption == SiteOption.DeleteAndCreate)
                     {
                         this.ReplaceSite = true;
                     }
