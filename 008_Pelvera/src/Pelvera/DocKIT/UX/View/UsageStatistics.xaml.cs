@@ -4,6 +4,7 @@ using System.Windows.Controls;
 using System.IO;
 using Pelvera.DocKIT.Core;
 using Pelvera.DocKIT.Core.Logging;
+using Pelvera.DocKIT.Stats;
 using Pelvera.DocKIT.UX.ViewModel;
 namespace Pelvera.DocKIT.UX.View
 {
@@ -54,11 +55,11 @@ namespace Pelvera.DocKIT.UX.View
 				usageStatisticsViewModel.LicenseType = Product.LicenseType;
 				// Evaluation editions are flagged once consumption exceeds the allowance; other
 				// non-trial editions are flagged only without unlimited units.
-				if (Product.EvalType == EvalTypes.Evaluation && productStatistics.TotalBytesConsumed > productStatistics.TotalBytesAllowed)
+				if (Product.EvalType == EvalTypes.Eval && productStatistics.TotalBytesConsumed > productStatistics.TotalBytesAllowed)
 				{
 					usageStatisticsViewModel.LicenseStatus = c.awx.ona();
 				}
-				else if (Product.EvalType != EvalTypes.Evaluation && Product.EvalType != EvalTypes.Trial && productStatistics.TotalBytesConsumed > productStatistics.TotalBytesAllowed && !Product.UnlimitedUnitsPurchased)
+				else if (Product.EvalType != EvalTypes.Eval && Product.EvalType != EvalTypes.Eval && productStatistics.TotalBytesConsumed > productStatistics.TotalBytesAllowed && !Product.UnlimitedUnitsPurchased)
 				{
 					usageStatisticsViewModel.LicenseStatus = c.awx.qhz();
 				}
@@ -79,7 +80,7 @@ namespace Pelvera.DocKIT.UX.View
 					{
 						this.StatisticsGrid.RowDefinitions[3].Height = new GridLength(0.0, GridUnitType.Pixel);
 					}
-					if (Product.EvalType != EvalTypes.Trial || Product.EvalType != EvalTypes.Purchase)
+					if (Product.EvalType != EvalTypes.Eval || Product.EvalType != EvalTypes.Full)
 					{
 						this.StatisticsGrid.RowDefinitions[2].Height = new GridLength(0.0, GridUnitType.Pixel);
 					}
