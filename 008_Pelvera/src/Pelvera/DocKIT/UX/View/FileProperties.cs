@@ -4,7 +4,7 @@ using System.Linq;
 namespace Pelvera.DocKIT.UX.View
 {
     /// <summary>Formatting and input checks the screens share for file sizes and counts.</summary>
-    public static class FileProperties
+    public static partial class FileProperties
     {
         private static readonly string[] SizeUnits = { "Bytes", "KB", "MB", "GB", "TB" };
 

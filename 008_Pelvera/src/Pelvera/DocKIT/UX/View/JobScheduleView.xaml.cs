@@ -63,7 +63,7 @@ namespace Pelvera.DocKIT.UX.View
         private void ShowInputPasswordtWindow()
         {
             SchedulePasswordWindowView schedulePasswordWindowView = new SchedulePasswordWindowView();
-            schedulePasswordWindowView.pwbTaskPassword.Focus();
+            schedulePasswordWindowView.txtPassword.Focus();
             schedulePasswordWindowView.ShowDialog();
             // The password dialog leaves what was typed in ProjectSettings.Password.Key. It is
             // copied into the task settings and then cleared, so the shared slot does not keep it.

@@ -178,7 +178,7 @@ namespace Pelvera.DocKIT.UX.View
                     string error = string.Empty;
                     // The scheduled radio is always set to true or false when the schedule view is
                     // built, so Value is read here without a null check.
-                    if (scheduleView.rbutJobScheduled.IsChecked.Value)
+                    if (scheduleView.chkScheduled.IsChecked.Value)
                     {
                         // The error text filled in by the save is not used here. Only the success
                         // flag decides whether navigation continues.
@@ -842,16 +842,16 @@ namespace Pelvera.DocKIT.UX.View
                     if (_scheduleTask.IsTaskExists(mainWindow._mainViewModel._settings.Name)
                         && mainWindow._mainViewModel.ScheduleTaskSetting == null)
                     {
-                        view.rbutJobScheduled.IsChecked = true;
+                        view.chkScheduled.IsChecked = true;
                     }
                     else
                     {
-                        view.rbutJobScheduled.IsChecked = false;
+                        view.chkScheduled.IsChecked = false;
                     }
                 }
                 else
                 {
-                    view.rbutJobScheduled.IsChecked = false;
+                    view.chkScheduled.IsChecked = false;
                 }
 
                 SettingsDetailGrid.Visibility = System.Windows.Visibility.Visible;
