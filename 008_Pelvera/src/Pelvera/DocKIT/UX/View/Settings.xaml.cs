@@ -754,10 +754,10 @@ namespace Pelvera.DocKIT.UX.View
 
                 if (mainViewModel.DomainMappingVM == null)
                 {
-                    mainViewModel.DomainMappingVM = new DomainMappingViewModel();
+                    mainViewModel.DomainMappingVM = new DockitControls.ViewModel.DomainMappingViewModel();
                 }
 
-                DomainMappingViewModel domainMappingViewModel = mainViewModel.DomainMappingVM;
+                DockitControls.ViewModel.DomainMappingViewModel domainMappingViewModel = mainViewModel.DomainMappingVM;
                 // The domain mapping file is copied from the settings on every visit, before any
                 // enumeration starts.
                 domainMappingViewModel._domainMappingFile = mainViewModel._settings.DomainMappingFile;
