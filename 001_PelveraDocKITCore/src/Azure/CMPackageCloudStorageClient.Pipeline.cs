@@ -293,6 +293,9 @@ namespace Pelvera.DocKIT.Core.Azure
             {
             }
 
+            /// <summary>The source item type of a web entity in the batch file.</summary>
+            internal const string WebSourceItemType = "1";
+
             /// <summary>The source library as the source's list reads give it; null when they cannot read it.</summary>
             private Pelvera.DocKIT.Utilities.ISPListInfo sourceList;
 
@@ -303,8 +306,17 @@ namespace Pelvera.DocKIT.Core.Azure
             /// </summary>
             public override async Task HandleAsync()
             {
-                targetListCache = await _client.GetTargetListCacheAsync(entity.TargetPath);
                 var source = _client._sourceContext;
+                // A web entity (source item type 1, as the job's history pages write it) brings
+                // the source web's structure below the target through the site replicator.
+                if (entity.SourceItemType == WebSourceItemType)
+                {
+                    var web = await source.GetWebAsync(entity.SourcePath).ConfigureAwait(false);
+                    await new SPOnlineSiteReplicator(_client).ReplicateWebToWebApps(web, entity.TargetPath, entity).ConfigureAwait(false);
+                    return;
+                }
+
+                targetListCache = await _client.GetTargetListCacheAsync(entity.TargetPath);
                 string path = ServerRelative(entity.SourcePath);
                 var items = new List<ListItem>();
                 using (var ctx = source.CreateClientContextAsync(source.Web.Url))

@@ -347,6 +347,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 cookieContainer.Add(site, new Cookie(Globals.DockitSPWeburl, site.GetLeftPart(UriPartial.Authority) + "/") { Path = "/" });
             SPOnlineClaimsContext newInstance = new SPOnlineClaimsContext(new Uri(url), baseHandler);
             await newInstance.GetFullVersion();
+            // As the other factories do, the new context becomes the one the REST helpers use.
+            CurrentContext = newInstance;
             return newInstance;
         }
 

@@ -211,7 +211,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             XPathNavigator _parentNode = _newWebDocument.CreateNavigator().SelectSingleNode(SPObjectMetadata.TargetContentNode, SPOnlineClaimsContext.DefaultNamespaces);
 
                             _newWebEntityValue = _parentNode.SelectSingleNode(SPObjectMetadata.ID, SPOnlineClaimsContext.DefaultNamespaces).GetNodeValueOrEmpty();
-                            _newWebTargetUrl = _parentNode.SelectSingleNode(SPObjectMetadata.URL, SPOnlineClaimsContext.DefaultNamespaces).GetNodeValueOrEmpty();
+                            _targetWebUrl = _parentNode.SelectSingleNode(SPObjectMetadata.URL, SPOnlineClaimsContext.DefaultNamespaces).GetNodeValueOrEmpty();
 
                             // This throws if the ID node is missing or empty. The catch below then
                             // marks the report Faulted, even though the site may already exist and
@@ -220,7 +220,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                             _progressReport.UniqueID = _siteID;
                             _progressReport.WebID = _siteID;
-                            _progressReport.TargetPath = _newWebTargetUrl;
+                            _progressReport.TargetPath = _targetWebUrl;
                             // ActionResult 1 marks a newly created site, and 20 in the
                             // already-exists branch marks a reused one.
                             _progressReport.ActionResult = 1;
@@ -232,7 +232,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                 WebId = _siteID,
                                 ListId = Guid.Empty,
                                 SourceUrl = web.Url,
-                                TargetUrl = _newWebTargetUrl,
+                                TargetUrl = _targetWebUrl,
                                 Action = SPObjectActionStrings.Create,
                                 Object = web.Title,
                                 Status = SPObjectStatusStrings.Verified,
@@ -249,7 +249,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             _storageClient._defaultPageWebparts.Add(new WebPartManager
                             {
                                 SourceUrl = web.Url,
-                                TargetUrl = _newWebTargetUrl,
+                                TargetUrl = _targetWebUrl,
                                 SourceWebId = web.ID.ToString(),
                                 TargetWebId = _newWebEntityValue
                             });
@@ -297,14 +297,14 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     _result.StatusMessage = ReplicationState.Complete;
                     _result.Result = true;
 
-                    // TargetUrl here uses _newWebTargetUrl before it is set to targetWeb.Url a few
+                    // TargetUrl here uses _targetWebUrl before it is set to targetWeb.Url a few
                     // lines below, so it holds whatever value that field had before.
                     await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
                         {
                             WebId = targetWeb.ID,
                             ListId = Guid.Empty,
                             SourceUrl = web.Url,
-                            TargetUrl = _newWebTargetUrl,
+                            TargetUrl = _targetWebUrl,
                             Action = SPObjectActionStrings.Create,
                             Object = web.Title,
                             Status = SPObjectStatusStrings.Verified,
@@ -313,10 +313,10 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         });
 
                     _newWebEntityValue = targetWeb.ID.ToString();
-                    _newWebTargetUrl = targetWeb.Url;
+                    _targetWebUrl = targetWeb.Url;
                     _progressReport.UniqueID = targetWeb.ID;
                     _progressReport.WebID = targetWeb.ID;
-                    _progressReport.TargetPath = _newWebTargetUrl;
+                    _progressReport.TargetPath = _targetWebUrl;
                     _progressReport.ActionResult = 20;
                     _progressReport.Remarks = SPObjectRemarksStrings.WebAlreadyExists;
                     _progressReport.Status = SPObjectRemarksStrings.WebAlreadyExists;

@@ -17,6 +17,7 @@ using System.Threading;
 
 using System.Data;
 using Task = System.Threading.Tasks.Task;
+using View = Pelvera.DocKIT.Core.Resources.View;
 
 namespace Pelvera.DocKIT.Core.SharePoint
 {
@@ -34,7 +35,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 				ActivityDate = DateTime.Now,
 				ProjectName = _storageClient.Project.Name,
 				UniqueID = Guid.NewGuid(),
-				WebID = new Guid(sourceWebId),
+				WebID = new Guid(_newWebEntityValue),
 				BlobName = string.Format(View.ReplicatorCloudBlobSiteColumn, web.Title, View.AllSiteColumns),
 				Path = web.Url,
 				SourceIndex = 1,
@@ -67,7 +68,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 				Dictionary<String, String> fieldCollection;
 				// The target's existing fields are read once, keyed by internal name, and used to
 				// skip columns the target already has.
-				fieldCollection = await GetTargetFieldsAsync(string.Format(View.ReplicatorCallerSiteFields, targetPath));
+				fieldCollection = await GetFieldCollection(string.Format(View.ReplicatorCallerSiteFields, targetPath));
 
 				progressReport.PercentageCompleted = 50;
 				_storageClient.ProgressReporter.Report(progressReport);
@@ -84,7 +85,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 			catch (Exception ex)
 			{
 				LogService.ActiveLogWriter.WriteError(Guid.Empty, Resources.CategorySiteReplicator, Resources.MethodCallerReplicateSiteFields, ex.Message);
-				replicationErrors += Resources.ErrorReplicatingSiteFieldsMsg;
+				_exceptionInfo += Resources.ErrorReplicatingSiteFieldsMsg;
 			}
 			finally
 			{
@@ -120,7 +121,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 				ActivityDate = DateTime.Now,
 				ProjectName = _storageClient.Project.Name,
 				UniqueID = Guid.NewGuid(),
-				WebID = new Guid(sourceWebId),
+				WebID = new Guid(_newWebEntityValue),
 				BlobName = string.Format(View.ReplicatorCloudBlobSiteColumn, field.DisplayName, View.SiteColumns),
 				Path = web.Url,
 				SourceIndex = 1,
@@ -144,7 +145,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 					if (string.Equals(field.FieldTypeKind, View.ReferenceOnlyFieldType1, StringComparison.InvariantCultureIgnoreCase)
 					   || string.Equals(field.FieldTypeKind, View.ReferenceOnlyFieldType2, StringComparison.InvariantCultureIgnoreCase))
 					{
-						this.AllSiteFields.Add(field);
+						this._siteFields.Add(field);
 						columnProgressReport.UploadState = CMPackageCloudUploadState.Completed;
 						LogService.Trace(() => LogService.ActiveLogWriter.WriteLine(Guid.Empty, Resources.CategorySiteReplicator, Resources.MethodCallerReplicateSiteFields, web.Url, targetPath, field.DisplayName, Resources.ReplicatedToTargetReferenceOnly));
 						return;
@@ -165,7 +166,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 							LogService.Trace(() => LogService.ActiveLogWriter.WriteLine(Guid.Empty, Resources.CategorySiteReplicator, Resources.MethodCallerReplicateSiteFields, web.Url, targetPath, field.DisplayName, Resources.ReplicationCompleted));
 							await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
 							{
-								WebId = new Guid(sourceWebId),
+								WebId = new Guid(_newWebEntityValue),
 								ListId = Guid.Empty,
 								SourceUrl = web.Url,
 								TargetUrl = targetPath,
@@ -185,7 +186,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 							LogService.ActiveLogWriter.WriteError(Guid.Empty, Resources.CategorySiteReplicator, Resources.MethodCallerReplicateSiteFields, web.Url, targetPath, field.DisplayName, Resources.ReplicationFailed);
 							await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
 							{
-								WebId = new Guid(sourceWebId),
+								WebId = new Guid(_newWebEntityValue),
 								ListId = Guid.Empty,
 								SourceUrl = web.Url,
 								TargetUrl = targetPath,
@@ -209,7 +210,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 							LogService.Trace(() => LogService.ActiveLogWriter.WriteLine(Guid.Empty, Resources.CategorySiteReplicator, Resources.MethodCallerReplicateSiteFields, web.Url, targetPath, field.DisplayName, Resources.ReplicationCompleted));
 							await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
 							{
-								WebId = new Guid(sourceWebId),
+								WebId = new Guid(_newWebEntityValue),
 								ListId = Guid.Empty,
 								SourceUrl = web.Url,
 								TargetUrl = targetPath,
@@ -237,7 +238,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 									columnProgressReport.UploadState = CMPackageCloudUploadState.Completed;
 									await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
 									{
-										WebId = new Guid(sourceWebId),
+										WebId = new Guid(_newWebEntityValue),
 										ListId = Guid.Empty,
 										SourceUrl = web.Url,
 										TargetUrl = targetPath,
@@ -256,7 +257,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 									LogService.ActiveLogWriter.WriteError(Guid.Empty, Resources.CategorySiteReplicator, Resources.MethodCallerReplicateSiteFields, web.Url, targetPath, field.DisplayName, response.ReasonPhrase, Resources.ReplicationFailed);
 									await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
 									{
-										WebId = new Guid(sourceWebId),
+										WebId = new Guid(_newWebEntityValue),
 										ListId = Guid.Empty,
 										SourceUrl = web.Url,
 										TargetUrl = targetPath,
@@ -279,7 +280,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 				{
 					await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
 					{
-						WebId = new Guid(sourceWebId),
+						WebId = new Guid(_newWebEntityValue),
 						ListId = Guid.Empty,
 						SourceUrl = web.Url,
 						TargetUrl = targetPath,

@@ -139,6 +139,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         _storageClient._statisticsReport._statusMsg = string.Format(ata.ljk(), web.Title);
                         _storageClient._statisticsReport._replicationText = string.Format(ata.ljl());
                         _storageClient.StatisticsReporter.Report(_storageClient._statisticsReport);
+                        await TryGetWebFeatures(web, currentWebUrl);
                     }
 
                     if (Product.Project.SiteElement.Permission)
@@ -161,6 +162,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     _storageClient._statisticsReport._statusMsg = string.Format(ata.ljo(), web.Title);
                     _storageClient._statisticsReport._replicationText = string.Format(ata.ljp());
                     _storageClient.StatisticsReporter.Report(_storageClient._statisticsReport);
+                    await ReplicateSiteColumns(web, currentWebUrl);
 
                     if (Product.Project.SiteElement.ContentType)
                     {

@@ -6,7 +6,7 @@ namespace Pelvera.DocKIT.Core
     internal static partial class Resources
     {
         /// <summary>The texts and SQL the registry service looks up by name.</summary>
-        internal static class View
+        internal static partial class View
         {
             private static readonly Dictionary<string, string> texts = new Dictionary<string, string>
             {
