@@ -233,7 +233,7 @@ namespace Pelvera.DocKIT.Core.Tests
             }
         }
 
-        private sealed class SynchronousProgress<T> : IProgress<T>
+        internal sealed class SynchronousProgress<T> : IProgress<T>
         {
             private readonly Action<T> _report;
 

@@ -211,7 +211,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
         /// </summary>
         public async Task<ContextInformation> GetContextInformationAsync()
         {
-            HttpResponseMessage returnMessage = await PostAsync("_api/contextinfo", new StringContent(""));
+            // The site's own address leads, so a base address without a closing slash keeps its last segment.
+            HttpResponseMessage returnMessage = await PostAsync(BaseAddress.ToString().TrimEnd('/') + "/_api/contextinfo", new StringContent(""));
             HttpContent response = returnMessage.Content;
             return new ContextInformation(new XPathDocument(await response.ReadAsStreamAsync()));
         }
@@ -982,6 +983,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 Microsoft.SharePoint.Client.Web web = _web.ClientContext.Web;
                 _web.ClientContext.Load(web);
                 await _web.ClientContext.ExecuteQueryAsync();
+                // The cache's id, address and title are read from the web itself.
+                await _web.MountAsync();
             }
             return _web;
         }
@@ -995,6 +998,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 Microsoft.SharePoint.Client.Web web = _web.ClientContext.Web;
                 _web.ClientContext.Load(web);
                 await _web.ClientContext.ExecuteQueryAsync();
+                // The cache's id, address and title are read from the web itself.
+                await _web.MountAsync();
             }
             return _web;
         }

@@ -1,0 +1,71 @@
+using System;
+using System.IO;
+using System.Linq;
+using System.Net;
+using System.Threading.Tasks;
+using Pelvera.DocKIT.Core.Azure;
+using Pelvera.DocKIT.Core.Settings;
+using Pelvera.DocKIT.Core.SharePoint;
+using Pelvera.DocKIT.Utilities;
+using SharePointStandIn;
+using ClientContext = Microsoft.SharePoint.Client.ClientContext;
+using Xunit;
+
+namespace Pelvera.DocKIT.Core.Tests
+{
+    [Collection("Core")]
+    public class ReplicatorTests
+    {
+        /// <summary>
+        /// J001-3: a web entity of an on-premises source site goes through the site replicator: the
+        /// target web is found (the claims context answers with its own web), and the source web's
+        /// site columns are created on it from their schema.
+        /// </summary>
+        [Fact]
+        public async Task ASourceWebsSiteColumnsAreReplicatedIntoTheTargetWeb()
+        {
+            string farm = Path.Combine(Product.HistoriesFolderPath, "farm-replicate");
+            using (var server = StandInServer.StartOnFreePort(farm))
+            {
+                server.Seed("{\"Sites\":[{\"RootWeb\":{\"Title\":\"Source\",\"ServerRelativeUrl\":\"/sites/s\",\"Fields\":["
+                    + "{\"InternalName\":\"Region\",\"Title\":\"Region\",\"TypeAsString\":\"Text\",\"Group\":\"Sales\",\"SchemaXml\":\"<Field Type='Text' Name='Region' StaticName='Region' DisplayName='Region' Group='Sales' />\"}]}},"
+                    + "{\"RootWeb\":{\"Title\":\"Target\",\"ServerRelativeUrl\":\"/sites/t\"}}]}");
+                var project = new ProjectSettings { Name = "Replicate" };
+                project.AzureStorage.UseFreeAzureStorage = true;
+                project.MigrationJobType = JobType.SPOnPremises;
+                project.SiteElement.Features = false;
+                project.SiteElement.Permission = false;
+                await project.SaveAsync();
+                Product.Project = project;
+                File.WriteAllLines(project.BatchFile, new[] { "SourcePath,TargetPath,SourceItemType", server.BaseUrl + "/sites/s," + server.BaseUrl + "/sites/t,1" });
+                var cookies = new CookieContainer();
+                cookies.Add(new Uri(server.BaseUrl), new Cookie("StandInUser", "ann"));
+                using (var source = await SPClaimsContext.CreateContextAsync(server.BaseUrl + "/sites/s", new NetworkCredential("admin", "secret", "standin")))
+                using (var target = await SPOnlineClaimsContext.CreateContextAsync(server.BaseUrl + "/sites/t", cookies))
+                try
+                {
+                using (var client = new CMPackageCloudStorageClient(target, source, project) { ProgressReporter = new CloudStorageClientTests.SynchronousProgress<CMPackageCloudUploadProgressReport>(r => { }), StatisticsReporter = new CloudStorageClientTests.SynchronousProgress<CMPackageCloudUploadStatisticsReport>(r => { }) })
+                {
+                    await client.LoadEntitiesAsync();
+                    await client.ExecuteAsync();
+                }
+                }
+                finally
+                {
+                    Product.Project = null;
+                }
+
+                using (var ctx = new ClientContext(server.BaseUrl + "/sites/t"))
+                {
+                    var web = ctx.Web;
+                    var fields = web.Fields;
+                    ctx.Load(web);
+                    ctx.Load(fields);
+                    ctx.ExecuteQuery();
+                    Assert.Equal("Target", web.Title);
+                    Assert.Contains(fields, f => f.InternalName == "Region" && f.Group == "Sales");
+                }
+            }
+        }
+    }
+}
