@@ -67,5 +67,54 @@ namespace Pelvera.DocKIT.Core.Tests
                 }
             }
         }
+
+        /// <summary>
+        /// A site column that refers to another list (a lookup) is kept for the lists' lookups and
+        /// not created on the target web; a column of a plain kind is created there.
+        /// </summary>
+        [Fact]
+        public async Task ALookupSiteColumnIsKeptForTheListsAndNotCreatedOnTheWeb()
+        {
+            string farm = Path.Combine(Product.HistoriesFolderPath, "farm-columns");
+            using (var server = StandInServer.StartOnFreePort(farm))
+            {
+                server.Seed("{\"Sites\":[{\"RootWeb\":{\"Title\":\"Source\",\"ServerRelativeUrl\":\"/sites/s\",\"Fields\":["
+                    + "{\"InternalName\":\"Customer\",\"Title\":\"Customer\",\"TypeAsString\":\"Lookup\",\"SchemaXml\":\"<Field Type='Lookup' Name='Customer' StaticName='Customer' DisplayName='Customer' List='{00000000-0000-0000-0000-000000000001}' ShowField='Title' />\"},"
+                    + "{\"InternalName\":\"Budget\",\"Title\":\"Budget\",\"TypeAsString\":\"Number\",\"SchemaXml\":\"<Field Type='Number' Name='Budget' StaticName='Budget' DisplayName='Budget' />\"}]}},"
+                    + "{\"RootWeb\":{\"Title\":\"Target\",\"ServerRelativeUrl\":\"/sites/t\"}}]}");
+                var project = new ProjectSettings { Name = "Columns" };
+                project.SiteElement.Features = false;
+                project.SiteElement.Permission = false;
+                Product.Project = project;
+                var cookies = new CookieContainer();
+                cookies.Add(new Uri(server.BaseUrl), new Cookie("StandInUser", "ann"));
+                try
+                {
+                    using (var source = await SPClaimsContext.CreateContextAsync(server.BaseUrl + "/sites/s", new NetworkCredential("admin", "secret", "standin")))
+                    using (var target = await SPOnlineClaimsContext.CreateContextAsync(server.BaseUrl + "/sites/t", cookies))
+                    using (var client = new CMPackageCloudStorageClient(target, source, project) { ProgressReporter = new CloudStorageClientTests.SynchronousProgress<CMPackageCloudUploadProgressReport>(r => { }), StatisticsReporter = new CloudStorageClientTests.SynchronousProgress<CMPackageCloudUploadStatisticsReport>(r => { }) })
+                    {
+                        var replicator = new SPOnlineSiteReplicator(client);
+                        var web = await source.GetWebAsync(server.BaseUrl + "/sites/s");
+                        var result = await replicator.ReplicateWebToWebApps(web, server.BaseUrl + "/sites/t", new CMPackageCloudImportEntity { SourcePath = web.Url, TargetPath = server.BaseUrl + "/sites/t" });
+                        Assert.True(result.Result);
+                        Assert.Equal(new[] { "Customer" }, replicator.LookupSiteFields.Select(f => f.InternalName));
+                    }
+                }
+                finally
+                {
+                    Product.Project = null;
+                }
+
+                using (var ctx = new ClientContext(server.BaseUrl + "/sites/t"))
+                {
+                    var fields = ctx.Web.Fields;
+                    ctx.Load(fields);
+                    ctx.ExecuteQuery();
+                    Assert.Contains(fields, f => f.InternalName == "Budget");
+                    Assert.DoesNotContain(fields, f => f.InternalName == "Customer");
+                }
+            }
+        }
     }
 }
