@@ -33,8 +33,6 @@ namespace Pelvera.DocKIT.Core.Tests
                 var project = new ProjectSettings { Name = "Replicate" };
                 project.AzureStorage.UseFreeAzureStorage = true;
                 project.MigrationJobType = JobType.SPOnPremises;
-                project.SiteElement.Features = false;
-                project.SiteElement.Permission = false;
                 await project.SaveAsync();
                 Product.Project = project;
                 File.WriteAllLines(project.BatchFile, new[] { "SourcePath,TargetPath,SourceItemType", server.BaseUrl + "/sites/s," + server.BaseUrl + "/sites/t,1" });
