@@ -131,7 +131,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         {                            
                             await Task.Run(() =>
                             {
-                                LogService.ActiveLogWriter.WriteLine(Guid.Empty, ei.а90(), string.Format(iп.hht(), list.InternalName, list.ID, list.Title, list.Url, list.ParentWeb.Url, list.ParentWeb.Title));
+                                LogService.ActiveLogWriter.WriteLine(Guid.Empty, ei.а90(), string.Format(iп.hht(), list.InternalName, list.Id, list.Title, list.Url, list.ParentWeb.Url, list.ParentWeb.Title));
 
                                 LogService.ActiveLogWriter.WriteLine(Guid.Empty, ei.а90(), string.Format(iп.hhu(), field.Name, field.InternalName, field.DisplayName, field.Description, field.Schema.Attributes["Type"].Value));
                             });
@@ -142,7 +142,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     // same progress object and maps.
                     foreach (ISPFieldInfo field in calculatedFields)
                     {
-                        await CreateCalculatedFieldInSelectedListAsync(list, field, targetPath, cloudProgressInfo, listFieldCollection, listPath, bcsfields, bcsSecondryfields, nonLoggerDependentFields, failedLookupFields);
+                        await ReplicateFieldAsync(field, list, targetPath, failedLookupFields, cloudProgressInfo, listFieldCollection, listPath, nonLoggerDependentFields, bcsfields, bcsSecondryfields);
                     }
 
                     cloudProgressInfo.PercentageCompleted = 100;

@@ -86,7 +86,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 							// The key is looked up case-insensitively so the request uses the
 							// target's own spelling of the internal name.
 							KeyValuePair<string, string> keyValuePair2 = listFieldCollection.FirstOrDefault(item => string.Equals(item.Key, field.InternalName, StringComparison.OrdinalIgnoreCase));
-							SPOnlineListReplicator.sITGG literal = SPOnlineListReplicator.sITGG.GetLiteral(field);
+							SPOnlineListReplicator.fieldTypeKindInterpreter literal = SPOnlineListReplicator.fieldTypeKindInterpreter.GetLiteral(field);
 							await literal.InterpretAsync(field.FieldTypeKind);
 							HttpResponseMessage content = await RestApiHelper.MergeContentRequestAsync(
 								JsonConvert.SerializeObject(

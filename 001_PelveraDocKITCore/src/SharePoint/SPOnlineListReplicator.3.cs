@@ -266,7 +266,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                         // MOSS-family sites take a separate permission path from the other version
                         // families.
-                        if (list.Context.VersionFamily == SPVersionFamily.MOSS)
+                        if (list.Context.VersionFamily == SPVersionFamily.SharePoint2007)
                             await MirrorSPMOSSListPermissions(list, _targetPath);
                         else
                             await MirrorListPermissions(list, _targetPath);
