@@ -131,7 +131,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         {                            
                             await Task.Run(() =>
                             {
-                                LogService.ActiveLogWriter.WriteLine(Guid.Empty, ei.а90(), string.Format(iп.hht(), list.InternalName, list.Id, list.Title, list.Url, list.ParentWeb.Url, list.ParentWeb.Title));
+                                LogService.ActiveLogWriter.WriteLine(Guid.Empty, ei.а90(), string.Format(iп.hht(), list.Name, list.Id, list.Title, list.Url, list.ParentWeb.Url, list.ParentWeb.Title));
 
                                 LogService.ActiveLogWriter.WriteLine(Guid.Empty, ei.а90(), string.Format(iп.hhu(), field.Name, field.InternalName, field.DisplayName, field.Description, field.Schema.Attributes["Type"].Value));
                             });

@@ -194,7 +194,7 @@ namespace Pelvera.DocKIT.Core.SharePoint {
         public async Task ReplicateFolders(ISPListInfo list, SPListCache targetListCache) {
 
 
-            var _list = _storageClient.SourceContext.Selector.GetList(list.WebId, list.Id);
+            var _list = _storageClient.SourceContext.Selector.GetList(list.ParentWeb.ID, list.Id);
             if( string.Equals(_list.BaseType,"DocumentLibrary", StringComparison.InvariantCultureIgnoreCase) ||
                 string.Equals(_list.BaseType, "MySiteDocumentLibrary", StringComparison.InvariantCultureIgnoreCase)) {
                 if (_list.ContentTypes.Where(c => c.Name.Equals("Folder")).Count() == 0) return;

@@ -34,5 +34,9 @@ Namespace Pelvera.DocKIT.Utilities
         ReadOnly Property SourceID As String
         ReadOnly Property Group As String
         Function GetAllMappedTerms() As Task(Of List(Of String))
+        ReadOnly Property Schema As System.Xml.XmlElement
+        ReadOnly Property Name As String
+        ReadOnly Property StaticName As String
+        ReadOnly Property Attributes As NameValueCollection
     End Interface
 End Namespace

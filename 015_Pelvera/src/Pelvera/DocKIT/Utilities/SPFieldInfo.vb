@@ -11,6 +11,7 @@ Public Class SPFieldInfo
     Implements ISPFieldInfo
 
     Private ReadOnly _context As SPClaimsContext
+    Private ReadOnly _schema As XmlElement
     Private ReadOnly _fieldTypeKind As String
     Private ReadOnly _fromBaseType As Boolean
     Private ReadOnly _hidden As Boolean
@@ -206,6 +207,7 @@ Public Class SPFieldInfo
 
         ' Stored as a string snapshot of the outer XML.
         Me._schemaXml = fieldNode.OuterXml
+        Me._schema = fieldNode
 
     End Sub
 
@@ -376,6 +378,34 @@ Public Class SPFieldInfo
     Public ReadOnly Property Hidden As Boolean Implements ISPFieldInfo.Hidden
         Get
             Return Me._hidden
+        End Get
+    End Property
+    ''' <summary>The column's schema element.</summary>
+    Public ReadOnly Property Schema As XmlElement Implements ISPFieldInfo.Schema
+        Get
+            Return Me._schema
+        End Get
+    End Property
+    ''' <summary>The schema's Name attribute, empty when it has none.</summary>
+    Public ReadOnly Property Name As String Implements ISPFieldInfo.Name
+        Get
+            Return Me._schema.GetAttribute("Name")
+        End Get
+    End Property
+    ''' <summary>The schema's StaticName attribute, empty when it has none.</summary>
+    Public ReadOnly Property StaticName As String Implements ISPFieldInfo.StaticName
+        Get
+            Return Me._schema.GetAttribute("StaticName")
+        End Get
+    End Property
+    ''' <summary>The schema element's attributes by name.</summary>
+    Public ReadOnly Property Attributes As System.Collections.Specialized.NameValueCollection Implements ISPFieldInfo.Attributes
+        Get
+            Dim values As New System.Collections.Specialized.NameValueCollection()
+            For Each attribute As XmlAttribute In Me._schema.Attributes
+                values(attribute.Name) = attribute.Value
+            Next
+            Return values
         End Get
     End Property
     Public ReadOnly Property SchemaXml As String Implements ISPFieldInfo.SchemaXml
