@@ -76,21 +76,29 @@ namespace DockitMigrator.Tests
             }
         }
 
-        // The audit entries of a site are those of its web only.
+        // The audit entries of a site are those of its web only; those of a list, read from the
+        // database the run left in its folder, are the list's own.
         [Fact]
-        public async Task AuditEntriesOfASiteAreReadByItsWebId()
+        public async Task AuditEntriesAreThoseOfTheSiteOrListShown()
         {
-            string folder = Run("INSERT INTO AuditLog VALUES (@Sub, NULL, 'https://s.example/a', 'https://t.example/sites/a/Team', 'Site feature', 'Publishing', 'Done', '', 'Site')",
+            string list = Guid.NewGuid().ToString();
+            string folder = Run("INSERT INTO AuditLog VALUES (@Sub, NULL, 'https://s.example/a', 'https://t.example/sites/a/Team', 'Feature activation', 'Publishing', 'Done', '', 'Site')",
+                "INSERT INTO AuditLog VALUES (@Sub, '" + list + "', 'https://s.example/a/Docs', 'https://t.example/sites/a/Team/Docs', 'Column creation', 'Owner', 'Done', '', 'List')",
                 "INSERT INTO AuditLog VALUES (@Root, NULL, 'https://s.example', 'https://t.example/sites/a', 'Column creation', 'Title', 'Done', '', 'Site')");
             using (var connection = new SQLiteConnection("Data Source=" + Path.Combine(folder, "History.sqlite")))
             {
                 connection.Open();
-                var audit = new SiteOrListAuditLogViewModel(folder, connection);
-                await audit.GetUserLogDetailsFromSQLite(new Guid(Sub));
-                var entry = Assert.Single(audit.AuditLogItems);
-                Assert.Equal(new[] { "Site feature", "Publishing", "https://t.example/sites/a/Team" }, new[] { entry.Action, entry.Object, entry.TargetUrl });
-                Assert.Equal(Guid.Empty, entry.ListID);
+                var site = new SiteOrListAuditLogViewModel(folder, connection);
+                await site.GetUserLogDetailsFromSQLite(new Guid(Sub));
+                Assert.Equal(new[] { "Publishing", "Owner" }, site.AuditLogItems.Select(e => e.Object));
+                Assert.Equal(Guid.Empty, site.AuditLogItems[0].ListID);
             }
+
+            var ofList = new SiteOrListAuditLogViewModel();
+            ofList.LoadObjects(new Pelvera.DocKIT.UX.Model.SPOListInformationModel { WebId = new Guid(Sub), ListId = new Guid(list) }, folder);
+            await ofList.LoadAsync();
+            var entry = Assert.Single(ofList.AuditLogItems);
+            Assert.Equal(new[] { "Column creation", "https://t.example/sites/a/Team/Docs" }, new[] { entry.Action, entry.TargetUrl });
         }
     }
 }

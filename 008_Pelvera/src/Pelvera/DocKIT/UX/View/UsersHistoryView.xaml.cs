@@ -341,7 +341,7 @@ namespace Pelvera.DocKIT.UX.View
                         {
                             // When the job type is SPOToSPO, _jobSettings must be set. A null
                             // value throws, and the catch below only logs it.
-                            if (model.ItemType == SummaryFailureViewType.Library && detailViewModel._jobSettings.MigrationJobType == JobType.SPOToSPO)
+                            if (model.ItemType == ItemType.List && detailViewModel._jobSettings.MigrationJobType == JobType.SPOToSPO)
                             {
                                 detailViewModel.Clear();
                                 SPOListInformationModel spoListInformationModel = new SPOListInformationModel();
@@ -364,7 +364,7 @@ namespace Pelvera.DocKIT.UX.View
                                 detailViewModel.ViewCategory = SPOItemClassification.Library;
                                 DisplaySPOView(detailViewModel._jobName, model.UserName, detailViewModel, model);
                             }
-                            else if (model.ItemType == SummaryFailureViewType.Library)
+                            else if (model.ItemType == ItemType.List)
                             {
                                 detailViewModel.ViewLog.Execute(model);
                             }
@@ -810,7 +810,7 @@ namespace Pelvera.DocKIT.UX.View
             try
             {
                 var detailViewModel = this.DataContext as UsersHistoryViewModel;
-                var targetType = (from t in detailViewModel.SiteInfoItems select t).LastOrDefault().Type;
+                var targetType = (from s in detailViewModel.SiteInfoItems select s).LastOrDefault().Type;
                 detailViewModel.SiteInfoItems.Remove(detailViewModel.SiteInfoItems.LastOrDefault());
                 if (detailViewModel.SiteInfoItems.Count == 0)
                 {
@@ -823,7 +823,7 @@ namespace Pelvera.DocKIT.UX.View
                     {
                         ChangeSPOSubsiteSummaryView(detailViewModel);
                     }
-                    var currentSiteItem = detailViewModel._subSitesInfos.FirstOrDefault(t => string.Equals(t.TargetWebId, (from t in detailViewModel.SiteInfoItems select t).LastOrDefault().WebId.ToString(), StringComparison.InvariantCultureIgnoreCase));
+                    var currentSiteItem = detailViewModel._subSitesInfos.FirstOrDefault(t => string.Equals(t.TargetWebId, (from s in detailViewModel.SiteInfoItems select s).LastOrDefault().WebId.ToString(), StringComparison.InvariantCultureIgnoreCase));
 
                     detailViewModel.GetSiteChildrenInfo(currentSiteItem);
                 }
@@ -960,7 +960,7 @@ namespace Pelvera.DocKIT.UX.View
                         var model = currentModel;
                         if (model != null)
                         {
-                            if (model.ItemType == SummaryFailureViewType.Library && detailViewModel._jobSettings.MigrationJobType == JobType.SPOToSPO)
+                            if (model.ItemType == ItemType.List && detailViewModel._jobSettings.MigrationJobType == JobType.SPOToSPO)
                             {
                                 detailViewModel.Clear();
                                 SPOListInformationModel spoListInformationModel = new SPOListInformationModel();
@@ -979,7 +979,7 @@ namespace Pelvera.DocKIT.UX.View
                                 detailViewModel.ViewCategory = SPOItemClassification.Library;
                                 DisplaySPOView(detailViewModel._jobName, model.UserName, detailViewModel, model);
                             }
-                            else if (model.ItemType == SummaryFailureViewType.Library)
+                            else if (model.ItemType == ItemType.List)
                             {
                                 detailViewModel.ViewLog.Execute(model);
                             }
@@ -1285,7 +1285,7 @@ namespace Pelvera.DocKIT.UX.View
         {
             try
             {
-                var currentSiteAuditLogView = (App.Current.MainWindow as DockitMigrator.MainWindow).mWindow.Content
+                var currentSiteAuditLogView = (Application.Current.MainWindow as DockitMigrator.MainWindow).mWindow.Content
                     as MainPage;
                 var context = this.DataContext as UsersHistoryViewModel;
                 this.gAuditResult.Visibility = Visibility.Collapsed;

@@ -21,7 +21,7 @@ namespace Pelvera.DocKIT.UX.View
     }
 
     /// <summary>Log names of the job history summary view.</summary>
-    internal static class DHConstants
+    internal static partial class DHConstants
     {
         internal const string ButtonSummaryView = "SPOJobHistorySummaryView";
         internal const string ButtonResizeGridFullWidthChanges = "ButtonResizeGridFullWidthChanges";

@@ -18,6 +18,12 @@ namespace Pelvera.DocKIT.UX.ViewModel
         /// <summary>The run's history folder.</summary>
         public string _historyPath;
 
+        public string _jobName;
+
+        /// <summary>The list or library shown, and its title.</summary>
+        public UsersHistoryModel CurrentSiteInfo { get; set; }
+        public string UserName { get; set; }
+
         /// <summary>Whether the run's rows are the lists of a library migration.</summary>
         public bool IsLibraryMode { get; set; }
 

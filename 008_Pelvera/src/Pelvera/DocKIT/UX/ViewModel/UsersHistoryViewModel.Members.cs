@@ -3,10 +3,12 @@ using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.Data;
 using System.Data.SQLite;
+using System.Diagnostics;
 using System.IO;
 using System.Linq;
 using System.Threading.Tasks;
 using System.Windows;
+using System.Windows.Input;
 using Pelvera.DocKIT.Core;
 using Pelvera.DocKIT.Core.Azure;
 using Pelvera.DocKIT.Core.Settings;
@@ -30,6 +32,12 @@ namespace Pelvera.DocKIT.UX.ViewModel
         private readonly List<UsersHistoryModel> _allUserHistoryItems = new List<UsersHistoryModel>();
         private SQLiteConnection _connection;
 
+        /// <summary>The audit entries of the site shown, which its summary tabs filter by action.</summary>
+        public List<SiteOrListAuditLogModel> _auditLogItems = new List<SiteOrListAuditLogModel>();
+
+        /// <summary>The list or library opened from the grid.</summary>
+        public ProjectHistoryDetailsViewModel historyDetailViewModel;
+
         private string _loadingMsg;
         private double _percentageCompleted;
         private long _processedSiteCount;
@@ -42,6 +50,28 @@ namespace Pelvera.DocKIT.UX.ViewModel
             _jobSettings = jobSettings;
             _jobName = jobSettings == null ? string.Empty : jobSettings.Name;
             _jobHistoryTimeStampFolderPath = jobHistoryTimeStampFolderPath;
+        }
+
+        /// <summary>The run's time-stamped history folder.</summary>
+        public string TimeStampLogFolderPath
+        {
+            get { return _jobHistoryTimeStampFolderPath; }
+        }
+
+        /// <summary>Opens the history folder of a row, where its list's statistics and logs are.</summary>
+        public ICommand ViewLog
+        {
+            get
+            {
+                return new RelayCommand(item =>
+                {
+                    var row = item as UsersHistoryModel;
+                    if (row != null && Directory.Exists(row.FilePath))
+                    {
+                        Process.Start(row.FilePath);
+                    }
+                });
+            }
         }
 
         /// <summary>The rows the history grid shows for the current level.</summary>
