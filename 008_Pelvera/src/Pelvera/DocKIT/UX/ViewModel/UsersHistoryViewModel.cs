@@ -380,9 +380,9 @@ namespace Pelvera.DocKIT.UX.ViewModel
                         BitmapImage icon = new BitmapImage(new Uri(Constants.ApplicationIcon.SiteIconPath16));
                         UserHistoryModel.JobType = icon;
                     }));
-                    // Site rows are added only in a site's view. In the other views, the
+                    // Site rows are added outside a library's view. In a library's view, the
                     // rows are built but never shown.
-                    if (ViewCategory == SPOItemClassification.Site)
+                    if (ViewCategory != SPOItemClassification.Library)
                     {
                         await Application.Current.Dispatcher.BeginInvoke(new Action(() =>
                         {
