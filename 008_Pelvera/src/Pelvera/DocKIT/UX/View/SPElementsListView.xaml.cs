@@ -9,6 +9,7 @@ using Pelvera.DocKIT.UX.ViewModel;
 using System.Resources;
 using Pelvera.DocKIT.Core.Logging;
 using System.Windows.Documents;
+using JobSettings = Pelvera.DocKIT.Core.Settings.ProjectSettings;
 
 namespace Pelvera.DocKIT.UX.View
 {
@@ -95,15 +96,15 @@ namespace Pelvera.DocKIT.UX.View
                 // include, false exclude.
                 if (_spElementModel.IncludeListColumns)
                 {
-                    _view.rdbInclude.IsChecked = true;
+                    _view.includeListRadioButton.IsChecked = true;
                 }
                 else
                 {
-                    _view.rbExclude.IsChecked = true;
+                    _view.excludeListRadioButton.IsChecked = true;
                 }
                 // The editor opens holding the saved list column text, so cancelling leaves the
                 // model's text as it was.
-                _view.rtbInclusionExclusion.Text = _spElementModel.InclusionExclusionList.ListColumnsInclusionListContent;
+                _view.InclusionListKeywordTextBox.Text = _spElementModel.InclusionExclusionList.ListColumnsInclusionListContent;
                 // Inserting at index 0 after the clear makes this dialog the grid's only child.
                 _mainpage.mainGridForObject.Children.Insert(0, _view);
             }
@@ -144,14 +145,14 @@ namespace Pelvera.DocKIT.UX.View
                 // This reads the lowercase includeListViews member, unlike the other two dialogs.
                 if (_spElementModel.includeListViews)
                 {
-                    _view.rdbInclude.IsChecked = true;
+                    _view.includeListRadioButton.IsChecked = true;
                 }
                 else
                 {
-                    _view.rbExclude.IsChecked = true;
+                    _view.excludeListRadioButton.IsChecked = true;
                 }
                 // The editor is filled from the saved list view text.
-                _view.rtbInclusionExclusion.Text = _spElementModel.InclusionExclusionList.ListViewsInclusionListContent;
+                _view.InclusionListKeywordTextBox.Text = _spElementModel.InclusionExclusionList.ListViewsInclusionListContent;
                 _mainpage.mainGridForObject.Children.Insert(0, _view);
             }
             catch (Exception ex)
