@@ -26,10 +26,12 @@ namespace Pelvera.DocKIT.UX.ViewModel
             {
                 _currentOnlineContext = context;
                 _sharePointExplorerViewModel._currentOnlineContext = context;
-                WebUrl = context.Web.Url;
-                SharePointItemModel site = NewSiteItem(context.Web.Title, context.Web.Url, context.Web.ServerRelativeUrl, context.Web.ID);
+                // A context made from cookies alone has not read its web yet.
+                SPWebCache web = context.Web ?? await context.GetWebAsync(context.BaseAddress.AbsoluteUri);
+                WebUrl = web.Url;
+                SharePointItemModel site = NewSiteItem(web.Title, web.Url, web.ServerRelativeUrl, web.ID);
                 AddRootBreadCrumbItem(site, isRoot);
-                await Load_SubSitesIteratively(site, context.Web.Url, context, isRoot);
+                await Load_SubSitesIteratively(site, web.Url, context, isRoot);
             }
             catch (Exception ex)
             {
@@ -61,7 +63,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
             {
                 _currentOnlineContext = context;
                 _sharePointExplorerViewModel._currentOnlineContext = context;
-                WebUrl = context.Web.Url;
+                WebUrl = context.BaseAddress.AbsoluteUri;
                 await PopulateOneDriveUsers(context);
             }
             catch (Exception ex)
@@ -199,7 +201,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         /// <summary>Adds each sub-site of the REST answer to the list and under the last breadcrumb entry.</summary>
         private async Task ParseSubSiteIteratively(XPathNodeIterator iterator, bool isRoot, CancellationToken token, SPOnlineClaimsContext context)
         {
-            Uri webUri = new Uri(context.Web.Url);
+            Uri webUri = context.BaseAddress;
             foreach (XPathNavigator node in iterator)
             {
                 if (token.IsCancellationRequested) break;
