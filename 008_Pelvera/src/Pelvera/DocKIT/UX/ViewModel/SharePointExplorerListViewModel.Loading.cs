@@ -422,5 +422,17 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 return response.IsSuccessStatusCode;
             }
         }
+        /// <summary>
+        /// Asks the site for a folder below the given parent and gives the answer's status, 200
+        /// when the folder is there.
+        /// </summary>
+        private async Task<int> SetContainsOnlyFoldersProperty(string serverRelativeUrl, string parentUrl, string itemCategory)
+        {
+            string uri = string.Format("{0}/_api/web/GetFolderByServerRelativeUrl('{1}')", parentUrl.TrimEnd('/'), serverRelativeUrl.Replace("'", "''"));
+            using (var response = await _currentOnlineContext.GetAsync(uri))
+            {
+                return (int)response.StatusCode;
+            }
+        }
     }
 }

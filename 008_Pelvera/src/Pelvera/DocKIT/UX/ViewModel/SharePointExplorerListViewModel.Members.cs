@@ -54,6 +54,12 @@ namespace Pelvera.DocKIT.UX.ViewModel
         public SharePointItemModel UserItem { get; set; }
         public List<OneDriveUsersModel> OneDriveUsers => MainViewModel?.OneDriveUsers ?? new List<OneDriveUsersModel>();
 
+        /// <summary>The main view model's project, which the list's job-type rules read.</summary>
+        private Pelvera.DocKIT.Core.Settings.ProjectSettings _settings => MainViewModel?._settings;
+
+        /// <summary>Set once a selection in the list stands, with no newer navigation under way.</summary>
+        public bool IsSPExplorerSelectionChanged { get; set; }
+
         public string WebUrl { get; set; }
         public string WebTimeZoneDescription { get; set; }
         public string CurrentWebTimeZoneDescription { get; set; }

@@ -71,7 +71,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
             {
                 // Only selective migration jobs keep a per-project user detail file, so every
                 // other job type leaves the user list untouched.
-                if (_settings != null && _settings.MigrationJobType == JobType.Migration && _settings.MigrationJobUserType == JobUserType.Selective)
+                if (_settings != null && _settings.MigrationJobType == JobType.Migration && _settings.MigrationJobUserType == JobUserType.MultipleUsers)
                 {
                     // The file is read from the project's own folder under the projects path,
                     // named by the job's settings name.
@@ -97,7 +97,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                     }
                     // Item counts are worked out once, after all users are added, rather than once
                     // per user.
-                    await CalculateItemsForOneDriveUsers();
+                    DisplayImportCount();
                 }
             }
             catch (Exception ex)
@@ -122,7 +122,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
             {
                 // The last breadcrumb entry is the parent of the chosen item; with an empty
                 // breadcrumb the current web's URL is used instead.
-                string parentUrl = BreadCrumbViewModel.SharePointBreadCrumbItems.Select(p => p.BreadCrumbNavigationUrl).LastOrDefault();
+                string parentUrl = BreadCrumbViewModel.SharePointBreadCrumbItems.Select(p => p.TargetUrl).LastOrDefault();
                 if (string.IsNullOrWhiteSpace(parentUrl))
                     parentUrl = _currentOnlineContext.Web.Url;
 
@@ -172,7 +172,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                     // entries before and 4 after, a newer navigation is in progress and the flag
                     // is left alone.
                     if (count == BreadCrumbViewModel.SharePointBreadCrumbItems.Count)
-                        BreadCrumbViewModel._listViewModel.IsSPExplorerSelectionChanged = true;
+                        IsSPExplorerSelectionChanged = true;
                 }));
             }
             catch (Exception ex)
@@ -215,8 +215,8 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 {
                     // The web context is loaded before the document registration, which uses the
                     // same web's URL.
-                    await LoadContext(spContext.Web, true);
-                    await RegisterMyDocument(spContext.Web.Url, true);
+                    await AddWeb(spContext.Web, true);
+                    await FetchListsAsync(spContext.Web, spContext.Web.Url, true);
                 }
             }
             catch (Exception ex)
