@@ -67,7 +67,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         internal const string SubWebCancelCAMLQuery = "/_api/web/webs?$select=Title,Id,ServerRelativeUrl";
         internal const string TitleCAML = "atom:content/m:properties/d:Title";
         internal const string ValueCAML = "atom:content/m:properties/d:BaseTemplate";
-        internal const string WebRoot = "//atom:entry";
+        internal const string WebRoot = "/atom:feed/atom:entry";
     }
     internal static class CoreEnumKeys
     {
