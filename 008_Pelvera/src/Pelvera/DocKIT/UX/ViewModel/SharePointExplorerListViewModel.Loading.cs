@@ -169,16 +169,8 @@ namespace Pelvera.DocKIT.UX.ViewModel
         /// <summary>The connected site heads the breadcrumb and its root list.</summary>
         private void AddRootBreadCrumbItem(SharePointItemModel site, bool isRoot)
         {
-            var breadCrumbItem = new SharePointBreadCrumbTreeItemDataModel
-            {
-                DisplayName = site.DisplayName,
-                SiteUrl = site.SiteUrl,
-                ServerRelativeUrl = site.ServerRelativeUrl,
-                UniqID = site.UniqID,
-                ListGuid = site.ListGuid,
-                ItemCategory = site.ItemCategory,
-                RootCategory = RootItemCategory.Root
-            };
+            var breadCrumbItem = NewBreadCrumbItem(site);
+            breadCrumbItem.RootCategory = RootItemCategory.Root;
             BreadCrumbViewModel.Clear();
             BreadCrumbViewModel.SharePointBreadCrumbItems.Add(breadCrumbItem);
             BreadCrumbViewModel.CurrentBreadCrumbItem = breadCrumbItem;
@@ -219,7 +211,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
             }
         }
 
-        /// <summary>Adds each visible list of the REST answer, skipping the generic lists' catalogues the explorer hides.</summary>
+        /// <summary>Adds each list of the REST answer; the query leaves hidden lists out.</summary>
         private async Task ParseListsIterativelyForSPInstance(XPathNodeIterator iterator, string url, bool isRoot, CancellationToken token)
         {
             foreach (XPathNavigator node in iterator)
@@ -232,7 +224,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                     ServerRelativeUrl = node.SelectSingleNode(CoreResHelper.RootFolder, SPOnlineClaimsContext.DefaultNamespaces)?.Value,
                     SiteUrl = url,
                     BaseTemplate = node.SelectSingleNode(CoreResHelper.ValueCAML, SPOnlineClaimsContext.DefaultNamespaces).Value,
-                    TotalItems = node.SelectSingleNode(CoreResHelper.ItemCountInList, SPOnlineClaimsContext.DefaultNamespaces).Value,
+                    ItemCount = node.SelectSingleNode(CoreResHelper.ItemCountInList, SPOnlineClaimsContext.DefaultNamespaces).Value,
                     ItemCategory = SharePointItemCategory.List
                 };
                 var modified = node.SelectSingleNode(CoreResHelper.LastModifiedDateTime, SPOnlineClaimsContext.DefaultNamespaces);
