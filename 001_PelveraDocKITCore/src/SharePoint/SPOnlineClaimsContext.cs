@@ -307,6 +307,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             DefaultNamespaces.AddNamespace(Globals.DockitSpd, Globals.DockitA);
             DefaultNamespaces.AddNamespace(Globals.DockitSpst0, Globals.DockitSsst0);
             DefaultNamespaces.AddNamespace(Globals.DockitSpud, Globals.DockitSspudurldspl0);
+            DefaultNamespaces.AddNamespace(Globals.DockitSpatom, Globals.DockitSatom);
         }
 
         public static Task<SPOnlineClaimsContext> CreateContextAsync(string url, bool showLoginDialog = true)
@@ -327,6 +328,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             DefaultNamespaces.AddNamespace(Globals.DockitSpd, Globals.DockitA);
             DefaultNamespaces.AddNamespace(Globals.DockitSpst0, Globals.DockitSsst0);
             DefaultNamespaces.AddNamespace(Globals.DockitSpud, Globals.DockitSspudurldspl0);
+            DefaultNamespaces.AddNamespace(Globals.DockitSpatom, Globals.DockitSatom);
         }
 
         public string FullVersion => _fullVersion;

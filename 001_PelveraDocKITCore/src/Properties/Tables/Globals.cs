@@ -57,12 +57,14 @@ namespace Pelvera.DocKIT.Core
         internal const string DockitSin1 = ";#";
         internal const string DockitSin2 = "Dockit sin2";
         internal const string DockitSin3 = "Dockit sin3";
+        internal const string DockitSpatom = "atom";
         internal const string DockitSpd = "d";
         internal const string DockitSps0 = "sp";
         internal const string DockitSpsoap0 = "soap";
         internal const string DockitSpsoap1 = "soap12";
         internal const string DockitSpst0 = "m";
         internal const string DockitSpud = "ud";
+        internal const string DockitSatom = "http://www.w3.org/2005/Atom";
         internal const string DockitSsps0 = "http://schemas.microsoft.com/sharepoint/soap/";
         internal const string DockitSspudurldspl0 = "http://schemas.microsoft.com/sharepoint/soap/directory/";
         internal const string DockitSspurlspsoap0 = "http://schemas.xmlsoap.org/soap/envelope/";
