@@ -114,5 +114,17 @@ namespace Pelvera.DocKIT.Core.Tests
                 }
             }
         }
+
+        /// <summary>
+        /// A permission level's mask becomes the permission kinds whose bits it holds (kind n is
+        /// bit n-1, up to the top kind at bit 62), as the site and list permission steps copy them.
+        /// </summary>
+        [Fact]
+        public void APermissionMaskGivesTheKindsOfItsBits()
+        {
+            ulong mask = 0x1UL | 0x800UL | 0x4000000000000000UL;
+            Assert.Equal(new[] { "ViewListItems", "ManageLists", "EnumeratePermissions" }, SPOnlineSiteReplicator.GetPermissionsFromMask(mask).Select(kind => kind.ToString()));
+            Assert.Empty(SPOnlineSiteReplicator.GetPermissionsFromMask(0));
+        }
     }
 }
