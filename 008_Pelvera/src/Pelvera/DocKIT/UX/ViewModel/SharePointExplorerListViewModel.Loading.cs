@@ -26,10 +26,12 @@ namespace Pelvera.DocKIT.UX.ViewModel
             {
                 _currentOnlineContext = context;
                 _sharePointExplorerViewModel._currentOnlineContext = context;
-                WebUrl = context.Web.Url;
-                SharePointItemModel site = NewSiteItem(context.Web.Title, context.Web.Url, context.Web.ServerRelativeUrl, context.Web.ID);
+                // A context made from cookies alone has not read its web yet.
+                SPWebCache web = context.Web ?? await context.GetWebAsync(context.BaseAddress.AbsoluteUri);
+                WebUrl = web.Url;
+                SharePointItemModel site = NewSiteItem(web.Title, web.Url, web.ServerRelativeUrl, web.ID);
                 AddRootBreadCrumbItem(site, isRoot);
-                await Load_SubSitesIteratively(site, context.Web.Url, context, isRoot);
+                await Load_SubSitesIteratively(site, web.Url, context, isRoot);
             }
             catch (Exception ex)
             {
@@ -61,7 +63,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
             {
                 _currentOnlineContext = context;
                 _sharePointExplorerViewModel._currentOnlineContext = context;
-                WebUrl = context.Web.Url;
+                WebUrl = context.BaseAddress.AbsoluteUri;
                 await PopulateOneDriveUsers(context);
             }
             catch (Exception ex)
@@ -167,16 +169,8 @@ namespace Pelvera.DocKIT.UX.ViewModel
         /// <summary>The connected site heads the breadcrumb and its root list.</summary>
         private void AddRootBreadCrumbItem(SharePointItemModel site, bool isRoot)
         {
-            var breadCrumbItem = new SharePointBreadCrumbTreeItemDataModel
-            {
-                DisplayName = site.DisplayName,
-                SiteUrl = site.SiteUrl,
-                ServerRelativeUrl = site.ServerRelativeUrl,
-                UniqID = site.UniqID,
-                ListGuid = site.ListGuid,
-                ItemCategory = site.ItemCategory,
-                RootCategory = RootItemCategory.Root
-            };
+            var breadCrumbItem = NewBreadCrumbItem(site);
+            breadCrumbItem.RootCategory = RootItemCategory.Root;
             BreadCrumbViewModel.Clear();
             BreadCrumbViewModel.SharePointBreadCrumbItems.Add(breadCrumbItem);
             BreadCrumbViewModel.CurrentBreadCrumbItem = breadCrumbItem;
@@ -199,7 +193,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         /// <summary>Adds each sub-site of the REST answer to the list and under the last breadcrumb entry.</summary>
         private async Task ParseSubSiteIteratively(XPathNodeIterator iterator, bool isRoot, CancellationToken token, SPOnlineClaimsContext context)
         {
-            Uri webUri = new Uri(context.Web.Url);
+            Uri webUri = context.BaseAddress;
             foreach (XPathNavigator node in iterator)
             {
                 if (token.IsCancellationRequested) break;
@@ -217,7 +211,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
             }
         }
 
-        /// <summary>Adds each visible list of the REST answer, skipping the generic lists' catalogues the explorer hides.</summary>
+        /// <summary>Adds each list of the REST answer; the query leaves hidden lists out.</summary>
         private async Task ParseListsIterativelyForSPInstance(XPathNodeIterator iterator, string url, bool isRoot, CancellationToken token)
         {
             foreach (XPathNavigator node in iterator)
@@ -230,7 +224,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                     ServerRelativeUrl = node.SelectSingleNode(CoreResHelper.RootFolder, SPOnlineClaimsContext.DefaultNamespaces)?.Value,
                     SiteUrl = url,
                     BaseTemplate = node.SelectSingleNode(CoreResHelper.ValueCAML, SPOnlineClaimsContext.DefaultNamespaces).Value,
-                    TotalItems = node.SelectSingleNode(CoreResHelper.ItemCountInList, SPOnlineClaimsContext.DefaultNamespaces).Value,
+                    ItemCount = node.SelectSingleNode(CoreResHelper.ItemCountInList, SPOnlineClaimsContext.DefaultNamespaces).Value,
                     ItemCategory = SharePointItemCategory.List
                 };
                 var modified = node.SelectSingleNode(CoreResHelper.LastModifiedDateTime, SPOnlineClaimsContext.DefaultNamespaces);
@@ -418,6 +412,18 @@ namespace Pelvera.DocKIT.UX.ViewModel
             using (var response = await _currentOnlineContext.SendAsync(request))
             {
                 return response.IsSuccessStatusCode;
+            }
+        }
+        /// <summary>
+        /// Asks the site for a folder below the given parent and gives the answer's status, 200
+        /// when the folder is there.
+        /// </summary>
+        private async Task<int> SetContainsOnlyFoldersProperty(string serverRelativeUrl, string parentUrl, string itemCategory)
+        {
+            string uri = string.Format("{0}/_api/web/GetFolderByServerRelativeUrl('{1}')", parentUrl.TrimEnd('/'), serverRelativeUrl.Replace("'", "''"));
+            using (var response = await _currentOnlineContext.GetAsync(uri))
+            {
+                return (int)response.StatusCode;
             }
         }
     }
