@@ -13,7 +13,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
     /// <summary>One run of a project: its lists, sites and files as its history folder records them.</summary>
     public class ProjectHistoryDetailsViewModel : ViewModelBase
     {
-        private Visibility _loadingVisibility = Visibility.Collapsed;
+        private int _loadingVisibility = (int)Visibility.Collapsed;
 
         /// <summary>The run's history folder.</summary>
         public string _historyPath;
@@ -48,8 +48,8 @@ namespace Pelvera.DocKIT.UX.ViewModel
         /// <summary>Shown while the run's files are read or cleaned up.</summary>
         public Visibility LoadingVisibility
         {
-            get { return _loadingVisibility; }
-            set { _loadingVisibility = value; OnPropertyChanged(); }
+            get { return (Visibility)_loadingVisibility; }
+            set { _loadingVisibility = (int)value; OnPropertyChanged(); }
         }
     }
 }
