@@ -62,9 +62,9 @@ namespace DockitMigrator.View.DMSHome
             await projectHistoriesModel.GetSelectedJobHistory(viewModel.SelectedJob.ProjectName);
 
             // Names are compared after trimming. With no matching history entry this is null, and
-            // that null goes on to GenerateItemsMigrated.
+            // that null goes on to GenerateFSItemsMigrated.
             projectHistoriesModel.SelectedHistoryJob = projectHistoriesModel.ProjectHistortItems.Where(item => item.JobName.Trim().Equals(viewModel.SelectedJob.ProjectName.Trim())).LastOrDefault();
-            await projectHistoriesModel.GenerateItemsMigrated(projectHistoriesModel.SelectedHistoryJob, this);
+            await projectHistoriesModel.GenerateFSItemsMigrated(projectHistoriesModel.SelectedHistoryJob, this);
 
             DialogResult = true;
             this.Close();
