@@ -2,9 +2,10 @@ namespace Pelvera.DocKIT.Core
 {
     public static partial class Product
     {
-        // The run's history database, one SQLite file in the run's time-stamped folder: Webs holds
-        // a row for each site or sub-site the run copied, Lists one for each list, AuditLog the
-        // run's audit entries of its sites and lists.
+        // The run's history tables, in the run's one SQLite database in its time-stamped folder
+        // (the database that also holds the run's activity table): Webs holds a row for each site
+        // or sub-site the run copied, Lists one for each list, AuditLog the run's audit entries of
+        // its sites and lists.
         public const string JobHistoryDataBaseSchema =
             "CREATE TABLE IF NOT EXISTS Webs (WebId TEXT NOT NULL, WebTitle TEXT, WebUrl TEXT, ParentWebId TEXT, ParentWebTitle TEXT, ParentWebUrl TEXT, TargetWebId TEXT, TargetWebUrl TEXT, Status TEXT, Remarks TEXT);" +
             "CREATE TABLE IF NOT EXISTS Lists (WebId TEXT NOT NULL, WebTitle TEXT, WebUrl TEXT, SourceWebUrl TEXT, ListId TEXT NOT NULL, ListTitle TEXT, ListUrl TEXT, SourceListId TEXT, SourceListUrl TEXT, SourceListBaseType TEXT, BaseTemplate TEXT, Status TEXT, Remarks TEXT);" +

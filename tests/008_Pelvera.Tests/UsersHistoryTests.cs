@@ -20,7 +20,7 @@ namespace DockitMigrator.Tests
         {
             string folder = Path.Combine(_data, "History", "Alpha", "20300101_070000");
             Directory.CreateDirectory(folder);
-            using (var connection = new SQLiteConnection("Data Source=" + Path.Combine(folder, "History.sqlite")))
+            using (var connection = new SQLiteConnection("Data Source=" + Path.Combine(folder, "DockitActivity.sqlite")))
             {
                 connection.Open();
                 new SQLiteCommand(Product.JobHistoryDataBaseSchema, connection).ExecuteNonQuery();
@@ -65,7 +65,7 @@ namespace DockitMigrator.Tests
                 await history.Initialize();
                 Assert.Equal("Team", Assert.Single(history._subSitesInfos).WebTitle);
 
-                File.Move(Path.Combine(folder, "History.sqlite"), Path.Combine(folder, "History_State.sqlite"));
+                File.Move(Path.Combine(folder, "DockitActivity.sqlite"), Path.Combine(folder, "DockitActivity_State.sqlite"));
                 var state = new UsersHistoryViewModel(null, folder);
                 await state.Initialize();
                 Assert.Empty(state._subSitesInfos);
@@ -85,7 +85,7 @@ namespace DockitMigrator.Tests
             string folder = Run("INSERT INTO AuditLog VALUES (@Sub, NULL, 'https://s.example/a', 'https://t.example/sites/a/Team', 'Feature activation', 'Publishing', 'Done', '', 'Site')",
                 "INSERT INTO AuditLog VALUES (@Sub, '" + list + "', 'https://s.example/a/Docs', 'https://t.example/sites/a/Team/Docs', 'Column creation', 'Owner', 'Done', '', 'List')",
                 "INSERT INTO AuditLog VALUES (@Root, NULL, 'https://s.example', 'https://t.example/sites/a', 'Column creation', 'Title', 'Done', '', 'Site')");
-            using (var connection = new SQLiteConnection("Data Source=" + Path.Combine(folder, "History.sqlite")))
+            using (var connection = new SQLiteConnection("Data Source=" + Path.Combine(folder, "DockitActivity.sqlite")))
             {
                 connection.Open();
                 var site = new SiteOrListAuditLogViewModel(folder, connection);

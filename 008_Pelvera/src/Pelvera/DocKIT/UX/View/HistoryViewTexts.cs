@@ -176,3 +176,12 @@ namespace Pelvera.DocKIT.UX.View
         internal const string Library = "DocumentLibrary";
     }
 }
+
+namespace Pelvera.DocKIT.UX.View
+{
+    /// <summary>The project details view's expander template.</summary>
+    internal static class Constant
+    {
+        internal const string TEMPLATE_STYLE_H = "TEMPLATE_STYLE_H";
+    }
+}

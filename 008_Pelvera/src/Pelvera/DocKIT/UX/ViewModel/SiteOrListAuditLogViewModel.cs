@@ -84,10 +84,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         {
             try
             {
-                string dataBase = Directory.Exists(_historyPath) ? Directory.EnumerateFiles(_historyPath).FirstOrDefault(f =>
-                    !Path.GetFileName(f).Contains(CoreConstants.StateFileSuffix) &&
-                    (string.Equals(Path.GetExtension(f), CoreConstants.SQLITE_DATA_BASE_EXTENSION_WITH_DOT, StringComparison.InvariantCultureIgnoreCase) ||
-                     string.Equals(Path.GetExtension(f), CoreConstants.BACKUP_EXTENSION, StringComparison.InvariantCultureIgnoreCase))) : null;
+                string dataBase = FindRunDataBase(_historyPath);
                 if (dataBase == null || _item == null)
                 {
                     LoadByEntities(new List<SiteOrListAuditLogModel>());
@@ -109,6 +106,18 @@ namespace Pelvera.DocKIT.UX.ViewModel
         public async Task GetUserLogDetailsFromSQLite(Guid webId)
         {
             LoadByEntities(_connection == null ? new List<SiteOrListAuditLogModel>() : await ReadAsync(_connection, webId, Guid.Empty));
+        }
+
+        /// <summary>
+        /// The run's database in its time-stamped folder, as the users history finds it: the first
+        /// database or backup file that is no resume state; null when there is none.
+        /// </summary>
+        internal static string FindRunDataBase(string folder)
+        {
+            return Directory.Exists(folder) ? Directory.EnumerateFiles(folder).FirstOrDefault(f =>
+                !Path.GetFileName(f).Contains(CoreConstants.StateFileSuffix) &&
+                (string.Equals(Path.GetExtension(f), CoreConstants.SQLITE_DATA_BASE_EXTENSION_WITH_DOT, StringComparison.InvariantCultureIgnoreCase) ||
+                 string.Equals(Path.GetExtension(f), CoreConstants.BACKUP_EXTENSION, StringComparison.InvariantCultureIgnoreCase))) : null;
         }
 
         /// <summary>A row that cannot be read is logged and left out.</summary>

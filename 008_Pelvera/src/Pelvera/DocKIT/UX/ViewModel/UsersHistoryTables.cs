@@ -74,6 +74,12 @@ namespace Pelvera.DocKIT.UX.ViewModel
         internal const string LIST_COMPLETED_WITH_ERRORS = "Completed with errors";
     }
 
+    /// <summary>The source index of a run's root record, which the activity lists leave out.</summary>
+    internal static class JobActionConstants
+    {
+        internal const string Unique = "0";
+    }
+
     internal static class StaticConstants
     {
         internal const string UsersHistoryViewModelClassName = "UsersHistoryViewModel";
@@ -93,6 +99,19 @@ namespace Pelvera.DocKIT.UX.ViewModel
 
     internal static partial class Constants
     {
+        // The history's navigation titles and log source, and the run's manifest folder, which
+        // holds the run's blob packages: stripped of it, its path is the run's folder.
+        internal const string Log = "Log";
+        internal const string ActiveMigrationNavOptionAppLogs = "Application logs";
+        internal const string ActiveMigrationLogCategory = "Active migration";
+        internal const string UserprofileSummaryTitle = "User profile summary";
+        internal const string BackToProjectSummaryHistoryTitle = "Back to the project's history";
+        internal const string BackToSPSummaryHistoryTitle = "Back to the SharePoint summary";
+        internal const string ManifestFilesRootPath = @"\";
+        internal const string ManifestFilesScanRootPath = @"\Manifest";
+        internal const string LogfileNoExitAlert = "The run's storage containers and queues were deleted.";
+        internal const string LogfileDeletedAlert = "The run's storage containers and queues could not be deleted.";
+
         internal static class ApplicationNames
         {
             internal const string AzureJobHistory = CommonAppSettings.BackUpXMLSubPath;
