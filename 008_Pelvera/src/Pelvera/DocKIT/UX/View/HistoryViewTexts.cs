@@ -148,7 +148,7 @@ namespace Pelvera.DocKIT.UX.View
         internal const string UserHistoryView_ProjectHistoryView_imgdockitLogo_Text = "Project history";
         internal const string UserHistoryView_VerifyMigration_FilePattern = "*.xml";
         internal const string UserHistoryView_projectFileD = "Project";
-        internal const string UserHistoryView_settingFiles = "ProjectSettings.xml";
+        internal static readonly string UserHistoryView_settingFiles = Pelvera.DocKIT.Core.Settings.ProjectSettings.PROJECT_FILE_NAME;
         internal const string UserHistoryView_BindColumns_item_Action = HistoryAuditActions.Column;
         internal const string UserHistoryView_BindSiteColumns_item_Action = HistoryAuditActions.Column;
         internal const string UserHistoryView_BindSiteColumns_Header = "Columns";
@@ -183,5 +183,52 @@ namespace Pelvera.DocKIT.UX.View
     internal static class Constant
     {
         internal const string TEMPLATE_STYLE_H = "TEMPLATE_STYLE_H";
+    }
+}
+
+namespace Pelvera.DocKIT.UX.View
+{
+    /// <summary>Texts, resource keys and log messages of a run's history detail view.</summary>
+    internal static class Labelconstants
+    {
+        internal const string Dockit = "ProjectHistoryDetailView";
+        internal const string AuditLogCategory = "Site or list audit";
+        internal const string SiteOrListAudit = "Site or list audit";
+        internal const string MigrationLog = "Migration log";
+        internal const string ProjectDetails = "Project details";
+        internal const string NoDescription = "No description";
+        internal const string TimeoutError = "The request timed out.";
+        internal const string AzureContainersDeletedMessage = "The run's storage containers and queues were deleted.";
+        internal const string MigrationJobsErrorMessage = "The run's storage containers and queues could not be deleted.";
+        internal const string UserResultsContainerMessage = "Users";
+        internal const string OneDriveGridViewContainerMessage = "OneDrive users";
+        internal const string ReplicationGridViewContainerMessage = "Sites and lists";
+        // The run's manifest folder sits in the run's folder; stripped of it, its path is the run's folder.
+        internal const string Backslash = @"\";
+        internal const string Document = @"\Manifest";
+        internal const string Credentials = MultilingualResources.UserHistoryView_projectFileD;
+        internal static readonly string projectsettingsxml = MultilingualResources.UserHistoryView_settingFiles;
+        internal const string LogFileSearchPattern = "*.log";
+        // A run's root record, which the activity lists leave out.
+        internal const string RootSourceIndex = "0";
+        internal const string ProjectHistoryDetailCollection = "ProjectHistoryDetailCollection";
+        internal const string ErrorWhileFetchingAzure = "Reading the run's storage log failed";
+        internal const string ErrorWhileFindingAzureLog = "Finding the run's storage log failed";
+        internal const string ErrorWhileReadingAzureLog = "Reading the run's storage log failed";
+        internal const string ErrorWhileNavigatingToHistoryView = "Going back to the history failed";
+        internal const string ProjectHistoryDetailViewXaml = "Exporting the site results failed";
+        internal const string ErrorWhileDisplayingGridView = "Showing the grid failed";
+        internal const string ProjectHistoryDetailException = "Filtering the run's items failed";
+        internal const string ErrorWhileRefreshingCollection = "Refreshing the run's items failed";
+        internal const string ErrorWhileLoadingAuditLog = "Loading the audit log failed";
+        internal const string ErrorWhileOpeningLogFileLocation = "Opening the log's folder failed";
+        internal const string ErrorWhileLoadingProjectDetails = "Loading the project's details failed";
+    }
+
+    /// <summary>Resource keys of the history detail view's site list.</summary>
+    internal static class ResourceTokenName
+    {
+        internal const string ComboBoxItemStyle = "SiteDisplayStyle";
+        internal const string GridViewStyle = "SiteDisplayGridView";
     }
 }

@@ -14,6 +14,7 @@ namespace Pelvera.DocKIT.UX.View
     using System.Windows.Documents;
     using System.Windows.Input;
     using DockitMigrator;
+    using Logging = Pelvera.DocKIT.Core.Logging;
     using Pelvera.DocKIT.Core;
     using Pelvera.DocKIT.Core.Azure;
     using Pelvera.DocKIT.Core.Settings;
