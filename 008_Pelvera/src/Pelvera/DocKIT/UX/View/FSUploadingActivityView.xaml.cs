@@ -11,6 +11,7 @@ using System.Windows.Shapes;
 using DockitMigrator;
 using Pelvera.DocKIT.Core;
 using Pelvera.DocKIT.Core.Logging;
+using Pelvera.DocKIT.Stats;
 using Pelvera.DocKIT.UX.ViewModel;
 
 namespace Pelvera.DocKIT.UX.View
@@ -30,7 +31,7 @@ namespace Pelvera.DocKIT.UX.View
             try
             {
                 MainWindow _mainWindow = Application.Current.MainWindow as MainWindow;
-                MainPage _dynamicPage = _mainWindow.navigationFrame.Content as MainPage;
+                MainPage _dynamicPage = _mainWindow.NavigationFrame.Content as MainPage;
                 // The command runs only when the view model exists and the command can currently
                 // execute. Any failure in this lookup is swallowed, so the click does nothing.
                 if (_dynamicPage._mainViewModel != null && _dynamicPage._mainViewModel.UploadFilesCommand.CanExecute(null))
@@ -45,7 +46,7 @@ namespace Pelvera.DocKIT.UX.View
         private void chkbox_Checked(object sender, RoutedEventArgs e)
         {
             MainWindow _mainWindow = Application.Current.MainWindow as MainWindow;
-            MainPage _dynamicPage = _mainWindow.navigationFrame.Content as MainPage;
+            MainPage _dynamicPage = _mainWindow.NavigationFrame.Content as MainPage;
             string project = string.Empty;
             if (_dynamicPage._mainViewModel.SPConnectionViewModel != null)
             {
@@ -114,7 +115,7 @@ namespace Pelvera.DocKIT.UX.View
                 // the catch only logs the error, leaving the fields unchanged.
                 ActivityViewModel _fileUploadSummaryviewmodel = this.DataContext as ActivityViewModel;
 
-                string filePath = System.IO.Path.Combine(Product.CommonApplicationDataFolderPath, DockitConstants.statisticsXmlName);
+                string filePath = System.IO.Path.Combine(Product.CommonApplicationDataFolderPath, ViewModel.Constants.ProductStatisticsFileName);
 
                 ProductStatistics _productStatistics = null;
 

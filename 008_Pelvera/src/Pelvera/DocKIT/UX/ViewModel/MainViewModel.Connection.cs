@@ -2,8 +2,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
 {
     public partial class MainViewModel
     {
-        /// <summary>The connection panel's view model and the connection details shown after it.</summary>
-        public SPConnectionViewModel SPConnectionViewModel { get; set; }
-        public ConnectionDetailViewModel ConnectionDetailsViewModel { get; set; }
+        /// <summary>The connection panel's view model.</summary>
+        public SPConnectionPanelViewModel SPConnectionViewModel { get; set; }
     }
 }

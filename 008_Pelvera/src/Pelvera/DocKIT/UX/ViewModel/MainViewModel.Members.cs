@@ -113,16 +113,6 @@ namespace Pelvera.DocKIT.UX.ViewModel
             ShowMainTab(2);
         }
 
-        private void DisplayFSUploadingActivity()
-        {
-            ShowMainTab(2);
-        }
-
-        private void DisplaySPUploadingActivity()
-        {
-            ShowMainTab(2);
-        }
-
         private static void ShowMainTab(int index)
         {
             if ((Application.Current?.MainWindow as DockitMigrator.MainWindow)?.MainFrame.Content is View.MainPage page)

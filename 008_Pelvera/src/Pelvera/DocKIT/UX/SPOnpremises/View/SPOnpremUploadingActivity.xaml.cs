@@ -7,8 +7,10 @@ using System.Windows.Controls;
 using Pelvera.DocKIT.Core;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.Orchestration;
+using Pelvera.DocKIT.Stats;
 using Pelvera.DocKIT.UX.View;
 using Pelvera.DocKIT.UX.ViewModel;
+using Constants = Pelvera.DocKIT.UX.ViewModel.Constants;
 
 namespace Pelvera.DocKIT.UX.SPOnpremises.View
 {
