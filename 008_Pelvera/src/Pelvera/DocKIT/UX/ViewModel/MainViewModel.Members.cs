@@ -76,6 +76,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         public PermissionMappingViewModel PermissionMappingVM { get; set; }
         public RenamingRulesViewModel RenamingRulesViewModel { get; set; }
         public MetadataListViewModel MetadataListViewModel { get; set; }
+        public ColumnMappingViewModel ColumnMappingViewModel { get; set; }
         public MigrationPageViewModel PageViewModel { get; set; } = new MigrationPageViewModel();
 
         private DashBoardViewModel dashBoardVModel = new DashBoardViewModel();

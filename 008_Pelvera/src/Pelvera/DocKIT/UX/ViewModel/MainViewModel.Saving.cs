@@ -5,8 +5,6 @@ namespace Pelvera.DocKIT.UX.ViewModel
 {
     public partial class MainViewModel
     {
-        public ColumnMappingViewModel ColumnMappingViewModel { get; set; }
-
         /// <summary>Shows the connected project's explorer again.</summary>
         public void LoadExplorer(object param)
         {
