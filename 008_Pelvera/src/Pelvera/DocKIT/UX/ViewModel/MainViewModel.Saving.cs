@@ -17,6 +17,12 @@ namespace Pelvera.DocKIT.UX.ViewModel
             return AddRecentSite(type, url, name);
         }
 
+        /// <summary>Offers the recent sites, read from the projects folder, in the connection panel.</summary>
+        public Task LoadRecentSites()
+        {
+            return SendBackSite();
+        }
+
         /// <summary>Writes the project's column mappings to its settings folder.</summary>
         public Task SaveMappedColumnsAsync()
         {

@@ -1,0 +1,48 @@
+using System.Collections.Generic;
+using System.IO;
+using System.Threading.Tasks;
+using Pelvera.DocKIT.Core.Settings;
+using Pelvera.DocKIT.UX.View;
+
+namespace Pelvera.DocKIT.UX.ViewModel
+{
+    /// <summary>
+    /// What the new job and connection screens ask of the main view model: the stages of the
+    /// open job, a clean start for a new job, and the explorer's cache of the open project.
+    /// </summary>
+    public partial class MainViewModel
+    {
+        /// <summary>The history of the users of the project whose history is open.</summary>
+        public UsersHistoryViewModel UsersHistoryViewModel { get; set; }
+
+        /// <summary>
+        /// The stage bar's stages for the open job, in order: configuration, preparation and
+        /// execution, the scheduler for timer jobs, and the run.
+        /// </summary>
+        public List<string> GetStages()
+        {
+            List<string> stages = new List<string> { StageInformation.ProjectConfigurationTitle, StageInformation.PreparationTitle, StageInformation.ExecutionTitle };
+            if (_settings != null && _settings.MigrationJobType == JobType.Timer)
+                stages.Add(StageInformation.SchedulerLabel);
+            stages.Add(StageInformation.FinalStageLabel);
+            return stages;
+        }
+
+        /// <summary>Drops what the last job left on the page before a new job starts.</summary>
+        public void ClearContents()
+        {
+            ClearCollecction();
+            JobCategoryText = string.Empty;
+            TabHeader = string.Empty;
+            StatusText = string.Empty;
+            PageViewModel = new MigrationPageViewModel();
+        }
+
+        /// <summary>Reads the items the explorer already took to the target, kept in the open project's folder.</summary>
+        public async Task ReadExplorerCache()
+        {
+            if (_settings != null && File.Exists(_settings.ExplorerCacheFile))
+                SourceCacheItems = (await ExplorerCache.LoadAsync(_settings.ExplorerCacheFile)).Lists;
+        }
+    }
+}
