@@ -13,9 +13,13 @@ namespace Pelvera.DocKIT.UX.View
         {
             InitializeComponent();
             CreateViewModel();
+            ShowDashBoard();
         }
 
         partial void CreateViewModel();
+
+        /// <summary>Puts the saved projects' dashboard, from which jobs run, into the page.</summary>
+        partial void ShowDashBoard();
 
         /// <summary>Set while a planner validation runs, cleared when it shows its result.</summary>
         public bool IsValidationRunning { get; set; }
