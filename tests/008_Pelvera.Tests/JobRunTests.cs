@@ -1,5 +1,4 @@
 using System.IO;
-using System.Linq;
 using Pelvera.DocKIT.Core;
 using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.UX.ViewModel;
@@ -27,8 +26,7 @@ namespace DockitMigrator.Tests
                 using (var runner = JobRun.Start("Nightly"))
                     Assert.True(runner.WaitForExit(120000));
 
-                string outcome = Directory.GetFiles(Path.Combine(_data, "Histories", "Nightly"), JobExecution.FILE_NAME, SearchOption.AllDirectories).Single();
-                var information = XmlSerializationManager<JobExecutionInformation>.Deserialize(outcome);
+                var information = JobRun.LastOutcome("Nightly");
                 Assert.Equal("Nightly", information.Project);
                 Assert.Equal(ExecutionResult.EvalExpired, information.Result);
             }

@@ -1,6 +1,7 @@
 using System;
 using System.Diagnostics;
 using System.IO;
+using System.Linq;
 using Pelvera.DocKIT.Core;
 using Pelvera.DocKIT.Core.Orchestration;
 
@@ -47,6 +48,20 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 WorkingDirectory = Product.ProgramFilesPath
             };
             return Process.Start(info);
+        }
+
+        /// <summary>
+        /// The outcome the runner recorded for its latest run of the project, in the run's history
+        /// folder; null when it recorded none.
+        /// </summary>
+        public static JobExecutionInformation LastOutcome(string projectName)
+        {
+            string folder = Path.Combine(Product.HistoriesFolderPath, projectName);
+            if (!Directory.Exists(folder))
+                return null;
+            string file = Directory.GetFiles(folder, JobExecution.FILE_NAME, SearchOption.AllDirectories)
+                .OrderByDescending(File.GetLastWriteTimeUtc).FirstOrDefault();
+            return file == null ? null : XmlSerializationManager<JobExecutionInformation>.Deserialize(file);
         }
     }
 }

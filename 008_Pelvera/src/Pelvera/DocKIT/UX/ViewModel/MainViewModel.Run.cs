@@ -1,8 +1,10 @@
 using System;
+using System.Diagnostics;
 using System.Threading.Tasks;
 using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Input;
+using Pelvera.DocKIT.Core;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.UX.Model;
@@ -42,7 +44,10 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 IsEnabled = false;
                 StatusText = _settings.Name;
                 StatusBarVisiblity = Visibility.Visible;
-                JobRun.Start(_settings.Name);
+                string name = _settings.Name;
+                Process runner = JobRun.Start(name);
+                runner.EnableRaisingEvents = true;
+                runner.Exited += (s, e) => Dispatcher.BeginInvoke((Action)(() => OnRunnerExited(name)));
             }
             catch (Exception ex)
             {
@@ -52,7 +57,19 @@ namespace Pelvera.DocKIT.UX.ViewModel
             }
         }
 
-        /// <summary>Shows why the runner could not start.</summary>
+        /// <summary>
+        /// Gives the screens back their controls once the runner has gone, and shows the outcome
+        /// of a run that did not complete, such as one the licence stopped before it began.
+        /// </summary>
+        private void OnRunnerExited(string projectName)
+        {
+            ResetProgressIndicatorProperties();
+            JobExecutionInformation outcome = JobRun.LastOutcome(projectName);
+            if (outcome != null && outcome.Result != ExecutionResult.Completed)
+                ReportRunFailure(outcome.Result.ToString());
+        }
+
+        /// <summary>Shows why the runner could not start or its run did not complete.</summary>
         partial void ReportRunFailure(string message);
     }
 }
