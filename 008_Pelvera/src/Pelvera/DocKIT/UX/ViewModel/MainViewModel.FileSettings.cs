@@ -7,6 +7,9 @@ namespace Pelvera.DocKIT.UX.ViewModel
 {
     public partial class MainViewModel
     {
+        /// <summary>The file settings of the job being edited, kept between visits of the settings page.</summary>
+        public FileSettingsViewModel FileSettingsViewModel { get; set; }
+
         /// <summary>
         /// Opens the permission mapping of the job being edited in the main page's frame. The
         /// permission rows are loaded from the job's settings once, while none are held.
