@@ -85,7 +85,7 @@ namespace Pelvera.DocKIT.UX.View
                         SharePointExplorer SourceExplorer = explorerView.SourceMMSControlPanel.Children[0] as SharePointExplorer;
                         if (SourceExplorer != null)
                         {
-                            DocKIT.UX.ViewModel.SharePointExplorerListViewModel sharePointExplorerViewModel = SourceExplorer.ExplorerView.DataContext as DocKIT.UX.ViewModel.SharePointExplorerListViewModel;
+                            DocKIT.UX.ViewModel.SharePointExplorerListViewModel sharePointExplorerViewModel = SourceExplorer.SharePointExplorerList.DataContext as DocKIT.UX.ViewModel.SharePointExplorerListViewModel;
                             if (sharePointExplorerViewModel != null && sharePointExplorerViewModel._sharePointExplorerViewModel != null)
                             {
                                 // The button is shown only when every object in the chain exists
@@ -136,7 +136,7 @@ namespace Pelvera.DocKIT.UX.View
                         }
                         else
                         {
-                            DocKIT.UX.ViewModel.SharePointExplorerListViewModel sharePointExplorerViewModel = SourceExplorer.ExplorerView.DataContext as DocKIT.UX.ViewModel.SharePointExplorerListViewModel;
+                            DocKIT.UX.ViewModel.SharePointExplorerListViewModel sharePointExplorerViewModel = SourceExplorer.SharePointExplorerList.DataContext as DocKIT.UX.ViewModel.SharePointExplorerListViewModel;
                             if (sharePointExplorerViewModel != null && sharePointExplorerViewModel._sharePointExplorerViewModel != null)
                             {
                                 // Already connected, so only the button is hidden; no new

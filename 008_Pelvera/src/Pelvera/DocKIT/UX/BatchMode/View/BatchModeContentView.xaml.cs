@@ -277,7 +277,7 @@ namespace Pelvera.DocKIT.UX.BatchMode.View
                     var _sharepointexp = mainPage._mainViewModel.ExplorerView.RightMainGrid.Children[0] as SharePointExplorer;
                     if (_sharepointexp != null)
                     {
-                        var _currentExpSPListViewModel = _sharepointexp.ExplorerDetailsView.DataContext as SharePointExplorerListViewModel;
+                        var _currentExpSPListViewModel = _sharepointexp.SharePointExplorerList.DataContext as SharePointExplorerListViewModel;
                         return _currentExpSPListViewModel._currentOnlineContext;
                     }
                 }
