@@ -189,7 +189,7 @@ namespace DockitMigrator.View.Planner
         {
             try
             {
-                _fsConnectPage.edtDatafetch.IsEnabled = false;
+                _fsConnectPage.btnInventory.IsEnabled = false;
 
                 circularFolderProgressBar.Visibility = Visibility.Visible;
                 circularFileProgressBar.Visibility = Visibility.Visible;

@@ -170,7 +170,7 @@ namespace DockitMigrator.View.Planner
         {
             // Builds the encoded value passed to RequestManagement from the application's constant
             // key material. The result is the same on every call.
-            return Pelvera.Windows.Application.Text.Cryptographer.AesEncrypt(Pelvera.Dockit.Constants.AppInfo.apiInitVector, Pelvera.Dockit.Constants.AppInfo.apiSaltValue, Pelvera.Dockit.Constants.AppInfo.apiPasswordValue, 367, Pelvera.Dockit.Constants.AppInfo.apiHashAlgorithm, 256);
+            return Pelvera.Windows.Application.Text.Cryptographer.AesEncrypt(Constants.AppInfo.apiInitVector, Constants.AppInfo.apiSaltValue, Constants.AppInfo.apiPasswordValue, 367, Constants.AppInfo.apiHashAlgorithm, 256);
         }
 
         /// <summary>
@@ -286,21 +286,21 @@ namespace DockitMigrator.View.Planner
                 try
                 {
                     // The report folder is created on first use under the common user data path.
-                    if (!Directory.Exists(Pelvera.DMS.TaskManager.CommonUserDataPath + Dockit.Constants.AppInfo.pathRPTLogs))
-                        Directory.CreateDirectory(Pelvera.DMS.TaskManager.CommonUserDataPath + Dockit.Constants.AppInfo.pathRPTLogs);
+                    if (!Directory.Exists(Pelvera.DMS.TaskManager.CommonUserDataPath + Constants.AppInfo.pathRPTLogs))
+                        Directory.CreateDirectory(Pelvera.DMS.TaskManager.CommonUserDataPath + Constants.AppInfo.pathRPTLogs);
 
                     // Passing false overwrites any earlier report rather than appending to it, and
                     // Encoding.Unicode writes UTF-16 with a byte order mark. The header row is
                     // flushed at once, so the file already exists even if the inventory fails.
                     FileReport = new StreamWriter(Pelvera.DMS.TaskManager.CommonUserDataPath + Constants.PageText.SPInventoryReport, false, Encoding.Unicode);
-                    FileReport.WriteLine(StringFormat.DoubleQuotes(Dockit.Constants.AppInfo.pathDoubleQuotes) + _columnSeparator + StringFormat.DoubleQuotes(Pelvera.Dockit.Constants.PageText.UploadStatusText) + _columnSeparator + StringFormat.DoubleQuotes(Pelvera.DocKIT.Resources.Constants.PageText.ReasonsText));
+                    FileReport.WriteLine(StringFormat.DoubleQuotes(Constants.AppInfo.pathDoubleQuotes) + _columnSeparator + StringFormat.DoubleQuotes(Constants.PageText.UploadStatusText) + _columnSeparator + StringFormat.DoubleQuotes(Pelvera.DocKIT.Resources.Constants.PageText.ReasonsText));
                     FileReport.Flush();
 
                 }
                 catch (Exception ex)
                 {
                     // A report failure is only logged, and the inventory still starts.
-                    Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(Dockit.Constants.AppInfo.MigratorException, Constants.PageText.FileCopyErrorMessage, new object[] { Constants.PageText.FileLogError, ex.Message });
+                    Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(Constants.AppInfo.MigratorException, Constants.PageText.FileCopyErrorMessage, new object[] { Constants.PageText.FileLogError, ex.Message });
                 }
                 Storyboard.SetTarget(animation1, _progressBarCounter1);
                 Storyboard.SetTargetProperty(animation1, new PropertyPath(ProgressBar.ValueProperty));
@@ -359,7 +359,7 @@ namespace DockitMigrator.View.Planner
                 }
                 catch (Exception exp)
                 {
-                    Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(Dockit.Constants.AppInfo.MigratorException, Constants.PageText.FileCopyErrorMessage, exp.Message);
+                    Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(Constants.AppInfo.MigratorException, Constants.PageText.FileCopyErrorMessage, exp.Message);
                 }
             }
         }
@@ -428,7 +428,7 @@ namespace DockitMigrator.View.Planner
             }
             catch (Exception ex)
             {
-                Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(Dockit.Constants.AppInfo.MigratorException, Dockit.Constants.AppInfo.pathExecuteMethodAsync, ex.Message);
+                Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(Constants.AppInfo.MigratorException, Constants.AppInfo.pathExecuteMethodAsync, ex.Message);
             }
         }
 
@@ -451,7 +451,7 @@ namespace DockitMigrator.View.Planner
             }
             catch (Exception exp)
             {
-                Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(Dockit.Constants.AppInfo.MigratorException, Dockit.Constants.PageText.ContentInventoryResultsMessage, exp.Message);
+                Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(Constants.AppInfo.MigratorException, Constants.PageText.ContentInventoryResultsMessage, exp.Message);
             }
         }
 
@@ -494,11 +494,11 @@ namespace DockitMigrator.View.Planner
             }
             catch (System.UnauthorizedAccessException exp)
             {
-                Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(Dockit.Constants.AppInfo.MigratorException, Dockit.Constants.PageText.ContentAccessDeniedInventoryResultsMessage, new object[] { Pelvera.Dockit.Constants.PageText.AccessDeniedMessage, exp.Message });
+                Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(Constants.AppInfo.MigratorException, Constants.PageText.ContentAccessDeniedInventoryResultsMessage, new object[] { Constants.PageText.AccessDeniedMessage, exp.Message });
             }
             catch (Exception exp)
             {
-                Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(Dockit.Constants.AppInfo.MigratorException, Dockit.Constants.PageText.ContentAccessDeniedInventoryResultsMessage, exp.Message);
+                Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(Constants.AppInfo.MigratorException, Constants.PageText.ContentAccessDeniedInventoryResultsMessage, exp.Message);
             }
         }
 
@@ -518,11 +518,11 @@ namespace DockitMigrator.View.Planner
             }
             catch (System.UnauthorizedAccessException exp)
             {
-                Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(Dockit.Constants.AppInfo.MigratorException, Dockit.Constants.PageText.ListItemInventoryResultsMessage, new object[] { Pelvera.Dockit.Constants.PageText.AccessDeniedMessage, exp.Message });
+                Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(Constants.AppInfo.MigratorException, Constants.PageText.ListItemInventoryResultsMessage, new object[] { Constants.PageText.AccessDeniedMessage, exp.Message });
             }
             catch (Exception exp)
             {
-                Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(Dockit.Constants.AppInfo.MigratorException, Dockit.Constants.PageText.ListItemInventoryResultsMessage, exp.Message);
+                Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(Constants.AppInfo.MigratorException, Constants.PageText.ListItemInventoryResultsMessage, exp.Message);
             }
         }
 
@@ -555,11 +555,11 @@ namespace DockitMigrator.View.Planner
             }
             catch (System.UnauthorizedAccessException exp)
             {
-                Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(Dockit.Constants.AppInfo.MigratorException, Dockit.Constants.PageText.AlertInventoryResultsMessage, new object[] { Pelvera.Dockit.Constants.PageText.AccessDeniedMessage, exp.Message });
+                Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(Constants.AppInfo.MigratorException, Constants.PageText.AlertInventoryResultsMessage, new object[] { Constants.PageText.AccessDeniedMessage, exp.Message });
             }
             catch (Exception exp)
             {
-                Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(Dockit.Constants.AppInfo.MigratorException, Dockit.Constants.PageText.AlertInventoryResultsMessage, exp.Message);
+                Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(Constants.AppInfo.MigratorException, Constants.PageText.AlertInventoryResultsMessage, exp.Message);
             }
         }
 
@@ -598,11 +598,11 @@ namespace DockitMigrator.View.Planner
             }
             catch (System.UnauthorizedAccessException exp)
             {
-                Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(Dockit.Constants.AppInfo.MigratorException, Dockit.Constants.PageText.WebInventoryResultsMessage, new object[] { Pelvera.Dockit.Constants.PageText.AccessDeniedMessage, exp.Message });
+                Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(Constants.AppInfo.MigratorException, Constants.PageText.WebInventoryResultsMessage, new object[] { Constants.PageText.AccessDeniedMessage, exp.Message });
             }
             catch (Exception exp)
             {
-                Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(Dockit.Constants.AppInfo.MigratorException, Dockit.Constants.PageText.WebInventoryResultsMessage, exp.Message);
+                Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(Constants.AppInfo.MigratorException, Constants.PageText.WebInventoryResultsMessage, exp.Message);
             }
         }
 
@@ -622,11 +622,11 @@ namespace DockitMigrator.View.Planner
             }
             catch (System.UnauthorizedAccessException exp)
             {
-                Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(Dockit.Constants.AppInfo.MigratorException, Dockit.Constants.PageText.ItemInventoryResultsMessage, new object[] { Pelvera.Dockit.Constants.PageText.AccessDeniedMessage, exp.Message });
+                Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(Constants.AppInfo.MigratorException, Constants.PageText.ItemInventoryResultsMessage, new object[] { Constants.PageText.AccessDeniedMessage, exp.Message });
             }
             catch (Exception exp)
             {
-                Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(Dockit.Constants.AppInfo.MigratorException, Dockit.Constants.PageText.ItemInventoryResultsMessage, exp.Message);
+                Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(Constants.AppInfo.MigratorException, Constants.PageText.ItemInventoryResultsMessage, exp.Message);
             }
         }
 
@@ -666,7 +666,7 @@ namespace DockitMigrator.View.Planner
             }
             catch (Exception exp)
             {
-                Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(Dockit.Constants.AppInfo.MigratorException, Constants.PageText.NavigationServiceErrorMessage, exp.Message);
+                Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(Constants.AppInfo.MigratorException, Constants.PageText.NavigationServiceErrorMessage, exp.Message);
             }
         }
 
