@@ -178,7 +178,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 {
                     // new Guid throws on a malformed ListGuid. The catch below logs it and leaves
                     // TotalItems unchanged.
-                    string rootFolder = await this.GetTargetServerRelativeUrl(this._currentOnlineContext, new Guid(currentItem.ListGuid), currentItem.SiteUrl);
+                    string rootFolder = await this._sharePointExplorerViewModel.GetTargetServerRelativeUrl(this._currentOnlineContext, new Guid(currentItem.ListGuid), currentItem.SiteUrl);
 
                     targetUrl = BuildTargetUrl(currentItem.SiteUrl, rootFolder);
                 }
@@ -224,7 +224,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                         // Lists and libraries are loaded at the same time as subsites, both from
                         // the container's _spContext. If either one fails, the catch below logs
                         // it.
-                        await Task.WhenAll(this.GetListsAndLibraries(context.Web, context.Web.Url, isRoot), this.GetSubSites(context.Web, context.Web.Url, isRoot));
+                        await Task.WhenAll(this.FetchListsAsync(context.Web, context.Web.Url, isRoot), this.EnumerateSites(context.Web, isRoot));
 
                     }
                 }
