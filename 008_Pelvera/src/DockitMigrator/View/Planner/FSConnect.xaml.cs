@@ -69,8 +69,8 @@ namespace DockitMigrator.View.Planner
                     servername = servername.Replace(FSLocalizerProvider.Instance.FsServerPrefix(), string.Empty);
                     // The server name without its prefix is used only in the login prompt text.
                     // The share lookup below still gets the full DisplayName.
-                    Network.CreateLoginSession(string.Format(FSLocalizerProvider.Instance.FsNetworkLoginMessage(), servername), "", "", out errorMessage, true);
-                    _shareNames = network.GetSharesInServer(DisplayName, Network.ShareFolderType.Server);
+                    Network.CreateLoginSession(string.Format(FSLocalizerProvider.Instance.FsNetworkLoginMessage(), servername), "", "", ref errorMessage, true);
+                    _shareNames = network.GetSharesInServer(DisplayName, Network.ShareFolderType.SHARES_VISIBLE);
                 }
             }
             catch (Exception ex)

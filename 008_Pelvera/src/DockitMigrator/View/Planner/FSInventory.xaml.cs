@@ -463,7 +463,7 @@ namespace DockitMigrator.View.Planner
         {
             lock (_locker)
             {
-                _resultLogWriter.WriteLine(c.bcv.qoz(), tlt, StringFormat.DoubleQuotes(path), StringFormat.DoubleQuotes(errorMessage), StringFormat.DoubleQuotes(errorDescription));
+                _resultLogWriter.WriteLine(c.bcv.qoz(), tlt, StringFormat.DoubleQuotes(path), StringFormat.DoubleQuotes(errorMessage), Pelvera.DocKIT.Utilities.Text.StringFormat.DoubleQuotes(errorDescription));
                 _resultLogWriter.Flush();
             }
         }
@@ -484,7 +484,7 @@ namespace DockitMigrator.View.Planner
                 OleDbDataReader reader = null;
                 string _xplicaProviderString = c.bcv.qaq();
                 oledbConnection = new OleDbConnection(new StringBuilder(
-                    Pelvera.DocKIT.FileInfoFetcher.GenerateConnectionString(Pelvera.DMS.TaskManager.CommonUserDataPath + c.bcv.osd(), ref _xplicaProviderString)).ToString());
+                    Pelvera.DMS.FileInfoFetcher.GenerateConnectionString(Pelvera.DMS.TaskManager.CommonUserDataPath + c.bcv.osd(), ref _xplicaProviderString)).ToString());
                 oledbConnection.Open();
                 OleDbCommand getRecord = new OleDbCommand(string.Format(c.bcv.ose(), errordescription), oledbConnection);
                 reader = getRecord.ExecuteReader();

@@ -503,14 +503,14 @@ namespace DockitMigrator.View.Planner
                 da7.AutoReverse = true;
                 da8.AutoReverse = true;
                 ntfsAttrReader = new NTFSAttributeReader();
-                if (!Directory.Exists(TaskManager.CommonUserDataPath + @"\DockitAgent\SharePoint\"))
+                if (!Directory.Exists(Pelvera.DMS.TaskManager.CommonUserDataPath + @"\DockitAgent\SharePoint\"))
                 {
-                    Directory.CreateDirectory(TaskManager.CommonUserDataPath + @"\DockitAgent\SharePoint\");
+                    Directory.CreateDirectory(Pelvera.DMS.TaskManager.CommonUserDataPath + @"\DockitAgent\SharePoint\");
                 }
                 // The export file is overwritten on every run (append is false) and written as
                 // Unicode. It lives under CommonUserDataPath, and GetErrorDetails and
                 // GenerateExcelReportTemp open the same path, so the three must stay in step.
-                sw = new StreamWriter(TaskManager.CommonUserDataPath + @"\DockitAgent\SharePoint\NotificationExportDetail.dxp", false, Encoding.Unicode);
+                sw = new StreamWriter(Pelvera.DMS.TaskManager.CommonUserDataPath + @"\DockitAgent\SharePoint\NotificationExportDetail.dxp", false, Encoding.Unicode);
                 // The header row comes first, so the finding rows written by LogReport start on
                 // the next line.
                 sw.WriteLine("\"" + Product.DKFSAgentBrowserName + "\"" + Delimiter + "\"" + "NoUsername" + "\"" + Delimiter + "\"" + "NoPCDomain" + "\"");
@@ -1060,7 +1060,7 @@ namespace DockitMigrator.View.Planner
                 // this column order must not change. The lock is needed because up to four file
                 // workers and four folder workers write here at once. The flush makes each row
                 // visible to later reads of the file.
-                sw.WriteLine("{1}{0}{2}{0}{3}", new object[] { Delimiter, Pelvera.Windows.Application.Text.StringFormat.DoubleQuotes(parentPath), Pelvera.Windows.Application.Text.StringFormat.DoubleQuotes(resultPath), Pelvera.Windows.Application.Text.StringFormat.DoubleQuotes(errorId) });
+                sw.WriteLine("{1}{0}{2}{0}{3}", new object[] { Delimiter, Pelvera.Windows.Application.Text.StringFormat.DoubleQuotes(parentPath), Pelvera.Windows.Application.Text.StringFormat.DoubleQuotes(resultPath), Pelvera.DocKIT.Utilities.Text.StringFormat.DoubleQuotes(errorId) });
                 sw.Flush();
             }
         }
@@ -1077,7 +1077,7 @@ namespace DockitMigrator.View.Planner
                 OleDbDataReader reader = null;
                 String connectionError = string.Empty;
                 // Open Connection
-                con = new OleDbConnection(new StringBuilder(Pelvera.DocKIT.FileInfoFetcher.GenerateConnectionString(TaskManager.CommonUserDataPath + @"\DockitAgent\SharePoint\NotificationExportDetail.dxp", ref connectionError)).ToString());
+                con = new OleDbConnection(new StringBuilder(Pelvera.DMS.FileInfoFetcher.GenerateConnectionString(Pelvera.DMS.TaskManager.CommonUserDataPath + @"\DockitAgent\SharePoint\NotificationExportDetail.dxp", ref connectionError)).ToString());
                 con.Open();
 
                 // Execute Query
@@ -1319,7 +1319,7 @@ namespace DockitMigrator.View.Planner
                             string errorType = GetErrorType(errorId);
                             // A new connection is opened for each error id over the same export
                             // file.
-                            con = new OleDbConnection(new StringBuilder(Pelvera.DocKIT.FileInfoFetcher.GenerateConnectionString(string.Concat(TaskManager.CommonUserDataPath, @"\DockitAgent\SharePoint\NotificationExportDetail.dxp"), ref connectionError)).ToString());
+                            con = new OleDbConnection(new StringBuilder(Pelvera.DMS.FileInfoFetcher.GenerateConnectionString(string.Concat(Pelvera.DMS.TaskManager.CommonUserDataPath, @"\DockitAgent\SharePoint\NotificationExportDetail.dxp"), ref connectionError)).ToString());
                             con.Open();
                             OleDbCommand cmd = new OleDbCommand(string.Format("SELECT col0path FROM [Sheet1$] WHERE col2 = {0}", errorId), con);
                             reader = cmd.ExecuteReader();
