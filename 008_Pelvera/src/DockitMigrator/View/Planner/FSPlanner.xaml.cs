@@ -691,14 +691,14 @@ namespace DockitMigrator.View.Planner
                     _cookies = await SPOnlineClaimsContext.GetCookiesAsync(url, true);
                 else if (authenticationMode == Pelvera.SharePoint.Remoting.RequestManagement.SPAuthenticationMode.MsOnline)
                 {
-                    _credentials = Pelvera.XPlica.ProfileManagerBase.GetNetworkCredential(userName);
+                    _credentials = ProfileManagerBase.GetNetworkCredential(userName);
                     var _credentials1 = (NetworkCredential)_credentials;
                     var claimsHelper1 = new Pelvera.DocKIT.Utilities.RequestManagement.MsOnlineClaimsHelper(url, _credentials1.UserName, _credentials1.Password);
                     _cookies = claimsHelper1.CookieContainer;
                 }
                 else if (authenticationMode == Pelvera.SharePoint.Remoting.RequestManagement.SPAuthenticationMode.AzureAD)
                 {
-                    _credentials = Pelvera.XPlica.ProfileManagerBase.GetNetworkCredential(userName);
+                    _credentials = ProfileManagerBase.GetNetworkCredential(userName);
                     var _credentials1 = (NetworkCredential)_credentials;
                     var claimsHelper1 = new Pelvera.Dockit.Planner.Core.SharePoint.MsOnlineClaimsHelper(url, _credentials1.UserName, _credentials1.Password);
                     _cookies = claimsHelper1.CookieContainer;
@@ -1190,7 +1190,7 @@ namespace DockitMigrator.View.Planner
                     else
                         return;
                     string dest = _destinationPath;
-                    Credential = Pelvera.XPlica.ProfileManagerBase.GetNetworkCredential(credentialDialog.ProfileText);
+                    Credential = ProfileManagerBase.GetNetworkCredential(credentialDialog.ProfileText);
                     Pelvera.SharePoint.Remoting.RequestManagement.SPAuthenticationMode authenticationMode;
                     // SPAuth 1 maps to MsOnline, 2 to AzureAD and 3 to SpolClaims. Any other value
                     // maps to SpLegacy.
@@ -1250,7 +1250,7 @@ namespace DockitMigrator.View.Planner
 
                 if (!IsBatchTask)
                 {
-                    GetCredentialsInfo(_taskSettings.Site.Authentication, _taskSettings.Site.DomainUserName, destinationUrl);
+                    GetCredentialsInfo((Pelvera.SharePoint.Remoting.RequestManagement.SPAuthenticationMode)_taskSettings.Site.Authentication, _taskSettings.Site.DomainUserName, destinationUrl);
                 }
                 else
                 {

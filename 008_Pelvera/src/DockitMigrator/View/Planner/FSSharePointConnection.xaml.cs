@@ -28,6 +28,7 @@ using System.Windows.Threading;
 using Pelvera.Windows.Application.Logging;
 using Pelvera.DocKIT.UX.View;
 using System.ComponentModel;
+using ProfileManagerBase = Pelvera.DMS.ProfileManagerBase;
 
 namespace DockitMigrator.View.Planner
 {
@@ -149,7 +150,7 @@ namespace DockitMigrator.View.Planner
                     {
                         // IsO365 is set again on every successful connection, so it always matches
                         // the site most recently connected to.
-                        if (this._context.VersionFamily == SPVersionFamily.SPO)
+                        if (this._context.VersionFamily == SPVersionFamily.SharePointOnline)
                         {
                             IsO365 = true;
                         }
@@ -561,7 +562,7 @@ namespace DockitMigrator.View.Planner
         private async Task WorkFLEntries()
         {
             // Each field of the target list is passed to ValidateRequiredField as it is read.
-            await _targetList.GetFieldsAsync(ValidateRequiredField);
+            await _targetList.GetFieldsAsync(ValidateRequiredField, System.Threading.CancellationToken.None);
         }
 
         /// <summary>

@@ -16,6 +16,7 @@ using Pelvera.DocKIT.Utilities;
 using Pelvera.DocKIT.Utilities.RequestManagement;
 using static Pelvera.Windows.Application.Logging.ErrorLog;
 using Pelvera.XPlica;
+using ProfileManagerBase = Pelvera.DMS.ProfileManagerBase;
 
 
 namespace DockitMigrator.View.Planner
