@@ -664,7 +664,7 @@ namespace DockitMigrator.View.Planner
             if (IsBatchTask)
             {
                 string message = string.Empty;
-                foreach (DataRow row in Pelvera.Windows.Application.Data.OpenXmlManager.GetExtractedMetadataTable(_taskSettings.BatchFile.BatchFileName, _taskSettings.BatchFile.BatchSheetName, ref message).Rows)
+                foreach (DataRow row in Pelvera.DocKIT.Core.Utilities.OpenXmlManager.GetExtractedMetadataTable(_taskSettings.BatchFile.BatchFileName, _taskSettings.BatchFile.BatchSheetName, ref message).Rows)
                 {
                     _pathList.Add(row[Constants.FilePath].ToString());
                     _destinationPath = row[Constants.DestinationPath].ToString();
@@ -1245,8 +1245,8 @@ namespace DockitMigrator.View.Planner
                     // connection page, or when the page has no list name.
                     pattern = parts[nbParts - 1];
                 }
-                Core.SharePoint.SPClaimsContext claimsContext = new Core.SharePoint.SPClaimsContext();
-                Core.SharePoint.SPClaimsContext siteContext;
+                Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext claimsContext = new Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext();
+                Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext siteContext;
 
                 if (!IsBatchTask)
                 {
@@ -1265,16 +1265,16 @@ namespace DockitMigrator.View.Planner
                 // is built from Credential.
                 if (_cookies != null)
                 {
-                    siteContext = await Core.SharePoint.SPClaimsContext.CreateContextAsync(destinationUrl, _cookies);
+                    siteContext = await Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.CreateContextAsync(destinationUrl, _cookies);
                 }
                 else
                 {
-                    siteContext = await claimsContext.CreateContextAsync(destinationUrl, Credential, "", false);
+                    siteContext = await claimsContext.GetCreateContextAsync(destinationUrl, Credential, "", false);
                 }
                 // The quota is tested against the total bytes of all scanned files. totalspace is
                 // filled with the space in the site collection, in GB, and that value goes into
                 // the finding text.
-                if (siteContext.Site.IsQuotaExceeded((double)TotalFileSize, ref totalspace))
+                if (siteContext.Site.IsQuotaExceeded((double)TotalFileSize, out totalspace))
                 {
                     IsQuotaExceed = true;
                     LogReport(9, "Sitecollection Space Quota exceeded. Total space in the destination sitecollection is " + totalspace.ToString() + " GB", "");
@@ -1352,7 +1352,7 @@ namespace DockitMigrator.View.Planner
                         }
                     }
                     // The sheet is written once, after all eleven ids have been read.
-                    Pelvera.Windows.Application.Data.OpenXmlManager.Write(path, connectionError, reportTable);
+                    Pelvera.DocKIT.Core.Utilities.OpenXmlManager.Write(path, connectionError, reportTable);
                     if (reader != null)
                     {
                         reader.Close();

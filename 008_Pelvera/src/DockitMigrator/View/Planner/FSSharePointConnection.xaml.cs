@@ -140,11 +140,11 @@ namespace DockitMigrator.View.Planner
                     // network credential.
                     if (this.Cookies == null)
                     {
-                        this._context = await SPClaimsContext.CreateContextAsync(this._targetUrl, this._credential, false);
+                        this._context = await SPClaimsContext.CreateContextAsync(this._targetUrl, this._credential);
                     }
                     else
                     {
-                        this._context = await SPClaimsContext.CreateContextAsync(this._targetUrl, this.Cookies, false);
+                        this._context = await SPClaimsContext.CreateContextAsync(this._targetUrl, this.Cookies);
                     }
                     if (this._context != null)
                     {

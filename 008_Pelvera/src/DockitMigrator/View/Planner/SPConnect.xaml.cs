@@ -134,12 +134,12 @@ namespace DockitMigrator.View.Planner
                     if (Cookies == null)
                     {
 
-                        _context = await SPClaimsContext.CreateContextAsync(TargetUrl, netCredential, false);
+                        _context = await SPClaimsContext.CreateContextAsync(TargetUrl, netCredential);
                     }
                     else
                     {
 
-                        _context = await SPClaimsContext.CreateContextAsync(TargetUrl, Cookies, false);
+                        _context = await SPClaimsContext.CreateContextAsync(TargetUrl, Cookies);
                     }
                     if (_context != null)
                     {
