@@ -503,14 +503,14 @@ namespace DockitMigrator.View.Planner
                 da7.AutoReverse = true;
                 da8.AutoReverse = true;
                 ntfsAttrReader = new NTFSAttributeReader();
-                if (!Directory.Exists(TaskManager.CommonUserDataPath + @"\DockitAgent\SharePoint\"))
+                if (!Directory.Exists(Pelvera.DMS.TaskManager.CommonUserDataPath + @"\DockitAgent\SharePoint\"))
                 {
-                    Directory.CreateDirectory(TaskManager.CommonUserDataPath + @"\DockitAgent\SharePoint\");
+                    Directory.CreateDirectory(Pelvera.DMS.TaskManager.CommonUserDataPath + @"\DockitAgent\SharePoint\");
                 }
                 // The export file is overwritten on every run (append is false) and written as
                 // Unicode. It lives under CommonUserDataPath, and GetErrorDetails and
                 // GenerateExcelReportTemp open the same path, so the three must stay in step.
-                sw = new StreamWriter(TaskManager.CommonUserDataPath + @"\DockitAgent\SharePoint\NotificationExportDetail.dxp", false, Encoding.Unicode);
+                sw = new StreamWriter(Pelvera.DMS.TaskManager.CommonUserDataPath + @"\DockitAgent\SharePoint\NotificationExportDetail.dxp", false, Encoding.Unicode);
                 // The header row comes first, so the finding rows written by LogReport start on
                 // the next line.
                 sw.WriteLine("\"" + Product.DKFSAgentBrowserName + "\"" + Delimiter + "\"" + "NoUsername" + "\"" + Delimiter + "\"" + "NoPCDomain" + "\"");
@@ -664,7 +664,7 @@ namespace DockitMigrator.View.Planner
             if (IsBatchTask)
             {
                 string message = string.Empty;
-                foreach (DataRow row in Pelvera.Windows.Application.Data.OpenXmlManager.GetExtractedMetadataTable(_taskSettings.BatchFile.BatchFileName, _taskSettings.BatchFile.BatchSheetName, ref message).Rows)
+                foreach (DataRow row in Pelvera.DocKIT.Core.Utilities.OpenXmlManager.GetExtractedMetadataTable(_taskSettings.BatchFile.BatchFileName, _taskSettings.BatchFile.BatchSheetName, ref message).Rows)
                 {
                     _pathList.Add(row[Constants.FilePath].ToString());
                     _destinationPath = row[Constants.DestinationPath].ToString();
@@ -691,14 +691,14 @@ namespace DockitMigrator.View.Planner
                     _cookies = await SPOnlineClaimsContext.GetCookiesAsync(url, true);
                 else if (authenticationMode == Pelvera.SharePoint.Remoting.RequestManagement.SPAuthenticationMode.MsOnline)
                 {
-                    _credentials = Pelvera.XPlica.ProfileManagerBase.GetNetworkCredential(userName);
+                    _credentials = ProfileManagerBase.GetNetworkCredential(userName);
                     var _credentials1 = (NetworkCredential)_credentials;
                     var claimsHelper1 = new Pelvera.DocKIT.Utilities.RequestManagement.MsOnlineClaimsHelper(url, _credentials1.UserName, _credentials1.Password);
                     _cookies = claimsHelper1.CookieContainer;
                 }
                 else if (authenticationMode == Pelvera.SharePoint.Remoting.RequestManagement.SPAuthenticationMode.AzureAD)
                 {
-                    _credentials = Pelvera.XPlica.ProfileManagerBase.GetNetworkCredential(userName);
+                    _credentials = ProfileManagerBase.GetNetworkCredential(userName);
                     var _credentials1 = (NetworkCredential)_credentials;
                     var claimsHelper1 = new Pelvera.Dockit.Planner.Core.SharePoint.MsOnlineClaimsHelper(url, _credentials1.UserName, _credentials1.Password);
                     _cookies = claimsHelper1.CookieContainer;
@@ -1060,7 +1060,7 @@ namespace DockitMigrator.View.Planner
                 // this column order must not change. The lock is needed because up to four file
                 // workers and four folder workers write here at once. The flush makes each row
                 // visible to later reads of the file.
-                sw.WriteLine("{1}{0}{2}{0}{3}", new object[] { Delimiter, Pelvera.Windows.Application.Text.StringFormat.DoubleQuotes(parentPath), Pelvera.Windows.Application.Text.StringFormat.DoubleQuotes(resultPath), Pelvera.Windows.Application.Text.StringFormat.DoubleQuotes(errorId) });
+                sw.WriteLine("{1}{0}{2}{0}{3}", new object[] { Delimiter, Pelvera.Windows.Application.Text.StringFormat.DoubleQuotes(parentPath), Pelvera.Windows.Application.Text.StringFormat.DoubleQuotes(resultPath), Pelvera.DocKIT.Utilities.Text.StringFormat.DoubleQuotes(errorId) });
                 sw.Flush();
             }
         }
@@ -1077,7 +1077,7 @@ namespace DockitMigrator.View.Planner
                 OleDbDataReader reader = null;
                 String connectionError = string.Empty;
                 // Open Connection
-                con = new OleDbConnection(new StringBuilder(Pelvera.DocKIT.FileInfoFetcher.GenerateConnectionString(TaskManager.CommonUserDataPath + @"\DockitAgent\SharePoint\NotificationExportDetail.dxp", ref connectionError)).ToString());
+                con = new OleDbConnection(new StringBuilder(Pelvera.DMS.FileInfoFetcher.GenerateConnectionString(Pelvera.DMS.TaskManager.CommonUserDataPath + @"\DockitAgent\SharePoint\NotificationExportDetail.dxp", ref connectionError)).ToString());
                 con.Open();
 
                 // Execute Query
@@ -1190,7 +1190,7 @@ namespace DockitMigrator.View.Planner
                     else
                         return;
                     string dest = _destinationPath;
-                    Credential = Pelvera.XPlica.ProfileManagerBase.GetNetworkCredential(credentialDialog.ProfileText);
+                    Credential = ProfileManagerBase.GetNetworkCredential(credentialDialog.ProfileText);
                     Pelvera.SharePoint.Remoting.RequestManagement.SPAuthenticationMode authenticationMode;
                     // SPAuth 1 maps to MsOnline, 2 to AzureAD and 3 to SpolClaims. Any other value
                     // maps to SpLegacy.
@@ -1245,12 +1245,12 @@ namespace DockitMigrator.View.Planner
                     // connection page, or when the page has no list name.
                     pattern = parts[nbParts - 1];
                 }
-                Core.SharePoint.SPClaimsContext claimsContext = new Core.SharePoint.SPClaimsContext();
-                Core.SharePoint.SPClaimsContext siteContext;
+                Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext claimsContext = new Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext();
+                Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext siteContext;
 
                 if (!IsBatchTask)
                 {
-                    GetCredentialsInfo(_taskSettings.Site.Authentication, _taskSettings.Site.DomainUserName, destinationUrl);
+                    GetCredentialsInfo((Pelvera.SharePoint.Remoting.RequestManagement.SPAuthenticationMode)_taskSettings.Site.Authentication, _taskSettings.Site.DomainUserName, destinationUrl);
                 }
                 else
                 {
@@ -1265,16 +1265,16 @@ namespace DockitMigrator.View.Planner
                 // is built from Credential.
                 if (_cookies != null)
                 {
-                    siteContext = await Core.SharePoint.SPClaimsContext.CreateContextAsync(destinationUrl, _cookies);
+                    siteContext = await Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.CreateContextAsync(destinationUrl, _cookies);
                 }
                 else
                 {
-                    siteContext = await claimsContext.CreateContextAsync(destinationUrl, Credential, "", false);
+                    siteContext = await claimsContext.GetCreateContextAsync(destinationUrl, Credential, "", false);
                 }
                 // The quota is tested against the total bytes of all scanned files. totalspace is
                 // filled with the space in the site collection, in GB, and that value goes into
                 // the finding text.
-                if (siteContext.Site.IsQuotaExceeded((double)TotalFileSize, ref totalspace))
+                if (siteContext.Site.IsQuotaExceeded((double)TotalFileSize, out totalspace))
                 {
                     IsQuotaExceed = true;
                     LogReport(9, "Sitecollection Space Quota exceeded. Total space in the destination sitecollection is " + totalspace.ToString() + " GB", "");
@@ -1319,7 +1319,7 @@ namespace DockitMigrator.View.Planner
                             string errorType = GetErrorType(errorId);
                             // A new connection is opened for each error id over the same export
                             // file.
-                            con = new OleDbConnection(new StringBuilder(Pelvera.DocKIT.FileInfoFetcher.GenerateConnectionString(string.Concat(TaskManager.CommonUserDataPath, @"\DockitAgent\SharePoint\NotificationExportDetail.dxp"), ref connectionError)).ToString());
+                            con = new OleDbConnection(new StringBuilder(Pelvera.DMS.FileInfoFetcher.GenerateConnectionString(string.Concat(Pelvera.DMS.TaskManager.CommonUserDataPath, @"\DockitAgent\SharePoint\NotificationExportDetail.dxp"), ref connectionError)).ToString());
                             con.Open();
                             OleDbCommand cmd = new OleDbCommand(string.Format("SELECT col0path FROM [Sheet1$] WHERE col2 = {0}", errorId), con);
                             reader = cmd.ExecuteReader();
@@ -1352,7 +1352,7 @@ namespace DockitMigrator.View.Planner
                         }
                     }
                     // The sheet is written once, after all eleven ids have been read.
-                    Pelvera.Windows.Application.Data.OpenXmlManager.Write(path, connectionError, reportTable);
+                    Pelvera.DocKIT.Core.Utilities.OpenXmlManager.Write(path, connectionError, reportTable);
                     if (reader != null)
                     {
                         reader.Close();

@@ -28,6 +28,7 @@ using System.Windows.Threading;
 using Pelvera.Windows.Application.Logging;
 using Pelvera.DocKIT.UX.View;
 using System.ComponentModel;
+using ProfileManagerBase = Pelvera.DMS.ProfileManagerBase;
 
 namespace DockitMigrator.View.Planner
 {
@@ -139,17 +140,17 @@ namespace DockitMigrator.View.Planner
                     // network credential.
                     if (this.Cookies == null)
                     {
-                        this._context = await SPClaimsContext.CreateContextAsync(this._targetUrl, this._credential, false);
+                        this._context = await SPClaimsContext.CreateContextAsync(this._targetUrl, this._credential);
                     }
                     else
                     {
-                        this._context = await SPClaimsContext.CreateContextAsync(this._targetUrl, this.Cookies, false);
+                        this._context = await SPClaimsContext.CreateContextAsync(this._targetUrl, this.Cookies);
                     }
                     if (this._context != null)
                     {
                         // IsO365 is set again on every successful connection, so it always matches
                         // the site most recently connected to.
-                        if (this._context.VersionFamily == SPVersionFamily.SPO)
+                        if (this._context.VersionFamily == SPVersionFamily.SharePointOnline)
                         {
                             IsO365 = true;
                         }
@@ -466,7 +467,7 @@ namespace DockitMigrator.View.Planner
                 // The list of mandatory fields is rebuilt on each Next, so fields from a
                 // previously chosen list are dropped.
                 this._mandatoryFields = new List<ISPFieldInfo>();
-                SharePointExplorerListViewModel selected = this._sharePointExplorer.listTree.DataContext as SharePointExplorerListViewModel;
+                SharePointExplorerListViewModel selected = this._sharePointExplorer.ListView.DataContext as SharePointExplorerListViewModel;
                 // With no tree selection, the warning is shown and the page stays put.
                 if (selected.SelectedItem != null)
                 {
@@ -521,7 +522,7 @@ namespace DockitMigrator.View.Planner
         {
             try
             {
-                var selected = this._sharePointExplorer.listTree.DataContext as SharePointExplorerListViewModel;
+                var selected = this._sharePointExplorer.ListView.DataContext as SharePointExplorerListViewModel;
                 if (selected.SelectedItem == null)
                 {
                     return;
@@ -561,7 +562,7 @@ namespace DockitMigrator.View.Planner
         private async Task WorkFLEntries()
         {
             // Each field of the target list is passed to ValidateRequiredField as it is read.
-            await _targetList.GetFieldsAsync(ValidateRequiredField);
+            await _targetList.GetFieldsAsync(ValidateRequiredField, System.Threading.CancellationToken.None);
         }
 
         /// <summary>
