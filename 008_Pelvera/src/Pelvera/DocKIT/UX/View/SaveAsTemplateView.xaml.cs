@@ -11,7 +11,7 @@ using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.UX.Model;
 using Pelvera.DocKIT.UX.ViewModel;
-using Pelvera.XPlica;
+using TaskManagerBase = Pelvera.XPlica.TaskManagerBase;
 
 namespace Pelvera.DocKIT.UX.View
 {

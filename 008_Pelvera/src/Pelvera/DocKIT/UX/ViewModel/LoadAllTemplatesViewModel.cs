@@ -7,6 +7,7 @@ using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.UX.View;
 using TaskManagerBase = Pelvera.XPlica.TaskManagerBase;
 using SPUIManagement.Wizards.Views;
+using Names = Pelvera.DocKIT.UX.View.Properties.Resources;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {
@@ -16,7 +17,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
     /// </summary>
     public class LoadAllTemplatesViewModel : ViewModelBase
     {
-        public const string TemplateFileName = "{0}.xml";
+        public const string TemplateFileName = Names.TemplateFileName;
         private string _selectedTemplate;
 
         public LoadAllTemplatesViewModel(TemplateCategory category, string callerName, bool isSharePointTemplate)
@@ -51,20 +52,20 @@ namespace Pelvera.DocKIT.UX.ViewModel
         {
             if (isSharePointTemplate)
             {
-                return Path.Combine(TaskManagerBase.ConfigFolderPath, "SharePoint", "Templates" + category);
+                return Path.Combine(TaskManagerBase.ConfigFolderPath, Names.spConfigFileName, Names.spTemplates + category);
             }
             switch (category)
             {
                 case TemplateCategory.ColumnMappingTemplates:
-                    return Path.Combine(TaskManagerBase.ConfigFolderPath, "ReferenceLists");
+                    return Path.Combine(TaskManagerBase.ConfigFolderPath, Names.ReferenceListFolderName);
                 case TemplateCategory.DomainMappingTemplates:
-                    return Path.Combine(TaskManagerBase.ConfigFolderPath, "Options", "DomainMappingTemplates");
+                    return Path.Combine(TaskManagerBase.ConfigFolderPath, Names.OptionsFolderName, Names.DomainMappingTemplatesFolderName);
                 case TemplateCategory.PermissionMappingTemplates:
-                    return Path.Combine(TaskManagerBase.ConfigFolderPath, "Options", "PermissionMappingTemplates");
+                    return Path.Combine(TaskManagerBase.ConfigFolderPath, Names.OptionsFolderName, Names.PermissionMappingTemplatesFolderName);
                 case TemplateCategory.SiteOrListTemplates:
-                    return Path.Combine(TaskManagerBase.ConfigFolderPath, "Options", "ListTemplateOptions");
+                    return Path.Combine(TaskManagerBase.ConfigFolderPath, Names.OptionsFolderName, Names.ListTemplateOptionsFolderName);
                 case TemplateCategory.UserMappingTemplates:
-                    return Path.Combine(TaskManagerBase.ConfigFolderPath, "Options", "UserMappingTemplates");
+                    return Path.Combine(TaskManagerBase.ConfigFolderPath, Names.OptionsFolderName, Names.UserMappingTemplatesFolderName);
             }
             return string.Empty;
         }

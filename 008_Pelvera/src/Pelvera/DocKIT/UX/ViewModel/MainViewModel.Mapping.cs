@@ -1,4 +1,5 @@
 using System.Linq;
+using System.Windows;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {
@@ -6,6 +7,24 @@ namespace Pelvera.DocKIT.UX.ViewModel
     {
         /// <summary>The site and list template mapping of the SharePoint job being edited.</summary>
         public SiteListTemplateViewModel SiteandListTemplateViewModel { get; set; }
+
+        /// <summary>Shows the message a screen left in PopMessage.</summary>
+        public void DisplayPopupMessage()
+        {
+            MessageBox.Show(PopMessage);
+        }
+
+        /// <summary>Moves the main page on to the job's last stage, once the mappings are done.</summary>
+        public void DisplayFinalStageView()
+        {
+            if ((Application.Current?.MainWindow as DockitMigrator.MainWindow)?.MainFrame.Content is View.MainPage page)
+                page.MoveToFinalStage();
+        }
+
+        public void DisplayFinalStageView(MainViewModel mainViewModel)
+        {
+            mainViewModel.DisplayFinalStageView();
+        }
 
         /// <summary>True when two user mapping rows name the same source user.</summary>
         public bool HasDuplicateUsers()

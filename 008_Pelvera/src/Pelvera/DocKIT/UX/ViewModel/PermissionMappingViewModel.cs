@@ -2,6 +2,11 @@ using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.Linq;
 using System.Threading;
+using System.Threading.Tasks;
+using ClientContext = Microsoft.SharePoint.Client.ClientContext;
+using RoleDefinitionCollection = Microsoft.SharePoint.Client.RoleDefinitionCollection;
+using Pelvera.DocKIT.Core.SharePoint;
+using Pelvera.DocKIT.Utilities;
 using System.Windows.Input;
 using System.Windows;
 using Pelvera.DMS.Controls;
@@ -38,6 +43,12 @@ namespace Pelvera.DocKIT.UX.ViewModel
         public ObservableCollection<PermissionMappingModel> PermissionItems { get; } = new ObservableCollection<PermissionMappingModel>();
 
         public MainViewModel MainViewModel { get; set; }
+
+        /// <summary>The target site whose permission levels are offered.</summary>
+        public SPOnlineClaimsContext _context;
+
+        /// <summary>The source site whose permission levels are offered.</summary>
+        public SPClaimsContext _spContext;
         public bool MigratePermission { get; set; }
         public bool MapDependentsToo { get; set; }
         private int _o365Visibility;
@@ -119,6 +130,55 @@ namespace Pelvera.DocKIT.UX.ViewModel
             _selected.SourcePermissionName = source.Source;
             _selected.SourceGroup = source.SourceGroup;
             AddNewItem();
+        }
+
+        /// <summary>
+        /// Offers every row the permission levels of the source site and those of the target site,
+        /// the target levels the row names already checked. With refresh the target levels are
+        /// read from the site again.
+        /// </summary>
+        public Task LoadChildren(bool refresh)
+        {
+            CancellationToken token = ChildrenCancelToken.Token;
+            // The rows' pickers are synchronized collections, so they are filled off the UI thread.
+            return Task.Run(() =>
+            {
+                if (refresh || _targetLevels == null)
+                    _targetLevels = TargetPermissionLevels();
+                List<string> sourceLevels = _spContext?.Web?.PermissionLevel?.Select(l => l.Name).ToList() ?? new List<string>();
+                FillChildren(sourceLevels, _targetLevels, token);
+            });
+        }
+
+        private List<string> _targetLevels;
+
+        private List<string> TargetPermissionLevels()
+        {
+            if (_context == null) return new List<string>();
+            using (ClientContext ctx = _context.CreateClientContext())
+            {
+                RoleDefinitionCollection definitions = ctx.Web.RoleDefinitions;
+                ctx.Load(definitions);
+                ctx.ExecuteQuery();
+                return definitions.Where(d => !d.Hidden).Select(d => d.Name).ToList();
+            }
+        }
+
+        private void FillChildren(List<string> sourceLevels, List<string> targetLevels, CancellationToken token)
+        {
+            foreach (PermissionMappingModel row in PermissionItems)
+            {
+                if (token.IsCancellationRequested) return;
+                row.SourceChildrenItems.Clear();
+                foreach (string level in sourceLevels)
+                    row.SourceChildrenItems.Add(new SourcePermission { Source = level, SourcePermissionCategory = SourcePermissionCategory.Other });
+                string[] mapped = (row.TargetPermissionName ?? string.Empty).Split(';');
+                row.TargetItems.Clear();
+                foreach (string level in targetLevels)
+                    row.TargetItems.Add(new TargetPermission { Target = level, IsPermissionChecked = mapped.Contains(level) });
+                row.IsSourceConnectionAvailable = _spContext != null;
+                row.IsTargetConnectionAvailable = _context != null;
+            }
         }
 
         /// <summary>The selected row takes the target permission levels checked for it, joined by ';'.</summary>

@@ -1,7 +1,13 @@
+using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.IO;
 using System.Linq;
+using System.Threading.Tasks;
 using System.Windows;
+using ClientContext = Microsoft.SharePoint.Client.ClientContext;
+using ListTemplateCollection = Microsoft.SharePoint.Client.ListTemplateCollection;
+using Pelvera.DocKIT.Core.SharePoint;
+using Pelvera.DocKIT.Utilities;
 using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.UX.Model;
 using Pelvera.XPlica;
@@ -28,6 +34,14 @@ namespace Pelvera.DocKIT.UX.ViewModel
         public string SiteListTemplateFile { get; set; } = string.Empty;
 
         public ObservableCollection<UserMappingModel> UserMappingItems { get; } = new ObservableCollection<UserMappingModel>();
+
+        /// <summary>The list templates of the source site and of the target site, offered for the selected row.</summary>
+        public ObservableCollection<UserMappingSourceChildrenItem> SourceChildrenItems { get; } = new ObservableCollection<UserMappingSourceChildrenItem>();
+        public ObservableCollection<UserMappingSourceChildrenItem> TargetChildrenItems { get; } = new ObservableCollection<UserMappingSourceChildrenItem>();
+
+        /// <summary>The target site and the source site the templates are read from.</summary>
+        public SPOnlineClaimsContext _context;
+        public SPClaimsContext _spContext;
 
         public Visibility SiteListErrorMsgVisibility
         {
@@ -77,6 +91,36 @@ namespace Pelvera.DocKIT.UX.ViewModel
         public void ChangeSelectedItem(UserMappingModel item)
         {
             _selected = item;
+        }
+
+        /// <summary>
+        /// Offers the list templates of the source site and of the target site for the row; lists
+        /// already filled are kept.
+        /// </summary>
+        public async Task EnumurateSourceChildren(UserMappingModel row)
+        {
+            ChangeSelectedItem(row);
+            if (SourceChildrenItems.Count == 0 && _spContext?.Web != null)
+            {
+                foreach (var template in _spContext.Web.AllAvailableListTemplates)
+                    SourceChildrenItems.Add(new UserMappingSourceChildrenItem { SourceName = template.TemlateName, DisplayName = template.TemplateDisplayName });
+            }
+            if (TargetChildrenItems.Count == 0 && _context != null)
+            {
+                foreach (KeyValuePair<string, string> template in await Task.Run(() => TargetListTemplates()))
+                    TargetChildrenItems.Add(new UserMappingSourceChildrenItem { TargetName = template.Key, DisplayName = template.Value });
+            }
+        }
+
+        private List<KeyValuePair<string, string>> TargetListTemplates()
+        {
+            using (ClientContext ctx = _context.CreateClientContext())
+            {
+                ListTemplateCollection templates = ctx.Web.ListTemplates;
+                ctx.Load(templates);
+                ctx.ExecuteQuery();
+                return templates.Select(t => new KeyValuePair<string, string>(t.InternalName, t.Name)).ToList();
+            }
         }
 
         /// <summary>The selected row (else the empty last row) takes the source template picked for it.</summary>

@@ -133,5 +133,38 @@ namespace Pelvera.DocKIT.UX.ViewModel
             SourceChildrenItems.Clear();
             TargetChildrenItems.Clear();
         }
+
+        /// <summary>
+        /// Selects the row and offers the users of the source site and of the target site in its
+        /// pickers; a list already filled is kept until the children are cleared.
+        /// </summary>
+        public async Task EnumurateSourceChildren(UserMappingModel row)
+        {
+            ChangeSelectedItem(row);
+            CancellationToken token = ChildrenCancelToken.Token;
+            if (SourceChildrenItems.Count == 0 && _spContext?.Users != null)
+            {
+                foreach (ISPPrincipal user in _spContext.Users.OrderBy(u => u.Name))
+                {
+                    if (token.IsCancellationRequested) return;
+                    SourceChildrenItems.Add(new UserMappingSourceChildrenItem { SourceID = user.Id, SourceName = user.Name, SourceLoginName = user.LoginName, SourceEmail = user.Email, DisplayName = user.Name });
+                }
+            }
+            if (TargetChildrenItems.Count == 0 && _context != null)
+            {
+                foreach (var user in (await _context.GetSiteUsersAsync()).OrderBy(u => u.Title))
+                {
+                    if (token.IsCancellationRequested) return;
+                    TargetChildrenItems.Add(new UserMappingSourceChildrenItem { TargetID = user.ID.ToString(), TargetName = user.Title, TargetLoginName = user.LoginName, TargetEmail = user.Email, DisplayName = user.Title });
+                }
+            }
+            IsConnectionAvailable = _spContext != null || _context != null;
+        }
+
+        /// <summary>Reads the users of both sites again for the selected row.</summary>
+        public void RefreshChildren()
+        {
+            _ = EnumurateSourceChildren(_selected);
+        }
     }
 }
