@@ -8,12 +8,6 @@ namespace Pelvera.DocKIT.UX.ViewModel
         /// <summary>The site and list template mapping of the SharePoint job being edited.</summary>
         public SiteListTemplateViewModel SiteandListTemplateViewModel { get; set; }
 
-        /// <summary>Shows the message a screen left in PopMessage.</summary>
-        public void DisplayPopupMessage()
-        {
-            MessageBox.Show(PopMessage);
-        }
-
         /// <summary>Moves the main page on to the job's last stage, once the mappings are done.</summary>
         public void DisplayFinalStageView()
         {

@@ -7,8 +7,8 @@ namespace Pelvera.DocKIT.UX.ViewModel
     public partial class MainViewModel
     {
         /// <summary>
-        /// Shows the user mapping screen in the main page's frame, on the connected sites' users;
-        /// the rows of the job's template are read while the list is empty.
+        /// Shows the user mapping screen in the main page's frame, its pickers on the users of the
+        /// connected target site; the rows of the job's template are read while the list is empty.
         /// </summary>
         public void DisplayUserMappingView()
         {
@@ -16,8 +16,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 return;
             UserMappingVM = UserMappingVM ?? new UserMappingViewModel();
             UserMappingVM._mainViewModel = this;
-            UserMappingVM._context = SPConnectionViewModel?._context;
-            UserMappingVM._spContext = SPConnectionViewModel?._spContext;
+            UserMappingVM._context = UserMappingVM._context ?? ExplorerViewModel?._currentOnlineContext;
             UserMappingView view = new UserMappingView();
             view.DataContext = UserMappingVM;
             page.MainPageFrame.Navigate(view);
@@ -26,26 +25,6 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 if (UserMappingVM.UserMappingItems.Count == 0)
                     UserMappingVM.Load();
             });
-        }
-
-        /// <summary>
-        /// Shows the permission mapping screen in the main page's frame, the rows offered the
-        /// connected sites' permission levels.
-        /// </summary>
-        public void DisplayPermissionMappingView()
-        {
-            if (!((Application.Current?.MainWindow as DockitMigrator.MainWindow)?.MainFrame.Content is MainPage page))
-                return;
-            PermissionMappingVM = PermissionMappingVM ?? new PermissionMappingViewModel();
-            PermissionMappingVM.MainViewModel = this;
-            PermissionMappingVM._context = SPConnectionViewModel?._context;
-            PermissionMappingVM._spContext = SPConnectionViewModel?._spContext;
-            PermissionMappingView view = new PermissionMappingView();
-            view.DataContext = PermissionMappingVM;
-            page.MainPageFrame.Navigate(view);
-            if (PermissionMappingVM.PermissionItems.Count == 0)
-                PermissionMappingVM.Load();
-            PermissionMappingVM.LoadChildren(false);
         }
     }
 }

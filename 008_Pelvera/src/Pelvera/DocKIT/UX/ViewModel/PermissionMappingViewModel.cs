@@ -140,6 +140,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         public Task LoadChildren(bool refresh)
         {
             CancellationToken token = ChildrenCancelToken.Token;
+            _context = _context ?? MainViewModel?.ExplorerViewModel?._currentOnlineContext;
             // The rows' pickers are synchronized collections, so they are filled off the UI thread.
             return Task.Run(() =>
             {
