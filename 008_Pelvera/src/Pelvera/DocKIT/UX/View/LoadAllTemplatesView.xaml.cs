@@ -30,8 +30,18 @@ namespace Pelvera.DocKIT.UX.View
                     return;
                 }
                 List<KeyValuePair<string, string>> pairs = await viewModel.ReadSelectedAsync();
-                MainPage mainPage = (Application.Current.MainWindow as DockitMigrator.MainWindow).pageFrame.Content as MainPage;
-                Apply(mainPage._mainViewModel, viewModel, pairs);
+                if (viewModel.Category == TemplateCategory.ColumnMappingTemplates && Tag is ColumnMappingViewModel columns)
+                {
+                    // The column mapping screen hands in its own rows.
+                    columns.MappingFileColumns.Clear();
+                    foreach (var pair in pairs)
+                        columns.MappingFileColumns.Add(new ColumnMappingModel { SourceColumn = pair.Key, TargetColumn = pair.Value });
+                }
+                else
+                {
+                    MainPage mainPage = (Application.Current.MainWindow as DockitMigrator.MainWindow).pageFrame.Content as MainPage;
+                    Apply(mainPage._mainViewModel, viewModel, pairs);
+                }
                 Close_Click(sender, e);
             }
             catch (Exception ex)
