@@ -13,7 +13,7 @@ using SPUIManagement.Wizards.Views;
 namespace Pelvera.DocKIT.UX.ViewModel
 {
     /// <summary>The SharePoint elements (sites, lists, libraries) chosen for a project.</summary>
-    public class SPElementsListViewModel : ViewModelBase
+    public partial class SPElementsListViewModel : ViewModelBase
     {
         private readonly ProjectSettings _settings;
 
