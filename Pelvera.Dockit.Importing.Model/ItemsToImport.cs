@@ -26,7 +26,7 @@ namespace Pelvera.Dockit.Importing.Model
 
         /// <summary>Adds one item and counts it in <paramref name="itemsCount"/>.</summary>
         public void Add(object parent, string sourcePath, string targetPath, bool isFolder, string createTopLevelFolder,
-            string traversalOption, string contentType, ref int itemsCount, string title, string description, string keywords, object properties)
+            string traversalOption, string contentType, ref long itemsCount, string title, string description, string keywords, object properties)
         {
             ContentTable.Rows.Add(parent, sourcePath, targetPath, isFolder, createTopLevelFolder, traversalOption, contentType, title, description, keywords, properties);
             itemsCount++;

@@ -105,7 +105,7 @@ namespace FSUIManagement.Tests
         public void ItemsToImportAreWrittenAndReadAsPages()
         {
             var job = new TaskSettings("Shares C", ImportType);
-            int count = 0;
+            long count = 0;
             job.ItemsToImport.Add(null, @"C:\data\a,b", "Shared Documents", true, "Yes", "HWC", "", ref count, "", "", "", null);
             job.ItemsToImport.Add(null, @"C:\data\c", "Shared Documents/c", true, "No", "CO", "", ref count, "", "", "", null);
             job.ContentFileName = job.TaskSettingsCSVFile;

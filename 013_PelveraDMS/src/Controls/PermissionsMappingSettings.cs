@@ -16,7 +16,7 @@ namespace Pelvera.DMS.Controls
     /// </summary>
     [Serializable]
     [XmlTypeAttribute("PermissionsMappingSettings", Namespace = "http://schemas.pelvera.com/Dockit2010/permissionsmappingsettings/")]
-    public class PermissionsMappingSettings : MappingBase
+    public partial class PermissionsMappingSettings : MappingBase
     {
 
         [XmlIgnore]

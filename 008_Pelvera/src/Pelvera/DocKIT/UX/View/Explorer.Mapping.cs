@@ -16,23 +16,25 @@ namespace Pelvera.DocKIT.UX.View
         }
 
         /// <summary>
-        /// Signs in again to the site of the project being edited and shows it in the right-hand
-        /// panel, as the connection screen does for a new project; false when no site is known or
-        /// the sign-in gives no context.
+        /// Signs in again to the site of the project being edited and, for the sites pane, shows it
+        /// in the right-hand panel as the connection screen does for a new project; false when no
+        /// site is known or the sign-in gives no context.
         /// </summary>
-        public async Task<bool> ConnectWithEditMode(bool showLoginDialog)
+        public async Task<bool> ConnectWithEditMode(bool sitesPane)
         {
             ExplorerViewModel viewModel = _explorerViewModel ?? DataContext as ExplorerViewModel;
             MainViewModel main = viewModel?.mainViewModel;
             string url = main?._settings?.Url ?? viewModel?.Url;
             if (string.IsNullOrEmpty(url))
                 return false;
-            SPOnlineClaimsContext context = await SPOnlineClaimsContext.CreateContextAsync(url, showLoginDialog);
+            SPOnlineClaimsContext context = await SPOnlineClaimsContext.CreateContextAsync(url, true);
             if (context == null)
                 return false;
             if (main != null)
                 main.ProjectLoginState = MainViewModel.ProjectState.EditMode;
             viewModel._currentOnlineContext = context;
+            if (!sitesPane)
+                return true;
             SharePointExplorer explorer = new SharePointExplorer { _mainViewModel = main, DataContext = new SharePointExplorerViewModel() };
             Explorer_ViewColumn.Children.Clear();
             Explorer_ViewColumn.Children.Insert(0, explorer);

@@ -19,7 +19,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
     using Pelvera.DMS.Controls;
 using SPUIManagement.Wizards.Views;
 
-    public class ColumnMappingViewModel : ViewModelBase
+    public partial class ColumnMappingViewModel : ViewModelBase
     {
         #region Variables
 

@@ -13,7 +13,7 @@ using Pelvera.DocKIT.UX.View;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {
-    public class SharePointOnlineItemsViewModel 
+    public partial class SharePointOnlineItemsViewModel 
     {
         public static long _jobUploadFileSize = 0;
 
