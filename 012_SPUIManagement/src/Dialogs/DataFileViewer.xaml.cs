@@ -388,7 +388,7 @@ namespace SPUIManagement.Dialogs
             {
                 string excelWorkbookName = string.Empty;
                 string text = System.IO.Path.GetFileName(uri.LocalPath);
-                DataTable extractedMetadataTable = OpenXmlManager.GetExtractedMetadataTable(FileNameLabel.Text, SheetNameLabel.Text, out excelWorkbookName);
+                DataTable extractedMetadataTable = Pelvera.DocKIT.Core.Utilities.OpenXmlManager.GetExtractedMetadataTable(FileNameLabel.Text, SheetNameLabel.Text, ref excelWorkbookName);
                 // The label first holds the full path for the extraction call, then is shortened
                 // to the bare file name.
                 FileNameLabel.Text = text;
