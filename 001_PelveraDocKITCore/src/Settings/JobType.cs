@@ -65,6 +65,21 @@ namespace Pelvera.DocKIT.Core.Settings
         [System.Xml.Serialization.XmlIgnore]
         SPO_To_SPO = SP2SPO,
         [System.Xml.Serialization.XmlIgnore]
-        OfficeToO365 = SP2SPO
+        OfficeToO365 = SP2SPO,
+        // The planner sign-in dialog's kinds of job (each shows its own hint), the drive to
+        // drive job and the full source job of the Office 365 to Office 365 page.
+        DataMigration,
+        Analyzing,
+        Statistics,
+        OnBoarding,
+        DataExport,
+        OneDriveToOneDrive,
+        FullSource,
+        // The new job screen's names of the personal OneDrive job and of the SharePoint Online
+        // to SharePoint Online job; files keep the first names.
+        [System.Xml.Serialization.XmlIgnore]
+        PersonalOneDrive = PersonalSite,
+        [System.Xml.Serialization.XmlIgnore]
+        Office365ToOffice365 = SP2SPO
     }
 }

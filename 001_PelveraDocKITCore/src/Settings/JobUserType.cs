@@ -14,6 +14,8 @@ namespace Pelvera.DocKIT.Core.Settings
         [System.Xml.Serialization.XmlIgnore]
         Single = CurrentUser,
         [System.Xml.Serialization.XmlIgnore]
-        Multiple = MultipleUsers
+        Multiple = MultipleUsers,
+        // The full source job's metadata configuration of the Office 365 to Office 365 page.
+        FullSourceMetadataConfiguration
     }
 }

@@ -28,7 +28,21 @@ namespace DockitMigrator.View {
     /// <summary>
     /// Office365ToOffice365ConnectionBase
     /// </summary>
-    public class Office365ToOffice365ConnectionBase : System.Windows.Controls.Page, System.Windows.Markup.IComponentConnector {
+    public class Office365ToOffice365ConnectionBase : System.Windows.Controls.Page, System.Windows.Markup.IComponentConnector, IConnectionResults {
+
+        // The panels report a failure on the page's warning and error lines; it has no site details.
+        UIElement IConnectionResults.gridSourceErrorMessge => SourceCloudWarningLabel;
+        UIElement IConnectionResults.gridSourceConnInfo { get; } = new Grid();
+        TextBlock IConnectionResults.txtSiteTitle { get; } = new TextBlock();
+        TextBlock IConnectionResults.txtSiteUrl { get; } = new TextBlock();
+        TextBlock IConnectionResults.txtSPVersion { get; } = new TextBlock();
+        TextBlock IConnectionResults.txtProfileName { get; } = new TextBlock();
+        UIElement IConnectionResults.tblkTargetSiteErrorMessage => txt_Target_Error;
+        UIElement IConnectionResults.pnlTargetSite { get; } = new Grid();
+        TextBlock IConnectionResults.lblsiteTitle { get; } = new TextBlock();
+        TextBlock IConnectionResults.lblsiteUrl { get; } = new TextBlock();
+        TextBlock IConnectionResults.lblSiteversion { get; } = new TextBlock();
+        TextBlock IConnectionResults.lblTargetCredentialValue { get; } = new TextBlock();
         
         
         #line 24 "..\..\..\View\Office365ToOffice365Connection.xaml"

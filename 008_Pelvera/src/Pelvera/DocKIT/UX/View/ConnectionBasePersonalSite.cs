@@ -6,8 +6,22 @@ using Pelvera.DocKIT.UX.ViewModel;
 using c;
 namespace Pelvera.DocKIT.UX.View
 {
-    public partial class ConnectionBasePersonalSite : Page
+    public partial class ConnectionBasePersonalSite : Page, IConnectionResults
     {
+        // The panels report a failure on the page's own error lines; it has no site details.
+        UIElement IConnectionResults.gridSourceErrorMessge => sourceErrorText;
+        UIElement IConnectionResults.gridSourceConnInfo { get; } = new Grid();
+        TextBlock IConnectionResults.txtSiteTitle { get; } = new TextBlock();
+        TextBlock IConnectionResults.txtSiteUrl { get; } = new TextBlock();
+        TextBlock IConnectionResults.txtSPVersion { get; } = new TextBlock();
+        TextBlock IConnectionResults.txtProfileName { get; } = new TextBlock();
+        UIElement IConnectionResults.tblkTargetSiteErrorMessage => targetErrorText;
+        UIElement IConnectionResults.pnlTargetSite { get; } = new Grid();
+        TextBlock IConnectionResults.lblsiteTitle { get; } = new TextBlock();
+        TextBlock IConnectionResults.lblsiteUrl { get; } = new TextBlock();
+        TextBlock IConnectionResults.lblSiteversion { get; } = new TextBlock();
+        TextBlock IConnectionResults.lblTargetCredentialValue { get; } = new TextBlock();
+
         public ConnectionBasePersonalSite()
         {
             InitializeComponent();
@@ -43,7 +57,7 @@ namespace Pelvera.DocKIT.UX.View
                 // valid.
                 if (spConnectionViewModel._spContext == null)
                 {
-                    validated = await this.sourceConnection.ValidateURl(this);
+                    validated = await this.sourceConnection.ConnectSourceSharePoint(this);
                 }
                 else
                 {
@@ -57,7 +71,7 @@ namespace Pelvera.DocKIT.UX.View
                 {
                     // Passes the page by its XAML name; the source check above passes this, the
                     // same instance.
-                    targetValidated = await TargetConnection.ValidateURl(ConnectionBasePersonal);
+                    targetValidated = await TargetConnection.ConnectToTargetSharePoint(ConnectionBasePersonal);
                     if (spConnectionViewModel.TypeOfMigration == MigrationType.PersonalOneDrive)
                     {
                         spConnectionViewModel._settings.MigrationJobType = Pelvera.DocKIT.Core.Settings.JobType.MigrateToOneDrivePersonalSite;

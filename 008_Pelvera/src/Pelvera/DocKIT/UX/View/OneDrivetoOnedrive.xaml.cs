@@ -9,7 +9,21 @@ namespace Pelvera.DocKIT.UX.View {
     /// <summary>
     /// OneDrivetoOnedrive
     /// </summary>
-    public partial class OneDrivetoOnedrive : System.Windows.Controls.Page {
+    public partial class OneDrivetoOnedrive : System.Windows.Controls.Page, IConnectionResults {
+
+        // The panels show a connected site in the page's source and target information boxes.
+        UIElement IConnectionResults.gridSourceErrorMessge { get; } = new Grid();
+        UIElement IConnectionResults.gridSourceConnInfo => InfoGrid;
+        TextBlock IConnectionResults.txtSiteTitle => InfoTitleTextBlock;
+        TextBlock IConnectionResults.txtSiteUrl => InfoMessageTextBlock;
+        TextBlock IConnectionResults.txtSPVersion => InfoDetailTextBlock;
+        TextBlock IConnectionResults.txtProfileName { get; } = new TextBlock();
+        UIElement IConnectionResults.tblkTargetSiteErrorMessage { get; } = new Grid();
+        UIElement IConnectionResults.pnlTargetSite => TargetInfoGrid;
+        TextBlock IConnectionResults.lblsiteTitle => TargetInfoTitleTextBlock;
+        TextBlock IConnectionResults.lblsiteUrl => TargetInfoMessageTextBlock;
+        TextBlock IConnectionResults.lblSiteversion { get; } = new TextBlock();
+        TextBlock IConnectionResults.lblTargetCredentialValue { get; } = new TextBlock();
         
         /// <summary>
         /// OneDrivetoOnedrive
@@ -124,7 +138,7 @@ namespace Pelvera.DocKIT.UX.View {
                 // reconnect a source that is already connected.
                 if (model._spContext == null)
                 {
-                    isSourceConnect = await SourceConnection.ConnectAsync(this);
+                    isSourceConnect = await SourceConnection.ConnectSourceSharePoint(this);
                 }
                 else
                 {
@@ -136,7 +150,7 @@ namespace Pelvera.DocKIT.UX.View {
                 // start.
                 if (model._context == null && isSourceConnect)
                 {
-                    isTargetConnect = await TargetConnection.ConnectAsync(this);
+                    isTargetConnect = await TargetConnection.ConnectToTargetSharePoint(this);
                 }
                 else
                 {

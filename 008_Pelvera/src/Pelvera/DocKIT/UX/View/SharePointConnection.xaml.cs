@@ -77,7 +77,7 @@ namespace Pelvera.DocKIT.UX.View
             await ConnectSourceSharePoint(this.Tag as ConnectionBase);
         }
 
-        public async System.Threading.Tasks.Task<bool> ConnectSourceSharePoint(ConnectionBase connectionBase)
+        public async System.Threading.Tasks.Task<bool> ConnectSourceSharePoint(IConnectionResults connectionBase)
         {
             try
             {

@@ -93,7 +93,7 @@ namespace Pelvera.DocKIT.UX.View
         /// overload, it checks neither admin rights nor site type. It returns true only when a
         /// context was obtained and the host's site panel was filled.
         /// </summary>
-        public async System.Threading.Tasks.Task<bool> ConnectToTargetSharePoint(ConnectionBase connectionBase)
+        public async System.Threading.Tasks.Task<bool> ConnectToTargetSharePoint(IConnectionResults connectionBase)
         {
             // The DataContext is assumed to be an SPConnectionViewModel. Otherwise the view model
             // is null and the first use throws into the catch below.

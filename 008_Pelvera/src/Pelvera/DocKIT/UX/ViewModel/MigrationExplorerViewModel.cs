@@ -20,7 +20,11 @@ namespace Pelvera.DocKIT.UX.ViewModel
         SPOnPremises,
         NULL,
         // SharePoint Online to SharePoint Online, whose site and list templates may become job templates.
-        OfficeToO365
+        OfficeToO365,
+        // A user's own OneDrive to another OneDrive.
+        PersonalOneDrive,
+        // The new job screen's name of the SharePoint Online to SharePoint Online job.
+        Office365ToOffice365 = OfficeToO365
     }
     #endregion
 
