@@ -162,7 +162,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
             return _spContext;
         }
 
-        private async Task UpdateMainApp(ExplorerViewModel explorerViewModel)
+        internal async Task UpdateMainApp(ExplorerViewModel explorerViewModel)
         {
             // All view work happens on the UI thread; awaiting the dispatcher operation waits for
             // the queued action to run.
