@@ -80,6 +80,18 @@ namespace Pelvera.DocKIT.Core.Settings
         [System.Xml.Serialization.XmlIgnore]
         PersonalOneDrive = PersonalSite,
         [System.Xml.Serialization.XmlIgnore]
-        Office365ToOffice365 = SP2SPO
+        Office365ToOffice365 = SP2SPO,
+        // The kinds of job the settings, history, dashboard and planner screens tell apart.
+        ContentMigration,
+        DirectMigration,
+        DataValidation,
+        DiscoveryJob,
+        KDocs,
+        ListLevelAuditMigration,
+        Planner,
+        Replication,
+        SPONodeStoreOperation,
+        Share_Point_Site_Collection,
+        UPDATE_LIST
     }
 }

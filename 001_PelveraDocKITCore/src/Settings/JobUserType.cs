@@ -16,6 +16,10 @@ namespace Pelvera.DocKIT.Core.Settings
         [System.Xml.Serialization.XmlIgnore]
         Multiple = MultipleUsers,
         // The full source job's metadata configuration of the Office 365 to Office 365 page.
-        FullSourceMetadataConfiguration
+        FullSourceMetadataConfiguration,
+        // The history screens' user kinds of OneDrive and discovery jobs.
+        User,
+        Migration,
+        SiteCollection
     }
 }
