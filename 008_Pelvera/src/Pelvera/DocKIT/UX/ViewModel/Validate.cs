@@ -7,6 +7,9 @@ namespace Pelvera.DocKIT.UX.ViewModel
     {
         internal const int MaxJobNameLength = 100;
 
+        // The characters no Windows file name holds, wherever the program runs.
+        private static readonly char[] InvalidJobNameChars = "\\/:*?\"<>|".ToCharArray();
+
         /// <summary>True when the name can be a file name.</summary>
         public static bool IsValidFileName(string name)
         {
@@ -18,7 +21,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         {
             if (name.Trim().Length > MaxJobNameLength)
                 return string.Format("Enter up to {0} characters.", MaxJobNameLength);
-            if (!IsValidFileName(name.Trim()))
+            if (!IsValidFileName(name.Trim()) || name.IndexOfAny(InvalidJobNameChars) >= 0)
                 return "The job name can't hold any of these characters: \\ / : * ? \" < > |";
             return string.Empty;
         }
