@@ -403,6 +403,7 @@ namespace Microsoft.SharePoint.Client
     {
         public ContentType Add(ContentTypeCreationInformation parameters) => Call<ContentType>("Add", parameters);
         public ContentType GetById(string contentTypeId) => PathTo<ContentType>("GetById", contentTypeId);
+        public ContentType AddExistingContentType(ContentType contentType) => Call<ContentType>("AddExistingContentType", contentType);
     }
 
     public class ContentTypeCreationInformation : ClientValueObject

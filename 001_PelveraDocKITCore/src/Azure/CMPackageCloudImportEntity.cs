@@ -15,6 +15,8 @@ namespace Pelvera.DocKIT.Core.Azure
         public string SourceItemType { get; set; }
 
         public SiteMigrationOptions SiteOptions { get; set; } = new SiteMigrationOptions();
+
+        public ListMigrationOptions ListOptions { get; set; } = new ListMigrationOptions();
     }
 
     /// <summary>The metadata row a metadata file gives for the item being read.</summary>

@@ -28,6 +28,9 @@ namespace Pelvera.DocKIT.Core.Azure
         /// <summary>The target lists met so far, by target list id.</summary>
         internal readonly ConcurrentDictionary<Guid, SPListCache> _allListsCache = new ConcurrentDictionary<Guid, SPListCache>();
 
+        /// <summary>Forgets a target list, so that it is read again when next met.</summary>
+        internal void RemoveListCache(Guid targetListId) => _allListsCache.TryRemove(targetListId, out _);
+
         /// <summary>The target list each replicated source list became, by source list id.</summary>
         internal readonly ConcurrentDictionary<Guid, SPListCache> _mappedSourceTargetListsCache = new ConcurrentDictionary<Guid, SPListCache>();
 
@@ -88,6 +91,9 @@ namespace Pelvera.DocKIT.Core.Azure
         /// an object whose "Features" array names the features left out) excludes; true otherwise.
         /// </summary>
         internal bool CanAllowSiteORWebFeature(string featureId) => !IsExcluded("Features", featureId);
+
+        /// <summary>False for a list column that the project's exclusion list names under "Columns".</summary>
+        internal bool CanAllowLisColumn(string columnName) => !IsExcluded("Columns", columnName);
 
         private bool IsExcluded(string kind, string name)
         {

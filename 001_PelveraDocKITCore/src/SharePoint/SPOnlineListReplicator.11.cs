@@ -113,7 +113,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         // Calculated fields are only collected here and recreated after the
                         // enumeration, once every field has been seen and the lookup maps are
                         // complete.
-                        if (field.FieldTypeKind == FieldType.Calculated)
+                        if (field.FieldTypeKind == FieldType.Calculated.ToString())
                         {
                             calculatedFields.Add(field);
                         }

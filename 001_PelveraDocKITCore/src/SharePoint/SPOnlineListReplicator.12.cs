@@ -27,14 +27,14 @@ namespace Pelvera.DocKIT.Core.SharePoint
 			{
 				// Cleared first so that a failure remark left by an earlier column is not reused
 				// in this column's skip audit.
-				this.yfeP2Z = string.Empty;
+				this.operationError = string.Empty;
 				if (!this._storageClient.CanAllowLisColumn(field.DisplayName))
 				{
 					return;
 				}
 				// A column whose lookup reference is in the failed list is dropped before any
 				// statistics are counted, so it never shows up in totals or progress.
-				if (biq.Contains(field.FieldTypeKind) && failedLookupFields.Contains(field.LookupFieldRef, StringComparer.InvariantCultureIgnoreCase))
+				if (LookupFieldKinds.Contains(field.FieldTypeKind) && failedLookupFields.Contains(field.LookupFieldRef, StringComparer.InvariantCultureIgnoreCase))
 				{
 					return;
 				}
@@ -43,10 +43,10 @@ namespace Pelvera.DocKIT.Core.SharePoint
 							field.DisplayName
 							);
 				Interlocked.Increment(ref this._storageClient._statisticsReport._totalColumns);
-				SPOnlineListReplicator.fx spfieldInfo = null;
+				SiteFieldNode spfieldInfo = null;
 				// spfieldInfo is only filled when a matching field is found; a null value here is
 				// resolved further down.
-				bool lookupMatchingField = this.bjv(list, field, out spfieldInfo);
+				bool lookupMatchingField = this.DetectTargetListTaxonomyDependentFields(list, field, out spfieldInfo);
 				Interlocked.Increment(ref this._storageClient._statisticsReport._entities);
 				this._storageClient.StatisticsReporter.Report(this._storageClient._statisticsReport);
 				CMPackageCloudUploadProgressReport columnReport = new CMPackageCloudUploadProgressReport
@@ -143,12 +143,12 @@ namespace Pelvera.DocKIT.Core.SharePoint
 							// false.
 							if (spfieldInfo == null)
 							{
-								spfieldInfo = await this.bjq(field, list.ParentWeb, targetPath, progressReport);
+								spfieldInfo = await this.ReplicateFieldAsync(field, list.ParentWeb, targetPath, progressReport);
 								lookupMatchingField = (spfieldInfo != null);
 							}
-							if (spfieldInfo != null && !listFieldCollection.ContainsKey(spfieldInfo.InternalName))
+							if (spfieldInfo != null && !listFieldCollection.ContainsKey(spfieldInfo.Name))
 							{
-								isCreated = await this.bjw(targetPath, spfieldInfo);
+								isCreated = await this.ManageSiteFieldLink(targetPath, spfieldInfo);
 								if (string.Equals(field.InternalName, ata.lnd(), StringComparison.InvariantCultureIgnoreCase) || string.Equals(field.InternalName, ata.lne(), StringComparison.InvariantCultureIgnoreCase))
 								{
 									nonLoggerDependentFields.Add(field.InternalName);
@@ -167,15 +167,15 @@ namespace Pelvera.DocKIT.Core.SharePoint
 						{
 							// These two kinds are only created on versions newer than Modern; on
 							// others an error is logged and the column counts as not created.
-							if (list.Context.VersionFamily > SharePointOnlineVersions.Modern)
+							if (list.Context.VersionFamily > SPVersionFamily.SharePoint2007)
 							{
 								if (field.FieldTypeKind == ata.ivt() && field.InternalName == ata.lbr())
 								{
-									isCreated = this.mkbjZ(list, field, targetPath);
+									isCreated = this.AddAvailableFieldToList(list, field, targetPath);
 								}
 								else
 								{
-									isCreated = await this.bkb(list, field, targetPath);
+									isCreated = await this.ReplicateSiteField(list, field, targetPath);
 								}
 							}
 							else
@@ -185,11 +185,11 @@ namespace Pelvera.DocKIT.Core.SharePoint
 						}
 						else if (fieldTypeKind == ata.iwc())
 						{
-							isCreated = this.mkbjZ(list, field, targetPath);
+							isCreated = this.AddAvailableFieldToList(list, field, targetPath);
 						}
 						else if (fieldTypeKind == ata.hum())
 						{
-							isCreated = await this.bjx(list, field, targetPath);
+							isCreated = await this.CreateExternalDataFieldAsync(list, field, targetPath);
 							if (!string.IsNullOrEmpty(field.BcsField))
 							{
 								// Add throws if the related field is already present; the outer
@@ -219,7 +219,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 							// this method.
 							if (string.IsNullOrEmpty(field.LookupFieldRef) || !failedLookupFields.Contains(field.LookupFieldRef))
 							{
-								isCreated = await this.bjz(list, field, targetPath);
+								isCreated = await this.CreateFieldAsync(list, targetPath, field);
 							}
 							if (!isCreated && string.IsNullOrEmpty(field.LookupFieldRef))
 							{
@@ -267,7 +267,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 						}
 						else
 						{
-							isCreated = await this.bkc(field, listPath);
+							isCreated = await this.ReplicateFieldUsingSchema(field, listPath);
 						}
 						LogService.Trace(delegate ()
 						{
@@ -338,12 +338,12 @@ namespace Pelvera.DocKIT.Core.SharePoint
 							Action = ata.lnh(),
 							Object = field.DisplayName,
 							Status = ata.ύ(),
-							Remarks = (string.IsNullOrEmpty(this.yfeP2Z) ? ata.lnk() : this.yfeP2Z),
+							Remarks = (string.IsNullOrEmpty(this.operationError) ? ata.lnk() : this.operationError),
 							Category = ata.hmq()
 						});
 						// fieldExists is always false on this branch, so the state is always
 						// Skipped.
-						columnReport.UploadState = (fieldExists ? CMPackageCloudUploadState.Cancelled : CMPackageCloudUploadState.Skipped);
+						columnReport.UploadState = (fieldExists ? CMPackageCloudUploadState.Cancelled : CMPackageCloudUploadState.Ignored);
 					}
 				}
 				catch (Exception ex)

@@ -63,9 +63,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
         /// Replicates one site column to the target and returns its target description, or null
         /// when it was skipped, deferred, cancelled or failed.
         /// </summary>
-        private async Task<SPSchemaFieldInfo> ReplicateFieldAsync(ISPFieldInfo field, SPWebInfo web, string targetPath, CMPackageCloudUploadProgressReport progressReport)
+        private async Task<SiteFieldNode> ReplicateFieldAsync(ISPFieldInfo field, SPWebInfo web, string targetPath, CMPackageCloudUploadProgressReport progressReport)
         {
-            SPSchemaFieldInfo replicatedField = null;
+            SiteFieldNode replicatedField = null;
 
             // When the client can no longer proceed, the caller's report is marked Cancelled and
             // no statistics, audit or progress event are produced for this column.
@@ -103,7 +103,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     // A site column whose internal name matches one already replicated in this
                     // job, compared case-insensitively, is not created again; it is audited as
                     // cancelled and reported as Ignored, and the method returns null.
-                    if (_replicatedSiteFields.Any(c => string.Equals(c.InternalName, field.InternalName, StringComparison.InvariantCultureIgnoreCase)))
+                    if (bir.Any(c => string.Equals(c.Name, field.InternalName, StringComparison.InvariantCultureIgnoreCase)))
                     {
                         await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
                         {
@@ -115,7 +115,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             Object = field.DisplayName,
                             Status = Local.StatusCancelled,
                             Remarks = Local.AuditColumnCancelled,
-                            Category = CMLocal.Category
+                            Category = Resources.AuditCat_Site_Fields
                         });
 
                         LogService.Trace(() => LogService.ActiveLogWriter.WriteLine(Guid.Empty, Local.ModuleName, Local.TemplateSiteFieldsReplicate, web.Url, targetPath, field.DisplayName, Local.CancellingReplication));
@@ -147,10 +147,10 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             String.Equals(field.FieldTypeKind, "SP.FieldDateTime", StringComparison.InvariantCultureIgnoreCase) ||
                             String.Equals(field.FieldTypeKind, "SP.FieldMultiChoice", StringComparison.InvariantCultureIgnoreCase))
                         {
-                            ReplicationResult replicated = await this.ReplicateSiteFieldsUsingSchema(field, targetPath, _existingSiteFields);
+                            ReplicationResult replicated = await this.ReplicateSiteFieldsUsingSchema(field, targetPath, _listid);
                             if (replicated.Result)
                             {
-                                replicatedField = replicated.Content as SPSchemaFieldInfo;
+                                replicatedField = replicated.Content as SiteFieldNode;
                                 progressEvent.UploadState = CMPackageCloudUploadState.Completed;
                                 LogService.Trace(() => LogService.ActiveLogWriter.WriteLine(Guid.Empty, Local.ModuleName, Local.TemplateSiteFieldsReplicate, web.Url, targetPath, field.DisplayName, Local.ReplicationCompleted));
                                 Interlocked.Increment(ref _storageClient._statisticsReport._totalCompletedColumns);
@@ -163,11 +163,11 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         }
                         else
                         {
-                            ReplicationResult replicated = await this.ReplicateSiteFieldsUsingSchema(field, targetPath, _existingSiteFields);
+                            ReplicationResult replicated = await this.ReplicateSiteFieldsUsingSchema(field, targetPath, _listid);
 
                             if (replicated.Result)
                             {
-                                replicatedField = replicated.Content as SPSchemaFieldInfo;
+                                replicatedField = replicated.Content as SiteFieldNode;
                                 progressEvent.UploadState = CMPackageCloudUploadState.Completed;
                                 LogService.Trace(() => LogService.ActiveLogWriter.WriteLine(Guid.Empty, Local.ModuleName, Local.TemplateSiteFieldsReplicate, web.Url, targetPath, field.DisplayName, Local.ReplicationCompleted));
                                 Interlocked.Increment(ref _storageClient._statisticsReport._totalCompletedColumns);
@@ -198,8 +198,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                             // entry so later columns with the same internal name
                                             // are caught by the duplicate check above.
                                             var responseNavigator = responseDocument.CreateNavigator().SelectSingleNode(Local.XPathToEntry, SPOnlineClaimsContext.DefaultNamespaces);
-                                            replicatedField = new SPSchemaFieldInfo(responseNavigator);
-                                            _replicatedSiteFields.Add(replicatedField);
+                                            replicatedField = new SiteFieldNode(responseNavigator);
+                                            bir.Add(replicatedField);
                                         }
                                     }
                                     else
@@ -245,7 +245,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             {
                 _storageClient.RemoveListCache(targetListId);
 
-                ret = new SPListCache(_storageClient.TargetContext, _targetWebUrl, targetListId);
+                ret = new SPListCache(_storageClient.TargetContext, targetWeb, targetListId);
                 await ret.MountAsync().ConfigureAwait(false);
                 ret.MapColumns(_storageClient._mappingColumns, _storageClient.Project);
 

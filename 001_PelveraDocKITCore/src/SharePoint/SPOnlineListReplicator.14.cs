@@ -35,7 +35,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         {
                             XElement schema = XElement.Parse(field.SchemaXml);
                             
-                            SPFieldCreatorInfo fieldInfo = null;
+                            LookupFieldMapping fieldInfo = null;
 
                             // A lookup whose list and column id were recorded by an earlier call
                             // in this run is rebuilt from those ids, so the referenced list is
@@ -44,7 +44,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             {                                
                                 string lookupShowFieldHTML = await CreateSPLookupFieldIdValuePairAsync(targetPath, field.LookupShowField, fieldInfo);
 
-                                HttpResponseMessage lookupFieldResponse = await RestApiHelper.CreateContentRequestAsync(string.Empty, string.Format(ata.lla(), targetPath, webUrl, field.DisplayName, fieldInfo.TargetLookupFieldId, lookupShowFieldHTML));
+                                HttpResponseMessage lookupFieldResponse = await RestApiHelper.CreateContentRequestAsync(string.Empty, string.Format(ata.lla(), targetPath, _listTitle, field.DisplayName, fieldInfo.TargetLookupFieldId, lookupShowFieldHTML));
                                 using (lookupFieldResponse)
                                 {
                                     // Each successful response may carry a fresh form digest;
@@ -106,10 +106,10 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         return false;
                     }
 
-                    string createFieldBody = JsonConvert.SerializeObject(new l<av<j<string>, bool, int, string, string, string>>
-                    (new av<j<string>, bool, int, string, string, string>
+                    string createFieldBody = JsonConvert.SerializeObject(new RestRequest<RestLookupFieldParameters<RestMetadata<string>, bool, int, string, string, string>>
+                    (new RestLookupFieldParameters<RestMetadata<string>, bool, int, string, string, string>
                     (
-                        new j<string>(ata.lli()),
+                        new RestMetadata<string>(ata.lli()),
 
                         field.Required,
                         (int)FieldType.Lookup,
@@ -118,7 +118,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         field.LookupShowField
                     )));
 
-                    HttpResponseMessage lookupFieldCreationResponse = await RestApiHelper.CreateContentRequestAsync(createFieldBody, string.Format(ata.llj(), targetPath, webUrl));
+                    HttpResponseMessage lookupFieldCreationResponse = await RestApiHelper.CreateContentRequestAsync(createFieldBody, string.Format(ata.llj(), targetPath, _listTitle));
                     using (lookupFieldCreationResponse)
                     {
                         if (!lookupFieldCreationResponse.IsSuccessStatusCode)
@@ -157,7 +157,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                             // present; that exception is caught below, logged, and
                                             // the settings update still runs because the id was
                                             // read first.
-                                            createdFields.Add(field.ID, new SPFieldCreatorInfo(lookupListId, lookupFieldId));
+                                            createdFields.Add(field.ID, new LookupFieldMapping(lookupListId, lookupFieldId));
                                         }
                                     }
                                 }
@@ -198,8 +198,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             }
 
                             var updateBody = JsonConvert.SerializeObject(
-                                new aw<j<string>, int, string, bool, bool, bool, bool, bool, int>(
-                                    new j<string>(ata.llp()),
+                                new RestLookupFieldUpdate<RestMetadata<string>, int, string, bool, bool, bool, bool, bool, int>(
+                                    new RestMetadata<string>(ata.llp()),
                                     (int)FieldType.Lookup,
                                     field.Description,
                                     field.Hidden,
@@ -210,7 +210,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                     selectionType)
                                 , Formatting.None, new JsonSerializerSettings { NullValueHandling = NullValueHandling.Ignore });
 
-                            HttpResponseMessage lookupFieldUpdationResponse = await RestApiHelper.MergeContentRequestAsync(updateBody, string.Format(ata.llq(), targetPath, webUrl, defaultViewFieldSchemaXml));
+                            HttpResponseMessage lookupFieldUpdationResponse = await RestApiHelper.MergeContentRequestAsync(updateBody, string.Format(ata.llq(), targetPath, _listTitle, defaultViewFieldSchemaXml));
                             using (lookupFieldUpdationResponse)
                             {
                                 if (lookupFieldUpdationResponse.IsSuccessStatusCode)

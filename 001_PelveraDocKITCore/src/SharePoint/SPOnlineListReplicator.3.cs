@@ -157,9 +157,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
         public async Task<ReplicationResult> MirrorSchema(ISPListInfo list, string targetPath)
         {
-            _fieldList = list;
+            _sourceList = list;
             _targetPath = targetPath;
-            _sourcePath = new Uri(new Uri(_fieldList.ParentWeb.Url), _fieldList.Url).OriginalString;
+            _contextUrl = new Uri(new Uri(_sourceList.ParentWeb.Url), _sourceList.Url).OriginalString;
 
             CMPackageCloudUploadProgressReport progressReport = new CMPackageCloudUploadProgressReport
             {
@@ -168,7 +168,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 UniqueID = Guid.NewGuid(),
                 WebID = Guid.Empty,
                 BlobName = string.Format(Resource.TimestampLogFileNameFormat, list.Title, Resource.ListReplicationLog),
-                Path = _sourcePath,
+                Path = _contextUrl,
                 SourceIndex = 1,
                 ObjectType = FileSystemObjectType.List,
                 TargetPath = _targetPath,
@@ -219,7 +219,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     // throws and the catch marks the report Faulted.
                     progressReport.WebID = targetWeb.ID;
                     progressReport.UniqueID = new Guid(_listid);
-                    progressReport.TargetPath = this._targetWebID;
+                    progressReport.TargetPath = this.bja;
                     // 25 marks the list itself as replicated. Permissions, columns, views and
                     // content types still follow.
                     progressReport.PercentageCompleted = 25;
@@ -234,7 +234,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         {
                             WebId = targetWeb.ID,
                             ListId = new Guid(_listid),
-                            SourceUrl = _sourcePath,
+                            SourceUrl = _contextUrl,
                             TargetUrl = targetPath,
                             Action = Constants.Actions.UpdateAction,
                             Object = list.Title,
@@ -324,10 +324,10 @@ namespace Pelvera.DocKIT.Core.SharePoint
             catch (Exception exp)
             {
                 // result.Result keeps whatever value it had when the exception was thrown.
-                // _message accumulates messages across calls and becomes the report remarks in the
+                // _remarks accumulates messages across calls and becomes the report remarks in the
                 // finally block.
                 LogService.ActiveLogWriter.WriteError(Guid.Empty, Constants.General.SPOnlineListReplicator, Constants.General.MirrorSchema, exp.Message);
-                _message = _message + exp.Message;
+                _remarks = _remarks + exp.Message;
                 result.Remarks = exp.Message;
                 progressReport.UploadState = CMPackageCloudUploadState.Faulted;
             }
@@ -335,7 +335,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             {
                 // The progress and activity report is written exactly once for every path that
                 // enters the try block, and then the statistics are reset to an idle state.
-                progressReport.Remarks = _message;
+                progressReport.Remarks = _remarks;
                 _storageClient.ProgressReporter.Report(progressReport);
                 _storageClient._tracker.WriteActivity(progressReport);
                 _storageClient._statisticsReport.ReplicationCategory = Pelvera.DocKIT.Core.Azure.ReplicationCategory.None;

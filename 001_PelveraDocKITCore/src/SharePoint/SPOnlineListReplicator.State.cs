@@ -1,3 +1,4 @@
+using System;
 using System.Collections.Generic;
 using Pelvera.DocKIT.Core.Azure;
 using Pelvera.DocKIT.Utilities;
@@ -12,19 +13,32 @@ namespace Pelvera.DocKIT.Core.SharePoint
         /// <summary>The target web the list is replicated into.</summary>
         private readonly SPWebCache targetWeb;
         /// <summary>The source site the list comes from.</summary>
-        private readonly string _contextUrl;
+        private string _contextUrl;
         /// <summary>The target list: its id, title and server-relative address.</summary>
         private string _listid;
         private string _listTitle;
         private string bja;
         /// <summary>The source list being replicated.</summary>
-        private readonly ISPListInfo _sourceList;
+        private ISPListInfo _sourceList;
+        /// <summary>The target the list step was given.</summary>
+        private string _targetPath;
+        /// <summary>The target list as it stood before this replication; null when it was created.</summary>
+        private SPListCache _parentContainer;
+        /// <summary>The batch file entity the list comes from: its list options.</summary>
+        internal CMPackageCloudImportEntity _entityResult;
         /// <summary>What went wrong or was left out for this list, for its audit record.</summary>
         private string _remarks = string.Empty;
+        /// <summary>Why the last column was not created, for its skip audit.</summary>
+        private string operationError = string.Empty;
         /// <summary>The site fields created on the target, searched by later lookups.</summary>
         private readonly List<SiteFieldNode> bir = new List<SiteFieldNode>();
         /// <summary>The target's open term sets, read once.</summary>
         private List<TaxonomyDetails> bit;
+        /// <summary>The site replicator whose web this replicator creates site columns for: lookup site columns wait on it for a later pass.</summary>
+        internal SPOnlineSiteReplicator _replicateRequest;
+
+        /// <summary>The id of the target web.</summary>
+        private string _webId => targetWeb.ID.ToString();
 
         public SPOnlineListReplicator(CMPackageCloudStorageClient storageClient, SPWebCache targetWeb, string contextUrl, ISPListInfo sourceList, string listId, string listTitle, string listUrl)
         {

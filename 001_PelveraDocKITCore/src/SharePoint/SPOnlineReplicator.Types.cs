@@ -80,6 +80,10 @@ namespace Pelvera.DocKIT.Core.SharePoint
         internal static void WriteLine(this Pelvera.DocKIT.Core.Logging.ILogWriter writer, string correlationId, string moduleName, string methodName, params string[] messages) =>
             writer.WriteLine(Guid.TryParse(correlationId, out var id) ? id : Guid.Empty, moduleName, methodName, messages);
 
+        /// <summary>A log line of one text, with no correlation id, module or method.</summary>
+        internal static void WriteLine(this Pelvera.DocKIT.Core.Logging.ILogWriter writer, string message) =>
+            writer.WriteLine(Guid.Empty, string.Empty, string.Empty, message);
+
         /// <summary>A trace line: the category and method, then the text with its arguments filled in.</summary>
         internal static string LogService_ActiveLogWriter_WriteLine(this string format, string category, string method, params string[] args) =>
             string.Join(" ", category, method, args.Length == 0 ? format : string.Format(format, args));

@@ -31,7 +31,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
         {
             _storageClient = storageClient;
             _siteFields = new List<ISPFieldInfo>();
-            _siteColumnReplicator = new SPOnlineListReplicator(storageClient, null, null, null, null, null, null);
+            _siteColumnReplicator = new SPOnlineListReplicator(storageClient, null, null, null, null, null, null) { _replicateRequest = this };
         }
 
         private Task<ReplicationResult> ReplicateSiteFieldsUsingSchema(ISPFieldInfo field, string targetPath, string targetListID) =>
