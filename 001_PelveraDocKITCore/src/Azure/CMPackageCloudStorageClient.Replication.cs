@@ -95,6 +95,14 @@ namespace Pelvera.DocKIT.Core.Azure
         /// <summary>False for a list column that the project's exclusion list names under "Columns".</summary>
         internal bool CanAllowLisColumn(string columnName) => !IsExcluded("Columns", columnName);
 
+        /// <summary>A name with each of the given pairs' first text replaced by its second, pair by pair.</summary>
+        internal string FormReplaceChars(string name, params string[] pairs)
+        {
+            for (int i = 0; i + 1 < pairs.Length; i += 2)
+                name = name.Replace(pairs[i], pairs[i + 1]);
+            return name;
+        }
+
         private bool IsExcluded(string kind, string name)
         {
             if (_exclusions == null)

@@ -110,7 +110,7 @@ namespace Pelvera.DocKIT.Core.SharePoint {
                 UniqueID = new Guid(_listid),
                 WebID = targetWeb.ID,
                 BlobName = string.Format("{0}_{1}.xml", list.Title, "views"),
-                Path = _path,
+                Path = _contextUrl,
                 SourceIndex = 1,
                 ObjectType = FileSystemObjectType.View,
                 TargetPath = targetPath,
@@ -212,10 +212,10 @@ namespace Pelvera.DocKIT.Core.SharePoint {
                 var progressReport = new CMPackageCloudUploadProgressReport {
                     ActivityDate = DateTime.Now,
                     ProjectName = _storageClient.Project.Name,
-                    UniqueID = new Guid(_uniqueid),
+                    UniqueID = new Guid(_listid),
                     WebID = targetWeb.ID,
-                    BlobName = string.Format("fl_{0}_{1}.xml", _list.Title, StandardHelper.GetNewGUID()),
-                    Path = _path,
+                    BlobName = string.Format("fl_{0}_{1}.xml", _list.Title, Guid.NewGuid()),
+                    Path = _contextUrl,
                     SourceIndex = 1,
                     ObjectType = FileSystemObjectType.View,
                     TargetPath = targetPath,
@@ -292,7 +292,7 @@ namespace Pelvera.DocKIT.Core.SharePoint {
                     UniqueID = Guid.NewGuid(),
                     WebID = targetWeb.ID,
                     BlobName = string.Format("{0}_{1}.xml", list.Title, "alerts"),
-                    Path = _path,
+                    Path = _contextUrl,
                     SourceIndex = 1,
                     ObjectType = FileSystemObjectType.View,
                     TargetPath = targetPath,
@@ -332,7 +332,7 @@ namespace Pelvera.DocKIT.Core.SharePoint {
                                 WebId = targetWeb.ID,
                                 ListId = new Guid(_listid),
                                 SourceUrl = new Uri(new Uri(list.ParentWeb.Url), list.Url).OriginalString,
-                                TargetUrl = new Uri(new Uri(targetWeb.Url), _targetserverrelativeurl).OriginalString,
+                                TargetUrl = new Uri(new Uri(targetWeb.Url), bja).OriginalString,
                                 Action = "List/View Migration",
                                 Object = list.Title,
                                 Status = "Failed",
@@ -379,7 +379,7 @@ namespace Pelvera.DocKIT.Core.SharePoint {
                                     spUser = _storageClient.TargetContext.QueryUserID(mappedauser);
                                     // The same fallback is used when the mapped name cannot be
                                     // resolved on the target.
-                                    if (spUser.Status == UserQueryOutcome.Failure) {
+                                    if (spUser.Status == SPUserQueryResultStatus.NotFound) {
                                         var mapping = _storageClient._userMappings.FirstOrDefault(c => c.IsMapped == false);
                                         if (mapping != null) {
                                             spUser = _storageClient.TargetContext.QueryUserID(mapping.Target);
@@ -408,12 +408,12 @@ namespace Pelvera.DocKIT.Core.SharePoint {
                                     alertInfo.SourceAlertDeliveryChannels = alert.DeliveryChannel;
                                 }
                                 alertInfo.SourceAlertTemplateName = alert.AlertTemplate;
-                                alertInfo.TargetWebId = _targetwebid;
+                                alertInfo.TargetWebId = targetWeb.ID.ToString();
                                 alertInfo.TargetWebTitle = targetWeb.Title;
                                 alertInfo.TargetWebUrl = targetWeb.Url;
                                 alertInfo.TargetListId = _listid;
-                                alertInfo.TargetListTitle = _targetlisttitle;
-                                alertInfo.TargetListUrl = _targetserverrelativeurl;
+                                alertInfo.TargetListTitle = _listTitle;
+                                alertInfo.TargetListUrl = bja;
                                 // A null alert time is stored as an empty string, so the record
                                 // never holds null here.
                                 if (alert.AlertTime != null) {
@@ -425,7 +425,7 @@ namespace Pelvera.DocKIT.Core.SharePoint {
 
                                 // If no target user could be resolved, the alert is assigned to
                                 // the user id of the target context, and TargetUser is left unset.
-                                if (spUser != null && spUser.Status != UserQueryOutcome.Failure) {
+                                if (spUser != null && spUser.Status != SPUserQueryResultStatus.NotFound) {
                                     alertInfo.TargetUserId = spUser.UserId;
                                     alertInfo.TargetUser = spUser.UserName;
                                 } else {

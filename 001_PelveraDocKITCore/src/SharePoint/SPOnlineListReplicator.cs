@@ -102,7 +102,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                     string termGroupId = termGroup.Id.ToString();
                                     clientContext.Load(termGroup.TermSets);
                                     clientContext.ExecuteQuery();
-                                    foreach (TermSet termSet in termGroup.TermSets)
+                                    foreach (Microsoft.SharePoint.Client.Taxonomy.TermSet termSet in termGroup.TermSets)
                                     {
                                         termSetList.Add
                                         (
@@ -155,7 +155,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             {
                 TaxonomySession taxonomySession = TaxonomySession.GetTaxonomySession(clientContext);
                 TermStore termStore = taxonomySession.TermStores.GetById(new Guid(termStoreId));
-                TermSet termSet = termStore.GetTermSet(new Guid(termSetId));
+                Microsoft.SharePoint.Client.Taxonomy.TermSet termSet = termStore.GetTermSet(new Guid(termSetId));
 
                 // The term set's IsOpenForTermCreation must be loaded before it is compared; a
                 // change is sent only when opening was requested and the set is currently closed.

@@ -29,6 +29,7 @@ Namespace Pelvera.DocKIT.Utilities
 		Private ReadOnly _contentTypeId As String
 		Private ReadOnly _scope As Integer
 		Private ReadOnly _containingList As ISPListInfo
+		Private ReadOnly _properties As XmlElement
 
 		''' <summary>
 		''' A missing attribute leaves its field at the type default: Nothing for text, Guid.Empty
@@ -36,6 +37,7 @@ Namespace Pelvera.DocKIT.Utilities
 		''' </summary>
 		Public Sub New(ByVal list As ISPListInfo, ByVal viewElement As XmlElement)
 			_containingList = list
+			_properties = viewElement
 
 			If viewElement.HasAttribute(ViewAttributes.Title) Then
 				_title = viewElement.Attributes(ViewAttributes.Title).Value
@@ -105,6 +107,15 @@ Namespace Pelvera.DocKIT.Utilities
 		Public ReadOnly Property ContainingList As ISPListInfo
 			Get
 				Return _containingList
+			End Get
+		End Property
+
+		''' <summary>
+		''' The view's element as the source gave it, with all its attributes and children.
+		''' </summary>
+		Public ReadOnly Property Properties As XmlElement
+			Get
+				Return _properties
 			End Get
 		End Property
 
