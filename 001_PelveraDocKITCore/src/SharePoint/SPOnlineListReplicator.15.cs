@@ -79,7 +79,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                 }
                             }
                         }
-                        string content = JsonConvert.SerializeObject(new ParametersPayload<FieldCreationPayload<MetadataInfo<string>, int, string>>(new FieldCreationPayload<MetadataInfo<string>, int, string>(new MetadataInfo<string>(ApiEnum.FieldCreationInformation.ToDescription()), 8, objectIdentity)));
+                        string content = JsonConvert.SerializeObject(new RestRequest<RestFieldParameters<RestMetadata<string>, int, string>>(new RestFieldParameters<RestMetadata<string>, int, string>(new RestMetadata<string>(ApiEnum.FieldCreationInformation.ToDescription()), 8, objectIdentity)));
 
                         var httpResponse = await RestApiHelper.CreateContentRequestAsync(content, string.Format(Pelvera.DocKIT.UX.View.ApiEnum.CreateField.ToDescription(), targetPath, this.targetListId));
 
@@ -164,8 +164,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         // are sent unchanged.
                         if (setUserRange && maxValue > 0)
                         {
-                            using (var streamResponse = await RestApiHelper.MergeContentRequestAsync(JsonConvert.SerializeObject(new ContentRangeUpdatePayload<MetadataInfo<string>, double, double, bool>(
-                                new MetadataInfo<string>(fieldType),
+                            using (var streamResponse = await RestApiHelper.MergeContentRequestAsync(JsonConvert.SerializeObject(new ContentRangeUpdatePayload<RestMetadata<string>, double, double, bool>(
+                                new RestMetadata<string>(fieldType),
                                 maxValue * 100,
                                 minValue * 100,
                                 field.EnforceUniqueValues))
@@ -176,8 +176,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         }
                         else if (!setUserRange && maxValue > 0)
                         {
-                            using (var streamResponse = await RestApiHelper.MergeContentRequestAsync(JsonConvert.SerializeObject(new ContentRangeUpdatePayload<MetadataInfo<string>, double, double, bool>(
-                                new MetadataInfo<string>(fieldType),
+                            using (var streamResponse = await RestApiHelper.MergeContentRequestAsync(JsonConvert.SerializeObject(new ContentRangeUpdatePayload<RestMetadata<string>, double, double, bool>(
+                                new RestMetadata<string>(fieldType),
                                 maxValue,
                                 minValue,
                                 field.EnforceUniqueValues))
@@ -192,8 +192,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     try
                     {
                         var payload = field.DisplayName;
-                        using (var httpResponse = await RestApiHelper.MergeContentRequestAsync(JsonConvert.SerializeObject(new TitleUpdatePayload<MetadataInfo<string>, string>(
-                            new MetadataInfo<string>(FieldPayloadBuilder.GetFieldTypeForUpdatingTitle(field)),
+                        using (var httpResponse = await RestApiHelper.MergeContentRequestAsync(JsonConvert.SerializeObject(new TitleUpdatePayload<RestMetadata<string>, string>(
+                            new RestMetadata<string>(FieldPayloadBuilder.GetFieldTypeForUpdatingTitle(field)),
                             payload))
                         , string.Format(ApiEnum.GetField.ToDescription(), targetPath, field.InternalName)))
                         {

@@ -7,5 +7,17 @@ namespace Pelvera.DocKIT.Core.SharePoint
         public string TargetUrl { get; set; }
         public string SourceWebId { get; set; }
         public string TargetWebId { get; set; }
+
+        /// <summary>For a list's page: the list and view on each side.</summary>
+        public string SourceListId { get; set; }
+        public string SourceListTitle { get; set; }
+        public string SourceListUrl { get; set; }
+        public string SourceViewUrl { get; set; }
+        public string TargetListId { get; set; }
+        public string TargetListTitle { get; set; }
+        public string TargetListUrl { get; set; }
+        public string TargetViewUrl { get; set; }
+        public string TargetViewId { get; set; }
+        public Pelvera.DocKIT.Utilities.SPViewInfo ViewInfo { get; set; }
     }
 }
