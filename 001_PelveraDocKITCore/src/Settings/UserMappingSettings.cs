@@ -29,9 +29,11 @@ namespace Pelvera.DocKIT.Core.Settings
         /// Throws or faults on a missing or invalid file; callers supply the path and handle the
         /// failure.
         /// </summary>
-        public static Task<UserMappingSettings> LoadAsync(string filePath)
+        public static async Task<UserMappingSettings> LoadAsync(string filePath)
         {
-            return XmlSerializationManager<UserMappingSettings>.DeserializeAsync(filePath);
+            var settings = await XmlSerializationManager<UserMappingSettings>.DeserializeAsync(filePath);
+            settings.UserMappingItems.ForEach(m => m.IsMapped = true);
+            return settings;
         }
     }
 
@@ -61,6 +63,10 @@ namespace Pelvera.DocKIT.Core.Settings
             get;
             set;
         }
+
+        /// <summary>True for a user of the mapped list, false for an unresolved one.</summary>
+        [XmlIgnore]
+        public bool IsMapped { get; set; }
 
     }
 }

@@ -37,6 +37,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
         /// <summary>The site replicator whose web this replicator creates site columns for: lookup site columns wait on it for a later pass.</summary>
         internal SPOnlineSiteReplicator _replicateRequest;
 
+        /// <summary>The source context, whose queries the view and folder checks run.</summary>
+        private SPClaimsContext _sourceSPClaimscontext => _storageClient.SourceContext;
+
         /// <summary>The id of the target web.</summary>
         private string _webId => targetWeb.ID.ToString();
 

@@ -14,7 +14,9 @@ Namespace f
         ''' The implementation is private, so callers only ever see ISPListInfo.
         ''' </summary>
         Friend Shared Function Create(ByVal context As SPClaimsContext, ByVal parentWeb As SPWebInfo, ByVal xmlList As XmlElement) As ISPListInfo
-            Return New SPListInfo(context, parentWeb, xmlList)
+            Dim list As New SPListInfo(context, parentWeb, xmlList)
+            If context IsNot Nothing AndAlso parentWeb IsNot Nothing Then context.Selector.Register(list)
+            Return list
         End Function
 
         ''' <summary>
@@ -1036,6 +1038,33 @@ Namespace f
                 Dim sPListManagerAsync As c.SoapListService = New c.SoapListService(Me.Context)
                 Dim result = Await sPListManagerAsync.GetView(Me, viewId)
             End Function
+
+            Public Function GetViews() As SPViewCollection Implements ISPListInfo.GetViews
+                Dim views As New SPViewCollection(Me.Url, Me.Id)
+                views.SetLoader(Me.Context, Me)
+                Return views
+            End Function
+
+            Public Function GetFolders() As SPFolderCollection Implements ISPListInfo.GetFolders
+                Return New SPFolderCollection(Me.Context, Me)
+            End Function
+
+            Private _contentTypes As List(Of ISPContentTypeInfo)
+
+            ''' <summary>The list's content types, read once when first asked for.</summary>
+            Public ReadOnly Property ContentTypes As List(Of ISPContentTypeInfo) Implements ISPListInfo.ContentTypes
+                Get
+                    If _contentTypes Is Nothing Then
+                        Dim read As New List(Of ISPContentTypeInfo)
+                        Task.Run(Function() GetListContentTypesAsync(Function(contentType)
+                                                                         read.Add(contentType)
+                                                                         Return Task.CompletedTask
+                                                                     End Function, System.Threading.CancellationToken.None)).GetAwaiter().GetResult()
+                        _contentTypes = read
+                    End If
+                    Return _contentTypes
+                End Get
+            End Property
 
             Public Async Function GetListContentTypesAsync(ByVal traversor As Func(Of ISPContentTypeInfo, Task), ByVal cancelToken As System.Threading.CancellationToken) As Task Implements ISPListInfo.GetListContentTypesAsync
                 Dim sPListManagerAsync As c.SoapListService = New c.SoapListService(Me.Context)

@@ -39,6 +39,9 @@ Namespace Pelvera.DocKIT.Utilities
         Function GetFieldsAsync(traversor As Func(Of ISPFieldInfo, Task), cancelToken As CancellationToken) As Task
         Function GetViewsAsync(traversor As Func(Of SPViewInfo, Task), cancelToken As CancellationToken) As Task
         Function GetViewAsync(viewName As String) As Task
+        Function GetViews() As SPViewCollection
+        Function GetFolders() As SPFolderCollection
+        ReadOnly Property ContentTypes As List(Of ISPContentTypeInfo)
         Function GetListContentTypesAsync(traversor As Func(Of ISPContentTypeInfo, Task), cancelToken As CancellationToken) As Task
         Function EnumerateItemsAsync(folderRelativeUrl As String, traversor As Func(Of SPListItemInfo, Task), cancelToken As CancellationToken) As Task
         Function TraverseItemsSequentiallyAsync(traversor As Func(Of SPListItemInfo, Task), cancelToken As CancellationToken) As Task

@@ -382,7 +382,7 @@ Namespace Pelvera.DocKIT.Utilities
 	''' Filled by OnCollect as view results arrive. DefaultView is the last view added that had
 	''' IsDefaultView set.
 	''' </summary>
-	Public Class SPViewCollection
+	Partial Public Class SPViewCollection
 		Inherits CollectionBase
 		Implements IViewCollectRequest
 
