@@ -4,7 +4,9 @@ using System.IO;
 using System.Linq;
 using System.Net;
 using Pelvera.DocKIT.Core.Logging;
+using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.Core.SharePoint;
+using Pelvera.DocKIT.Utilities.RequestManagement;
 using Pelvera.DocKIT.UX.ViewModel;
 using SharePointStandIn;
 using Xunit;
@@ -64,6 +66,31 @@ namespace DockitMigrator.Tests
                 {
                     Assert.Equal("/sites/team/Shared Documents", SharePointExplorerQueries.GetListRootFolderAsync(context, listId, site).Result);
                 }
+            }
+        }
+
+        // A project opened for editing connects its target site again with its saved sign-in.
+        [Fact]
+        public void ProjectOpenedForEditingSignsInToItsTargetWithTheSavedProfile()
+        {
+            Pelvera.DMS.ProfileManagerBase.ProfilesFilePath = Path.Combine(_data, "profiles.xml");
+            Pelvera.DMS.ProfileManagerBase.AddProfile("ann@contoso.com", "secret");
+            using (var server = StandInServer.StartOnFreePort(Path.Combine(_data, "farm")))
+            {
+                server.Seed("{\"Sites\":[{\"RootWeb\":{\"Title\":\"Team\",\"ServerRelativeUrl\":\"/sites/team\"}}]}");
+                var settings = new ProjectSettings { Name = "Edit", Url = server.BaseUrl + "/sites/team" };
+                settings.profileManager.TargetAuthenticationMode = SPAuthenticationMode.Browser;
+                settings.profileManager.TargetProfileName = "ann@contoso.com";
+
+                using (var context = ExplorerConnection.ConnectTargetAsync(settings).Result)
+                {
+                    Assert.Equal(settings.Url, context.Web.Url.TrimEnd('/'));
+                }
+
+                // Forms sign-in that the site refuses, and a project with no target, give no context.
+                settings.profileManager.TargetAuthenticationMode = SPAuthenticationMode.Forms;
+                Assert.Null(ExplorerConnection.ConnectTargetAsync(settings).Result);
+                Assert.Null(ExplorerConnection.ConnectTargetAsync(new ProjectSettings()).Result);
             }
         }
     }

@@ -19,6 +19,9 @@ namespace Pelvera.DocKIT.UX.View
         public static string DefaultOptions = "ALL FILES AND FOLDERS";
         #endregion Static Variables
 
+        /// <summary>The top-level folder box under the name the items-to-import view sets it by.</summary>
+        public CheckBox NonTopLevelFolder => CreateTopLevelFolderYesRButton;
+
         public FolderTraversalView()
         {
             InitializeComponent();

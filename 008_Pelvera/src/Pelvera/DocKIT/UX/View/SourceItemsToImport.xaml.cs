@@ -51,7 +51,7 @@ namespace Pelvera.DocKIT.UX.View
                 this.listView.View = null;
                 this.listView.Style = null;
                 this.addButtonPanel.Visibility = Visibility.Visible;
-                if (category == TraverserCategory.SPSite)
+                if (category == TraverserCategory.Site)
                 {
                     this.listView.ItemContainerStyle = this.TryFindResource(GenericConstants.LISTVIEWITEMSOURCEITEMSTYLE) as Style;
                 }
@@ -202,7 +202,7 @@ namespace Pelvera.DocKIT.UX.View
                     {
                         if (itemToimport != null)
                         {
-                            if (projectSettings.MigrationJobType != JobType.KDocs)
+                            if (projectSettings.MigrationJobType != JobType.SP2SPO)
                             {
                                 AssignFolderViewSettings(itemToimport);
                             }
@@ -294,7 +294,7 @@ namespace Pelvera.DocKIT.UX.View
                 // Anything other than ListOnly checks CreateNewLibrary. The full-traversal box is
                 // only ever set here, never cleared. A null item makes CurrentItemToImportItem
                 // null and throws into the catch.
-                if (spListMigrationSettingsViewModel.CurrentItemToImportItem.ListMigrationOption.MigrationOption == ListMigrationOption.ListOnly)
+                if (spListMigrationSettingsViewModel.CurrentItemToImportItem.ListMigrationOption.MigrationOption == ListMigrationOption.LeaveAsIs)
                 {
                     folderTraversalView.ListOnly.IsChecked = true;
                 }
@@ -303,7 +303,7 @@ namespace Pelvera.DocKIT.UX.View
                     folderTraversalView.CreateNewLibrary.IsChecked = true;
                 }
 
-                if (spListMigrationSettingsViewModel.CurrentItemToImportItem.ListMigrationOption.TraversalOption == ListTraversalOption.FullTraversal)
+                if (spListMigrationSettingsViewModel.CurrentItemToImportItem.ListMigrationOption.TraversalOption == ListTraversalOption.All)
                 {
                     folderTraversalView.FrInner.IsChecked = true;
                 }
@@ -352,15 +352,15 @@ namespace Pelvera.DocKIT.UX.View
                 else if ((siteMigrationSettingsViewModel.CurrentItemToImportItem.SiteMigrationOption.MigrationOption == SiteOption.SiteAndList))
                 {
                     folderTraversalView.SrcAndList.IsChecked = true;
-                    if (siteMigrationSettingsViewModel.CurrentItemToImportItem.ListMigrationOption.MigrationOption == ListMigrationOption.ListOnly)
+                    if (siteMigrationSettingsViewModel.CurrentItemToImportItem.ListMigrationOption.MigrationOption == ListMigrationOption.LeaveAsIs)
                     {
                         folderTraversalView.ListOnlyCheck.IsChecked = true;
                     }
-                    else if (siteMigrationSettingsViewModel.CurrentItemToImportItem.ListMigrationOption.MigrationOption == ListMigrationOption.CreateNewLibrary)
+                    else if (siteMigrationSettingsViewModel.CurrentItemToImportItem.ListMigrationOption.MigrationOption == ListMigrationOption.DeleteAndCreate)
                     {
                         folderTraversalView.NewLib.IsChecked = true;
                     }
-                    else if (siteMigrationSettingsViewModel.CurrentItemToImportItem.ListMigrationOption.MigrationOption == ListMigrationOption.MergeLibrary)
+                    else if (siteMigrationSettingsViewModel.CurrentItemToImportItem.ListMigrationOption.MigrationOption == ListMigrationOption.MergeSite)
                     {
                         folderTraversalView.MerLib.IsChecked = true;
                     }
@@ -370,7 +370,7 @@ namespace Pelvera.DocKIT.UX.View
                     folderTraversalView.SiteAndCopyList.IsChecked = true;
                 }
 
-                if (siteMigrationSettingsViewModel.CurrentItemToImportItem.SiteMigrationOption.TraversalOption == SiteTraversalOption.FullTraversal)
+                if (siteMigrationSettingsViewModel.CurrentItemToImportItem.SiteMigrationOption.TraversalOption == SiteTraversalOption.AllSitesAndSubSites)
                 {
                     folderTraversalView.FrSite.IsChecked = true;
                 }
@@ -571,7 +571,7 @@ namespace Pelvera.DocKIT.UX.View
                                 // it. Single sign-on yields one cookie, MS Online claims yields a
                                 // helper's container, and any other mode sends credentials only.
                                 if (projectSettings.profileManager.SourceAuthenticationMode ==
-                                    SPAuthenticationMode.SsoCurrentContext)
+                                    SPAuthenticationMode.Forms)
                                 {
                                     sourceCredentials = ProfileManagerBase.GetNetworkCredential(
                                         projectSettings.profileManager.SourceProfileName.Trim()
@@ -585,7 +585,7 @@ namespace Pelvera.DocKIT.UX.View
                                     sourceCookies.Add(cookie);
                                 }
                                 else if (projectSettings.profileManager.SourceAuthenticationMode ==
-                                         SPAuthenticationMode.MsOnlineClaims)
+                                         SPAuthenticationMode.Browser)
                                 {
                                     sourceCredentials = ProfileManagerBase.GetNetworkCredential(
                                         projectSettings.profileManager.SourceProfileName.Trim()
