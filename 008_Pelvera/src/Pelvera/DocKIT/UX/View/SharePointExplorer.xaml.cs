@@ -30,6 +30,14 @@ namespace Pelvera.DocKIT.UX.View
         public SharePointExplorerListView _vSharePointItemsList => ListView;
         public SharePointExplorerListView ExplorerListControl => ListView;
         public SharePointExplorerListView SharePointExplorerList => ListView;
+        public SharePointExplorerListView ExplorerListView => ListView;
+        public SharePointExplorerListView ExplorerView => ListView;
+        public SharePointExplorerListView ExplorerDetailsView => ListView;
+        public SharePointExplorerListView lstExplorerItems => ListView;
+        public SharePointExplorerListView listView => ListView;
+        public SharePointExplorerListView listTree => ListView;
+        /// <summary>The explorer's toolbar, whose connect button the connection screen hides; its buttons stand on the explorer itself.</summary>
+        public SharePointExplorer ExplorerToolbar => this;
         #endregion Public Attributes
 
         #region Constructor
@@ -38,6 +46,15 @@ namespace Pelvera.DocKIT.UX.View
             InitializeComponent();
         }
         #endregion Constructor
+
+        /// <summary>Signs in to the project's target site again and shows it here.</summary>
+        private async void ConnectButton_Click(object sender, RoutedEventArgs e)
+        {
+            if (_mainViewModel?.ExplorerView != null)
+            {
+                await _mainViewModel.ExplorerView.ConnectWithEditModeAsync();
+            }
+        }
 
         /// <summary>
         /// Builds a fresh breadcrumb view model and list view model on every call, then cross-links

@@ -10,6 +10,10 @@ namespace Pelvera.DocKIT.UX.View
     /// </summary>
     public partial class SiteFeatureInclusionList : UserControl
     {
+        /// <summary>The include and exclude choices under the names the project details view sets them by.</summary>
+        public RadioButton isInclusion_rdbtn => rdbInclude;
+        public RadioButton isExclusion_rdbtn => RdbExcludeSiteFeature;
+
         public SiteFeatureInclusionList()
         {
             InitializeComponent();
