@@ -16,6 +16,7 @@ using Pelvera.DocKIT.Utilities;
 using Pelvera.DocKIT.Utilities.RequestManagement;
 using static Pelvera.Windows.Application.Logging.ErrorLog;
 using Pelvera.XPlica;
+using ProfileManagerBase = Pelvera.DMS.ProfileManagerBase;
 
 
 namespace DockitMigrator.View.Planner
@@ -133,12 +134,12 @@ namespace DockitMigrator.View.Planner
                     if (Cookies == null)
                     {
 
-                        _context = await SPClaimsContext.CreateContextAsync(TargetUrl, netCredential, false);
+                        _context = await SPClaimsContext.CreateContextAsync(TargetUrl, netCredential);
                     }
                     else
                     {
 
-                        _context = await SPClaimsContext.CreateContextAsync(TargetUrl, Cookies, false);
+                        _context = await SPClaimsContext.CreateContextAsync(TargetUrl, Cookies);
                     }
                     if (_context != null)
                     {
@@ -297,7 +298,7 @@ namespace DockitMigrator.View.Planner
                 if (_sourceSP.IsSiteLevel)
                 {
 
-                    var listviewmodel = SharePointExplorer.listView.DataContext as SharePointExplorerListViewModel;
+                    var listviewmodel = SharePointExplorer.ListView.DataContext as SharePointExplorerListViewModel;
                     if (listviewmodel.SelectedItem != null)
                     {
                         var item = listviewmodel.SelectedItem as SharePointItemModel;
