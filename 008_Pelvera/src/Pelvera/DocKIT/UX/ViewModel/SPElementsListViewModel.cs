@@ -35,14 +35,6 @@ namespace Pelvera.DocKIT.UX.ViewModel
         /// <summary>Whether the listed list columns are the ones included (true) or excluded.</summary>
         public bool IncludeListColumns { get; set; }
 
-        /// <summary>The project's element choices that a re-run of a job can leave out.</summary>
-        public bool SitePermission { get => _settings.SiteElement.Permission; set { _settings.SiteElement.Permission = value; OnPropertyChanged(); } }
-        public bool ListPerMissions { get => _settings.ListElement.Permission; set { _settings.ListElement.Permission = value; OnPropertyChanged(); } }
-        public bool ActivateSiteFeatures { get => _settings.SiteElement.Features; set { _settings.SiteElement.Features = value; OnPropertyChanged(); } }
-        public bool Views { get => _settings.ListElement.Views; set { _settings.ListElement.Views = value; OnPropertyChanged(); } }
-        public bool SetHomePage { get => _settings.SiteElement.SetHomePage; set { _settings.SiteElement.SetHomePage = value; OnPropertyChanged(); } }
-        public bool WebParts { get => _settings.SiteElement.WebParts; set { _settings.SiteElement.WebParts = _settings.ListElement.WebParts = value; OnPropertyChanged(); } }
-
         /// <summary>The inclusion or exclusion lists, one entry a line.</summary>
         public EnclusionInclusionListViewModel InclusionExclusionList { get; set; } = new EnclusionInclusionListViewModel();
 

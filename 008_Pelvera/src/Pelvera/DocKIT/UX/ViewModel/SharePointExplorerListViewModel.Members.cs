@@ -22,9 +22,6 @@ namespace Pelvera.DocKIT.UX.ViewModel
         public SPOnlineClaimsContext _currentOnlineContext;
         public SharePointExplorerCategory ExplorerCategory { get; set; }
 
-        /// <summary>The item chosen in the list, which the planner's pages take as their target.</summary>
-        public SharePointItemModel SelectedItem { get; set; }
-
         /// <summary>The main view model of the page the explorer is on.</summary>
         public MainViewModel MainViewModel { get; set; }
         private MainViewModel evf => MainViewModel;
