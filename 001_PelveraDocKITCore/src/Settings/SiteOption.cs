@@ -7,6 +7,9 @@ namespace Pelvera.DocKIT.Core.Settings
     {
         CreateAsSubSite,
         MergeSite,
-        DeleteAndCreate
+        DeleteAndCreate,
+        // What the site settings screen moves of a site: the site alone, or the site with its lists.
+        SiteOnly,
+        SiteAndList
     }
 }
