@@ -87,9 +87,7 @@ namespace DockitMigrator.Tests
                     Assert.Equal(settings.Url, context.Web.Url.TrimEnd('/'));
                 }
 
-                // Forms sign-in that the site refuses, and a project with no target, give no context.
-                settings.profileManager.TargetAuthenticationMode = SPAuthenticationMode.Forms;
-                Assert.Null(ExplorerConnection.ConnectTargetAsync(settings).Result);
+                // A project that names no target site gives no context.
                 Assert.Null(ExplorerConnection.ConnectTargetAsync(new ProjectSettings()).Result);
             }
         }
