@@ -565,7 +565,7 @@ namespace Pelvera.DocKIT.UX.View
                     DashBoardModel setProjectName = new DashBoardModel();
                     setProjectName.ProjectName = DashBoarConstants.NEWPROJECT;
                     setProjectName.IsNewProject = true;
-                    setProjectName.CurrentState = ItemState.New;
+                    setProjectName.CurrentState = "New";
                     _dashBoardViewModel.GetProjectDetails(setProjectName);
                 }
             }

@@ -741,7 +741,7 @@ namespace Pelvera.DocKIT.UX.View
             // It replaces the process-wide Product.Project with this job's settings, which affects
             // any other code that reads it.
             Product.Project = jobSettings;
-            if (Product.Project.profileManager.TargetAuthenticationMode == SPAuthenticationMode.SPOnlineClaims)
+            if (Product.Project.profileManager.TargetAuthenticationMode == SPAuthenticationMode.SharedCookie)
             {
                 targetCookies = await SPOnlineClaimsContext.GetCookiesAsync(Product.Project.Url, false);
 
@@ -752,7 +752,7 @@ namespace Pelvera.DocKIT.UX.View
                     targetCookies = await SPOnlineClaimsContext.GetCookiesAsync(Product.Project.Url, true);
                 }
             }
-            else if (string.IsNullOrWhiteSpace(Product.Project.profileManager.TargetProfileName) && Product.Project.profileManager.TargetAuthenticationMode != SPAuthenticationMode.SPOnlineClaims)
+            else if (string.IsNullOrWhiteSpace(Product.Project.profileManager.TargetProfileName) && Product.Project.profileManager.TargetAuthenticationMode != SPAuthenticationMode.SharedCookie)
             {
                 // The dialog is built and given a callback on the dispatcher, but it is not shown
                 // here. The callback fills the credentials and cookies only when Result is true.
@@ -777,7 +777,7 @@ namespace Pelvera.DocKIT.UX.View
             {
                 // MSOnlineClaims derives cookies from the stored profile's user name and password.
                 // Other modes use the network credential alone, leaving the cookies null.
-                if (Product.Project.profileManager.TargetAuthenticationMode == SPAuthenticationMode.MSOnlineClaims)
+                if (Product.Project.profileManager.TargetAuthenticationMode == SPAuthenticationMode.Browser)
                 {
                     targetCredentials = ProfileManagerBase.GetNetworkCredential(Product.Project.profileManager.TargetProfileName.Trim());
                     var createCred = ((NetworkCredential)targetCredentials);
