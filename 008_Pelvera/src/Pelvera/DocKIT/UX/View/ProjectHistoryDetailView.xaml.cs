@@ -775,7 +775,7 @@ namespace Pelvera.DocKIT.UX.View
             }
             else
             {
-                // MSOnlineClaims derives cookies from the stored profile's user name and password.
+                // Browser mode derives cookies from the stored profile's user name and password.
                 // Other modes use the network credential alone, leaving the cookies null.
                 if (Product.Project.profileManager.TargetAuthenticationMode == SPAuthenticationMode.Browser)
                 {
