@@ -11,12 +11,6 @@ namespace Pelvera.DocKIT.UX.ViewModel
             AddMenuToContentLeftUserDefinedMenu(name + suffix);
         }
 
-        /// <summary>Puts the item named, such as a history's log, into the page's trail.</summary>
-        public void AddOrUpdateUcrNavigationItem(string url, object item, string name)
-        {
-            AddMenuToContentLeftUserDefinedMenu(name);
-        }
-
         /// <summary>Notes whether the open project has a column mapping that gives its files metadata.</summary>
         private void CheckForMdAdapters()
         {

@@ -1,5 +1,6 @@
 using System.Collections.Generic;
 using System.IO;
+using System.Linq;
 using System.Threading.Tasks;
 using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.UX.View;
@@ -36,6 +37,16 @@ namespace Pelvera.DocKIT.UX.ViewModel
             TabHeader = string.Empty;
             StatusText = string.Empty;
             PageViewModel = new MigrationPageViewModel();
+        }
+
+        /// <summary>Puts the item named, such as a history's log, into the page's trail, or gives the one there the new address.</summary>
+        public void AddOrUpdateUcrNavigationItem(string url, object item, string name)
+        {
+            MainViewModelMenu menu = LeftMenuItems.FirstOrDefault(m => m.MetroMenuName == name);
+            if (menu == null)
+                LeftMenuItems.Add(new MainViewModelMenu(name, url));
+            else
+                menu.ImagePath = url;
         }
 
         /// <summary>Reads the items the explorer already took to the target, kept in the open project's folder.</summary>
