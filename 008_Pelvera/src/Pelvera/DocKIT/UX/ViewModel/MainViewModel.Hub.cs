@@ -1,7 +1,6 @@
 using System;
 using System.Windows;
 using System.Windows.Controls;
-using Pelvera.DocKIT.Core.Logging;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {
@@ -17,36 +16,6 @@ namespace Pelvera.DocKIT.UX.ViewModel
             JobRun.Join(this,
                 name => Dispatcher.BeginInvoke((Action)OnJobUploadingEvent),
                 name => Dispatcher.BeginInvoke((Action)OnJobcompleteEvent));
-        }
-
-        /// <summary>
-        /// Closes the open project, saving its settings, mappings and renaming rules unless they
-        /// are discarded, shows the dashboard and, when asked, runs the project.
-        /// </summary>
-        public async void CloseProjectAndRun(bool discard, bool run)
-        {
-            try
-            {
-                if (!discard)
-                {
-                    await SaveProject();
-                    await SaveMappedColumnsAsync();
-                    await SaveRenamingRules();
-                }
-                ProjectLoginState = ProjectState.BeforeLogin;
-                DisplayDashBoardView();
-                if (run)
-                    RunProject();
-            }
-            catch (Exception ex)
-            {
-                LogService.ActiveLogWriter.WriteError(Guid.Empty, LogSource.GuiLogSource, Constants.ERROR_CATEGORY, new string[1] { ex.Message });
-            }
-        }
-
-        partial void ReportRunFailure(string message)
-        {
-            ShowJobErrorPageAsync(message);
         }
 
         /// <summary>Shows the file share job's uploading activity in the jobs tab.</summary>

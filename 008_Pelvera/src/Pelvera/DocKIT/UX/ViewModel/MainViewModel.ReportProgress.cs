@@ -10,11 +10,13 @@ namespace Pelvera.DocKIT.UX.ViewModel
         /// </summary>
         public void ReportProgress(CMPackageCloudUploadProgressReport progress)
         {
-            TaskProgress(new object[] { progress.PercentageCompleted, progress.Path }, 0);
+            ShowTaskProgress(progress);
         }
 
         public void ReportProgress(CMPackageCloudUploadStatisticsReport statistics)
         {
         }
+
+        partial void ShowTaskProgress(CMPackageCloudUploadProgressReport progress);
     }
 }

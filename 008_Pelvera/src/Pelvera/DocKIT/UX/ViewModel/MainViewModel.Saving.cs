@@ -1,5 +1,6 @@
+using System;
 using System.Threading.Tasks;
-using Pelvera.DocKIT.Core.Settings;
+using Pelvera.DocKIT.Core.Logging;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {
@@ -9,18 +10,6 @@ namespace Pelvera.DocKIT.UX.ViewModel
         public void LoadExplorer(object param)
         {
             RefreshExplorerTitle();
-        }
-
-        /// <summary>Records a site the screens connected to in the recent-site list.</summary>
-        public Task AddToRecentUrl(string url, string name, JobType type)
-        {
-            return AddRecentSite(type, url, name);
-        }
-
-        /// <summary>Offers the recent sites, read from the projects folder, in the connection panel.</summary>
-        public Task LoadRecentSites()
-        {
-            return SendBackSite();
         }
 
         /// <summary>Writes the project's column mappings to its settings folder.</summary>
@@ -40,6 +29,31 @@ namespace Pelvera.DocKIT.UX.ViewModel
         public Task SaveRenamingRulesTemplate()
         {
             return SaveRenamingRules();
+        }
+
+        /// <summary>
+        /// Closes the open project, saving its settings, mappings and renaming rules unless they
+        /// are discarded, shows the dashboard and, when asked, runs the project.
+        /// </summary>
+        public async void CloseProjectAndRun(bool discard, bool run)
+        {
+            try
+            {
+                if (!discard)
+                {
+                    await SaveProject();
+                    await SaveMappedColumnsAsync();
+                    await SaveRenamingRules();
+                }
+                ProjectLoginState = ProjectState.BeforeLogin;
+                DisplayDashBoardView();
+                if (run)
+                    RunProject();
+            }
+            catch (Exception ex)
+            {
+                LogService.ActiveLogWriter.WriteError(Guid.Empty, LogSource.GuiLogSource, Constants.ERROR_CATEGORY, new string[1] { ex.Message });
+            }
         }
     }
 }
