@@ -1,21 +1,14 @@
-using System;
 using System.Windows;
 using System.Windows.Controls;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {
-    /// <summary>
-    /// Follows the job runner's run through the program's hub: the runner's arrival shows the
-    /// uploading activity, its progress goes to the task progress display, and its exit saves
-    /// the project and ends the run.
-    /// </summary>
+    /// <summary>The uploading activity the jobs tab shows once the runner has joined the program's hub.</summary>
     public partial class MainViewModel
     {
-        public MainViewModel()
+        partial void ShowJobUploading()
         {
-            JobRun.Join(this,
-                name => Dispatcher.BeginInvoke((Action)OnJobUploadingEvent),
-                name => Dispatcher.BeginInvoke((Action)OnJobcompleteEvent));
+            OnJobUploadingEvent();
         }
 
         /// <summary>Shows the file share job's uploading activity in the jobs tab.</summary>

@@ -20,6 +20,20 @@ namespace Pelvera.DocKIT.UX.ViewModel
         private ICommand _uploadFilesCommand, _runJob;
         private Visibility _uploadFilesCancelButton = Visibility.Collapsed;
 
+        /// <summary>
+        /// Follows the runs through the program's hub: a runner's arrival shows the uploading
+        /// activity, its progress goes to the task progress display, and its exit saves the
+        /// project and ends the run.
+        /// </summary>
+        public MainViewModel()
+        {
+            JobRun.Join(this,
+                name => Dispatcher.BeginInvoke((Action)(() => ShowJobUploading())),
+                name => Dispatcher.BeginInvoke((Action)OnJobcompleteEvent));
+        }
+
+        partial void ShowJobUploading();
+
         public Visibility UploadFilesCancelButton { get => _uploadFilesCancelButton; set { _uploadFilesCancelButton = value; OnPropertyChanged(); } }
 
         /// <summary>Runs the open project again, from the activity views.</summary>
