@@ -1,10 +1,8 @@
 namespace Pelvera.DocKIT.UX.ViewModel
 {
-    /// <summary>The settings page's editors whose view models are kept on the main view model.</summary>
+    /// <summary>The settings page's items-to-import editor, whose view model is kept on the main view model.</summary>
     public partial class MainViewModel
     {
-        public FileSettingsViewModel FileSettingsViewModel { get; set; }
-        public FilterConditionViewModel FilterCondtionVM { get; set; }
         public ItemsToImportViewModel ItemsToImportViewModel { get; set; }
     }
 }
