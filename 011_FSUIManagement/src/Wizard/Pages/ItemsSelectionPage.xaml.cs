@@ -9,6 +9,7 @@ using Pelvera.DocKIT.UX.View;
 using Pelvera.DocKIT.UX.ViewModel;
 using Pelvera.Dockit.Importing;
 using DMSHome.Pages;
+using Home = DMSHome.Pages.Home;
 using FSUIManagement.NavigatePage;
 using Pelvera.DocKIT.Core.Settings;
 using System.Collections.ObjectModel;
