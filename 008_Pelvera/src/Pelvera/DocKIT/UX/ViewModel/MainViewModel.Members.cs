@@ -76,6 +76,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         public PermissionMappingViewModel PermissionMappingVM { get; set; }
         public RenamingRulesViewModel RenamingRulesViewModel { get; set; }
         public MetadataListViewModel MetadataListViewModel { get; set; }
+        public ColumnMappingViewModel ColumnMappingViewModel { get; set; }
         public MigrationPageViewModel PageViewModel { get; set; } = new MigrationPageViewModel();
 
         private DashBoardViewModel dashBoardVModel = new DashBoardViewModel();
@@ -109,16 +110,6 @@ namespace Pelvera.DocKIT.UX.ViewModel
 
         /// <summary>Shows the jobs tab with the finished job's activity.</summary>
         private void DisplayActivityView()
-        {
-            ShowMainTab(2);
-        }
-
-        private void DisplayFSUploadingActivity()
-        {
-            ShowMainTab(2);
-        }
-
-        private void DisplaySPUploadingActivity()
         {
             ShowMainTab(2);
         }

@@ -5,8 +5,6 @@ namespace Pelvera.DocKIT.UX.ViewModel
 {
     public partial class MainViewModel
     {
-        public ColumnMappingViewModel ColumnMappingViewModel { get; set; }
-
         /// <summary>Shows the connected project's explorer again.</summary>
         public void LoadExplorer(object param)
         {
@@ -17,6 +15,12 @@ namespace Pelvera.DocKIT.UX.ViewModel
         public Task AddToRecentUrl(string url, string name, JobType type)
         {
             return AddRecentSite(type, url, name);
+        }
+
+        /// <summary>Offers the recent sites, read from the projects folder, in the connection panel.</summary>
+        public Task LoadRecentSites()
+        {
+            return SendBackSite();
         }
 
         /// <summary>Writes the project's column mappings to its settings folder.</summary>

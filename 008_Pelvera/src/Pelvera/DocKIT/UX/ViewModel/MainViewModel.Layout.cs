@@ -1,0 +1,27 @@
+using System.IO;
+using Pelvera.DocKIT.Core;
+
+namespace Pelvera.DocKIT.UX.ViewModel
+{
+    public partial class MainViewModel
+    {
+        /// <summary>Puts the open project, with the suffix given, into the page's trail.</summary>
+        private void AddBreadCrumbItems(string name, string suffix)
+        {
+            AddMenuToContentLeftUserDefinedMenu(name + suffix);
+        }
+
+        /// <summary>Puts the item named, such as a history's log, into the page's trail.</summary>
+        public void AddOrUpdateUcrNavigationItem(string url, object item, string name)
+        {
+            AddMenuToContentLeftUserDefinedMenu(name);
+        }
+
+        /// <summary>Notes whether the open project has a column mapping that gives its files metadata.</summary>
+        private void CheckForMdAdapters()
+        {
+            IsMetadataColumns = _settings != null
+                && File.Exists(Path.Combine(Product.ProjectsFolderPath, _settings.Name, Product.FileSystemMigration_ColumnMappingSettings));
+        }
+    }
+}
