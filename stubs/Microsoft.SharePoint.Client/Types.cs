@@ -17,6 +17,7 @@ namespace Microsoft.SharePoint.Client
         public string ServerRelativeUrl => Get<string>("ServerRelativeUrl");
         public Guid Id => Get<Guid>("Id");
         public Web OpenWeb(string strUrl) => PathTo<Web>("OpenWeb", strUrl);
+        public Web OpenWebById(Guid gWebId) => PathTo<Web>("OpenWebById", gWebId);
         // Migration API: containers and queues are provisioned in the stand-in server's Azure Storage; a job imports a package.
         public ClientResult<ProvisionedMigrationContainersInfo> ProvisionMigrationContainers() => CallValue<ProvisionedMigrationContainersInfo>("ProvisionMigrationContainers");
         public ClientResult<ProvisionedMigrationQueueInfo> ProvisionMigrationQueue() => CallValue<ProvisionedMigrationQueueInfo>("ProvisionMigrationQueue");

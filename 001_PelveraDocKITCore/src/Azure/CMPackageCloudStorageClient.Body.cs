@@ -32,7 +32,7 @@ namespace Pelvera.DocKIT.Core.Azure
     /// </summary>
     public partial class CMPackageCloudStorageClient : ICancellable, IDisposable, IValidator
     {
-        private readonly SPOnlineClaimsContext _context;
+        private SPOnlineClaimsContext _context;
         private readonly SPClaimsContext _sourceContext;
         private readonly ProjectSettings _project;
         private readonly CMPackageCloudStorageClientPool _pool;

@@ -20,7 +20,7 @@ namespace Pelvera.DocKIT.Core.Azure
         internal CMPackageCloudUploadStatisticsReport _statisticsReport => _statistics;
 
         /// <summary>The target site's connection.</summary>
-        public SPOnlineClaimsContext TargetContext => _context;
+        public SPOnlineClaimsContext TargetContext { get => _context; set => _context = value; }
 
         /// <summary>The source site's connection; null for a file share job.</summary>
         public SPClaimsContext SourceContext => _sourceContext;

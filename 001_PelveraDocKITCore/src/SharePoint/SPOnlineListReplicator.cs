@@ -17,6 +17,7 @@ using Newtonsoft.Json;
 using System.Web;
 using Microsoft.SharePoint.Client.Taxonomy;
 using Pelvera.DocKIT.Core.Azure;
+using SPTargetContext = Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext;
 
 namespace Pelvera.DocKIT.Core.SharePoint
 {
@@ -232,7 +233,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         IEnumerable<TaxonomyDetails> taxonomyDetails = default;
                         // The && binds tighter than ||, so this is true for any Taxonomy field, or
                         // for a TaxonomyMulti field whose extended schema kind is Taxonomy.
-                        if (sourceField.FieldTypeKind == FieldType.Taxonomy || sourceField.FieldTypeKind == FieldType.TaxonomyMulti && sourceField.SchemaXmlExtended.FieldTypeKind == AgileType.Taxonomy)
+                        if (sourceField.FieldTypeKind == FieldType.Taxonomy.ToString() || sourceField.FieldTypeKind == FieldType.TaxonomyMulti.ToString() && sourceField.SchemaXmlExtended.FieldTypeKind == AgileType.Taxonomy)
                         {
                             // This reads the cached term-set list directly and throws if it has
                             // not been filled yet, for example by PersistTermSetInformation.
@@ -255,7 +256,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         // The target context is released after the direct Create so the next pass
                         // runs the schema check against a fresh connection.
                         _storageClient.TargetContext.ReleaseTargetContext(true);
-                        if (sourceField.FieldTypeKind == FieldType.Taxonomy || sourceField.FieldTypeKind == FieldType.TaxonomyMulti && sourceField.SchemaXmlExtended.FieldTypeKind == AgileType.Taxonomy)
+                        if (sourceField.FieldTypeKind == FieldType.Taxonomy.ToString() || sourceField.FieldTypeKind == FieldType.TaxonomyMulti.ToString() && sourceField.SchemaXmlExtended.FieldTypeKind == AgileType.Taxonomy)
                         {
                             // The same condition is checked again so the term set opened before
                             // Create is set back afterwards; taxonomyDetails is still null for
@@ -320,7 +321,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             siteField = null;
             // Single-value Taxonomy fields are never treated as dependent here, so siteField stays
             // null for them.
-            if (field.FieldTypeKind == FieldType.Taxonomy)
+            if (field.FieldTypeKind == FieldType.Taxonomy.ToString())
                 return false;
 
             if (IsDependentFieldOfTargetTaxonomy(list, field))
@@ -481,7 +482,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             // site field is created and restored afterwards; Result blocks the
                             // current thread until the creation finishes.
                             _storageClient.TargetContext = localSPSource;
-                            if (isRemoteFieldReplicated = ReplicateSiteField(localSiteField, Resources.DefaultWeb).Result)
+                            if (isRemoteFieldReplicated = ReplicateSiteField(new SPFieldInfo(_storageClient.SourceContext, localSiteField), Resources.DefaultWeb).Result)
                             {
                                 isTaxonomyReplicationDone = true;
 
@@ -518,7 +519,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     {
                         // After caching replication, any non-Taxonomy field stops here and reports
                         // false.
-                        if (field.FieldTypeKind != FieldType.Taxonomy)
+                        if (field.FieldTypeKind != FieldType.Taxonomy.ToString())
                             return false;
 
                         isRemoteFieldReplicated = await ReplicateSiteField(field, targetPath);

@@ -1051,6 +1051,9 @@ Namespace f
 
             Private _contentTypes As List(Of ISPContentTypeInfo)
 
+            ''' <summary>The column whose site column the list's replication is creating.</summary>
+            Public Property OwnerField As ISPFieldInfo Implements ISPListInfo.OwnerField
+
             ''' <summary>The list's content types, read once when first asked for.</summary>
             Public ReadOnly Property ContentTypes As List(Of ISPContentTypeInfo) Implements ISPListInfo.ContentTypes
                 Get

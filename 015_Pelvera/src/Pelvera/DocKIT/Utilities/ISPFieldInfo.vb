@@ -38,5 +38,8 @@ Namespace Pelvera.DocKIT.Utilities
         ReadOnly Property Name As String
         ReadOnly Property StaticName As String
         ReadOnly Property Attributes As NameValueCollection
+        ReadOnly Property SchemaXmlExtended As SPFieldSchemaExtended
+        ReadOnly Property MappedEntityFieldId As Guid
+        ReadOnly Property OwnerField As SPFieldOwner
     End Interface
 End Namespace

@@ -42,6 +42,7 @@ Namespace Pelvera.DocKIT.Utilities
         Function GetViews() As SPViewCollection
         Function GetFolders() As SPFolderCollection
         ReadOnly Property ContentTypes As List(Of ISPContentTypeInfo)
+        Property OwnerField As ISPFieldInfo
         Function GetListContentTypesAsync(traversor As Func(Of ISPContentTypeInfo, Task), cancelToken As CancellationToken) As Task
         Function EnumerateItemsAsync(folderRelativeUrl As String, traversor As Func(Of SPListItemInfo, Task), cancelToken As CancellationToken) As Task
         Function TraverseItemsSequentiallyAsync(traversor As Func(Of SPListItemInfo, Task), cancelToken As CancellationToken) As Task

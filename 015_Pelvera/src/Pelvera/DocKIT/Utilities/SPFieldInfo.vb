@@ -7,7 +7,7 @@ Namespace Pelvera.DocKIT.Utilities
 ''' matching FieldTypeKind values. Everything else keeps its default: String.Empty for initialised
 ''' strings, and otherwise Nothing or False.
 ''' </summary>
-Public Class SPFieldInfo
+Partial Public Class SPFieldInfo
     Implements ISPFieldInfo
 
     Private ReadOnly _context As SPClaimsContext
