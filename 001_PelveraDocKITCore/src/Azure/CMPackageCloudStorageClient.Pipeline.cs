@@ -296,6 +296,17 @@ namespace Pelvera.DocKIT.Core.Azure
             /// <summary>The source item type of a web entity in the batch file.</summary>
             internal const string WebSourceItemType = "1";
 
+            /// <summary>The web a list's address lies in: the address without the list's folder and a Lists folder above it.</summary>
+            internal static string ParentWebUrl(string listUrl)
+            {
+                string web = listUrl.TrimEnd('/');
+                web = web.Substring(0, web.LastIndexOf('/'));
+                return web.EndsWith("/Lists", StringComparison.OrdinalIgnoreCase) ? web.Substring(0, web.Length - "/Lists".Length) : web;
+            }
+
+            /// <summary>The source item type of a list entity in the batch file.</summary>
+            internal const string ListSourceItemType = "2";
+
             /// <summary>The source library as the source's list reads give it; null when they cannot read it.</summary>
             private Pelvera.DocKIT.Utilities.ISPListInfo sourceList;
 
@@ -316,7 +327,6 @@ namespace Pelvera.DocKIT.Core.Azure
                     return;
                 }
 
-                targetListCache = await _client.GetTargetListCacheAsync(entity.TargetPath);
                 string path = ServerRelative(entity.SourcePath);
                 var items = new List<ListItem>();
                 using (var ctx = source.CreateClientContextAsync(source.Web.Url))
@@ -329,6 +339,15 @@ namespace Pelvera.DocKIT.Core.Azure
                     items.AddRange(found);
                     sourceList = await source.Web.GetListAsync(list.Id.ToString()).ConfigureAwait(false);
                 }
+                // A list entity's target list is found or created, with its columns and views,
+                // by the list replicator before its items are sent into it.
+                if (entity.SourceItemType == ListSourceItemType && sourceList != null)
+                {
+                    var targetWeb = new SPWebCache(_client._context, new Uri(ParentWebUrl(entity.TargetPath)));
+                    await targetWeb.MountAsync().ConfigureAwait(false);
+                    await new SPOnlineListReplicator(_client, targetWeb, entity.SourcePath, sourceList, null, null, null) { _entityResult = entity }.MirrorSchema(sourceList, entity.TargetPath).ConfigureAwait(false);
+                }
+                targetListCache = await _client.GetTargetListCacheAsync(entity.TargetPath);
 
                 string local = Path.Combine(_client._project.TimestampDocumentSetFolder, entity.SourceIndex.ToString());
                 foreach (var item in items.Where(i => IsBelow((string)i["FileRef"], path)).OrderBy(i => (string)i["FileRef"], StringComparer.Ordinal))

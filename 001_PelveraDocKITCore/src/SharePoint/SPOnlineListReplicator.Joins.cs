@@ -72,6 +72,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             if (target == null)
                 return result;
             _listid = existing.ToString();
+            _storageClient._mappedSourceTargetListsCache[list.Id] = target;
             _listTitle = target.Title;
             bja = target.ServerRelativeUrl;
             result.Result = true;
