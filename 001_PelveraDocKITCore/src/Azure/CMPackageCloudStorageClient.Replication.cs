@@ -95,6 +95,12 @@ namespace Pelvera.DocKIT.Core.Azure
         /// <summary>False for a list column that the project's exclusion list names under "Columns".</summary>
         internal bool CanAllowLisColumn(string columnName) => !IsExcluded("Columns", columnName);
 
+        /// <summary>False for a list view that the project's exclusion list names under "Views".</summary>
+        internal bool CanAllowLisView(string viewTitle) => !IsExcluded("Views", viewTitle);
+
+        /// <summary>The list views replicated so far, whose web parts follow the lists.</summary>
+        internal readonly List<WebPartManager> _webPartDetails = new List<WebPartManager>();
+
         /// <summary>A name with each of the given pairs' first text replaced by its second, pair by pair.</summary>
         internal string FormReplaceChars(string name, params string[] pairs)
         {
