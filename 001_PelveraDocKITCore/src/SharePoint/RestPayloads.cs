@@ -86,3 +86,45 @@ namespace Pelvera.DocKIT.Core.SharePoint
         public TSelection SelectionMode { get; }
     }
 }
+
+namespace Pelvera.DocKIT.Core.SharePoint
+{
+    /// <summary>A number or currency column's range and uniqueness, as a merge sets them.</summary>
+    public class ContentRangeUpdatePayload<TMetadata, TMaximum, TMinimum, TUnique>
+    {
+        public ContentRangeUpdatePayload(TMetadata metadata, TMaximum maximumValue, TMinimum minimumValue, TUnique enforceUniqueValues)
+        {
+            Metadata = metadata;
+            MaximumValue = maximumValue;
+            MinimumValue = minimumValue;
+            EnforceUniqueValues = enforceUniqueValues;
+        }
+
+        [JsonProperty("__metadata")]
+        public TMetadata Metadata { get; }
+        public TMaximum MaximumValue { get; }
+        public TMinimum MinimumValue { get; }
+        public TUnique EnforceUniqueValues { get; }
+    }
+
+    /// <summary>A column's title, as a merge sets it.</summary>
+    public class TitleUpdatePayload<TMetadata, TTitle>
+    {
+        public TitleUpdatePayload(TMetadata metadata, TTitle title)
+        {
+            Metadata = metadata;
+            Title = title;
+        }
+
+        [JsonProperty("__metadata")]
+        public TMetadata Metadata { get; }
+        public TTitle Title { get; }
+    }
+
+    /// <summary>The column kinds the list field step treats apart, by their type names.</summary>
+    public static class BuiltInFieldTypes
+    {
+        public const string Number = "Number";
+        public const string Currency = "Currency";
+    }
+}

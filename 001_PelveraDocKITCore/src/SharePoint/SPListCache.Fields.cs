@@ -5,6 +5,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
 {
     public partial class SPListCache
     {
+        /// <summary>The address of the web the list is in, from which its views' web parts are addressed.</summary>
+        public string Url => _parentWeb.Url;
+
         /// <summary>Every column of the target list, hidden ones included, as the site reads them now.</summary>
         public IEnumerable<Field> AllFields
         {

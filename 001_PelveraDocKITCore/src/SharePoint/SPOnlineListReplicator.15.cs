@@ -126,7 +126,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                 // The payload is built from the source field and then interpreted for its type
                 // kind before being serialized.
-                FieldPayloadBuilder fieldPayload = FieldPayloadBuilder.GetLiteral(field);
+                fieldTypeKindInterpreter fieldPayload = fieldTypeKindInterpreter.GetLiteral(field);
                 await fieldPayload.InterpretAsync(field.FieldTypeKind);
 
                 using (HttpResponseMessage createResponse = await RestApiHelper.CreateContentRequestAsync(JsonConvert.SerializeObject(fieldPayload.Result), string.Format(ApiEnum.AddField.ToDescription(), targetPath)))
@@ -193,7 +193,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     {
                         var payload = field.DisplayName;
                         using (var httpResponse = await RestApiHelper.MergeContentRequestAsync(JsonConvert.SerializeObject(new TitleUpdatePayload<RestMetadata<string>, string>(
-                            new RestMetadata<string>(FieldPayloadBuilder.GetFieldTypeForUpdatingTitle(field)),
+                            new RestMetadata<string>(fieldTypeKindInterpreter.GetFieldTypeForUpdatingTitle(field)),
                             payload))
                         , string.Format(ApiEnum.GetField.ToDescription(), targetPath, field.InternalName)))
                         {
