@@ -98,6 +98,12 @@ namespace Pelvera.DocKIT.Core.Azure
         /// <summary>False for a list view that the project's exclusion list names under "Views".</summary>
         internal bool CanAllowLisView(string viewTitle) => !IsExcluded("Views", viewTitle);
 
+        /// <summary>The target lists this job created.</summary>
+        internal readonly List<Guid> _newLists = new List<Guid>();
+
+        /// <summary>The form pages of the replicated lists, whose web parts follow the lists.</summary>
+        internal readonly List<WebPartManager> _formPageWebparts = new List<WebPartManager>();
+
         /// <summary>The list views replicated so far, whose web parts follow the lists.</summary>
         internal readonly List<WebPartManager> _webPartDetails = new List<WebPartManager>();
 

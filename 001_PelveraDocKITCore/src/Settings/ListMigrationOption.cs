@@ -8,5 +8,6 @@ namespace Pelvera.DocKIT.Core.Settings
         MergeSite = 0,
         DeleteAndCreate = 1,
         LeaveAsIs = 2,
+        NoOverwrite = 3,
     }
 }

@@ -15,6 +15,7 @@ using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.Core.Utilities;
 using Pelvera.DocKIT.UX.View;
 using Pelvera.DocKIT.Utilities;
+using FileSystemObjectType = Pelvera.DocKIT.Core.Azure.FileSystemObjectType;
 
 namespace Pelvera.DocKIT.Core.SharePoint
 {

@@ -22,7 +22,33 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
         private string targetListID => _listid;
 
-        private string targetListId => _listid;
+        private string targetListId
+        {
+            get => _listid;
+            set => _listid = value;
+        }
+
+        private string targetListName
+        {
+            get => _listTitle;
+            set => _listTitle = value;
+        }
+
+        private string targetListUrl
+        {
+            get => bja;
+            set => bja = value;
+        }
+
+        /// <summary>The absolute address of the target list's web, as the list copy step found it.</summary>
+        private string targetListPath;
+
+        private string sourceWebId;
+
+        /// <summary>The target web, as the list copy and security steps read it.</summary>
+        private SPWebCache webInformation => targetWeb;
+
+        private string sourcePath => _contextUrl;
 
         private string targetPath => targetWeb.Url;
 
