@@ -1,4 +1,5 @@
 using System.IO;
+using System.Linq;
 using System.Threading.Tasks;
 using Pelvera.DocKIT.Core.Settings;
 using Xunit;
@@ -8,6 +9,25 @@ namespace Pelvera.DocKIT.Core.Tests
     [Collection("Core")]
     public class SettingsTests
     {
+        /// <summary>
+        /// The list replicator's alert step falls back on an unresolved user's target: a loaded
+        /// user mapping tells its mapped users from its unresolved ones.
+        /// </summary>
+        [Fact]
+        public async Task LoadedUserMappingTellsMappedUsersFromUnresolvedOnes()
+        {
+            var settings = new UserMappingSettings();
+            settings.UserMappingItems.Add(new UserMapping { Source = @"contoso\ann", Target = "ann@contoso.com" });
+            settings.UnresolvedUsers.Add(new UserMapping { Source = @"contoso\gone", Target = "admin@contoso.com" });
+            string file = Path.Combine(Product.HistoriesFolderPath, "UserMapping.pset");
+            Directory.CreateDirectory(Product.HistoriesFolderPath);
+            await settings.SaveAsync(file);
+
+            var loaded = await UserMappingSettings.LoadAsync(file);
+            Assert.True(loaded.UserMappingItems.Single().IsMapped);
+            Assert.False(loaded.UnresolvedUsers.Single().IsMapped);
+        }
+
         [Fact]
         public async Task ProjectIsSavedLoadedLockedAndReleased()
         {
