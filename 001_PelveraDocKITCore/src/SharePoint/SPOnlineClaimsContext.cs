@@ -549,6 +549,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
         public async Task<XPathDocument> GetDocumentAsync(string relativeUrl, bool throwException = true)
         {
+            // Callers that give the full address of the context's own site are read by its path.
+            if (Uri.TryCreate(relativeUrl, UriKind.Absolute, out Uri absolute) && (absolute.Scheme == Uri.UriSchemeHttp || absolute.Scheme == Uri.UriSchemeHttps))
+                relativeUrl = absolute.PathAndQuery;
             // The base URL comes from a cookie rather than from BaseAddress. Its last character is
             // cut off before relativeUrl is appended.
             string url = _handler.CookieContainer.GetCookies(new Uri(base.BaseAddress.ToString()))[Globals.DockitSPWeburl].Value;
