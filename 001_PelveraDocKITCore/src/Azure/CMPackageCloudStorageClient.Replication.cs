@@ -20,7 +20,7 @@ namespace Pelvera.DocKIT.Core.Azure
         internal CMPackageCloudUploadStatisticsReport _statisticsReport => _statistics;
 
         /// <summary>The target site's connection.</summary>
-        public SPOnlineClaimsContext TargetContext => _context;
+        public SPOnlineClaimsContext TargetContext { get => _context; set => _context = value; }
 
         /// <summary>The source site's connection; null for a file share job.</summary>
         public SPClaimsContext SourceContext => _sourceContext;
@@ -94,6 +94,18 @@ namespace Pelvera.DocKIT.Core.Azure
 
         /// <summary>False for a list column that the project's exclusion list names under "Columns".</summary>
         internal bool CanAllowLisColumn(string columnName) => !IsExcluded("Columns", columnName);
+
+        /// <summary>False for a list view that the project's exclusion list names under "Views".</summary>
+        internal bool CanAllowLisView(string viewTitle) => !IsExcluded("Views", viewTitle);
+
+        /// <summary>The target lists this job created.</summary>
+        internal readonly List<Guid> _newLists = new List<Guid>();
+
+        /// <summary>The form pages of the replicated lists, whose web parts follow the lists.</summary>
+        internal readonly List<WebPartManager> _formPageWebparts = new List<WebPartManager>();
+
+        /// <summary>The list views replicated so far, whose web parts follow the lists.</summary>
+        internal readonly List<WebPartManager> _webPartDetails = new List<WebPartManager>();
 
         /// <summary>A name with each of the given pairs' first text replaced by its second, pair by pair.</summary>
         internal string FormReplaceChars(string name, params string[] pairs)
