@@ -8,5 +8,12 @@ namespace Pelvera.DocKIT.Core.Settings
         MergeSite = 0,
         DeleteAndCreate = 1,
         LeaveAsIs = 2,
+        // What the site settings screen moves of each list: structure and content, structure only, content only.
+        Both,
+        Structure,
+        Content,
+        // The list settings screen's version choice.
+        LatestOnly,
+        Allversions,
     }
 }

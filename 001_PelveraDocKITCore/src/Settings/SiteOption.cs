@@ -10,6 +10,8 @@ namespace Pelvera.DocKIT.Core.Settings
         DeleteAndCreate,
         // What the site settings screen moves of a site: the site alone, or the site with its lists.
         SiteOnly,
-        SiteAndList
+        SiteAndList,
+        // The site settings screen's third choice: the source migrated as sites of their own.
+        MigrateAsSites
     }
 }

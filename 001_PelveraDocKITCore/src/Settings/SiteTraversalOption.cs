@@ -6,6 +6,9 @@ namespace Pelvera.DocKIT.Core.Settings
     public enum SiteTraversalOption
     {
         AllSitesAndSubSites,
-        TopLevelContentOnly
+        TopLevelContentOnly,
+        // Where the site settings screen places migrated sites: in the top navigation or as subsites.
+        AddedToNavigation,
+        AddedAsSubsite
     }
 }

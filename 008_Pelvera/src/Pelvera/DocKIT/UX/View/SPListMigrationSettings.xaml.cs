@@ -78,13 +78,13 @@ namespace Pelvera.DocKIT.UX.View
                 {
                     // Both the current item and the project-wide setting are updated, and the load
                     // handler reads the project-wide one back.
-                    context.CurrentItemToImportItem.ListMigrationOption.ItemMigrateOption = ItemMigrationOption.LatestOnly;
-                    ((Application.Current.MainWindow as MainWindow).DataContext as MainViewModel).ItemsToImportViewModel._projectSettings.ItemVersionsMigration = ItemMigrationOption.LatestOnly;
+                    context.CurrentItemToImportItem.ListMigrationOption.ItemMigrateOption = ItemMigrationOption.LatestVersion;
+                    ((Application.Current.MainWindow as MainWindow).DataContext as MainViewModel).ItemsToImportViewModel._projectSettings.ItemVersionsMigration = ItemMigrationOption.LatestVersion;
                 }
                 else if (string.Equals(rb.Name.ToString(), "rdbAllvrsns", StringComparison.InvariantCultureIgnoreCase))
                 {
-                    context.CurrentItemToImportItem.ListMigrationOption.ItemMigrateOption = ItemMigrationOption.Allversions;
-                    ((Application.Current.MainWindow as MainWindow).DataContext as MainViewModel).ItemsToImportViewModel._projectSettings.ItemVersionsMigration = ItemMigrationOption.Allversions;
+                    context.CurrentItemToImportItem.ListMigrationOption.ItemMigrateOption = ItemMigrationOption.AllVersions;
+                    ((Application.Current.MainWindow as MainWindow).DataContext as MainViewModel).ItemsToImportViewModel._projectSettings.ItemVersionsMigration = ItemMigrationOption.AllVersions;
 
                 }
             }
@@ -98,7 +98,7 @@ namespace Pelvera.DocKIT.UX.View
             // The project setting drives both buttons on load; any value other than LatestOnly
             // shows all versions. Setting IsChecked can also fire the Checked handler, which
             // writes the same value back.
-            if (((Application.Current.MainWindow as MainWindow).DataContext as MainViewModel).ItemsToImportViewModel._projectSettings.ItemVersionsMigration == ItemMigrationOption.LatestOnly)
+            if (((Application.Current.MainWindow as MainWindow).DataContext as MainViewModel).ItemsToImportViewModel._projectSettings.ItemVersionsMigration == ItemMigrationOption.LatestVersion)
             {
                 rbItemsLatestOnly.IsChecked = true;
                 rdbAllvrsns.IsChecked = false;

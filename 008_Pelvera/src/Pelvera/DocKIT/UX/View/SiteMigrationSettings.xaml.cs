@@ -33,11 +33,11 @@ namespace Pelvera.DocKIT.UX.View
                 // unchanged.
                 if (String.Equals(_TypeMigrationOption.Name.ToString(), Constants.SiteMigrationType, StringComparison.InvariantCultureIgnoreCase))
                 {
-                    currentContext.CurrentItemToImportItem.SiteMigrationOption.MigrationOption = SiteOption.MigrateSite;
+                    currentContext.CurrentItemToImportItem.SiteMigrationOption.MigrationOption = SiteOption.SiteOnly;
                 }
                 else if (String.Equals(_TypeMigrationOption.Name.ToString(), Constants.MigrateSitewithSubSites, StringComparison.InvariantCultureIgnoreCase))
                 {
-                    currentContext.CurrentItemToImportItem.SiteMigrationOption.MigrationOption = SiteOption.MigrateSiteAndSubSites;
+                    currentContext.CurrentItemToImportItem.SiteMigrationOption.MigrationOption = SiteOption.SiteAndList;
                 }
                 else if (String.Equals(_TypeMigrationOption.Name.ToString(), Constants.MigrateasSites, StringComparison.InvariantCultureIgnoreCase))
                 {
