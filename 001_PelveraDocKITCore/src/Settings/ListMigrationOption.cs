@@ -8,6 +8,7 @@ namespace Pelvera.DocKIT.Core.Settings
         MergeSite = 0,
         DeleteAndCreate = 1,
         LeaveAsIs = 2,
+        NoOverwrite = 3,
         // What the site settings screen moves of each list: structure and content, structure only, content only.
         Both,
         Structure,
