@@ -52,5 +52,25 @@ namespace DockitMigrator.Tests
             Assert.True(viewModel.MergeList);
             Assert.True(viewModel.YesToCreateOption);
         }
+
+        // J008-8: the folders the batch file settings pick and the item versions the list settings
+        // pick are saved with the job and read back; a folder choice sets none of the site flags.
+        [Fact]
+        public async Task FolderAndVersionChoicesAreReadBackFromTheSavedJob()
+        {
+            var project = new ProjectSettings { Name = "Folders", ItemVersionsMigration = ItemMigrationOption.LatestVersion };
+            project.SiteMigrationOption.MigrationOption = SiteOption.SelectedFolders;
+            project.SiteMigrationOption.ListMigrationOption = ListMigrationOption.CurrentFolder;
+            project.ListMigrationOption.MigrationOption = ListMigrationOption.AllFolders;
+
+            var viewModel = await LoadSaved(project);
+            var saved = await ProjectSettings.LoadProjectAsync(project.Name);
+
+            Assert.Equal(SiteOption.SelectedFolders, saved.SiteMigrationOption.MigrationOption);
+            Assert.Equal(ListMigrationOption.CurrentFolder, saved.SiteMigrationOption.ListMigrationOption);
+            Assert.Equal(ListMigrationOption.AllFolders, saved.ListMigrationOption.MigrationOption);
+            Assert.Equal(ItemMigrationOption.LatestVersion, saved.ItemVersionsMigration);
+            Assert.False(viewModel.CreateSite || viewModel.MergeSite || viewModel.ReplaceSite || viewModel.ReplaceList || viewModel.MergeList);
+        }
     }
 }

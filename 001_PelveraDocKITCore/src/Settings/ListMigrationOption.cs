@@ -16,5 +16,9 @@ namespace Pelvera.DocKIT.Core.Settings
         // The list settings screen's version choice.
         LatestOnly,
         Allversions,
+        // Which of the selected folders the batch file settings migrate.
+        CurrentFolder,
+        AllFolders,
+        SelectedFolders,
     }
 }

@@ -12,6 +12,10 @@ namespace Pelvera.DocKIT.Core.Settings
         SiteOnly,
         SiteAndList,
         // The site settings screen's third choice: the source migrated as sites of their own.
-        MigrateAsSites
+        MigrateAsSites,
+        // Which folders of a batch job's source the batch file settings migrate.
+        AllFolders,
+        SelectedFolders,
+        SelectedDocumentLibraries
     }
 }
