@@ -9,6 +9,7 @@ using Pelvera.DMS;
 using Pelvera.DocKIT.Core.Logging;
 using System.Net.Http;
 using SPUIManagement.Wizards.Views;
+using Pelvera.Dockit.UIManagement.Wizard;
 
 namespace Pelvera.DocKIT.UX.View
 {
@@ -270,7 +271,7 @@ namespace Pelvera.DocKIT.UX.View
                     obj.TaskName = String.Empty;
                     obj.TaskType = Tasktype;
                     obj.SubTaskType = SubType;
-                    obj.ApplicationPath = TaskManager.CommonUserDataPath;
+                    obj.ApplicationPath = Pelvera.DMS.TaskManager.CommonUserDataPath;
                     obj.IsNewTask = true;
                     obj.ShowWizard();
                 }
@@ -282,7 +283,7 @@ namespace Pelvera.DocKIT.UX.View
                     Pelvera.XPlica.IWizardManager objTaskWizardManager = new Pelvera.XPlica.UIManagement.Wizards.TaskWizardManager();
                     objTaskWizardManager.TaskName = string.Empty;
                     objTaskWizardManager.TaskType = Tasktype;
-                    objTaskWizardManager.ApplicationPath = TaskManager.CommonUserDataPath;
+                    objTaskWizardManager.ApplicationPath = Pelvera.DMS.TaskManager.CommonUserDataPath;
                     objTaskWizardManager.ISNewTask = true;
                     objTaskWizardManager.ShowWizard();
                 }

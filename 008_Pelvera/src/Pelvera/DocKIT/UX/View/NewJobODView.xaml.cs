@@ -3,6 +3,7 @@ using System.Windows;
 using System.Windows.Controls;
 using Pelvera.DocKIT.UX.ViewModel;
 using Pelvera.DocKIT.UX.Model;
+using Pelvera.DocKIT.Core.Logging;
 
 namespace Pelvera.DocKIT.UX.View
 {

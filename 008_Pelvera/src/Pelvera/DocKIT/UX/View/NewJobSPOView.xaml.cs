@@ -40,7 +40,7 @@ namespace Pelvera.DocKIT.UX.View
                 // null and the NullReferenceException is logged by the catch.
                 MainPage mainPage = (Application.Current.MainWindow as MainWindow).MainFrame.Content as MainPage;
                 mainPage._mainViewModel.ClearContents();
-                await Pelvera.DocKIT.UX.Utilities.FileProperties.DisplayStatusCount(0);     
+                await FileProperties.DisplayStatusCount(0);     
                 mainPage._mainViewModel.SPConnectionVisiblity = Visibility.Visible;
                 mainPage._mainViewModel.dashBoardVisiblity = Visibility.Collapsed;
                 mainPage._mainViewModel.ProjectLoginState = Pelvera.DocKIT.UX.ViewModel.MainViewModel.ProjectState.BeforeLogin;
@@ -166,7 +166,7 @@ namespace Pelvera.DocKIT.UX.View
             }
             catch (Exception ex)
             {
-                Pelvera.Windows.Logging.LogService.ActiveLogWriter.WriteError(Guid.Empty, UILableTexts.SHAREPOINT_NEW_JOB_LOG_FEATURE,
+                Pelvera.DocKIT.Core.Logging.LogService.ActiveLogWriter.WriteError(Guid.Empty, UILableTexts.SHAREPOINT_NEW_JOB_LOG_FEATURE,
                     UILableTexts.NEW_MIGRATION_TAB_HEADER, ex.Message);
             }
         }
@@ -178,7 +178,7 @@ namespace Pelvera.DocKIT.UX.View
         {
             MainPage mainPage = (Application.Current.MainWindow as MainWindow).MainFrame.Content as MainPage;
             mainPage._mainViewModel.ClearContents();
-            await Pelvera.DocKIT.UX.Utilities.FileProperties.DisplayStatusCount(0);
+            await FileProperties.DisplayStatusCount(0);
             mainPage._mainViewModel.SPConnectionVisiblity = Visibility.Visible;
             mainPage._mainViewModel.dashBoardVisiblity = Visibility.Collapsed;
             mainPage._mainViewModel.ProjectLoginState = Pelvera.DocKIT.UX.ViewModel.MainViewModel.ProjectState.BeforeLogin;
@@ -223,7 +223,7 @@ namespace Pelvera.DocKIT.UX.View
                 this.migrationtype = MigrationType.Office365ToOffice365;
                 MainPage mainPage = (Application.Current.MainWindow as MainWindow).MainFrame.Content as MainPage;
                 mainPage._mainViewModel.ClearContents();
-                await Pelvera.DocKIT.UX.Utilities.FileProperties.DisplayStatusCount(0);
+                await FileProperties.DisplayStatusCount(0);
                 mainPage._mainViewModel.SPConnectionVisiblity = Visibility.Visible;
                 mainPage._mainViewModel.dashBoardVisiblity = Visibility.Collapsed;
                 mainPage._mainViewModel.ProjectLoginState = Pelvera.DocKIT.UX.ViewModel.MainViewModel.ProjectState.BeforeLogin;
