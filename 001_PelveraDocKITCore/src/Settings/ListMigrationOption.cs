@@ -9,5 +9,16 @@ namespace Pelvera.DocKIT.Core.Settings
         DeleteAndCreate = 1,
         LeaveAsIs = 2,
         NoOverwrite = 3,
+        // What the site settings screen moves of each list: structure and content, structure only, content only.
+        Both,
+        Structure,
+        Content,
+        // The list settings screen's version choice.
+        LatestOnly,
+        Allversions,
+        // Which of the selected folders the batch file settings migrate.
+        CurrentFolder,
+        AllFolders,
+        SelectedFolders,
     }
 }
