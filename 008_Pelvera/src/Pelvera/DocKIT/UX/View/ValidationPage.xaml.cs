@@ -176,7 +176,7 @@ namespace Pelvera.DocKIT.UX.View
                     string message = String.Empty;
                     // IsChecked.Value assumes a two-state checkbox; a null IsChecked would throw
                     // here.
-                    if (jobScheduleView.chkbxSchedule.IsChecked.Value)
+                    if (jobScheduleView.chkScheduled.IsChecked.Value)
                     {
                         jobScheduleView.SaveTempScheduleSettings(ref message);
                     }
