@@ -2,6 +2,8 @@ using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Threading.Tasks;
+using System.Windows;
+using System.Windows.Controls;
 using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.UX.View;
 
@@ -37,6 +39,26 @@ namespace Pelvera.DocKIT.UX.ViewModel
             TabHeader = string.Empty;
             StatusText = string.Empty;
             PageViewModel = new MigrationPageViewModel();
+        }
+
+        /// <summary>The open job's settings page, made once per job and shown again from the validation page.</summary>
+        public Page _settingsView;
+
+        /// <summary>Makes the settings page of the open job, unless it is made already.</summary>
+        public void LoadSettings()
+        {
+            if (_settingsView == null)
+                CreateSettingsView();
+        }
+
+        partial void CreateSettingsView();
+
+        /// <summary>Shows the open job's settings page in the main page's frame.</summary>
+        public void DisplaySettingsView()
+        {
+            LoadSettings();
+            if (_settingsView != null && (Application.Current?.MainWindow as DockitMigrator.MainWindow)?.MainFrame.Content is View.MainPage page)
+                page.MainPageFrame.Navigate(_settingsView);
         }
 
         /// <summary>Puts the item named, such as a history's log, into the page's trail, or gives the one there the new address.</summary>
