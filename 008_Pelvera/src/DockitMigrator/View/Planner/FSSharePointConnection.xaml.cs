@@ -467,7 +467,7 @@ namespace DockitMigrator.View.Planner
                 // The list of mandatory fields is rebuilt on each Next, so fields from a
                 // previously chosen list are dropped.
                 this._mandatoryFields = new List<ISPFieldInfo>();
-                SharePointExplorerListViewModel selected = this._sharePointExplorer.ListView.DataContext as SharePointExplorerListViewModel;
+                SharePointExplorerListViewModel selected = this._sharePointExplorer.listTree.DataContext as SharePointExplorerListViewModel;
                 // With no tree selection, the warning is shown and the page stays put.
                 if (selected.SelectedItem != null)
                 {
@@ -522,7 +522,7 @@ namespace DockitMigrator.View.Planner
         {
             try
             {
-                var selected = this._sharePointExplorer.ListView.DataContext as SharePointExplorerListViewModel;
+                var selected = this._sharePointExplorer.listTree.DataContext as SharePointExplorerListViewModel;
                 if (selected.SelectedItem == null)
                 {
                     return;

@@ -298,7 +298,7 @@ namespace DockitMigrator.View.Planner
                 if (_sourceSP.IsSiteLevel)
                 {
 
-                    var listviewmodel = SharePointExplorer.ListView.DataContext as SharePointExplorerListViewModel;
+                    var listviewmodel = SharePointExplorer.listView.DataContext as SharePointExplorerListViewModel;
                     if (listviewmodel.SelectedItem != null)
                     {
                         var item = listviewmodel.SelectedItem as SharePointItemModel;

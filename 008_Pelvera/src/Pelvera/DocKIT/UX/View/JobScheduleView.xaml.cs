@@ -723,10 +723,10 @@ namespace Pelvera.DocKIT.UX.View
                     {
                         // The explorer is expected to be the first child of the explorer panel.
                         // Any other control gives null and is skipped.
-                        SharePointExplorer explorer = mainViewModel.ExplorerView.Explorer_ViewColumn.Children[0] as SharePointExplorer;
+                        SharePointExplorer explorer = mainViewModel.ExplorerView.pnlExplorer.Children[0] as SharePointExplorer;
                         if (explorer != null)
                         {
-                            SharePointExplorerListViewModel listViewModel = explorer.ListView.DataContext as SharePointExplorerListViewModel;
+                            SharePointExplorerListViewModel listViewModel = explorer.lstExplorerItems.DataContext as SharePointExplorerListViewModel;
                             if (listViewModel != null)
                             {
                                 mainViewModel._userContextItems = listViewModel._sharePointExplorerViewModel._spContextContainer._grantedUserContexts;
