@@ -760,7 +760,7 @@ namespace Pelvera.DocKIT.UX.View
                 DockitControls.ViewModel.DomainMappingViewModel domainMappingViewModel = mainViewModel.DomainMappingVM;
                 // The domain mapping file is copied from the settings on every visit, before any
                 // enumeration starts.
-                domainMappingViewModel._domainMappingFile = mainViewModel._settings.DomainMappingFile;
+                domainMappingViewModel.DomainMappingFile = mainViewModel._settings.DomainMappingFile;
                 view.DataContext = null;
                 view.DataContext = domainMappingViewModel;
                 SettingsDetailGrid.Visibility = System.Windows.Visibility.Visible;
