@@ -92,6 +92,9 @@ namespace Pelvera.DocKIT.Core.Settings
         Replication,
         SPONodeStoreOperation,
         Share_Point_Site_Collection,
-        UPDATE_LIST
+        UPDATE_LIST,
+        // The file-share wizard's name of the job once its SharePoint Online target is connected.
+        [System.Xml.Serialization.XmlIgnore]
+        SharePointMigration = Office365
     }
 }

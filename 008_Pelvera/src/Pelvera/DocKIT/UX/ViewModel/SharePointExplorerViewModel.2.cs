@@ -16,7 +16,9 @@ namespace Pelvera.DocKIT.UX.ViewModel
         Office365,
         OnPremises,
         // The explorer's name of the SharePoint Online category.
-        SPO365 = Office365
+        SPO365 = Office365,
+        // The file-share wizard's name of its SharePoint Online target site.
+        Site = Office365
     }
     #endregion
 
@@ -37,7 +39,9 @@ namespace Pelvera.DocKIT.UX.ViewModel
         User,
         RootSite,
         OneDrive,
-        None
+        None,
+        // A target path in a list, as the file-share wizard reads it back from a saved job.
+        ListPath
     }
     #endregion
     #region SharePointItemSubCategory
