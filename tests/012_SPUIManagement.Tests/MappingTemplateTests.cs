@@ -1,0 +1,30 @@
+using Pelvera.DMS.Controls;
+using Pelvera.XPlica;
+using Pelvera.XPlica.Exporting.Model;
+using Xunit;
+
+namespace SPUIManagement.Tests
+{
+    public class MappingTemplateTests : DataFolderTest
+    {
+        // J012-3: the hub's user mapping tile saves its rows as a user template and the job keeps
+        // the template's name; the reopened job's tile reads the rows back by that name.
+        [Fact]
+        public void UserMappingTemplateIsReadBackThroughTheJob()
+        {
+            var template = UserMappingSettings.CreateInstance("Users A", true, false, false, false);
+            template.TemplateName = "Users A";
+            template.PermissionsMapping.UsersList.Add(new MappingUsers { Source = "ann@a.com", Destination = "ann@b.com" });
+            template.Save(true, false, false);
+            var job = TaskSettings.CreateInstance("Sites U", "SharePointOnline");
+            job.Lookup.UserTemplateName = "Users A";
+            job.Save(false);
+
+            string name = TaskSettings.CreateInstance("Sites U", "SharePointOnline").Lookup.UserTemplateName;
+            var users = UserMappingSettings.CreateInstance(name, true, false, false, false).PermissionsMapping.UsersList;
+
+            Assert.Equal("ann@b.com", Assert.Single(users).Destination);
+            Assert.Empty(UserMappingSettings.CreateInstance(name, false, false, true, false).PermissionsMapping.UsersList);
+        }
+    }
+}
