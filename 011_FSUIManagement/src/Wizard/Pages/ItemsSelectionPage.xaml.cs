@@ -294,6 +294,7 @@ namespace FSUIManagement.Wizard.Pages
                 }
                 // The target file must be set before Save is called on ItemsToImport.
                 _navigationPage.TaskSettings.ContentFileName = _navigationPage.TaskSettings.TaskSettingsCSVFile;
+                _navigationPage.TaskSettings.ItemsToImport.ContentFileName = _navigationPage.TaskSettings.ContentFileName;
                 _navigationPage.TaskSettings.ItemsToImport.Save();
 
             }
