@@ -78,6 +78,7 @@ namespace Pelvera.Dockit.Importing.Model
             base.Read();
             RetrieveTaskDetailsFromDataSet();
             TaskOptionsStore.Read(this);
+            ItemsToImport.Load();
             return true;
         }
 

@@ -1,3 +1,4 @@
+using System.Linq;
 using Pelvera.Dockit.Importing.Model;
 using Xunit;
 using ListTaskSettings = Pelvera.Dockit.AllList.Updating.Model.TaskSettings;
@@ -120,6 +121,29 @@ namespace FSUIManagement.Tests
             Assert.Equal(@"C:\data\c", job.ContentTable.Rows[0]["SourcePath"]);
             job.ReadAsPage(0, 1);
             Assert.Equal(@"C:\data\a,b", job.ContentTable.Rows[0]["SourcePath"]);
+        }
+
+        // J011-1 edit: the items saved on the items page come back when the job is opened again,
+        // under the names the page reads them by, with their counts at nought.
+        [Fact]
+        public void SavedItemsAreReadBackForEditing()
+        {
+            var job = new TaskSettings("Shares E", ImportType);
+            long count = 0;
+            job.ItemsToImport.Add(null, @"C:\data\e", "Shared Documents", true, "Yes", "HWC", "", ref count, "", "", "", null);
+            job.ContentFileName = job.TaskSettingsCSVFile;
+            job.ItemsToImport.ContentFileName = job.ContentFileName;
+            job.ItemsToImport.Save();
+            job.Save(false);
+
+            var row = Assert.Single(new TaskSettings("Shares E", ImportType).ItemsToImport.ContentTable.Rows.Cast<System.Data.DataRow>());
+
+            Assert.Equal(@"C:\data\e", row["FilePath"]);
+            Assert.Equal("Shared Documents", row["TargetPath"]);
+            Assert.Equal("Yes", row["CreateTopLevelFolder"]);
+            Assert.Equal("HWC", row["FolderTraversalOption"]);
+            Assert.Equal("", row["ContainingListID"]);
+            Assert.Equal(0, System.Convert.ToInt32(row["New_Items"].ToString()));
         }
     }
 }
