@@ -1,7 +1,7 @@
 namespace Pelvera.DocKIT.Core.Settings
 {
     /// <summary>
-    /// Not marked for XML; it is filled at run time and not persisted with the other settings.
+    /// Saved with the project as its SiteMigrationOption element.
     /// </summary>
     public partial class SiteMigrationOptions
     {
