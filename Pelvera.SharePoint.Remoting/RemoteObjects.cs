@@ -98,7 +98,7 @@ namespace Pelvera.SharePoint.Remoting.RequestManagement
             Context.Load(lists, c => c.Include(l => l.Hidden, l => l.ItemCount));
             Context.ExecuteQuery();
             TotalWebs += 1;
-            foreach (List list in lists.Where(l => !l.Hidden))
+            foreach (Microsoft.SharePoint.Client.List list in lists.Where(l => !l.Hidden))
             {
                 if (includeLists) TotalLists += 1;
                 if (includeItems) TotalItems += list.ItemCount;
@@ -115,7 +115,7 @@ namespace Pelvera.SharePoint.Remoting.RequestManagement
             Context.Load(folder, f => f.ServerRelativeUrl, f => f.ItemCount);
             if (TryExecute())
             {
-                List list = _web.GetList(path);
+                Microsoft.SharePoint.Client.List list = _web.GetList(path);
                 Context.Load(list, l => l.ItemCount, l => l.RootFolder);
                 if (TryExecute() && string.Equals(list.RootFolder.ServerRelativeUrl.TrimEnd('/'), path, StringComparison.OrdinalIgnoreCase))
                 {

@@ -50,7 +50,9 @@ namespace Pelvera.SharePoint.Remoting.RequestManagement
         /// <summary>An on-premises server signed in with the Windows account.</summary>
         SpLegacy = Windows,
         /// <summary>The SharePoint wizard's last sign-in choice; the next free value after AzureAD.</summary>
-        ESPS = AzureAD + 1
+        ESPS = AzureAD + 1,
+        /// <summary>The planner's inventory: requests signed with the parity it hands over; the next free value after ESPS.</summary>
+        ManageRequest = ESPS + 1
     }
 
     /// <summary>The sign-in providers under the remoting names, with the SharePoint utilities' values.</summary>
@@ -66,7 +68,9 @@ namespace Pelvera.SharePoint.Remoting.RequestManagement
         WSS = SharePointOnPremises,
         /// <summary>The data file viewer's providers: Windows sign-in on premises, and Azure AD online.</summary>
         ActiveDirectory = SharePointOnPremises,
-        AzureAD = SharePointOnline
+        AzureAD = SharePointOnline,
+        /// <summary>A sign-in provider of the site's own, named by the site when it is opened; the next free value.</summary>
+        CustomSTSProvider = SharePointOnline + 1
     }
 
     /// <summary>How a user column's value finds its user, with the SharePoint utilities' values.</summary>

@@ -146,6 +146,11 @@ namespace DockitMigrator.View.Planner
         private readonly ManualResetEvent manualReset = new ManualResetEvent(false);
 
         /// <summary>
+        /// Opens the sites of the inventory, signed in with the connection page's credential.
+        /// </summary>
+        private RequestManagement srManager;
+
+        /// <summary>
         /// Custom STS Provider Name
         /// </summary>
         private string customSTSProviderName = string.Empty;
@@ -170,7 +175,7 @@ namespace DockitMigrator.View.Planner
         {
             // Builds the encoded value passed to RequestManagement from the application's constant
             // key material. The result is the same on every call.
-            return Pelvera.Windows.Application.Text.Cryptographer.AesEncrypt(Constants.AppInfo.apiInitVector, Constants.AppInfo.apiSaltValue, Constants.AppInfo.apiPasswordValue, 367, Constants.AppInfo.apiHashAlgorithm, 256);
+            return Pelvera.DocKIT.Utilities.Text.Cryptographer.AesEncrypt(Constants.AppInfo.apiInitVector, Constants.AppInfo.apiSaltValue, Constants.AppInfo.apiPasswordValue, 367, Constants.AppInfo.apiHashAlgorithm, 256);
         }
 
         /// <summary>
@@ -293,7 +298,7 @@ namespace DockitMigrator.View.Planner
                     // Encoding.Unicode writes UTF-16 with a byte order mark. The header row is
                     // flushed at once, so the file already exists even if the inventory fails.
                     FileReport = new StreamWriter(Pelvera.DMS.TaskManager.CommonUserDataPath + Constants.PageText.SPInventoryReport, false, Encoding.Unicode);
-                    FileReport.WriteLine(StringFormat.DoubleQuotes(Constants.AppInfo.pathDoubleQuotes) + _columnSeparator + StringFormat.DoubleQuotes(Constants.PageText.UploadStatusText) + _columnSeparator + StringFormat.DoubleQuotes(Pelvera.DocKIT.Resources.Constants.PageText.ReasonsText));
+                    FileReport.WriteLine(StringFormat.DoubleQuotes(Constants.AppInfo.pathDoubleQuotes) + _columnSeparator + StringFormat.DoubleQuotes(Constants.PageText.UploadStatusText) + _columnSeparator + StringFormat.DoubleQuotes(Constants.PageText.ReasonsText));
                     FileReport.Flush();
 
                 }
@@ -540,7 +545,7 @@ namespace DockitMigrator.View.Planner
                 // metadata. Otherwise nothing is added, but the counters are still refreshed.
                 if (spMetadataRemoteUpdater != null && spMetadataRemoteUpdater.CanUpdateSystemMetadata)
                 {
-                    Pelvera.XPlica.Exporting.XPlicaListManagement12.AlertDetail[] listOfAlerts = spMetadataRemoteUpdater.GetAlerts();
+                    Pelvera.DocKIT.Utilities.XPlicaListManagement12.AlertDetail[] listOfAlerts = spMetadataRemoteUpdater.GetAlerts();
                     long alertCountLocal = 0;
 
                     // A null alert array counts as zero.
