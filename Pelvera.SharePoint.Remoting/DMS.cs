@@ -34,23 +34,21 @@ namespace Pelvera.SharePoint.Remoting.RequestManagement
             Client.Web web = context.Web;
             context.Load(web, w => w.Url, w => w.Title, w => w.Id);
             context.ExecuteQuery();
-            return new DMS(this, context, web, url);
+            return new DMS(this, context, web);
         }
     }
 
-    /// <summary>A site: its lists, its sub-sites and the list its address names.</summary>
+    /// <summary>A site: its lists, its sub-sites and its user information list.</summary>
     public class DMS
     {
         private readonly Client.ClientContext _context;
         private readonly Client.Web _web;
-        private readonly string _address;
 
-        internal DMS(RequestManagement manager, Client.ClientContext context, Client.Web web, string address)
+        internal DMS(RequestManagement manager, Client.ClientContext context, Client.Web web)
         {
             RequestManager = manager;
             _context = context;
             _web = web;
-            _address = address;
         }
 
         /// <summary>The manager that opened the site.</summary>
@@ -82,19 +80,16 @@ namespace Pelvera.SharePoint.Remoting.RequestManagement
                 Client.WebCollection webs = _web.Webs;
                 _context.Load(webs, c => c.Include(w => w.Url, w => w.Title, w => w.Id));
                 _context.ExecuteQuery();
-                return webs.Select(w => new DMS(RequestManager, _context, w, w.Url)).ToList();
+                return webs.Select(w => new DMS(RequestManager, _context, w)).ToList();
             }
         }
 
         public List GetListByName(string name) => Lists.GetByTitle(name);
 
-        /// <summary>The title of the list the site's address points into; empty when it names the site itself.</summary>
+        /// <summary>The title of the site's user information list, which holds the users given access.</summary>
         public string GetListTitle()
         {
-            string path = Uri.UnescapeDataString(new Uri(_address).AbsolutePath).TrimEnd('/');
-            if (string.Equals(path, Uri.UnescapeDataString(new Uri(_web.Url).AbsolutePath).TrimEnd('/'), StringComparison.OrdinalIgnoreCase))
-                return string.Empty;
-            Client.List list = _web.GetList(path);
+            Client.List list = _web.SiteUserInfoList;
             _context.Load(list, l => l.Title);
             _context.ExecuteQuery();
             return list.Title;

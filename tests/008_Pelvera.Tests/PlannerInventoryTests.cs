@@ -9,7 +9,8 @@ using Xunit;
 namespace DockitMigrator.Tests
 {
     // J008-16: the SharePoint inventory opens the source site, walks its lists and sub-sites and
-    // counts their items; a list that is not there throws, which the page logs and skips.
+    // counts their items and the users of the site's user list; a list that is not there throws,
+    // which the page logs and skips.
     public class PlannerInventoryTests
     {
         [Fact]
@@ -33,6 +34,7 @@ namespace DockitMigrator.Tests
                 Assert.Equal(server.BaseUrl + "/sites/team/sub", sub.GetWebUrl(), ignoreCase: true);
                 Assert.Equal(1, sub.Lists.GetByTitle("Tasks").GetItemCount());
                 Assert.Empty(sub.Webs);
+                Assert.True(site.Lists.GetByTitle(site.GetListTitle()).GetItemCount() > 0);
                 Assert.ThrowsAny<Exception>(() => site.GetListByName("Missing").GetItemCount());
             }
         }
