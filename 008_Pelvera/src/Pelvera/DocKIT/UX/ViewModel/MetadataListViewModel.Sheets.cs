@@ -8,6 +8,7 @@ using System.Windows.Media;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.SharePoint;
 using Pelvera.DocKIT.Core.Utilities;
+using Pelvera.DocKIT.UX.BatchMode.Model;
 using Pelvera.DocKIT.UX.Model;
 using Pelvera.DocKIT.UX.View;
 using SPUIManagement.Wizards.Views;
@@ -22,18 +23,28 @@ namespace Pelvera.DocKIT.UX.ViewModel
     public partial class MetadataListViewModel
     {
         private ImageSource _metadataFileIcon;
-        private string _metadataFileName, _metadataFilePath, _selectedSheetName;
+        private string _metadataFileName, _metadataFilePath;
+        private BatchModeModel _selectedSheetName;
         private bool _columnMappingIsChecked;
         private ICommand _metadataDoubleClickCommand;
 
         public ObservableCollection<SPListViewMetadataItem> SPMetadataCollection { get; } = new ObservableCollection<SPListViewMetadataItem>();
-        public ObservableCollection<string> Sheets { get; } = new ObservableCollection<string>();
+        public ObservableCollection<BatchModeModel> MetadataSheets { get; } = new ObservableCollection<BatchModeModel>();
         public ObservableCollection<ColumnMappingModel> MetadataFileTableColumns { get; } = new ObservableCollection<ColumnMappingModel>();
 
         public ImageSource MetadataFileIcon { get => _metadataFileIcon; set { _metadataFileIcon = value; OnPropertyChanged(); } }
         public string MetadataFileName { get => _metadataFileName; set { _metadataFileName = value; OnPropertyChanged(); } }
         public string MetadataFilePath { get => _metadataFilePath; set { _metadataFilePath = value; OnPropertyChanged(); } }
-        public string SelectedSheetName { get => _selectedSheetName; set { _selectedSheetName = value; OnPropertyChanged(); } }
+        public BatchModeModel SelectedSheetName { get => _selectedSheetName; set { _selectedSheetName = value; OnPropertyChanged(); } }
+
+        /// <summary>The sheet name the job saved.</summary>
+        public string MetadataSheetNameValue { get; set; }
+
+        /// <summary>Selects the listed sheet of that name.</summary>
+        public void DisplaySheetName(string sheetName)
+        {
+            SelectedSheetName = MetadataSheets.FirstOrDefault(sheet => sheet.SheetName == sheetName?.Trim()) ?? SelectedSheetName;
+        }
 
         /// <summary>Whether every column of the sheet is kept for mapping.</summary>
         public bool ColumnMappingIsChecked { get => _columnMappingIsChecked; set { _columnMappingIsChecked = value; OnPropertyChanged(); } }
@@ -63,16 +74,16 @@ namespace Pelvera.DocKIT.UX.ViewModel
             try
             {
                 bool workbook = string.Equals(Path.GetExtension(MetadataFilePath), ".xlsx", StringComparison.InvariantCultureIgnoreCase);
-                Sheets.Clear();
+                MetadataSheets.Clear();
                 if (workbook)
                     foreach (string sheet in OpenXmlManager.GetSheets(MetadataFilePath))
-                        Sheets.Add(sheet.Trim());
-                if (string.IsNullOrEmpty(SelectedSheetName) || !Sheets.Contains(SelectedSheetName))
-                    SelectedSheetName = Sheets.FirstOrDefault();
+                        MetadataSheets.Add(new BatchModeModel { SheetName = sheet.Trim() });
+                if (SelectedSheetName == null || !MetadataSheets.Any(sheet => sheet.SheetName == SelectedSheetName.SheetName))
+                    SelectedSheetName = MetadataSheets.FirstOrDefault();
 
                 var file = new MetadataFile(MetadataFilePath) { RowIndex = 1, NoOfRowsCount = 1, IsPagination = true };
                 MetadataFileTableColumns.Clear();
-                if (!await (workbook ? file.MountAsync(SelectedSheetName) : file.MountAsync()) || file.Content == null)
+                if (!await (workbook ? file.MountAsync(SelectedSheetName?.SheetName) : file.MountAsync()) || file.Content == null)
                     return;
                 foreach (System.Data.DataColumn column in file.Content.Columns)
                     MetadataFileTableColumns.Add(new ColumnMappingModel { SourceColumn = column.ColumnName, Source = column.ColumnName, IsVisible = true, RowIndex = MetadataFileTableColumns.Count });
