@@ -28,7 +28,7 @@ namespace DockitMigrator.View {
     /// <summary>
     /// Office365ToOffice365ConnectionBase
     /// </summary>
-    public class Office365ToOffice365ConnectionBase : System.Windows.Controls.Page, System.Windows.Markup.IComponentConnector, IConnectionResults {
+    public partial class Office365ToOffice365ConnectionBase : System.Windows.Controls.Page, System.Windows.Markup.IComponentConnector, IConnectionResults {
 
         // The panels report a failure on the page's warning and error lines; it has no site details.
         UIElement IConnectionResults.gridSourceErrorMessge => SourceCloudWarningLabel;

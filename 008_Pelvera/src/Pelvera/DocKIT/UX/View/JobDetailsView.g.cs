@@ -1,5 +1,5 @@
 namespace Pelvera.DocKIT.UX.View {
-    public class JobDetailsView : System.Windows.Controls.UserControl, System.Windows.Markup.IComponentConnector {
+    public partial class JobDetailsView : System.Windows.Controls.UserControl, System.Windows.Markup.IComponentConnector {
         internal System.Windows.Controls.TextBox JobDetailNameBox;
         internal System.Windows.Controls.TextBox JobDetailDescriptionBox;
         private bool _contentLoaded;
