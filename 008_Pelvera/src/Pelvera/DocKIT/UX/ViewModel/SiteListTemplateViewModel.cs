@@ -75,6 +75,12 @@ namespace Pelvera.DocKIT.UX.ViewModel
             UserMappingItems.Add(new UserMappingModel { SourceName = string.Empty, TargetName = string.Empty, CanEdit = true, IsLastItem = true });
         }
 
+        /// <summary>Reads the rows of the job's template.</summary>
+        public void Load()
+        {
+            LoadItemsFromFile(SiteListTemplateFile);
+        }
+
         /// <summary>Writes the rows that name both templates as the template of that name.</summary>
         public void SaveAsTemplate(string templateName)
         {

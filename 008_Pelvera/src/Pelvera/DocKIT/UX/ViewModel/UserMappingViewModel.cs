@@ -161,6 +161,13 @@ namespace Pelvera.DocKIT.UX.ViewModel
             IsConnectionAvailable = _spContext != null || _context != null;
         }
 
+        /// <summary>Drops the users read from the sites before, then reads those of the sites now connected.</summary>
+        public void UpdateUsersInformationListPath()
+        {
+            ClearChildren();
+            EnumurateSourceChildren(_selected).GetAwaiter().GetResult();
+        }
+
         /// <summary>Reads the users of both sites again for the selected row.</summary>
         public void RefreshChildren()
         {
