@@ -209,7 +209,7 @@ namespace FSUIManagement.Wizard.Pages
                 {
                     // Stores the new context on the navigation pages so later pages use the target
                     // connection chosen here.
-                    _navigationPage._spOnlineClaimsContext._spContext = _connectionViewModel._spConnectionViewModel._sptargetContext;                
+                    _navigationPage._spOnlineClaimsContext._context = _connectionViewModel._spConnectionViewModel._sptargetContext;                
                     ucrExplorer._explorerViewModel.NavVisibility = Visibility.Collapsed;
                     ucrExplorer.GridSPOConnectionPanel.Visibility = Visibility.Collapsed;
                     ucrExplorer.GridConnectionPanel.Visibility = Visibility.Collapsed;
