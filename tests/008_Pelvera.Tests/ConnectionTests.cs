@@ -15,5 +15,25 @@ namespace DockitMigrator.Tests
             Assert.NotEqual(string.Empty, Validate.validation("Finance: 2024"));
             Assert.NotEqual(string.Empty, Validate.validation("Finance/2024"));
         }
+
+        // The connect step asks the connection view model first: no job name, or one that is no
+        // folder name, stops it; an on-premises job also needs its online site address.
+        [Fact]
+        public void ConnectWaitsForAJobNameAndAnOnPremisesJobsOnlineSite()
+        {
+            var panel = new SPConnectionPanelViewModel();
+            var connection = panel._spConnectionViewModel;
+            Assert.False(connection.Validate());
+            Assert.NotEqual(string.Empty, panel._jobDetailsViewModel.ErrorMsg);
+            panel.projectName = "Finance: 2024";
+            Assert.False(connection.Validate());
+            panel.projectName = "Finance 2024";
+            Assert.True(connection.Validate());
+            Assert.Equal(string.Empty, panel._jobDetailsViewModel.ErrorMsg);
+            connection.TypeOfMigration = MigrationType.SPOnPremises;
+            Assert.False(connection.Validate());
+            connection.SPOSiteConnectionUrl = "https://tenant.example/sites/t";
+            Assert.True(connection.Validate());
+        }
     }
 }
