@@ -48,7 +48,7 @@ namespace Pelvera.DocKIT.Core.Settings
         ODMigration = OneDrive,
         [System.Xml.Serialization.XmlIgnore]
         OnPremiseSharePoint = SPOnPremises,
-        FileShareToFileShare,
+        FileShareToFileShare = SP2SPO + 1,
         ListMigration,
         MigrateSubSites,
         MigrationWithAddOnly,
@@ -68,7 +68,7 @@ namespace Pelvera.DocKIT.Core.Settings
         OfficeToO365 = SP2SPO,
         // The planner sign-in dialog's kinds of job (each shows its own hint), the drive to
         // drive job and the full source job of the Office 365 to Office 365 page.
-        DataMigration,
+        DataMigration = DuplicateFinder + 1,
         Analyzing,
         Statistics,
         OnBoarding,
@@ -82,7 +82,7 @@ namespace Pelvera.DocKIT.Core.Settings
         [System.Xml.Serialization.XmlIgnore]
         Office365ToOffice365 = SP2SPO,
         // The kinds of job the settings, history, dashboard and planner screens tell apart.
-        ContentMigration,
+        ContentMigration = FullSource + 1,
         DirectMigration,
         DataValidation,
         DiscoveryJob,
