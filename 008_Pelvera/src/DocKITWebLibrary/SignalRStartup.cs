@@ -5,7 +5,7 @@ namespace DocKITWebLibrary
     /// <summary>
     /// OWIN startup class that hosts the live-update SignalR hub.
     /// </summary>
-    class SignalRStartup
+    public class SignalRStartup
     {
         public void Configuration(IAppBuilder app)
         {
