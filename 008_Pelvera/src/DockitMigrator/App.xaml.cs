@@ -339,7 +339,7 @@ namespace DockitMigrator
             this.Startup += new System.Windows.StartupEventHandler(App_Startup);
             this.Exit += new System.Windows.ExitEventHandler(App_Exit);
             this.DispatcherUnhandledException += new System.Windows.Threading.DispatcherUnhandledExceptionEventHandler(Application_DispatcherUnhandledException);
-            System.Uri resourceLocater = new System.Uri("/DockIT_Migrator;component/app.xaml", System.UriKind.Relative);
+            System.Uri resourceLocater = new System.Uri("/DockIT_Migrator;component/DockitMigrator/App.xaml", System.UriKind.Relative);
 
             System.Windows.Application.LoadComponent(this, resourceLocater);
         }

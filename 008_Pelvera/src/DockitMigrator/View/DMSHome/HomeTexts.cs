@@ -89,7 +89,7 @@ namespace DockitMigrator.View.DMSHome
         internal const string TaskServerHostExecutableName = "TaskServerHost";
         internal const string GatewayHostExecutableName = "GatewayHost";
         internal const string ProductFolderName = "DockIT Migrator";
-        internal const string DMSFolderName = "DMS";
+        internal const string DMSFolderName = ProductFolderName;
     }
 
     /// <summary>Addresses the home page opens.</summary>

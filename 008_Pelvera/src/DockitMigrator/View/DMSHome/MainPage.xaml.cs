@@ -656,7 +656,7 @@ namespace DockitMigrator.View.DMSHome
                             if (System.Windows.Forms.MessageBox.Show("Do you want to move the old data to new location?", "Change xPlica Data Path", System.Windows.Forms.MessageBoxButtons.YesNo, System.Windows.Forms.MessageBoxIcon.Question) == System.Windows.Forms.DialogResult.Yes)
                             {
                                 oldCommonDataPath = new DirectoryInfo(currentCommonDataPath).FullName;
-                                MoveFileAndDirectory(new DirectoryInfo(currentCommonDataPath), new DirectoryInfo(TaskManagerBase.CommonUserDataPath), false);
+                                EvalChecker.CopyDirectoryRecursively(new DirectoryInfo(currentCommonDataPath), new DirectoryInfo(TaskManagerBase.CommonUserDataPath), false);
                             }
                         }
                         else
@@ -670,7 +670,7 @@ namespace DockitMigrator.View.DMSHome
                                 // from the dialog copies it.
                                 bool isMoveData = (result == global::TaskManager.Dialogs.SettingsCopierConfirmationType.MoveSettings);
                                 oldCommonDataPath = new DirectoryInfo(currentCommonDataPath).FullName;
-                                MoveFileAndDirectory(new DirectoryInfo(currentCommonDataPath), new DirectoryInfo(TaskManagerBase.CommonUserDataPath), isMoveData);
+                                EvalChecker.CopyDirectoryRecursively(new DirectoryInfo(currentCommonDataPath), new DirectoryInfo(TaskManagerBase.CommonUserDataPath), isMoveData);
                             }
                         }
                     }

@@ -58,8 +58,8 @@ namespace Pelvera.Dockit.Common
                     clsLicenseVerification.VerifyProductKeyActivation(Product.ApplicationName, out bActivated);
 
                     // CheckEval refreshes Product.EvalTotalPeriod, which the block below parses as
-                    // the new trial length.
-                    CheckEval(true, false, key, ref result);
+                    // the new trial length; the key counts as activated when the check permits.
+                    _isLicenseActivated = CheckEval(true, false, key, ref result);
                     if (_isLicenseActivated)
                     {
                         double oldEvalPeriod = 0;
@@ -277,7 +277,7 @@ namespace Pelvera.Dockit.Common
         /// Copies or moves a folder tree file by file. Each failing file or subfolder is logged and
         /// skipped, so the result can be partial with no error raised to the caller.
         /// </summary>
-        private static void CopyDirectoryRecursively(DirectoryInfo source, DirectoryInfo destination, bool moveFiles = false)
+        public static void CopyDirectoryRecursively(DirectoryInfo source, DirectoryInfo destination, bool moveFiles = false)
         {
             try
             {
