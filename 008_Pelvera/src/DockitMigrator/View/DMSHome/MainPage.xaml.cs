@@ -347,7 +347,7 @@ namespace DockitMigrator.View.DMSHome
                         if (loaded)
                         {
                             totalFilesProcessed += (Int64)dockitManager.TotalFiles;
-                            totalFoldersProcessed += (Int64)dockitManager.TotalFiles;
+                            totalFoldersProcessed += (Int64)dockitManager.TotalFolders;
                         }
                     }
                 }
