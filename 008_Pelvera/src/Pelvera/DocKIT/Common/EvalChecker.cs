@@ -58,8 +58,8 @@ namespace Pelvera.Dockit.Common
                     clsLicenseVerification.VerifyProductKeyActivation(Product.ApplicationName, out bActivated);
 
                     // CheckEval refreshes Product.EvalTotalPeriod, which the block below parses as
-                    // the new trial length; the key counts as activated when the check permits.
-                    _isLicenseActivated = CheckEval(true, false, key, ref result);
+                    // the new trial length.
+                    CheckEval(true, false, key, ref result);
                     if (_isLicenseActivated)
                     {
                         double oldEvalPeriod = 0;
