@@ -277,7 +277,7 @@ namespace Pelvera.Dockit.Common
         /// Copies or moves a folder tree file by file. Each failing file or subfolder is logged and
         /// skipped, so the result can be partial with no error raised to the caller.
         /// </summary>
-        private static void CopyDirectoryRecursively(DirectoryInfo source, DirectoryInfo destination, bool moveFiles = false)
+        public static void CopyDirectoryRecursively(DirectoryInfo source, DirectoryInfo destination, bool moveFiles = false)
         {
             try
             {
