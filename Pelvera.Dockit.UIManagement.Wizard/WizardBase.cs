@@ -23,8 +23,26 @@ namespace Pelvera.Dockit.UIManagement.Wizard
         {
             Frame frame = (Frame)System.Windows.Application.Current.MainWindow.FindName("MainFrame");
             Type type = Type.GetType(PageTypeName, true);
-            frame.Navigate(Activator.CreateInstance(type, frame.Content, TaskType, TaskName ?? string.Empty));
+            frame.Navigate(Activator.CreateInstance(type, frame.Content, WizardMode(TaskType), TaskName ?? string.Empty));
             return DialogResult.Cancel;
+        }
+
+        /// <summary>
+        /// The file-share wizard's mode for a new job of a job list task type: import and export
+        /// take a batch file, SharePoint migration picks the items in the explorers, and list jobs
+        /// update list items. A job opened for editing passes its own saved mode, and any other
+        /// type, unchanged.
+        /// </summary>
+        static string WizardMode(string taskType)
+        {
+            switch (taskType)
+            {
+                case "Dockit.Import": return "NATIVEImportMode";
+                case "Dockit.Export": return "FileExporterMode";
+                case "Dockit.XPlica": return "FileBatchingMode";
+                case "Dockit.AllList": return "FileUpdatingMode";
+                default: return taskType;
+            }
         }
     }
 }

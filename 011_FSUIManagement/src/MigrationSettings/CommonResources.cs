@@ -39,6 +39,26 @@ namespace FSUIManagement.MigrationSettings
         public const string NavigationImageIndex = "-1";
         public const string Color = "#FFD3E9F5";
         public const string DefaultColor = "#FF333333";
+
+        /// <summary>
+        /// The hub's tile set (a <see cref="JobTypes"/> name) for a wizard mode. Item batching has
+        /// no batch-file step before the hub, so it gets the SharePoint Online set with its Batch
+        /// File tile. The other modes take their batch file as a step of its own and get a set
+        /// without one: import and export the on-premises set, whose version page edits the import
+        /// options; list updating the NTFS set, whose version page edits the list options. Any
+        /// other name is returned as it is.
+        /// </summary>
+        public static string JobTypeOf(string mode)
+        {
+            switch (mode)
+            {
+                case "FileBatchingMode": return JobTypes.SharePointOnline.ToString();
+                case "NATIVEImportMode":
+                case "FileExporterMode": return JobTypes.OnPremises.ToString();
+                case "FileUpdatingMode": return JobTypes.NTFS.ToString();
+                default: return mode;
+            }
+        }
     }
 
     /// <summary>The targets a file-share job's settings hub offers tiles for.</summary>

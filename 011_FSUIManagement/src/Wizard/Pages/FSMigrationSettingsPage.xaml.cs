@@ -48,7 +48,7 @@ namespace FSUIManagement.Wizard.Pages
         public FSMigrationSettingsPage(string jobType, NavigationPages naviagtionPage, bool isEditMode)
         {
             _navigationPage = naviagtionPage;
-            _jobType = jobType;
+            _jobType = CommonResources.JobTypeOf(jobType);
             _isEdited = isEditMode;
             // Initialize the XAML first: LoadItemsView at the end of the constructor fills the
             // list boxes it creates, and it needs _jobType, which is set just above.
@@ -541,8 +541,8 @@ namespace FSUIManagement.Wizard.Pages
             // columns, 2 domain, 3 user, 4 permission, 5 file options, 6 filter, 7 post-migration,
             // 8 renaming.
             if (_navigationPage.TaskSettings != null &&
-                (_navigationPage.TaskSettings.TaskType == (JobTypes.SharePointOnline.ToString()) ||
-                _navigationPage.TaskSettings.TaskType == (JobTypes.OneDriveForBusiness.ToString())))
+                (CommonResources.JobTypeOf(_navigationPage.TaskSettings.TaskType) == (JobTypes.SharePointOnline.ToString()) ||
+                CommonResources.JobTypeOf(_navigationPage.TaskSettings.TaskType) == (JobTypes.OneDriveForBusiness.ToString())))
             {
                 // Drag-drop is marked as changed when a metadata file is set.
                 if (_navigationPage.TaskSettings.MappingMetadata.MetadataFile != string.Empty)
@@ -630,7 +630,7 @@ namespace FSUIManagement.Wizard.Pages
                     ((List<SettingsStackListViewTitle>)SettingsStackListView.ItemsSource)[8].BorderColor = (Brush)new BrushConverter().ConvertFromString((CommonResources.DefaultColor));
                 }
             }
-            else if (_navigationPage.TaskSettings != null && _navigationPage.TaskSettings.TaskType == (JobTypes.OnPremises.ToString()))
+            else if (_navigationPage.TaskSettings != null && CommonResources.JobTypeOf(_navigationPage.TaskSettings.TaskType) == (JobTypes.OnPremises.ToString()))
             {
                 if (_navigationPage.TaskSettings.MappingMetadata.MappingColumns.Rows().Count > 0)
                 {
@@ -910,7 +910,7 @@ namespace FSUIManagement.Wizard.Pages
                 case SavePage.BatchFilePage:
                     // Drag-drop saving is skipped for on-premises and NTFS tasks, which have no
                     // drag-drop entry.
-                    if(_navigationPage._taskType != (JobTypes.OnPremises.ToString()) && _navigationPage._taskType != (JobTypes.NTFS.ToString()))
+                    if(CommonResources.JobTypeOf(_navigationPage._taskType) != (JobTypes.OnPremises.ToString()) && CommonResources.JobTypeOf(_navigationPage._taskType) != (JobTypes.NTFS.ToString()))
                     this.dragDrop.Save();
                     break;
                 case SavePage.ColumnMapping:
