@@ -89,8 +89,11 @@ namespace FSUIManagement.NavigatePage
         public SavePage DF
         {
             get { return _df; }
-            set { _df = value; }
+            set { _df = value; OpenedPages.Add(value); }
         }
+
+        /// <summary>Every settings page shown so far, as each set DF on opening; the hub saves them all.</summary>
+        public System.Collections.Generic.HashSet<SavePage> OpenedPages { get; } = new System.Collections.Generic.HashSet<SavePage>();
 
         public bool CanMoveToNextStep
         {

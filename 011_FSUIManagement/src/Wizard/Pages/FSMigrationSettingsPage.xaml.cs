@@ -900,12 +900,21 @@ namespace FSUIManagement.Wizard.Pages
         #endregion
         #region Save the settings
         /// <summary>
-        /// To save the current migration settings
+        /// To save the current migration settings: every sub-page opened so far, so a tile the
+        /// user left for another keeps its values.
         /// </summary>
         public void SaveMigrationSettings()
         {
-            // Only the sub-page recorded in DF is saved. A DF value without a case saves nothing.
-            switch (_navigationPage.DF)
+            foreach (SavePage page in _navigationPage.OpenedPages)
+            {
+                SaveMigrationSettings(page);
+            }
+        }
+
+        void SaveMigrationSettings(SavePage page)
+        {
+            // A page without a case saves nothing.
+            switch (page)
             {
                 case SavePage.BatchFilePage:
                     // Drag-drop saving is skipped for on-premises and NTFS tasks, which have no
@@ -950,13 +959,22 @@ namespace FSUIManagement.Wizard.Pages
         #endregion
         #region Validate the settings
         /// <summary>
-        /// The result defaults to true, so any DF value without a validating case, such as
-        /// ItemVersionStatusPage, lets navigation proceed.
+        /// Validates the sub-page recorded in DF. Until a page opens DF holds its first value,
+        /// BatchFilePage, which names no page shown, so there is nothing to check yet.
         /// </summary>
         public bool ValidateMigrationSettings()
         {
+            return !_navigationPage.OpenedPages.Contains(_navigationPage.DF) || ValidateMigrationSettings(_navigationPage.DF);
+        }
+
+        /// <summary>
+        /// The result defaults to true, so any page without a validating case, such as
+        /// ItemVersionStatusPage, lets navigation proceed.
+        /// </summary>
+        bool ValidateMigrationSettings(SavePage page)
+        {
             bool IsValid = true;
-            switch (_navigationPage.DF)
+            switch (page)
             {
                 case SavePage.BatchFilePage:
                     IsValid = dragDrop.Validate();
