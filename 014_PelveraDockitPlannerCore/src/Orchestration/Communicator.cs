@@ -8,10 +8,10 @@ using System;
 namespace Pelvera.Dockit.Planner.Core.Orchestration
 {
     /// <summary>
-    /// Clients connect by this hub name, not by the class name, so renaming the class leaves them
-    /// unaffected but changing this string breaks them.
+    /// Clients connect by this hub name (Constant.MasterComm), not by the class name. It differs
+    /// from the core's hub name, as SignalR refuses two hubs of one name in a process.
     /// </summary>
-    [HubName("DocKITExpressHub")]
+    [HubName(Constant.MasterComm)]
     public class Communicator : Hub
     {
         /// <summary>

@@ -10,7 +10,7 @@ namespace Pelvera.Dockit.Planner.Core.Orchestration
         internal const string SignalRConnectionString = "http://localhost:{0}/{1}/";
         internal const string SignalRService = "signalr";
         internal const string HubFileNameFormat = "{0}.hub";
-        internal const string MasterComm = "DocKITExpressHub";
+        internal const string MasterComm = "DocKITPlannerHub";
         internal const string StatusMessage = "ReportStatistics";
         internal const string WarningMessage = "ReportProgress";
         internal const string HubResponseMethod = "notifyConnection";
