@@ -255,8 +255,9 @@ namespace SharePointStandIn
             if (l == null) { l = S.AddList(s.RootWeb, "User Information List", "_catalogs/users", 112); l.Hidden = true; }
             var fields = new[] { ("Name", "Account"), ("EMail", "Work email"), ("JobTitle", "Job Title"), ("UserName", "User name"), ("IsSiteAdmin", "Is Site Admin") };
             foreach (var (n, t) in fields) if (!l.Fields.Any(f => f.InternalName == n)) l.Fields.Add(new FieldData { InternalName = n, StaticName = n, Title = t, TypeAsString = n == "IsSiteAdmin" ? "Boolean" : "Text" });
-            l.Items = s.Users.Select(u => new ItemData { Id = u.Id, Values = { ["Title"] = u.Title, ["Name"] = u.LoginName, ["EMail"] = u.Email, ["UserName"] = u.LoginName.Split('|').Last(), ["IsSiteAdmin"] = u.IsSiteAdmin, ["ContentTypeId"] = "0x010A", ["FileLeafRef"] = u.Id + "_.000" } })
-                .Concat(s.Groups.Select(g => new ItemData { Id = g.Id, Values = { ["Title"] = g.Title, ["Name"] = g.Title, ["ContentTypeId"] = "0x010B", ["FileLeafRef"] = g.Id + "_.000" } })).ToList();
+            var ct = "00" + l.Id.ToString("N").ToUpperInvariant(); // a list's content type ids extend the site's (Person 0x010A, group 0x010B, domain group 0x010C)
+            l.Items = s.Users.Select(u => new ItemData { Id = u.Id, Values = { ["Title"] = u.Title, ["Name"] = u.LoginName, ["EMail"] = u.Email, ["UserName"] = u.LoginName.Split('|').Last(), ["IsSiteAdmin"] = u.IsSiteAdmin, ["ContentTypeId"] = (u.PrincipalType == 4 ? "0x010C" : "0x010A") + ct, ["FileLeafRef"] = u.Id + "_.000" } })
+                .Concat(s.Groups.Select(g => new ItemData { Id = g.Id, Values = { ["Title"] = g.Title, ["Name"] = g.Title, ["EMail"] = null, ["IsSiteAdmin"] = false, ["ContentTypeId"] = "0x010B" + ct, ["FileLeafRef"] = g.Id + "_.000" } })).ToList();
             foreach (var it in l.Items) S.CompleteItem(l, it);
             return l;
         }

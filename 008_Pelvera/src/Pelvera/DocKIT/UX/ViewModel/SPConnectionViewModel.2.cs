@@ -150,10 +150,9 @@ namespace Pelvera.DocKIT.UX.ViewModel
                     string isSiteAdmin = item.SelectSingleNode(Resource.FieldIsSiteAdmin, SPOnlineClaimsContext.DefaultNamespaces).Value;
                     string UserAccountName = item.SelectSingleNode(Resource.FieldName, SPOnlineClaimsContext.DefaultNamespaces).Value;
 
-                    // Keep only non-admin rows whose principal type matches the configured value.
-                    // isSiteAdmin must exactly match "False" after trimming, so any other casing
-                    // is treated as admin and skipped.
-                    if (isSiteAdmin.Trim() == Boolean.FalseString && string.Equals(PrincipalType.Trim(), Resource.ValuePrincipalType, StringComparison.InvariantCultureIgnoreCase))
+                    // Keep only non-admin rows whose content type id begins with a person's, so
+                    // groups are skipped; the admin flag comes as "false", so its casing is ignored.
+                    if (string.Equals(isSiteAdmin.Trim(), Boolean.FalseString, StringComparison.InvariantCultureIgnoreCase) && PrincipalType.Trim().StartsWith(Resource.ValuePrincipalType, StringComparison.InvariantCultureIgnoreCase))
                     {
                         OneDriveUsersModel user = new OneDriveUsersModel();
 

@@ -206,12 +206,13 @@ namespace Pelvera.DocKIT.UX.ViewModel
         internal const string FailedToGetSiteUrlQuery = "Failed to get site url query";
         internal const string FailedToGetSubSitesInformation = "Failed to get sub sites information";
         internal const string FailedToGetUsersAuditTotalCount = "Failed to get users audit total count";
-        internal const string FieldEMail = "Field email";
-        internal const string FieldID = "Field id";
-        internal const string FieldIsSiteAdmin = "Field is site admin";
-        internal const string FieldName = "Field name";
-        internal const string FieldPrincipalType = "Field principal type";
-        internal const string FieldTitle = "Field title";
+        // A user information list row's fields (m:properties of REST); a person's content type id begins 0x010A.
+        internal const string FieldEMail = "d:EMail";
+        internal const string FieldID = "d:Id";
+        internal const string FieldIsSiteAdmin = "d:IsSiteAdmin";
+        internal const string FieldName = "d:Name";
+        internal const string FieldPrincipalType = "d:ContentTypeId";
+        internal const string FieldTitle = "d:Title";
         internal const string LoadOneDrive = "Load one drive";
         internal const string Method = "Method";
         internal const string MethodException = "Method exception";
@@ -226,7 +227,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         internal const string UsersException = "Users exception";
         internal const string UsersMappingLoadContext = "Users mapping load context";
         internal const string UsersViewModel = "Users view model";
-        internal const string ValuePrincipalType = "Value principal type";
+        internal const string ValuePrincipalType = "0x010A";
     }
     internal static class DocKITModuleConstant
     {
