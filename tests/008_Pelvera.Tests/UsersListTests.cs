@@ -11,6 +11,15 @@ using Xunit;
 
 namespace DockitMigrator.Tests
 {
+    // Under Mono a view model with window-library fields stays unloadable for good once a scan of
+    // all the program's types (the task scheduler's class finder, which a job list test reaches)
+    // meets it before it was first loaded, so the connection view models load as the tests start.
+    internal static class ViewModelsFirst
+    {
+        [System.Runtime.CompilerServices.ModuleInitializer]
+        internal static void Load() => System.Runtime.CompilerServices.RuntimeHelpers.RunClassConstructor(typeof(SPConnectionViewModel).TypeHandle);
+    }
+
     [Collection("user data folder")]
     public class UsersListTests
     {
@@ -50,4 +59,10 @@ namespace DockitMigrator.Tests
             }
         }
     }
+}
+
+namespace System.Runtime.CompilerServices
+{
+    [AttributeUsage(AttributeTargets.Method, Inherited = false)]
+    internal sealed class ModuleInitializerAttribute : Attribute { }
 }
