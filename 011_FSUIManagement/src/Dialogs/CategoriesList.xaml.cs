@@ -193,6 +193,8 @@ namespace FSUIManagement.Dialogs
         /// </summary>
         private void CreateFile(string filePath)
         {
+            // The settings folder may not be there yet in a new data folder.
+            System.IO.Directory.CreateDirectory(System.IO.Path.GetDirectoryName(filePath));
             System.Xml.XmlTextWriter w = new System.Xml.XmlTextWriter(System.IO.File.Create(filePath), null);
             w.WriteStartDocument();
             w.WriteStartElement(StringResource.Categories);

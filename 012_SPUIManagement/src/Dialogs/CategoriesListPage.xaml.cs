@@ -195,6 +195,8 @@ namespace SPUIManagement.Dialogs
         /// <param name="filePath"></param>
         private void CreateFile(string filePath)
         {
+            // The settings folder may not be there yet in a new data folder.
+            System.IO.Directory.CreateDirectory(System.IO.Path.GetDirectoryName(filePath));
             // A null encoding makes XmlTextWriter write UTF-8 with no encoding attribute in the
             // declaration.
             System.Xml.XmlTextWriter xmlTextWriter = new System.Xml.XmlTextWriter(System.IO.File.Create(filePath), null);

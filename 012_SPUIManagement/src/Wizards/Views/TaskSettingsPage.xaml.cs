@@ -257,7 +257,7 @@ namespace SPUIManagement.Wizards.Views
         }
         /// <summary>
         /// This fills the fields from the stored settings and resets the error panel. It then
-        /// rebuilds the category list, which leaves "[ None ]" selected.
+        /// rebuilds the category list and selects the task's saved category, or "[ None ]".
         /// </summary>
         public void Load()
         {
@@ -284,6 +284,7 @@ namespace SPUIManagement.Wizards.Views
                 this._movingPage.btnFinish.IsEnabled = true;
             }
             DeserializeCategory();
+            SetCategoryColor(_taskSettings.Category);
         }
         /// <summary>
         /// Each mapping page present saves a template under the trimmed task name. Its Lookup field
@@ -512,7 +513,7 @@ namespace SPUIManagement.Wizards.Views
 
         /// <summary>
         /// The category dialog is shown in the right pane. The list is then reloaded so newly added
-        /// categories appear, and the dialog's selected category is chosen in the box.
+        /// categories appear, and the dialog's selected category, if any, is chosen in the box.
         /// </summary>
         private void btnCatogory_Click(object sender, System.Windows.RoutedEventArgs e)
         {
@@ -520,7 +521,7 @@ namespace SPUIManagement.Wizards.Views
             _movingPage.DialogBorder.Visibility = System.Windows.Visibility.Visible;
             _movingPage.grdBatchViewRightPane.Content = categoryListPage;
             DeserializeCategory();
-            SetCategoryColor(categoryListPage.SelectedCategory.Name);
+            SetCategoryColor(categoryListPage.SelectedCategory?.Name);
         }
 
         /// <summary>
