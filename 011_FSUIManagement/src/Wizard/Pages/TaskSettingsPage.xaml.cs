@@ -685,7 +685,7 @@ namespace FSUIManagement.Wizard.Pages
 
         /// <summary>
         /// The categories dialog is shown in the right pane. The list is reloaded afterwards so it
-        /// reflects stored categories, and the dialog's selected category is then chosen.
+        /// reflects stored categories, and the dialog's selected category, when there is one, is then chosen.
         /// </summary>
         private void btnCatogory_Click(object sender, RoutedEventArgs e)
         {
@@ -693,7 +693,7 @@ namespace FSUIManagement.Wizard.Pages
             _navigationPages.DialogBorder.Visibility = Visibility.Visible;
             _navigationPages.grdBatchViewRightPane.Content = dialog;
             DeserializeCategory();
-            SetCategoryColor(dialog.SelectedCategory.Name);
+            SetCategoryColor(dialog.SelectedCategory?.Name);
         }
         #endregion
 
