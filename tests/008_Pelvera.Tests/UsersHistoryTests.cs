@@ -5,6 +5,7 @@ using System.Linq;
 using System.Threading.Tasks;
 using Pelvera.DocKIT.Core;
 using Pelvera.DocKIT.Core.Logging;
+using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.UX.ViewModel;
 using Xunit;
 
@@ -18,7 +19,7 @@ namespace DockitMigrator.Tests
 
         private string Run(params string[] inserts)
         {
-            string folder = Path.Combine(_data, "History", "Alpha", "20300101_070000");
+            string folder = Path.Combine(Product.HistoriesFolderPath, "Alpha", Product.TimeStamp);
             Directory.CreateDirectory(folder);
             using (var connection = new SQLiteConnection("Data Source=" + Path.Combine(folder, "DockitActivity.sqlite")))
             {
@@ -49,6 +50,46 @@ namespace DockitMigrator.Tests
                 new[] { site.WebId, site.WebTitle, site.WebUrl, site.ParentWebId, site.Status, site.Remarks });
             Assert.Equal("A", site.ParentSiteTitle);
             Assert.Equal(Sub, site.TargetWebId);
+        }
+
+        // The run double-clicked in the project history list opens by the settings the run kept
+        // where a run writes them: another job's run gives the users history read from that run's
+        // folder; a migration job's run opens the run's detail, its users unread.
+        private async Task<UsersHistoryViewModel> OpenFromHistoryList(JobType jobType)
+        {
+            var settings = new ProjectSettings { Name = "Alpha", MigrationJobType = jobType };
+            Product.Project = settings;
+            try
+            {
+                Run(SubSite);
+                await settings.SaveAsync();
+                await settings.CopyToAsync(Product.TimestampSettingsFolder);
+                Directory.CreateDirectory(Path.Combine(Product.HistoriesFolderPath, "Alpha", "20000101_000000"));
+                return await ProjectHistoriesViewModel.ReadHistoryJob(ProjectHistoryRun.Read("Alpha").Last().FolderPath);
+            }
+            finally
+            {
+                Product.Project = null;
+            }
+        }
+
+        [Fact]
+        public async Task TheRunChosenInTheHistoryListOpensThatRunsUsersHistory()
+        {
+            var history = await OpenFromHistoryList(JobType.SPOToSPO);
+
+            Assert.Equal(Path.Combine(Product.HistoriesFolderPath, "Alpha", Product.TimeStamp), history.TimeStampLogFolderPath);
+            Assert.Equal(JobType.SPOToSPO, history._jobSettings.MigrationJobType);
+            Assert.Equal("Team", Assert.Single(history._subSitesInfos).WebTitle);
+        }
+
+        [Fact]
+        public async Task AMigrationJobsRunOpensTheRunsDetail()
+        {
+            var history = await OpenFromHistoryList(JobType.Migration);
+
+            Assert.True(ProjectHistoriesViewModel.OpensRunDetail(history._jobSettings));
+            Assert.Empty(history._subSitesInfos);
         }
 
         // A row the reader cannot map (a column left NULL) is logged and dropped, the others load;

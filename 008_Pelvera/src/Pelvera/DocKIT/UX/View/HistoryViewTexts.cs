@@ -147,7 +147,7 @@ namespace Pelvera.DocKIT.UX.View
         internal const string UserHistoryView_OpenExportJobFolder_Message = "Opened from an exported job folder";
         internal const string UserHistoryView_ProjectHistoryView_imgdockitLogo_Text = "Project history";
         internal const string UserHistoryView_VerifyMigration_FilePattern = "*.xml";
-        internal const string UserHistoryView_projectFileD = "Project";
+        internal const string UserHistoryView_projectFileD = "ProjectSettings";
         internal static readonly string UserHistoryView_settingFiles = Pelvera.DocKIT.Core.Settings.ProjectSettings.PROJECT_FILE_NAME;
         internal const string UserHistoryView_BindColumns_item_Action = HistoryAuditActions.Column;
         internal const string UserHistoryView_BindSiteColumns_item_Action = HistoryAuditActions.Column;

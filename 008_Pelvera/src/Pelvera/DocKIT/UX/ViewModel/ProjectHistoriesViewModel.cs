@@ -6,10 +6,13 @@ using System.IO;
 using System.Linq;
 using System.Threading;
 using System.Threading.Tasks;
+using System.Windows;
 using System.Windows.Input;
 using Pelvera.DocKIT.Core;
 using Pelvera.DocKIT.Core.Logging;
+using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.UX.Model;
+using Pelvera.DocKIT.UX.View;
 using SPUIManagement.Wizards.Views;
 
 namespace Pelvera.DocKIT.UX.ViewModel
@@ -34,7 +37,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         public ProjectHistoriesViewModel(ProjectHistoriesModel model, object owner)
         {
             _model = model;
-            HistoryItemMouseDoubleClickCommand = new RelayCommand(param => SelectedHistoryJob = param as ProjectHistoriesModel ?? SelectedHistoryJob);
+            HistoryItemMouseDoubleClickCommand = new RelayCommand(async param => await OpenHistoryJob(param as ProjectHistoriesModel));
         }
 
         public JobCategory JobCategory { get; set; } = JobCategory.Default;
@@ -97,6 +100,64 @@ namespace Pelvera.DocKIT.UX.ViewModel
             {
                 LogService.ActiveLogWriter.WriteError(Guid.NewGuid(), "ProjectHistoriesViewModel", "EnumurateALLHistories", ex.Message);
             }
+        }
+
+        /// <summary>
+        /// Opens the run chosen in the list in the main page's frame: the run's detail for a
+        /// migration job, else the run's users history, which the main view model keeps.
+        /// </summary>
+        public async Task OpenHistoryJob(ProjectHistoriesModel run)
+        {
+            if (run == null) return;
+            SelectedHistoryJob = run;
+            try
+            {
+                UsersHistoryViewModel usersHistory = await ReadHistoryJob(run.FilePath);
+                ProjectSettings settings = usersHistory._jobSettings;
+                MainPage mainPage = (Application.Current.MainWindow as DockitMigrator.MainWindow).MainFrame.Content as MainPage;
+                if (OpensRunDetail(settings))
+                {
+                    ProjectHistoryDetailsViewModel details = new ProjectHistoryDetailsViewModel { _historyPath = run.FilePath, _jobName = run.JobName, JobType = settings.MigrationJobType, JobUserType = settings.MigrationJobUserType };
+                    ProjectHistoryDetailView detailView = new ProjectHistoryDetailView();
+                    detailView.DataContext = details;
+                    detailView.DisplayGridView();
+                    mainPage._mainFrame.Navigate(detailView);
+                    await detailView.BindLogFile(details.MainFestFolderPath);
+                    return;
+                }
+                mainPage._mainViewModel.UsersHistoryViewModel = usersHistory;
+                UsersHistoryView usersHistoryView = new UsersHistoryView();
+                usersHistoryView.DataContext = usersHistory;
+                usersHistoryView.DisplayGridView();
+                usersHistoryView.CreateGroupStyle();
+                usersHistoryView.ChangeSPOSummaryView(usersHistory);
+                mainPage._mainFrame.Navigate(usersHistoryView);
+                await usersHistory.LoadProjectHistoryUsersInfo();
+            }
+            catch (Exception ex)
+            {
+                LogService.ActiveLogWriter.WriteError(Guid.NewGuid(), "ProjectHistoriesViewModel", "OpenHistoryJob", ex.Message);
+            }
+        }
+
+        /// <summary>
+        /// A run's history with the settings the run kept in its folder; its users are read from
+        /// the run's folder unless the run's detail shows instead.
+        /// </summary>
+        public static async Task<UsersHistoryViewModel> ReadHistoryJob(string runFolder)
+        {
+            UsersHistoryViewModel usersHistory = new UsersHistoryViewModel(await ProjectSettings.LoadAsync(Path.Combine(runFolder, MultilingualResources.UserHistoryView_projectFileD)), runFolder);
+            if (!OpensRunDetail(usersHistory._jobSettings))
+            {
+                await usersHistory.Initialize();
+            }
+            return usersHistory;
+        }
+
+        /// <summary>Migration jobs' runs, and OneDrive jobs' runs for migration users, open the run's detail.</summary>
+        public static bool OpensRunDetail(ProjectSettings settings)
+        {
+            return settings != null && (settings.MigrationJobType == JobType.Migration || (settings.MigrationJobType == JobType.OneDrive && settings.MigrationJobUserType == JobUserType.Migration));
         }
 
         /// <summary>
