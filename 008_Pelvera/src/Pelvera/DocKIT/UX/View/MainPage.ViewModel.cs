@@ -1,4 +1,5 @@
 using System.Windows;
+using Pelvera.DocKIT.UX.Model;
 using Pelvera.DocKIT.UX.ViewModel;
 
 namespace Pelvera.DocKIT.UX.View
@@ -15,6 +16,9 @@ namespace Pelvera.DocKIT.UX.View
         {
             _mainViewModel = new MainViewModel();
             DataContext = _mainViewModel;
+            // The history tab shows the project history list; the dashboard fills it for a job.
+            projectHistoriesView.DataContext = _mainViewModel.ProjectHistoryVModel = new ProjectHistoriesViewModel(new ProjectHistoriesModel(), null);
+            hlbPreMigration.Content = projectHistoriesView;
             Loaded += (s, e) => { if (Application.Current.MainWindow != null) Application.Current.MainWindow.DataContext = _mainViewModel; };
         }
     }

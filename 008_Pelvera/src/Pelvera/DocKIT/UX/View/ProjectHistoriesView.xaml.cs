@@ -195,7 +195,7 @@ namespace Pelvera.DocKIT.UX.View
                 ListView list = (ListView)sender;
                 if (list != null)
                 {
-                    _projectHistoriesViewModel.HistoryItemMouseDoubleClickCommand.Execute(list.SelectedItem);
+                    (DataContext as ProjectHistoriesViewModel)?.HistoryItemMouseDoubleClickCommand.Execute(list.SelectedItem);
                 }
             }
             catch (Exception ex)
@@ -223,7 +223,7 @@ namespace Pelvera.DocKIT.UX.View
         {
             if (lst != null)
             {
-                _projectHistoriesViewModel.HistoryItemMouseDoubleClickCommand.Execute(lst.SelectedItem);
+                (DataContext as ProjectHistoriesViewModel)?.HistoryItemMouseDoubleClickCommand.Execute(lst.SelectedItem);
             }
         }
 
