@@ -71,6 +71,8 @@ namespace DockitMigrator
             {
                 if (CheckRequiredFiles())
                 {
+                    // Hub errors are shown by the running-jobs feed's module, which SignalR takes only before the first hub starts.
+                    Microsoft.AspNet.SignalR.GlobalHost.HubPipeline.AddModule(new DMSHome.Pages.ErrorHandlingPipelineModule());
                     Topology.Create();
                     //Ensuring that all web requests from application fetch the proxy data for web requests and not the .config proxy data (this code was added for SharePoint 4.03)
                     ServicePointManager.ServerCertificateValidationCallback = new System.Net.Security.RemoteCertificateValidationCallback(Pelvera.XPlica.TaskManagerBase.SSLValidationResultCallback);
