@@ -6,19 +6,16 @@ using Pelvera.XPlica.Exporting.Model;
 using System.Windows.Controls;
 using System.Windows.Controls.Primitives;
 using System.Data;
-using Common = Pelvera.SharePoint.ExchangeOnline.Client.Common;
+using Pelvera.SharePoint.ExchangeOnline.Client;
 using SPUIManagement.SPUIPage;
 using Pelvera.Windows.Application.UI;
 using Pelvera.XPlica;
 using Pelvera.DMS;
 using Pelvera.SharePoint.Remoting;
-using Response = Pelvera.Dockit.Migration.Response;
 using System.Windows.Automation.Peers;
 using System.Windows.Automation.Provider;
 using System.Windows.Interop;
-using BCS = Pelvera.Dockit.Migration;
 using OSE = Pelvera.SharePoint.ExchangeOnline.Client;
-using OM = Pelvera.Dockit.Migration.OnPremise;
 using Task = System.Threading.Tasks.Task;
 
 namespace SPUIManagement.Dialogs
@@ -262,7 +259,7 @@ namespace SPUIManagement.Dialogs
             // columns are read without a check. The same pair is the key that OkButton_Click
             // writes back to.
             DataRow drExpItems = _taskSettings.ExportItems.Find(_sourceURL, _targetURL);
-            _siteTraversalOption = drExpItems["SiteTraversalOption"].ToString();
+            _siteTraversalOption = drExpItems["TraversalOptions"].ToString();
             // bool.Parse accepts only "True" or "False" (case-insensitive, surrounding whitespace
             // allowed). Any other stored text throws here.
             ApplyAll = bool.Parse(drExpItems["ApplyAll"].ToString());
