@@ -1,4 +1,4 @@
-// Stand-in for the online client library's request manager and site (not part of the program):
+// The online client library's request manager and site, as 012's traversal page calls them:
 // Filter opens the site an address lies in through the SharePoint client and gives its address.
 using SP = Microsoft.SharePoint.Client;
 
