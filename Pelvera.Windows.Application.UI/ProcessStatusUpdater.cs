@@ -4,11 +4,12 @@ using System.Windows.Forms;
 
 namespace Pelvera.Windows.Application.UI
 {
-    /// <summary>How the work started by <see cref="ProcessStatusUpdater.StartProcess"/> runs: on a worker thread, or on the calling thread.</summary>
+    /// <summary>How the work started by <see cref="ProcessStatusUpdater.StartProcess"/> runs: on the calling thread (Sldb), otherwise on a worker thread.</summary>
     public enum ProcessStartThreadUsage
     {
         Win32Thread,
-        Sldb
+        Sldb,
+        Background
     }
 
     public class ProcessStatusUpdateEventArgs : EventArgs

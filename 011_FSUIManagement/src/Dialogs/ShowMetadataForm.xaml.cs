@@ -8,6 +8,8 @@ using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Forms;
 using Pelvera.Dockit.Importing.Model;
+using Pelvera.DocKIT.Core.Utilities;
+using Pelvera.Windows.Application.Logging;
 using static Pelvera.Windows.Application.Logging.ErrorLog;
 using Pelvera.Windows.Application.UI;
 
