@@ -20,17 +20,17 @@ namespace Pelvera.DMS.Controls
 
     public enum MetadataNameOptions { None, MetadataFile, FileProperties, CustomProperty, Usefunction, UseSpecified, AttachColumns, Metadata_FileName, Metadata_DocumentProperty, Metadata_Function, Metadata_Customize_Name }
 
-    public enum MetadataSystemUserUpdateOptions { None, MetadataFile, ExcelColumn, FileProperties, DocumentProperty, CustomProperty, CurrentlyLoggedOnUser, FromMetadataMapping, MetadataFunction, Usefunction, UseSpecified }
+    public enum MetadataSystemUserUpdateOptions { None, MetadataFile, ExcelColumn, FileProperties, DocumentProperty, CustomProperty, CurrentlyLoggedOnUser, FromMetadataMapping, MetadataFunction, Usefunction, UseSpecified, UsingDockitFieldRule = MetadataFile, UseCurrentUser = CurrentlyLoggedOnUser }
 
-    public enum MetadataSystemDateUpdateOptions { None, MetadataFile, ExcelColumn, FileProperties, FileProperty, FolderProperty, CustomProperty, MetadataCustomize, MetadataFunction, Usefunction, UseSpecified }
+    public enum MetadataSystemDateUpdateOptions { None, MetadataFile, ExcelColumn, FileProperties, FileProperty, FolderProperty, CustomProperty, MetadataCustomize, MetadataFunction, Usefunction, UseSpecified, UsingDockitFieldRule = MetadataFile, UseSystemDate = None }
 
-    public enum MetadataContentTypeOptions { None, MetadataFile, FileProperties, CustomProperty, Usefunction, UseSpecified }
+    public enum MetadataContentTypeOptions { None, MetadataFile, FileProperties, CustomProperty, Usefunction, UseSpecified, UsingDefaultValue = None }
 
     public enum MetadataContentApprovalStatusOptions { None, MetadataFile, LocatedInColumn, AnotherMetadataMapping, ApproveAllDrafts, FileProperties, DocumentProperty, CustomProperty, CurrentlyLoggedOnUser, MetadataFunction, Usefunction, UseSpecified }
 
     public enum MetadataApproverCommentOptions { None, MetadataFile, ExcelColumn, FileProperties, DocumentProperty, CustomProperty, CurrentlyLoggedOnUser, FromMetadataMapping, MetadataFunction, Usefunction, UseSpecified }
 
-    public enum MetadataCheckInCommentOptions { None, MetadataFile, FileProperties, CustomProperty, Usefunction, UseSpecified }
+    public enum MetadataCheckInCommentOptions { None, MetadataFile, FileProperties, CustomProperty, Usefunction, UseSpecified, UsingDefaultValue = None }
 
     /// <summary>What a character of a rule text is.</summary>
     public enum RTBCharacterType { Value, Attribute, Element, SpecialChar, Escape }

@@ -12,6 +12,11 @@ using SPUIManagement.SPUIPage;
 using SPUIManagement.Local;
 using Pelvera.XPlica.Exporting.Model;
 using MappingSettings = Pelvera.DMS.Controls.MappingSettings;
+using MappingPermissions = Pelvera.DMS.Controls.MappingPermissions;
+using SystemDateUpdateOptions = Pelvera.DMS.Controls.MetadataSystemDateUpdateOptions;
+using SystemUserUpdateOptions = Pelvera.DMS.Controls.MetadataSystemUserUpdateOptions;
+using ContentTypeOptions = Pelvera.DMS.Controls.MetadataContentTypeOptions;
+using CheckInCommentOptions = Pelvera.DMS.Controls.MetadataCheckInCommentOptions;
 
 #endregion
 
