@@ -205,7 +205,7 @@ namespace Pelvera.DocKIT.Core.Utilities
                                                 {
                                                     do
                                                     {
-                                                        rowItems[cellIndex] = string.Empty;
+                                                        rowItems[cellIndex - 1] = string.Empty;
                                                         cellIndex++;
                                                     }
                                                     while (cellIndex < currentCellIndex);
@@ -364,7 +364,7 @@ namespace Pelvera.DocKIT.Core.Utilities
                                             {
                                                 do
                                                 {
-                                                    rowItems[cellIndex] = string.Empty;
+                                                    rowItems[cellIndex - 1] = string.Empty;
                                                     cellIndex++;
                                                 }
                                                 while (cellIndex < currentCellIndex);
