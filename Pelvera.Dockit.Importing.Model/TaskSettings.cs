@@ -68,9 +68,31 @@ namespace Pelvera.Dockit.Importing.Model
             TaskOptionsStore.AddTable(Dataset);
         }
 
+        /// <summary>
+        /// A job opened by the file-share wizard under its mode keeps that mode while it is edited,
+        /// whatever type its file holds.
+        /// </summary>
         void Load()
         {
+            string mode = TaskType;
             if (File.Exists(TaskSettingsFile)) { Read(); }
+            if (JobTypeOf(mode) != mode) { TaskType = mode; }
+        }
+
+        /// <summary>
+        /// The job list's task type of a file-share wizard mode, the one the job was started with
+        /// (the job list opens the wizard in the mode of that type); any other type is its own.
+        /// </summary>
+        public static string JobTypeOf(string mode)
+        {
+            switch (mode)
+            {
+                case "NATIVEImportMode": return "Dockit.Import";
+                case "FileExporterMode": return "Dockit.Export";
+                case "FileBatchingMode": return "Dockit.XPlica";
+                case "FileUpdatingMode": return "Dockit.AllList";
+                default: return mode;
+            }
         }
 
         public override bool Read()
@@ -82,10 +104,14 @@ namespace Pelvera.Dockit.Importing.Model
             return true;
         }
 
+        /// <summary>Saves the job under the job list's task type; a wizard mode stays in memory.</summary>
         public override bool Save(bool includeSaveScheduleTask)
         {
             TaskOptionsStore.Write(this);
-            return base.Save(includeSaveScheduleTask);
+            string mode = TaskType;
+            TaskType = JobTypeOf(mode);
+            try { return base.Save(includeSaveScheduleTask); }
+            finally { TaskType = mode; }
         }
 
         public bool IsValidContentTable()

@@ -30,8 +30,9 @@ namespace Pelvera.Dockit.UIManagement.Wizard
         /// <summary>
         /// The file-share wizard's mode for a new job of a job list task type: import and export
         /// take a batch file, SharePoint migration picks the items in the explorers, and list jobs
-        /// update list items. A job opened for editing passes its own saved mode, and any other
-        /// type, unchanged.
+        /// update list items. The job is saved under its type again (Importing.Model
+        /// TaskSettings.JobTypeOf), so editing opens it in the same mode; any other type is passed
+        /// unchanged.
         /// </summary>
         static string WizardMode(string taskType)
         {

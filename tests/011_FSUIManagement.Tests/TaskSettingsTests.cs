@@ -36,6 +36,27 @@ namespace FSUIManagement.Tests
             Assert.Equal("Users1", read.PermissionsMappingOptions.UserTemplateName);
         }
 
+        // J011-1 with J008-14: a new job the wizard saves under its mode (the one the job list's
+        // "Dockit.Import" opens) is found by the job list's scan of the tasks folder and read back
+        // under the job list's type; opened in the wizard again it has its mode.
+        [Fact]
+        public void WizardJobIsListedUnderTheJobListType()
+        {
+            var job = new TaskSettings(string.Empty, "NATIVEImportMode");
+            job.TaskName = "Shares W";
+            job.Description = "from the wizard";
+            job.Save(false);
+
+            string name = System.IO.Path.GetFileName(Assert.Single(System.IO.Directory.GetDirectories(Pelvera.DMS.TaskManager.TasksFolderPath)));
+            Assert.True(System.IO.File.Exists(Pelvera.DMS.TaskBase.GetTaskSettingsFile(name)));
+            var listed = new TaskSettings(name, "Dockit.Import");
+
+            Assert.Equal("Shares W", name);
+            Assert.Equal("Dockit.Import", listed.TaskType);
+            Assert.Equal("from the wizard", listed.Description);
+            Assert.Equal("NATIVEImportMode", new TaskSettings(name, "NATIVEImportMode").TaskType);
+        }
+
         // J011-3: a job saved with its schedule registers it with the task scheduler; opening
         // the job again reads the schedule back.
         [Fact]

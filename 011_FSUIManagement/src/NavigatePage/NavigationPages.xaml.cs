@@ -511,12 +511,11 @@ namespace FSUIManagement.NavigatePage
                 switch (CurrentPageName)
                 {
                     case "DragDrop":
-                        // TaskSettings is recreated if cleared, because FileUpdatingMode leaves it
-                        // null in the constructor, and DragDrop and the following pages may read
-                        // it.
+                        // FileUpdatingMode leaves TaskSettings null in the constructor; the
+                        // following pages then write into the list settings, which are saved.
                         if (TaskSettings == null)
                         {
-                            TaskSettings = new Pelvera.Dockit.Importing.Model.TaskSettings(_taskName, _taskType);
+                            TaskSettings = (Pelvera.Dockit.Importing.Model.TaskSettings)ListTaskSettings ?? new Pelvera.Dockit.Importing.Model.TaskSettings(_taskName, _taskType);
                         }
                         if (_dragDrop.Validate())
                         {

@@ -20,7 +20,7 @@ namespace FSUIManagement.Wizard.Pages
         public void Load()
         {
             Refresh();
-            if (_navigationPages.TaskSettings == null)
+            if (_navigationPages.ListTaskSettings != null)
             {
                 Load(_navigationPages.ListTaskSettings?.Lookup.TemplateName);
                 return;
@@ -59,7 +59,7 @@ namespace FSUIManagement.Wizard.Pages
         public void Save(string taskType)
         {
             string templateName = cboTemplates.Text.Trim();
-            if (_navigationPages.TaskSettings == null)
+            if (_navigationPages.ListTaskSettings != null)
             {
                 if (SaveAs(templateName))
                 {
