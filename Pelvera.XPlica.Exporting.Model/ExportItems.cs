@@ -13,12 +13,12 @@ namespace Pelvera.XPlica.Exporting.Model
         public ExportItems()
         {
             ContentTable = new DataTable("ExportItems");
-            foreach (string name in new[] { "SourceUrl", "TargetUrl", "TraversalOptions", "ExistingOption", "ListOption", "SiteTemplateCode" })
+            foreach (string name in new[] { "SourceUrl", "TargetUrl", "TraversalOptions", "ExistingOption", "ListOption", "SiteTemplateCode", "SourceTemplate", "TargetTemplate", "Remarks" })
             {
                 ContentTable.Columns.Add(name, typeof(string)).DefaultValue = string.Empty;
             }
             ContentTable.Columns.Add("ObjectType", typeof(int)).DefaultValue = 0;
-            foreach (string name in new[] { "CreateRootFolder", "CreateUnavailableFolder", "ApplyAll", "ReplaceExisting", "CreateSubSite", "SiteOption" })
+            foreach (string name in new[] { "CreateRootFolder", "CreateUnavailableFolder", "ApplyAll", "ReplaceExisting", "CreateSubSite", "SiteOption", "UserOption", "PermissionOption" })
             {
                 ContentTable.Columns.Add(name, typeof(bool)).DefaultValue = false;
             }

@@ -1,4 +1,5 @@
 using DMSHome.Pages;
+using DockitMigrator.Languages;
 using Microsoft.SharePoint.Client;
 using System;
 using System.Collections.Generic;
@@ -53,13 +54,13 @@ namespace SPUIManagement.Dialogs
 			}
 			else
 			{
-				await model.ExplorerView.ConnectWithEditMode(sitesPane: false);
+				await model.ExplorerView.ConnectWithEditMode(loadExplorer: false);
 				if (model.SPConnectionViewModel._spConnectionViewModel._sptargetContext != null)
 				{
-					var result = await model.SPConnectionViewModel._spConnectionViewModel._sptargetContext.Web.GetWebTemplates();
+					var result = await model.SPConnectionViewModel._spConnectionViewModel._sptargetContext.Web.WebTemplates;
 					foreach (var t in result)
 					{
-						templates.Add(t.TemplateTitle);
+						templates.Add(t.Title);
 					}
 
 				}
