@@ -4,17 +4,19 @@ using System.Windows.Controls;
 namespace DockitMigrator
 {
     /// <summary>
-    /// The main window: one frame, first showing the home menu; the migration pages replace it.
-    /// The screens reach that frame under several names, all of which are this one frame.
+    /// The main window: one frame showing the home menu, whose tiles show their pages beside it.
+    /// The screens reach the frame that shows the migration work area under several names: the
+    /// menu's page area while the menu is shown, else the window's own frame.
     /// </summary>
     public partial class MainWindow : Window
     {
         public MainWindow()
         {
             InitializeComponent();
-            MainFrame.Navigate(new System.Uri("/DockIT_Migrator;component/DockitMigrator/View/DMSHome/MainPage.xaml", System.UriKind.Relative));
+            RootFrame.Navigate(new System.Uri("/DockIT_Migrator;component/DockitMigrator/View/DMSHome/MainPage.xaml", System.UriKind.Relative));
         }
 
+        public Frame MainFrame => (RootFrame.Content as global::DockitMigrator.View.DMSHome.MainPage)?.pageDisplayer ?? RootFrame;
         public Frame Navigation => MainFrame;
         public Frame mainFrame => MainFrame;
         public Frame fnw => MainFrame;

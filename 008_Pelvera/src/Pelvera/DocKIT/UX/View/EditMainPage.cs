@@ -1,23 +1,10 @@
-using System.Windows;
-using System.Windows.Controls;
-
 namespace Pelvera.DocKIT.UX.View
 {
     /// <summary>
-    /// The home menu's migration tile: it opens the migration work area (MainPage) in the main
-    /// window's frame, where the screens look for it; the frame's journal leads back to the menu.
+    /// The home menu's migration tile: the migration work area itself, shown in the menu's page
+    /// area beside the tiles, so the menu stays on screen.
     /// </summary>
-    public class EditMainPage : Page
+    public class EditMainPage : MainPage
     {
-        public EditMainPage()
-        {
-            Loaded += (s, e) =>
-            {
-                if (Application.Current.MainWindow is DockitMigrator.MainWindow mainWindow)
-                {
-                    mainWindow.MainFrame.Navigate(new MainPage());
-                }
-            };
-        }
     }
 }

@@ -24,7 +24,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         private static void OpenLicensePage()
         {
             if (Application.Current?.MainWindow is DockitMigrator.MainWindow mainWindow)
-                mainWindow.MainFrame.Navigate(new System.Uri("/DockIT_Migrator;component/DockitMigrator/View/DMSHome/MainPage.xaml", System.UriKind.Relative));
+                mainWindow.RootFrame.Navigate(new System.Uri("/DockIT_Migrator;component/DockitMigrator/View/DMSHome/MainPage.xaml", System.UriKind.Relative));
         }
     }
 }
