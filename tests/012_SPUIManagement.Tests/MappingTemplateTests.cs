@@ -1,3 +1,5 @@
+using System.IO;
+using System.Linq;
 using Pelvera.DMS.Controls;
 using Pelvera.XPlica;
 using Pelvera.XPlica.Exporting.Model;
@@ -25,6 +27,21 @@ namespace SPUIManagement.Tests
 
             Assert.Equal("ann@b.com", Assert.Single(users).Destination);
             Assert.Empty(UserMappingSettings.CreateInstance(name, false, false, true, false).PermissionsMapping.UsersList);
+        }
+
+        // J012-6: a column template saved through the mapping pages' settings class is listed by
+        // the pages' column template list (the file names of the column mapping folder) and
+        // reopens by that name.
+        [Fact]
+        public void SavedColumnTemplateIsListedAndReopensByName()
+        {
+            var template = Pelvera.XPlica.MappingSettings.CreateInstance("Sites C", false);
+            template.ColumnMapping.Columns.Add(new MappingColumns("Title", "", "Name", ""));
+            template.Save();
+
+            var listed = Directory.GetFiles(TaskManagerBase.ColumnMappingFolderPath).Select(p => new FileInfo(p).Name.Replace(SPUIManagement.Local.Language.XMLFILEEXTENTION, ""));
+            Assert.Equal(new[] { "Sites C" }, listed);
+            Assert.Equal("Name", Assert.Single(Pelvera.XPlica.MappingSettings.CreateInstance("Sites C", false).ColumnMapping.Columns).Source);
         }
     }
 }

@@ -11,7 +11,7 @@ namespace DockitControls
   using Pelvera.DMS;
   using Pelvera.XPlica;
   using static Pelvera.XPlica.TaskManagerBase;
-  using MappingSettings = Pelvera.DMS.Controls.MappingSettings;
+  using MappingSettings = Pelvera.XPlica.MappingSettings;
   using Pelvera.DMS.Controls;
   using DockitMigrator.View.DMSHome;
   using Page = System.Windows.Controls.Page;

@@ -11,7 +11,7 @@ using Pelvera.XPlica;
 using SPUIManagement.SPUIPage;
 using SPUIManagement.Local;
 using Pelvera.XPlica.Exporting.Model;
-using MappingSettings = Pelvera.DMS.Controls.MappingSettings;
+using MappingSettings = Pelvera.XPlica.MappingSettings;
 using MappingPermissions = Pelvera.DMS.Controls.MappingPermissions;
 using SystemDateUpdateOptions = Pelvera.DMS.Controls.MetadataSystemDateUpdateOptions;
 using SystemUserUpdateOptions = Pelvera.DMS.Controls.MetadataSystemUserUpdateOptions;

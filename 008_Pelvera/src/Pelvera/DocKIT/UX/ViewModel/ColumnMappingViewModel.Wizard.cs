@@ -2,6 +2,7 @@ using System.Linq;
 using System.Threading.Tasks;
 using System.Windows;
 using Pelvera.DMS.Controls;
+using MappingSettings = Pelvera.XPlica.MappingSettings;
 using Pelvera.DocKIT.Core.Settings;
 
 namespace Pelvera.DocKIT.UX.ViewModel

@@ -17,6 +17,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
     using Pelvera.Windows.Application.Logging;
     using Pelvera.XPlica;
     using Pelvera.DMS.Controls;
+    using MappingSettings = Pelvera.XPlica.MappingSettings;
 using SPUIManagement.Wizards.Views;
 
     public partial class ColumnMappingViewModel : ViewModelBase
