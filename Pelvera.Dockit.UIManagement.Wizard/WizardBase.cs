@@ -21,7 +21,8 @@ namespace Pelvera.Dockit.UIManagement.Wizard
 
         public DialogResult ShowWizard()
         {
-            Frame frame = (Frame)System.Windows.Application.Current.MainWindow.FindName("MainFrame");
+            System.Windows.Window window = System.Windows.Application.Current.MainWindow;
+            Frame frame = (Frame)window.GetType().GetProperty("MainFrame").GetValue(window);
             Type type = Type.GetType(PageTypeName, true);
             frame.Navigate(Activator.CreateInstance(type, frame.Content, WizardMode(TaskType), TaskName ?? string.Empty));
             return DialogResult.Cancel;
