@@ -94,7 +94,7 @@ namespace DockitControls
 
         Pelvera.DMS.Controls.MappingSettings _columnMappingSettings;
 
-        Pelvera.DMS.Controls.MappingSettings _xplicamapping;
+        Pelvera.XPlica.MappingSettings _xplicamapping;
 
         Pelvera.DMS.Controls.PermissionsMappingSettings _permissionsMappingSettings;
 
@@ -609,7 +609,7 @@ namespace DockitControls
                             switch (menuIndex)
                             {
                                 case 0:
-                                    _xplicamapping = Pelvera.DMS.Controls.MappingSettings.CreateInstance(templateName, IsO365TabSelected);
+                                    _xplicamapping = Pelvera.XPlica.MappingSettings.CreateInstance(templateName, IsO365TabSelected);
 
                                     _xplicamapping.DeleteTemplate(templateName, IsO365TabSelected);
                                     break;

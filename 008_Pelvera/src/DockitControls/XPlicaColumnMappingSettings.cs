@@ -31,5 +31,17 @@ namespace Pelvera.XPlica
             Directory.CreateDirectory(TaskManagerBase.ColumnMappingFolderPath);
             XmlSerializationManager<MappingSettings>.Serialize(this, GetTemplateFile(TemplateName));
         }
+
+        /// <summary>Deletes the template's file; false when there is none.</summary>
+        public new bool DeleteTemplate(string templateName, bool isO365Template)
+        {
+            string file = GetTemplateFile(templateName);
+            if (!File.Exists(file))
+            {
+                return false;
+            }
+            File.Delete(file);
+            return true;
+        }
     }
 }
