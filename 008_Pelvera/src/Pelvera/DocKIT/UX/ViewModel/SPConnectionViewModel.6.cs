@@ -73,7 +73,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                         // false, leaves the UI alone and lets the dialog handle the result.
                         async Task<bool> GetSuccess()
                         {
-                            bool isSuccess = await ConnectToSPOnline(credentialdialog);
+                            bool isSuccess = await ValidateTarget(credentialdialog);
 
                             if (isSuccess)
                             {
@@ -133,7 +133,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
 
                         #endregion
 
-                        AddCredentialDialogUIContainer(credentialdialog);
+                        ShowCredentialDialog(credentialdialog);
                     }
                 }
                 else if (TypeOfMigration == MigrationType.OneDrive && TypeOfUser == MigrationUserType.CurrentUser)
@@ -157,7 +157,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
 
                         async Task<bool> GetSuccess()
                         {
-                            bool isSuccess = await ConnectToSPOnline(credentialdialog);
+                            bool isSuccess = await ValidateTarget(credentialdialog);
 
                             if (isSuccess)
                             {
@@ -206,7 +206,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
 
                         #endregion
 
-                        AddCredentialDialogUIContainer(credentialdialog);
+                        ShowCredentialDialog(credentialdialog);
                     }
                 }
                 else if (TypeOfMigration == MigrationType.OneDrive && TypeOfUser == MigrationUserType.MultipleUsers)
@@ -230,7 +230,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
 
                         async Task<bool> GetSuccess()
                         {
-                            bool isSuccess = await ConnectToSPOnline(credentialdialog);
+                            bool isSuccess = await ValidateTarget(credentialdialog);
 
                             if (isSuccess)
                             {
@@ -277,7 +277,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
 
                         #endregion
 
-                        AddCredentialDialogUIContainer(credentialdialog);
+                        ShowCredentialDialog(credentialdialog);
                     }
                 }
                 else if (TypeOfMigration == MigrationType.SPOnPremises)
@@ -286,7 +286,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                     // after InitializeOffice365 reports success, so any failure takes the reset
                     // path in finally.
                     bool isConnectionSuccess = false;
-                    isConnectionSuccess = await InitializeOffice365();
+                    isConnectionSuccess = await ConnectSourceSP();
 
                     if (isConnectionSuccess)
                     {
