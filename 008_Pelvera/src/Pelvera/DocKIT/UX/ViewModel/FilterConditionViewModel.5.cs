@@ -5,6 +5,7 @@ using System.Linq;
 using System.Threading.Tasks;
 using System.Windows;
 using System.Windows.Forms;
+using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.UX.Model;
 using Pelvera.DocKIT.UX.View;
 using SPUIManagement.Wizards.Views;
@@ -288,21 +289,21 @@ namespace Pelvera.DocKIT.UX.ViewModel
         void DeleteItem(object obj)
         {
             FilterConditionModel item = obj as FilterConditionModel;
-            _mainViewModel.LoggerService.Info(string.Format(Constants.DeleteItem, string.Join(c.awx.vau(), item.SourceColumn, item.FilterCondition, item.TargetColumn)));
-            InformationMessageTracker.IsVisible = false;
+            LogService.ActiveLogWriter.WriteInfo(Guid.Empty, CLASS_NAME, nameof(DeleteItem), string.Format(Constants.DeleteItem, string.Join(c.awx.vau(), item.SourceColumn, item.OperatorValue, item.TargetColumn)));
+            mainWindoW.InfoMessageTextBlock.Visibility = Visibility.Collapsed;
 
             string information = string.Empty;
-            if (!string.IsNullOrWhiteSpace(item.FilterCondition))
+            if (!string.IsNullOrWhiteSpace(item.OperatorValue))
             {
-                information = string.Format(Constants.General_Delete, item.FilterCondition) + Environment.NewLine + Environment.NewLine + Constants.General_ConfirmationDelete;
+                information = string.Format(Constants.General_Delete, item.OperatorValue) + Environment.NewLine + Environment.NewLine + Constants.General_ConfirmationDelete;
             }
             else
                 information = Constants.General_Deletefilter;
             // Declining the prompt leaves both the item and the current selection unchanged.
-            if (mainWindoW.BoCoAKTokenControl.CustomMessageShow(information, _mainViewModel))
+            if (MessageBox.Show(information, Dockit365Constants.COMPONENT, MessageBoxButton.YesNo, MessageBoxImage.Question) == MessageBoxResult.Yes)
             {
                 DeleteCommon(item);
-                _mainViewModel.SelectedCollectionItem = null;
+                SelectedColumnMappingItem = null;
             }
         }
 
@@ -322,8 +323,8 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 // the threshold settings view model already exists.
                 if (_mainViewModel.ThresholdSettingsViewModel != null) _mainViewModel.ThresholdSettingsViewModel.allowToSelectActionBtn.IsEnabled = true;
             }
-            // The index message is refreshed after the removal so it reflects the new count.
-            AddMappingCriteriaIndexMessage();
+            // The rows are numbered again after the removal, so each RowIndex matches its place.
+            RefreshRows();
         }
         #endregion delete
         /// <summary>
@@ -354,16 +355,16 @@ namespace Pelvera.DocKIT.UX.ViewModel
         }
 
         /// <summary>
-        /// Hides the information message and refreshes the index message. It asks for confirmation
+        /// Hides the information message and numbers the rows again. It asks for confirmation
         /// only when there are items to clear.
         /// </summary>
         private void ExecuteClearAllButton(object obj)
         {
-            InformationMessageTracker.IsVisible = false;
-            AddMappingCriteriaIndexMessage();
+            mainWindoW.InfoMessageTextBlock.Visibility = Visibility.Collapsed;
+            RefreshRows();
             if (Configurer.Items.Count > 0)
             {
-                if (mainWindoW.BoCoAKTokenControl.CustomMessageShow(Constants.General_ClearAllMessageBox, _mainViewModel))
+                if (MessageBox.Show(Constants.General_ClearAllMessageBox, Dockit365Constants.COMPONENT, MessageBoxButton.YesNo, MessageBoxImage.Question) == MessageBoxResult.Yes)
                 {
                     Configurer.ClearMappingCriteriaItems();
                     // After clearing, the action selection button is enabled, as it is when the
