@@ -64,6 +64,8 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 {
                     siteContext = await SPOnlineClaimsContext.CreateContextAsync(siteURL, _GlobalClientContext, true);
                 }
+                // A new context holds no web until it is read.
+                await siteContext.GetWebAsync(siteURL);
 
                 // Switches to the URL the server resolved, so the reconnect and the stored
                 // PersonalUrl use that address instead of the batch input.
@@ -104,6 +106,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                         {
                             siteContext = await SPOnlineClaimsContext.CreateContextAsync(siteURL, _GlobalClientContext, true);
                         }
+                        await siteContext.GetWebAsync(siteURL);
                     }
 
                     // Only the first successful context is cached. Later entries pass it to
