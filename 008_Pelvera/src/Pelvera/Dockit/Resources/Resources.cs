@@ -9,7 +9,7 @@ namespace Pelvera.Dockit.Resources
     }
 
     /// <summary>Names of the licence key files and the agent processes.</summary>
-    internal static class Management
+    internal static partial class Management
     {
         internal const string EVALPUBKEYFILE = "EvalPublicKey.xml";
         internal const string EVALPRIVATEKEYFILE = "EvalPrivateKey.xml";
