@@ -62,7 +62,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
 
                     credentialdialog.URLText = Dockit365Constants.SPOnlineInvalidUrl;
 
-                    // The using block ends as soon as AddCredentialDialogUIContainer returns, yet
+                    // The using block ends as soon as ShowCredentialDialog returns, yet
                     // GetSuccess keeps a reference to the dialog. Any change here must keep the
                     // dialog usable when OnSuccess fires.
                     using (credentialdialog)
