@@ -10,7 +10,7 @@ namespace Pelvera.DocKIT.UX.Model
     /// <summary>
     /// ItemsToImportModel is used to represent the imported file system item.
     /// </summary>
-    public class ItemsToImportModel : ViewModelBase
+    public partial class ItemsToImportModel : ViewModelBase
     {
         /// <summary>
         /// Gets or sets the FileName property.

@@ -7,7 +7,7 @@ namespace Pelvera.DocKIT.UX.Model
     /// One migrated site or list as the history views read it from a run's records: the target
     /// web and list, their source, and the outcome.
     /// </summary>
-    public class SPOListInformationModel
+    public partial class SPOListInformationModel
     {
         public AuditLogType Type { get; set; }
         public string WebUrl { get; set; }

@@ -11,7 +11,7 @@ using SPUIManagement.Wizards.Views;
 namespace Pelvera.DocKIT.UX.Model
 {
     /// <summary>One row of the users history: a user's site, list or library in a run, with its counts.</summary>
-    public class UsersHistoryModel : ViewModelBase
+    public partial class UsersHistoryModel : ViewModelBase
     {
         public UserType Type { get; set; }
         public ItemType ItemType { get; set; }

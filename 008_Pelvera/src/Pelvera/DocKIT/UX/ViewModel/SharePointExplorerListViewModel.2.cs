@@ -22,15 +22,14 @@ namespace Pelvera.DocKIT.UX.ViewModel
     {
         private async Task LoadSharePoint2013Site()
         {
-            var webCacheItem = await context.GetWebAsync(WebUrl);
+            var webCacheItem = await _currentOnlineContext.GetWebAsync(WebUrl);
 
             var webInformation = webCacheItem;
             var timeZone = await webInformation.WebTimeZoneDescription;
             if (!string.IsNullOrWhiteSpace(timeZone))
             {
-                UserSettingService._timezone.SelectedTimeZoneName = timeZone;
-                await UserSettingService.SetUsersCurrentTimeZone();
-                await BindDateTimeModesForDateTimeColumn(webInformation);
+                WebTimeZoneDescription = CurrentWebTimeZoneDescription = timeZone;
+                SetTimeZoneValue(webInformation);
             }
         }
 

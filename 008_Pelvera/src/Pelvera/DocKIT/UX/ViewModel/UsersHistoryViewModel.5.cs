@@ -34,11 +34,11 @@ namespace Pelvera.DocKIT.UX.ViewModel
                     {
                         // Site IDs are compared ignoring case, so one import item can match
                         // several sub-site entries; each match gets its own row.
-                        foreach (var site in _subSitesInfos.Where(x => x.SourceWebId.Equals(importItem.SourceItemIdentity, StringComparison.InvariantCultureIgnoreCase)))
+                        foreach (var site in _subSitesInfos.Where(x => x.WebId.Equals(importItem.SourceItemIdentity, StringComparison.InvariantCultureIgnoreCase)))
                         {
-                            // new Guid throws FormatException on a malformed SourceWebId, which
+                            // new Guid throws FormatException on a malformed WebId, which
                             // aborts the whole loop through the outer catch.
-                            var siteInfo = _allListInfos.FirstOrDefault(x => x.WebId == new Guid(site.SourceWebId) && x.IsRootWeb);
+                            var siteInfo = _allListInfos.FirstOrDefault(x => x.WebId == new Guid(site.WebId) && x.IsRootWeb);
                             var item = new UsersHistoryModel();
 
                             item.Type = UserType.SPO;
@@ -100,7 +100,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                     {
                         // Matches by source list identity first, then falls back to the item
                         // identity; if neither matches, the import item is skipped without a row.
-                        var item = _allListInfos.FirstOrDefault(x => x.SourceListIdentity == importItem.SourceItemIdentity);
+                        var item = _allListInfos.FirstOrDefault(x => x.SourceListID == importItem.SourceItemIdentity);
                         if (item == null)
                         {
                             item = _allListInfos.FirstOrDefault(x => x.ItemIdentity == importItem.SourceItemIdentity);
@@ -154,7 +154,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
 
                         //mapping status to display on UX
 
-                        var historyItem = await GetListHistoryDetailsAsync(listitem.FilePath, _jobName, listitem.UserName, listitem);
+                        var historyItem = await GetProjectHistoryDetailsAsync(listitem.FilePath, _jobName, listitem.UserName, listitem);
                         if (historyItem != null)
                         {
                             // Errors outrank ignored files; the ErrorsCount check below can still
@@ -226,7 +226,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 }
                 // Runs only after every row has been built; it is skipped if an exception occurred
                 // earlier.
-                await GetPDFReportDetails();
+                await LoadListMigrationStatistics();
             }
             catch (Exception ex)
             {
