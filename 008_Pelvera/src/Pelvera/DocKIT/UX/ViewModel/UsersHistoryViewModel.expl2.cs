@@ -6,8 +6,11 @@ namespace Pelvera.DocKIT.UX.ViewModel
 {
     public partial class UsersHistoryViewModel
     {
-        /// <summary>The job's items whose history LoadingProcess shows, as the caller hands them in.</summary>
-        public List<ItemsToImportModel> _itemsToImport = new List<ItemsToImportModel>();
+        /// <summary>
+        /// The job's items whose history LoadingProcess shows, as the caller hands them in; left
+        /// unset here, since an import item holds WPF images that load only where WPF does.
+        /// </summary>
+        public List<ItemsToImportModel> _itemsToImport;
 
         /// <summary>The site rows, the list rows and all rows that LoadingProcess builds.</summary>
         public ObservableCollection<UsersHistoryModel> Items { get; } = new ObservableCollection<UsersHistoryModel>();
