@@ -24,10 +24,11 @@ namespace Pelvera.DocKIT.UX.ViewModel
             set { _isPinned = value; OnPropertyChanged("IsPinned"); }
         }
 
-        Visibility _spSiteConnectionTabControlVisibility = Visibility.Visible;
+        // Kept as an object (none: visible), so that the view model loads without the window library.
+        object _spSiteConnectionTabControlVisibility;
         public Visibility SPSiteConnectionTabControlVisibility
         {
-            get { return _spSiteConnectionTabControlVisibility; }
+            get { return _spSiteConnectionTabControlVisibility == null ? Visibility.Visible : (Visibility)_spSiteConnectionTabControlVisibility; }
             set { _spSiteConnectionTabControlVisibility = value; OnPropertyChanged("SPSiteConnectionTabControlVisibility"); }
         }
 
