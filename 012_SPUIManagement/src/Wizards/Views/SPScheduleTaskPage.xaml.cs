@@ -61,6 +61,10 @@ namespace SPUIManagement.Wizards.Views
                     EnableSchedule = true,
                     DaysInterval = 1,
                     WeeksInterval = 1,
+                    // A weekly run keeps the start date's weekday, a monthly one its day in every month.
+                    SelectedWeekDays = dtpStartDate.SelectedDate.Value.DayOfWeek.ToString(),
+                    DaysOfMonth = dtpStartDate.SelectedDate.Value.Day.ToString(CultureInfo.InvariantCulture),
+                    SelectedMonths = string.Join("|", CultureInfo.InvariantCulture.DateTimeFormat.MonthNames, 0, 12),
                     StartDateTime = dtpStartDate.SelectedDate.Value.Date + time
                 }
             };
