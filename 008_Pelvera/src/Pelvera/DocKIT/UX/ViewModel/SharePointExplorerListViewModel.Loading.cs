@@ -379,12 +379,19 @@ namespace Pelvera.DocKIT.UX.ViewModel
         {
             SourceIconCache cache = _sourceIconCaches.FirstOrDefault(c => c._icon == sender);
             if (cache == null) return;
+            SaveIcon(cache._icon, Pelvera.DocKIT.Core.Product.SourceIconFolderPath, cache._baseTemplate + c.awx.nif());
+            _sourceIconCaches.Remove(cache);
+        }
+
+        /// <summary>Writes a downloaded icon as a PNG file into the folder; a failure is logged.</summary>
+        private void SaveIcon(System.Windows.Media.Imaging.BitmapImage icon, string folder, string fileName)
+        {
             try
             {
-                System.IO.Directory.CreateDirectory(Pelvera.DocKIT.Core.Product.SourceIconFolderPath);
+                System.IO.Directory.CreateDirectory(folder);
                 var encoder = new System.Windows.Media.Imaging.PngBitmapEncoder();
-                encoder.Frames.Add(System.Windows.Media.Imaging.BitmapFrame.Create(cache._icon));
-                using (var stream = System.IO.File.Create(System.IO.Path.Combine(Pelvera.DocKIT.Core.Product.SourceIconFolderPath, cache._baseTemplate + c.awx.nif())))
+                encoder.Frames.Add(System.Windows.Media.Imaging.BitmapFrame.Create(icon));
+                using (var stream = System.IO.File.Create(System.IO.Path.Combine(folder, fileName)))
                 {
                     encoder.Save(stream);
                 }
@@ -393,7 +400,6 @@ namespace Pelvera.DocKIT.UX.ViewModel
             {
                 LogService.ActiveLogWriter.WriteError(Guid.NewGuid(), CurrentModuleName, CurrentObjectName, ex.Message);
             }
-            _sourceIconCaches.Remove(cache);
         }
         /// <summary>
         /// Deletes a list (named by its title), a folder or a file from the site; true when the

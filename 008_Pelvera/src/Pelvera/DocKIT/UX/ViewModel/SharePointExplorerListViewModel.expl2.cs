@@ -1,6 +1,5 @@
 using System;
 using System.Linq;
-using Pelvera.DocKIT.Core.Logging;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {
@@ -11,20 +10,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         {
             TargetIconCache cache = _targetIconCacheList.FirstOrDefault(c => c._icon == sender);
             if (cache == null) return;
-            try
-            {
-                System.IO.Directory.CreateDirectory(Pelvera.DocKIT.Core.Product.TargetIconFolderPath);
-                var encoder = new System.Windows.Media.Imaging.PngBitmapEncoder();
-                encoder.Frames.Add(System.Windows.Media.Imaging.BitmapFrame.Create(cache._icon));
-                using (var stream = System.IO.File.Create(System.IO.Path.Combine(Pelvera.DocKIT.Core.Product.TargetIconFolderPath, cache._baseTemplate + SPODataConstants.PngExtension)))
-                {
-                    encoder.Save(stream);
-                }
-            }
-            catch (Exception ex)
-            {
-                LogService.ActiveLogWriter.WriteError(Guid.NewGuid(), CurrentModuleName, CurrentObjectName, ex.Message);
-            }
+            SaveIcon(cache._icon, Pelvera.DocKIT.Core.Product.TargetIconFolderPath, cache._baseTemplate + SPODataConstants.PngExtension);
             _targetIconCacheList.Remove(cache);
         }
     }
