@@ -1,4 +1,3 @@
-using System.Linq;
 using System.Threading.Tasks;
 using System.Windows;
 using System.Collections.ObjectModel;
@@ -21,27 +20,30 @@ namespace Pelvera.DocKIT.UX.ViewModel
         public FilterConditionModel SelectedFolderItem { get; set; }
         public void ClearMappingCriteriaItems() => MappingFileColumns.Clear();
 
+        /// <summary>The picked row while it is still one of the screen's rows.</summary>
+        FilterConditionModel PickedRow => MappingFileColumns.Contains(_fileColumnMappingRow) ? _fileColumnMappingRow : null;
+
         // The picked row's candidate columns: the file and folder properties for the SharePoint
         // panel, the metadata file's columns for the local one.
         async Task GetMappedFilesSharePoint()
         {
-            foreach (var row in MappingFileColumns.Where(r => r == _fileColumnMappingRow).ToList()) row.FilePropertyColumns = await GetFileColumn();
+            if (PickedRow != null) PickedRow.FilePropertyColumns = await GetFileColumn();
         }
 
         async Task GetMappedFilesLocal()
         {
-            foreach (var row in MappingFileColumns.Where(r => r == _fileColumnMappingRow).ToList()) row.MetadataColumns = await getFilterColumnsDocModeFilderMode();
+            if (PickedRow != null) PickedRow.MetadataColumns = await getFilterColumnsDocModeFilderMode();
         }
 
         // Opens the chosen panel on the picked row, as the column mapping screen does.
         void CheckMetadataSharePoint() => Application.Current.Dispatcher.Invoke(() =>
         {
-            foreach (var row in MappingFileColumns.Where(r => r == _fileColumnMappingRow)) row.IsFileProperty = StringTable.ActivePanelState();
+            if (PickedRow != null) PickedRow.IsFileProperty = StringTable.ActivePanelState();
         });
 
         void CheckMetadataLocal() => Application.Current.Dispatcher.Invoke(() =>
         {
-            foreach (var row in MappingFileColumns.Where(r => r == _fileColumnMappingRow)) row.IsMetadataFile = StringTable.ActivePanelState();
+            if (PickedRow != null) PickedRow.IsMetadataFile = StringTable.ActivePanelState();
         });
     }
 }
