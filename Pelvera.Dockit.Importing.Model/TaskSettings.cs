@@ -80,19 +80,25 @@ namespace Pelvera.Dockit.Importing.Model
         }
 
         /// <summary>
+        /// The file-share wizard's mode for each job list task type: import and export take a
+        /// batch file, SharePoint migration picks the items in the explorers, and list jobs update
+        /// list items.
+        /// </summary>
+        public static readonly IReadOnlyDictionary<string, string> WizardModes = new Dictionary<string, string>
+        {
+            { "Dockit.Import", "NATIVEImportMode" },
+            { "Dockit.Export", "FileExporterMode" },
+            { "Dockit.XPlica", "FileBatchingMode" },
+            { "Dockit.AllList", "FileUpdatingMode" },
+        };
+
+        /// <summary>
         /// The job list's task type of a file-share wizard mode, the one the job was started with
         /// (the job list opens the wizard in the mode of that type); any other type is its own.
         /// </summary>
         public static string JobTypeOf(string mode)
         {
-            switch (mode)
-            {
-                case "NATIVEImportMode": return "Dockit.Import";
-                case "FileExporterMode": return "Dockit.Export";
-                case "FileBatchingMode": return "Dockit.XPlica";
-                case "FileUpdatingMode": return "Dockit.AllList";
-                default: return mode;
-            }
+            return WizardModes.FirstOrDefault(pair => pair.Value == mode).Key ?? mode;
         }
 
         public override bool Read()

@@ -1,6 +1,7 @@
 using System;
 using System.Windows.Controls;
 using System.Windows.Forms;
+using Pelvera.Dockit.Importing.Model;
 
 namespace Pelvera.Dockit.UIManagement.Wizard
 {
@@ -29,22 +30,14 @@ namespace Pelvera.Dockit.UIManagement.Wizard
         }
 
         /// <summary>
-        /// The file-share wizard's mode for a new job of a job list task type: import and export
-        /// take a batch file, SharePoint migration picks the items in the explorers, and list jobs
-        /// update list items. The job is saved under its type again (Importing.Model
-        /// TaskSettings.JobTypeOf), so editing opens it in the same mode; any other type is passed
-        /// unchanged.
+        /// The file-share wizard's mode for a new job of a job list task type. The job is saved
+        /// under its type again (TaskSettings.JobTypeOf), so editing opens it in the same mode; any
+        /// other type is passed unchanged.
         /// </summary>
         static string WizardMode(string taskType)
         {
-            switch (taskType)
-            {
-                case "Dockit.Import": return "NATIVEImportMode";
-                case "Dockit.Export": return "FileExporterMode";
-                case "Dockit.XPlica": return "FileBatchingMode";
-                case "Dockit.AllList": return "FileUpdatingMode";
-                default: return taskType;
-            }
+            string mode;
+            return taskType != null && TaskSettings.WizardModes.TryGetValue(taskType, out mode) ? mode : taskType;
         }
     }
 }
