@@ -84,8 +84,8 @@ namespace Pelvera.DocKIT.UX.View
         
 
         /// <summary>
-        /// This is the raw combo index, not the enum. Callers cast it using the same ordering rule
-        /// as VerifyCredentials.
+        /// This is the raw combo index, not the enum; CredentialDialogModes.ModeAt gives the mode
+        /// that the position names.
         /// </summary>
         public int SPAuth
         {
@@ -202,12 +202,12 @@ namespace Pelvera.DocKIT.UX.View
                     if (migrationType == MigrationEnvironmentTypes.Source)
                     {
                         dialogDesc.Text = ResourceStrings.PleaseEnterCrossFarm;
-                        cmbAuthMode.SelectedIndex = (int)authenticationMode;
+                        cmbAuthMode.SelectedIndex = CredentialDialogModes.PositionOf(authenticationMode);
                     }
                     else
                     {
                         dialogDesc.Text = ResourceStrings.PleaseEnterCrossFarmTarget;
-                        cmbAuthMode.SelectedIndex = (int)authenticationMode;
+                        cmbAuthMode.SelectedIndex = CredentialDialogModes.PositionOf(authenticationMode);
                         clmCookie.Visibility = Visibility.Collapsed;
                         frm_cookie.Visibility = Visibility.Collapsed;
                         // On the target side the two cookie-based items are hidden and index 3 is
@@ -217,7 +217,7 @@ namespace Pelvera.DocKIT.UX.View
 
                     break;
                 default:
-                    cmbAuthMode.SelectedIndex = (int)authenticationMode;
+                    cmbAuthMode.SelectedIndex = CredentialDialogModes.PositionOf(authenticationMode);
                     break;
             }
             
@@ -244,7 +244,7 @@ namespace Pelvera.DocKIT.UX.View
             if (!String.IsNullOrWhiteSpace(_userName) && authenticationMode != SPAuthenticationMode.ForAccessToken && !this.showdialog)
             {
                 cmbProfile.Text = _userName;
-                cmbAuthMode.SelectedIndex = (int)authenticationMode;
+                cmbAuthMode.SelectedIndex = CredentialDialogModes.PositionOf(authenticationMode);
             }
         }
 
@@ -431,9 +431,7 @@ namespace Pelvera.DocKIT.UX.View
             {
                 if (IsCheckWindows())
                 {
-                    // The combo box index is cast straight to SPAuthenticationMode, so the item
-                    // order in the XAML must match the enum values.
-                    SPAuthenticationMode authMode = (SPAuthenticationMode)(cmbAuthMode.SelectedIndex);
+                    SPAuthenticationMode authMode = CredentialDialogModes.ModeAt(cmbAuthMode.SelectedIndex);
 
                     if (authMode == SPAuthenticationMode.MSOnline)
                     {
@@ -529,7 +527,7 @@ namespace Pelvera.DocKIT.UX.View
 
         private void cmbAuthMode_SelectionChanged(object sender, SelectionChangedEventArgs e)
         {
-            SPAuthenticationMode mode = (SPAuthenticationMode)(cmbAuthMode.SelectedIndex);
+            SPAuthenticationMode mode = CredentialDialogModes.ModeAt(cmbAuthMode.SelectedIndex);
             
             switch (mode)
             {
@@ -564,5 +562,20 @@ namespace Pelvera.DocKIT.UX.View
              // the saved-profile placeholder, even if it happens to match the placeholder dots.
              this.txbPassword.Tag = string.Empty;
         }
+    }
+
+    /// <summary>
+    /// The sign-in mode that each position of the credential dialog's list names (Windows, Claims,
+    /// Office 365, Access Token); the modes' own values do not follow the list.
+    /// </summary>
+    public static class CredentialDialogModes
+    {
+        private static readonly SPAuthenticationMode[] Modes = { SPAuthenticationMode.Default, SPAuthenticationMode.Claims, SPAuthenticationMode.MSOnline, SPAuthenticationMode.ForAccessToken };
+
+        /// <summary>The mode at a position; a position off the list (none chosen) stays as it is.</summary>
+        public static SPAuthenticationMode ModeAt(int position) => position >= 0 && position < Modes.Length ? Modes[position] : (SPAuthenticationMode)position;
+
+        /// <summary>The position of a mode; -1 (none chosen) for a mode that the list does not name.</summary>
+        public static int PositionOf(SPAuthenticationMode mode) => Array.IndexOf(Modes, mode);
     }
 }
