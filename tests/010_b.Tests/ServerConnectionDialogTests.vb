@@ -18,4 +18,19 @@ Public Class ServerConnectionDialogTests
         End Using
     End Sub
 
+    ' J010-1: each position of the dialog's sign-in list gives the mode it names, and a given mode
+    ' selects its own entry.
+    <Fact>
+    Public Sub EachAuthenticationChoiceGivesTheModeItNames()
+        Using dialog As New b.bvRbTZ()
+            dialog.AuthenticationCombobox.SelectedItem = "AnonymousAuthentication"
+            Assert.Equal(Pelvera.SharePoint.Remoting.RequestManagement.SPAuthenticationMode.None, dialog.Authmode)
+            dialog.AuthenticationCombobox.SelectedItem = "Windows Authentication"
+            Assert.Equal(Pelvera.SharePoint.Remoting.RequestManagement.SPAuthenticationMode.Windows, dialog.Authmode)
+
+            dialog.Authmode = Pelvera.SharePoint.Remoting.RequestManagement.SPAuthenticationMode.None
+            Assert.Equal("AnonymousAuthentication", CStr(dialog.AuthenticationCombobox.SelectedItem))
+        End Using
+    End Sub
+
 End Class

@@ -71,15 +71,19 @@ Public Class bvRbTZ
     End Property
 
 
+    ' The mode each position of the list names: anonymous sign-in sends no account (None); basic
+    ' and Windows authentication both send the account with each request (Windows).
+    Private Shared ReadOnly ListModes() As SPAuthenticationMode = {SPAuthenticationMode.None, SPAuthenticationMode.Windows, SPAuthenticationMode.Windows}
+
     Public Property Authmode As SPAuthenticationMode
         Get
 
-            ' The list position is cast straight to the enum, so the designer's item order must
-            ' match SPAuthenticationMode's numeric values; with nothing selected this yields -1.
-            Return CType(AuthenticationCombobox.SelectedIndex, SPAuthenticationMode)
+            ' With nothing selected this yields -1.
+            Return If(AuthenticationCombobox.SelectedIndex < 0, CType(-1, SPAuthenticationMode), ListModes(AuthenticationCombobox.SelectedIndex))
         End Get
         Set(ByVal value As SPAuthenticationMode)
-            AuthenticationCombobox.SelectedIndex = value
+            ' Windows selects "Windows Authentication"; a mode the list does not name selects nothing.
+            AuthenticationCombobox.SelectedIndex = Array.LastIndexOf(ListModes, value)
         End Set
     End Property
 
