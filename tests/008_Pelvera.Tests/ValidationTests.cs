@@ -6,6 +6,7 @@ using Pelvera.DocKIT.Core;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.Core.Utilities;
+using Pelvera.DocKIT.UX.ViewModel;
 using Xunit;
 
 namespace DockitMigrator.Tests
@@ -14,7 +15,8 @@ namespace DockitMigrator.Tests
     {
         /// <summary>
         /// J008-9: the validation screen's run checks the project's batch file once for each chosen
-        /// check: the names check fails on a file name SharePoint refuses, the URL check passes.
+        /// check: the names check fails on a file name SharePoint refuses, the URL check passes;
+        /// after a reload the screen reads the refused file back from the names check's report.
         /// </summary>
         [Fact]
         public async Task EachChosenCheckReportsItsOutcome()
@@ -25,6 +27,7 @@ namespace DockitMigrator.Tests
             {
                 var project = new ProjectSettings { Name = "Checked" };
                 await project.SaveAsync();
+                project.ProjectValidationFolder = Path.Combine(Product.ProjectsFolderPath, project.Name, ProjectSettings.VALIDATION_FOLDER_NAME);
                 string share = Path.Combine(_data, "share");
                 Directory.CreateDirectory(share);
                 File.WriteAllText(Path.Combine(share, "q#2.csv"), "a");
@@ -38,6 +41,16 @@ namespace DockitMigrator.Tests
                 Assert.True(completed);
                 Assert.False(results[ValidatorType.ValidNames]);
                 Assert.True(results[ValidatorType.UrlLength]);
+                var reloaded = new ProjectSettings { Name = "Checked", ProjectValidationFolder = project.ProjectValidationFolder };
+                Assert.Equal(Path.Combine(share, "q#2.csv"), Assert.Single(await new ValidationActvityViewer(ValidatorType.ValidNames, reloaded).ReadLogs()).Source);
+                Assert.Empty(await new ValidationActvityViewer(ValidatorType.UrlLength, reloaded).ReadLogs());
+
+                // The job screens' own checks keep their findings too: a source that is gone fails
+                // the source location check, whose report names it.
+                string gone = Path.Combine(_data, "gone");
+                File.WriteAllLines(project.BatchFile, new[] { "SourcePath,TargetPath", gone + ",https://tenant.example/sites/t/Shared Documents" });
+                await new ValidatorService(project, new List<ValidatorType> { ValidatorType.SourceContainer }, null, null, new CancellationTokenSource()).StartAsync(null, null);
+                Assert.Equal(gone, Assert.Single(await new ValidationActvityViewer(ValidatorType.SourceContainer, reloaded).ReadLogs()).Source);
             }
             finally
             {

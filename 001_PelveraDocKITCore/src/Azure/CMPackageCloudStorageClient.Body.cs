@@ -438,11 +438,13 @@ namespace Pelvera.DocKIT.Core.Azure
         /// <summary>
         /// Runs the check the validator's type names over every entity: its source must exist, and
         /// for names, URL length and file size each file that goes must pass; reports the share of
-        /// entities checked.
+        /// entities checked. Its findings go to the check's report in the project's validation
+        /// folder, where the validation screen reads them: a line of column names, then one line each.
         /// </summary>
         public Task<bool> ValidateAsync()
         {
             bool valid = true;
+            var findings = new List<string> { "Source,Destination,Remarks" };
             for (int i = 0; i < _entities.Count && CanProceed; i++)
             {
                 var entity = _entities[i];
@@ -453,9 +455,16 @@ namespace Pelvera.DocKIT.Core.Azure
                 {
                     valid = false;
                     LogService.ActiveLogWriter.WriteWarning(_correlationId, nameof(CMPackageCloudStorageClient), nameof(ValidateAsync), ValidatorType.ToString(), failure);
+                    findings.Add(string.Join(",", failure, entity.TargetPath, Pelvera.DocKIT.UX.View.EnumDescriptions.ToDescription(ValidatorType)));
                 }
 
                 ValidationReport?.Report((i + 1) * 100.0 / _entities.Count);
+            }
+
+            if (!valid && _project.ProjectValidationFolder != null)
+            {
+                Directory.CreateDirectory(_project.ProjectValidationFolder);
+                File.WriteAllLines(_project.GetValidationLogPath(ValidatorType, true), findings);
             }
 
             return Task.FromResult(valid);

@@ -694,7 +694,8 @@ namespace Pelvera.DocKIT.Core.Settings
         /// <summary>
         /// With FullPath false this returns only the report file name, for example
         /// "SiteQuotaValidator.html". With FullPath true it joins that name to
-        /// ProjectValidationFolder. Unknown validator types return the folder itself.
+        /// ProjectValidationFolder. A check not named below takes its type's name, for example
+        /// "SourceContainerValidator.html".
         /// </summary>
         public string GetValidationLogPath(ValidatorType ValidationType, bool FullPath)
         {
@@ -808,7 +809,10 @@ namespace Pelvera.DocKIT.Core.Settings
                         }   
                     default:
                         {
-                            FolderPath = ProjectValidationFolder;
+                            // The job screens' source and destination checks, which the list above
+                            // does not name, report under their type's name.
+                            string name = ValidationType + "Validator.html";
+                            FolderPath = FullPath ? Path.Combine(ProjectValidationFolder, name) : name;
                             break;
                         }
                 }
@@ -934,7 +938,10 @@ namespace Pelvera.DocKIT.Core.Settings
                         }
                     default:
                         {
-                            FolderPath = ProjectValidationFolder;
+                            // The job screens' source and destination checks, which the list above
+                            // does not name, report under their type's name.
+                            string name = ValidationType + "Validator.html";
+                            FolderPath = FullPath ? Path.Combine(ProjectValidationFolder, name) : name;
                             break;
                         }
                 }
