@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Data.SQLite;
 using System.IO;
 using System.Linq;
 using System.Security.Cryptography;
@@ -48,6 +49,7 @@ namespace Pelvera.DocKIT.Core.Azure
         internal long itemsCount;
         internal readonly ReplicatorAudit _replicatorAudit;
         public ValidatorActivityTracker _Validationtracker;
+        private SQLiteRegistryService _registry;
 
         public CMPackageCloudStorageClient(SPOnlineClaimsContext context, ProjectSettings project)
         {
@@ -134,6 +136,7 @@ namespace Pelvera.DocKIT.Core.Azure
             _statistics._currentStage = CMPackageCloudUploadStages.UploadFilesStage;
             try
             {
+                await OpenRegistryAsync().ConfigureAwait(false);
                 await LoadMetadataAsync().ConfigureAwait(false);
                 var storage = await ProvisionStorageAsync().ConfigureAwait(false);
                 generator = new CMPackageGenerator(this);
@@ -416,6 +419,23 @@ namespace Pelvera.DocKIT.Core.Azure
             {
                 if (!string.IsNullOrEmpty(_project.TimestampLogsFolder))
                     await _statistics.SaveAsync(_project.TimestampLogsFolder).ConfigureAwait(false);
+                if (_registry != null)
+                {
+                    await _registry.CloseAsync().ConfigureAwait(false);
+                    _registry.CloseStore();
+                }
+
+                // The run's activity report (and, for on-premises jobs, its activity database and
+                // statistics) is made from its activity log.
+                using (var generator = new ActivityLogGenerator(_project.MigrationJobType, _project.TimestampLogsFolder))
+                {
+                    if (await generator.PrepareAsync().ConfigureAwait(false))
+                    {
+                        await generator.GenerateAsync().ConfigureAwait(false);
+                        if (_project.MigrationJobType == JobType.SPOnPremises)
+                            await generator.GetStatisticsAsync().ConfigureAwait(false);
+                    }
+                }
             }
             catch (Exception ex)
             {
@@ -423,6 +443,35 @@ namespace Pelvera.DocKIT.Core.Azure
             }
 
             return _executionResult;
+        }
+
+        /// <summary>
+        /// Opens the run's registry in its time-stamped folder, the store the history screen hands
+        /// to the post-migration verifier: one row for each file and folder the run packaged.
+        /// </summary>
+        private async Task OpenRegistryAsync()
+        {
+            Directory.CreateDirectory(_project.TimestampFolder);
+            _registry = new SQLiteRegistryService(Path.Combine(_project.TimestampFolder, _project.Name + ".log"), Token);
+            if (await _registry.CreateOrOpenRegistryStoreAsync().ConfigureAwait(false))
+                await _registry.ExecuteNonQueryAsync(new SQLiteCommand("CREATE TABLE IF NOT EXISTS Records (SourceIndex INTEGER, PackageIndex INTEGER, Source TEXT, WebUrl TEXT, WebServerRelativeUrl TEXT, ListId GUID, TargetFolderUrl TEXT, TargetItemUrl TEXT, TargetItemId GUID, ItemType TEXT, State TEXT)")).ConfigureAwait(false);
+            else
+                _registry = null;
+        }
+
+        /// <summary>Adds a packaged file or folder, by its target address, to the run's registry.</summary>
+        internal Task RegisterAsync(CMPackageCloudUploadManifestRecord record, string target)
+        {
+            if (_registry == null)
+                return Task.CompletedTask;
+            Func<string, string> serverRelative = url => "/" + Uri.UnescapeDataString(Uri.TryCreate(url, UriKind.Absolute, out var uri) ? uri.AbsolutePath : url).Trim('/');
+            string item = serverRelative(target);
+            var values = new object[] { record.SourceIndex, StorageInformation.JobIndex, record.SourceItem.FullName, _context?.BaseAddress?.ToString() ?? string.Empty, _context?.BaseAddress?.AbsolutePath.TrimEnd('/') ?? string.Empty,
+                record.DestinationListCache?.ID ?? Guid.Empty, record.IsDirectory ? item : serverRelative(record.DestinationFolderPath), item, Guid.Parse(record.ManifestedItemId), record.IsDirectory ? Strings.FolderText : "File", "Packaged" };
+            var command = new SQLiteCommand("INSERT INTO Records VALUES (@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7, @p8, @p9, @p10)");
+            for (int i = 0; i < values.Length; i++)
+                command.Parameters.AddWithValue("@p" + i, values[i]);
+            return _registry.ExecuteNonQueryAsync(command);
         }
 
         /// <summary>Starts sending the statistics to the executive every two seconds; only the first call starts it.</summary>

@@ -449,6 +449,7 @@ namespace Pelvera.DocKIT.Core.Azure
                 IsDirectory = record.IsDirectory;
                 string target = record.DestinationFolderPath.TrimEnd('/') + "/" + record.SourceNameLiteral.NewName;
                 string url = _client.RelativeToWeb(target);
+                await _client.RegisterAsync(record, target).ConfigureAwait(false);
                 var item = record.SourceItem;
                 if (record.IsDirectory)
                 {
