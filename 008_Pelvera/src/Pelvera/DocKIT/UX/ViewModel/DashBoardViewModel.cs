@@ -120,10 +120,17 @@ namespace Pelvera.DocKIT.UX.ViewModel
             else LoadProjectSettings(project);
         }
 
-        /// <summary>Starts a new job of the chosen <see cref="GrdMigrationType"/>.</summary>
+        /// <summary>
+        /// Shows the new-job screen of the chosen <see cref="GrdMigrationType"/> in the migration
+        /// area's frame in place of the dashboard: OneDrive's, else SharePoint's (Office 365 and
+        /// on-premises jobs).
+        /// </summary>
         public void GetViewToNewJob()
         {
-            GetProjectDetails(new DashBoardModel { ProjectName = View.DashBoarConstants.NEWPROJECT, IsNewProject = true });
+            if (!((Application.Current.MainWindow as DockitMigrator.MainWindow)?.MainFrame.Content is View.MainPage page))
+                return;
+            page._mainViewModel.dashBoardVisiblity = Visibility.Collapsed;
+            page.MainPageFrame.Navigate(GrdMigrationType == MigrationType.OneDrive ? (object)new View.NewJobODView() : new View.NewJobSPOView());
         }
 
         private void LoadProjectSettings(DashBoardModel project)

@@ -141,6 +141,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         public void DisplayDashBoardView()
         {
             DashBoardVModel.EnumerateJobs();
+            dashBoardVisiblity = Visibility.Visible;
             ShowMainTab(0);
         }
 

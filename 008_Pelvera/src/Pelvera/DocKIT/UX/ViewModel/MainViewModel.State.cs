@@ -28,7 +28,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         private bool _isEnabled = true;
         private Visibility _elapsedTimeVisible = Visibility.Collapsed;
         private Visibility _spConnectionVisiblity = Visibility.Visible;
-        private Visibility _dashBoardVisiblity = Visibility.Collapsed;
+        private Visibility _dashBoardVisiblity = Visibility.Visible;
         private string _jobCategoryText;
         private string _popMessage;
         private string _timeZonevalidationErrorMsg;
