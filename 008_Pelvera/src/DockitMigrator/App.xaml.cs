@@ -43,6 +43,7 @@ namespace DockitMigrator
             //Logic for checking communication and authentication with Gateway Server
             if (!ProductStatisticsManager.CreateGatewayObject("DockIT_Migrator_v1100"))
             {
+                Shutdown();
                 return;
             }
 
@@ -57,11 +58,13 @@ namespace DockitMigrator
                 System.Windows.Forms.MessageBox.Show(Pelvera.Windows.Application.Usage.Product.ShortName + " is closing because of the following error." + System.Environment.NewLine +
                     System.Environment.NewLine + "An error occured while reading essential information from the Windows registry in this computer." + System.Environment.NewLine +
                      TaskManagerBase.DataRetrieveError, Pelvera.Windows.Application.Usage.Product.ShortName, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
+                Shutdown();
                 return;
             }
 
             else if (!LoadErrorLog())
             {
+                Shutdown();
                 return;
             }
             ProductStatisticsManager.CreateInstance();
