@@ -273,16 +273,6 @@ namespace Pelvera.DocKIT.UX.ViewModel
                         }
                         status = null;
                     }
-
-                    await Application.Current.Dispatcher.BeginInvoke(new Action(() =>
-                    {
-                        var srouceUrlPath = siteInfo.SourceUrl;
-                        if (string.IsNullOrEmpty(srouceUrlPath) && siteInfo.SourceOptions.HasValue && siteInfo.SourceOptions.Value == SourceOptions.FileSystem)
-                        {
-                            srouceUrlPath = siteInfo.SourcePath;
-                        }
-                        UserHistoryItems.Add(UserHistorymodel);
-                    }));
                 }
             }
             catch (Exception ex)
