@@ -115,6 +115,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 UsersHistoryViewModel usersHistory = await ReadHistoryJob(run.FilePath);
                 ProjectSettings settings = usersHistory._jobSettings;
                 MainPage mainPage = (Application.Current.MainWindow as DockitMigrator.MainWindow).MainFrame.Content as MainPage;
+                mainPage._mainViewModel.dashBoardVisiblity = Visibility.Collapsed;
                 if (OpensRunDetail(settings))
                 {
                     ProjectHistoryDetailsViewModel details = new ProjectHistoryDetailsViewModel { _historyPath = run.FilePath, _jobName = run.JobName, JobType = settings.MigrationJobType, JobUserType = settings.MigrationJobUserType };
