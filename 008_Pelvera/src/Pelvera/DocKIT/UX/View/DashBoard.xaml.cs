@@ -738,6 +738,8 @@ namespace Pelvera.DocKIT.UX.View
                     MainApp.MainWindow frm = new MainApp.MainWindow(){
                         TaskName = _dashBoardViewModel.SelectedJob.ProjectName,
                         ExportItems = dt,
+                        SourceUrl = settingsInternal.SourceUrl,
+                        TargetUrl = settingsInternal.Url,
                         TargetAuthenticationMode = "Online",
                         SourceAuthenticationMode = settingsInternal.profileManager.SourceAuthenticationMode.ToString(),
                         SourceUserName = settingsInternal.profileManager.SourceProfileName,
