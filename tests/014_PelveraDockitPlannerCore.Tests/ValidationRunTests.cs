@@ -10,6 +10,7 @@ using System.Xml.XPath;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.Core.SharePoint;
 using Pelvera.Dockit.Planner.Core.SharePoint;
+using Pelvera.Dockit.Planner.ViewModel;
 using SharePointStandIn;
 using Xunit;
 
@@ -39,17 +40,16 @@ namespace Pelvera.Dockit.Planner.Core.Tests
             base.Dispose();
         }
 
-        // The contexts come from the cookie factory, as after a sign-in: the credential factory stops at its
-        // signed-in user query, whose address and XPaths are hidden strings.
+        // The contexts come from the cookie factory, as after a sign-in (the credential factory stops at its
+        // signed-in user query, whose address and XPaths are hidden strings), and the window's connection
+        // pages read their webs.
         private async Task<SPWebCache> MountWebAsync(string path)
         {
             var site = new Uri(_server.BaseUrl + path);
             var cookies = new CookieContainer();
             cookies.Add(site, new Cookie("SPWebUrl", _server.BaseUrl + "/") { Path = "/" });
             SPOnlineClaimsContext context = await SPOnlineClaimsContext.CreateContextAsync(site.ToString(), cookies);
-            SPWebCache web = await context.GetWebAsync(site.ToString());
-            await web.MountAsync();
-            return web;
+            return await SharePointConnectionViewModel.LoadWebAsync(context);
         }
 
         // The list as the run mounts it: by the id its web's REST service gives.
@@ -99,10 +99,6 @@ namespace Pelvera.Dockit.Planner.Core.Tests
             var handler = new SharePointSourceHandler(_folder, _folder);
             SPWebCache source = await MountWebAsync("/sites/old");
             SPWebCache target = await MountWebAsync("/sites/new");
-            // The credential factory fills the principal caches after its hidden user query; here the
-            // contexts read them through their own site-user query.
-            await source.Context.GetSiteUsersAsync();
-            await target.Context.GetSiteUsersAsync();
             await new SharePointPermissionValidation(handler).ValidateSiteUserPermissionAsync(source, target, report => Task.CompletedTask);
             await new SharePointPermissionValidation(handler).ValidateListUserPermissionAsync(await MountDocsAsync(source), source, target, report => Task.CompletedTask);
 

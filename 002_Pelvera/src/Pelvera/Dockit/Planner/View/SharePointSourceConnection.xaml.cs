@@ -210,7 +210,7 @@ namespace Pelvera.Dockit.Planner.View
                     if (connectionViewModel._spContext != null)
                     {
                         connectionViewModel.SourceContext = connectionViewModel._spContext;
-                        connectionViewModel._sourcerWebCache = connectionViewModel._spContext.Web;
+                        connectionViewModel._sourcerWebCache = await SharePointConnectionViewModel.LoadWebAsync(connectionViewModel._spContext);
                         // The server version is stored as text for display.
                         connectionViewModel.SourceSharePoint = connectionViewModel._spContext.Version.ToString();
                         returnSuccess = true;

@@ -156,7 +156,7 @@ namespace Pelvera.Dockit.Planner.View
                         if (connectionVieModel._spContext != null)
                         {
                             connectionVieModel.TargetContext = connectionVieModel._spContext;
-                            connectionVieModel._targetWebCache = connectionVieModel._spContext.Web;
+                            connectionVieModel._targetWebCache = await SharePointConnectionViewModel.LoadWebAsync(connectionVieModel._spContext);
                             connectionVieModel.TargetSharePoint = connectionVieModel._spContext.Version.ToString();
                             result = true;
                         }

@@ -63,6 +63,17 @@ namespace Pelvera.Dockit.Planner.ViewModel
         public bool _TaskHistoryShown { get { return _taskHistoryShown; } set { _taskHistoryShown = value; OnPropertyChanged(); } }
 
         /// <summary>
+        /// The web of a connected context, with its site's users and groups, which the checks
+        /// compare: a context made from sign-in cookies has read neither yet.
+        /// </summary>
+        public static async Task<SPWebCache> LoadWebAsync(SPClaimsContext context)
+        {
+            SPWebCache web = context.Web ?? await context.GetWebAsync(context.BaseAddress.AbsoluteUri);
+            await context.GetSiteUsersAsync();
+            return web;
+        }
+
+        /// <summary>
         /// The validators' status callback: copies the run's running figures for the progress page.
         /// </summary>
         internal Task ReportStatusAsync(SharePointStatisticsReport report)
