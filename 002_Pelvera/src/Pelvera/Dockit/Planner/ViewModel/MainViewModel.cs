@@ -146,12 +146,15 @@ namespace Pelvera.Dockit.Planner.ViewModel
                             isSourceConnected = await mainWindow._sourceConnectionPage.ConnectSourceSharePoint(spConnViewModel);
                         }
 
-                        // Every later row skips the source connect once it has succeeded, so the
-                        // loop returns here only when the first connect fails or a cancel was
-                        // requested; the results and error panels below are then never updated.
-                        if (_tokenSource.IsCancellationRequested || !isSourceConnected)
+                        // Every later row skips the source connect once it has succeeded. A failed
+                        // connect leaves the loop for the error panel below.
+                        if (_tokenSource.IsCancellationRequested)
                         {
                             return;
+                        }
+                        if (!isSourceConnected)
+                        {
+                            break;
                         }
                         if (!string.IsNullOrEmpty(spConnViewModel._spContext.MigrationType))
                         {
@@ -173,12 +176,16 @@ namespace Pelvera.Dockit.Planner.ViewModel
                             isTargetConnected = await mainWindow._targetConnectionPage.ConnectTargetSharePoint(spConnViewModel);
                         }
 
-                        // A failed target connect also leaves the method at once, so the failure
-                        // branch inside the loop is reached only when the source URL is null and
-                        // the target connect is skipped.
-                        if (_tokenSource.IsCancellationRequested || !isTargetConnected)
+                        // A failed target connect also leaves the loop for the error panel, so the
+                        // failure branch inside the loop is reached only when the source URL is
+                        // null and the target connect is skipped.
+                        if (_tokenSource.IsCancellationRequested)
                         {
                             return;
+                        }
+                        if (!isTargetConnected)
+                        {
+                            break;
                         }
 
                         if (isTargetConnected)
