@@ -18,12 +18,16 @@ namespace Pelvera.Dockit.Planner.Core.Tests
 {
     public class ValidationRunTests : LogFolderTest
     {
-        private const string Farm = "{\"Version\":\"16.0.0.5000\",\"Sites\":["
+        private static readonly string Farm = "{\"Version\":\"16.0.0.5000\",\"Sites\":["
             + "{\"Users\":[{\"Id\":8,\"LoginName\":\"i:0#.w|standin\\\\bob\",\"Title\":\"Bob\"}],\"Groups\":[{\"Id\":3,\"Title\":\"Team\"},{\"Id\":4,\"Title\":\"Old readers\"}],"
             + "\"RootWeb\":{\"Title\":\"Old team\",\"ServerRelativeUrl\":\"/sites/old\",\"LastItemModifiedDate\":\"2020-01-01T00:00:00Z\","
             + "\"Lists\":[{\"Title\":\"Docs\",\"RootFolderUrl\":\"/sites/old/Docs\",\"BaseTemplate\":101,\"HasUniqueRoleAssignments\":true,\"WorkflowAssociations\":{\"Approval\":\"ContentApprovalFeature\"},"
-            + "\"Items\":[{\"Values\":{\"FileLeafRef\":\"a.docx\"}},{\"Values\":{\"FileLeafRef\":\"b.docx\"}}]}]}},"
-            + "{\"Groups\":[{\"Id\":5,\"Title\":\"Team\"}],\"RootWeb\":{\"Title\":\"New team\",\"ServerRelativeUrl\":\"/sites/new\"}}]}";
+            + "\"Items\":[{\"Values\":{\"FileLeafRef\":\"a.docx\"}},{\"Values\":{\"FileLeafRef\":\"b.docx\"}}]}," + Regions("Text") + "]}},"
+            + "{\"Groups\":[{\"Id\":5,\"Title\":\"Team\"}],\"RootWeb\":{\"Title\":\"New team\",\"ServerRelativeUrl\":\"/sites/new\",\"Lists\":[" + Regions("Choice") + "]}}]}";
+
+        // A list whose view shows a Region column of the given type.
+        private static string Regions(string type) => "{\"Title\":\"Regions\",\"Fields\":[{\"InternalName\":\"Title\",\"Title\":\"Title\"},"
+            + "{\"InternalName\":\"Region\",\"Title\":\"Region\",\"TypeAsString\":\"" + type + "\"}],\"Views\":[{\"Title\":\"By region\",\"ViewFields\":[\"Title\",\"Region\"]}]}";
 
         private readonly string _folder = Path.Combine(Path.GetTempPath(), "planner-run-" + Guid.NewGuid().ToString("N"));
         private readonly StandInServer _server;
@@ -53,9 +57,9 @@ namespace Pelvera.Dockit.Planner.Core.Tests
         }
 
         // The list as the run mounts it: by the id its web's REST service gives.
-        private static async Task<SPListCache> MountDocsAsync(SPWebCache web)
+        private static async Task<SPListCache> MountListAsync(SPWebCache web, string title = "Docs")
         {
-            XPathDocument found = await web.Context.GetDocumentAsync("/sites/old/_api/web/lists/getbytitle('Docs')?$select=Id", false);
+            XPathDocument found = await web.Context.GetDocumentAsync(web.ServerRelativeUrl + "/_api/web/lists/getbytitle('" + title + "')?$select=Id", false);
             var list = new SPListCache(web.Context, web, new Guid(found.CreateNavigator().SelectSingleNode("//d:Id", SPOnlineClaimsContext.DefaultNamespaces).Value));
             await list.MountAsync();
             return list;
@@ -80,7 +84,7 @@ namespace Pelvera.Dockit.Planner.Core.Tests
             var handler = new SharePointSourceHandler(_folder, _folder);
             SPWebCache web = await MountWebAsync("/sites/old");
             await handler.GetWebInfoAsync(web);
-            SPListCache list = await MountDocsAsync(web);
+            SPListCache list = await MountListAsync(web);
             await handler.OnPropagateEntityAsync(list, handler.Token, report => Task.CompletedTask);
             handler.CloseSQLiteConnection();
 
@@ -100,7 +104,7 @@ namespace Pelvera.Dockit.Planner.Core.Tests
             SPWebCache source = await MountWebAsync("/sites/old");
             SPWebCache target = await MountWebAsync("/sites/new");
             await new SharePointPermissionValidation(handler).ValidateSiteUserPermissionAsync(source, target, report => Task.CompletedTask);
-            await new SharePointPermissionValidation(handler).ValidateListUserPermissionAsync(await MountDocsAsync(source), source, target, report => Task.CompletedTask);
+            await new SharePointPermissionValidation(handler).ValidateListUserPermissionAsync(await MountListAsync(source), source, target, report => Task.CompletedTask);
 
             List<ValidationReport> found = await handler.GetPreValidationResultsAsync(CancellationToken.None, "Users");
             List<ValidationReport> bob = found.Where(r => r.Object.EndsWith("bob")).ToList();
@@ -116,19 +120,41 @@ namespace Pelvera.Dockit.Planner.Core.Tests
         {
             var handler = new SharePointSourceHandler(_folder, _folder);
             SPWebCache source = await MountWebAsync("/sites/old");
-            await new WorkflowValidation(handler).ValidateWorkflowsAsyc(source, await MountWebAsync("/sites/new"), await MountDocsAsync(source));
+            await new WorkflowValidation(handler).ValidateWorkflowsAsyc(source, await MountWebAsync("/sites/new"), await MountListAsync(source));
 
-            // The check stores its finding through a call it does not await: the store is read beside it.
+            Assert.Equal(new[] { "Docs: ContentApproval (ContentApprovalFeature)" }, await ReadFindingsAsync("Workflows"));
+            handler.CloseSQLiteConnection();
+        }
+
+        [Fact]
+        public async Task AViewColumnOfAnotherTypeOnTheTargetIsReported()
+        {
+            var handler = new SharePointSourceHandler(_folder, _folder);
+            SPWebCache source = await MountWebAsync("/sites/old");
+            SPWebCache target = await MountWebAsync("/sites/new");
+            // The run hands the check the context connected last, the target's.
+            await new SharePointViewValidation(handler).ValidateListView(await MountListAsync(source, "Regions"), target.Context, target);
+
+            Assert.Equal(new[] { "Regions: Region" }, await ReadFindingsAsync("Views"));
+            handler.CloseSQLiteConnection();
+        }
+
+        // The checks store their findings through calls they do not await: the store is read beside them.
+        private async Task<List<string>> ReadFindingsAsync(string category)
+        {
             var found = new List<string>();
             for (int i = 0; i < 50 && found.Count == 0; i++, await Task.Delay(100))
                 try
                 {
                     using (var connection = new SQLiteConnection("Data Source=" + Directory.GetFiles(_folder, "*.sqlite").Single()))
-                        found = Read(connection.OpenAndReturn(), "select ListTitle || ': ' || Object from ValidatorTable where Category = 'Workflows'");
+                    using (var command = new SQLiteCommand("select ListTitle || ': ' || Object from ValidatorTable where Category = @category", connection.OpenAndReturn()))
+                    {
+                        command.Parameters.AddWithValue("@category", category);
+                        found = Read(command);
+                    }
                 }
                 catch (SQLiteException) { }
-            Assert.Equal(new[] { "Docs: ContentApproval (ContentApprovalFeature)" }, found);
-            handler.CloseSQLiteConnection();
+            return found;
         }
 
         [Fact]
@@ -136,7 +162,7 @@ namespace Pelvera.Dockit.Planner.Core.Tests
         {
             var handler = new SharePointSourceHandler(_folder, _folder);
             SPWebCache web = await MountWebAsync("/sites/old");
-            SPListCache list = await MountDocsAsync(web);
+            SPListCache list = await MountListAsync(web);
             handler._token.Cancel();
             Assert.False(handler.CanProceed);
             await handler.OnPropagateEntityAsync(list, handler.Token, report => Task.CompletedTask);
@@ -153,8 +179,13 @@ namespace Pelvera.Dockit.Planner.Core.Tests
 
         private static List<string> Read(SQLiteConnection connection, string sql)
         {
+            return Read(new SQLiteCommand(sql, connection));
+        }
+
+        private static List<string> Read(SQLiteCommand command)
+        {
             var values = new List<string>();
-            using (var reader = new SQLiteCommand(sql, connection).ExecuteReader())
+            using (var reader = command.ExecuteReader())
                 while (reader.Read())
                     values.Add(reader.GetString(0));
             return values;

@@ -48,49 +48,43 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                             if (_sourceHandler.Token.IsCancellationRequested)
                                 return;
                             // Only the element named by Constants.ViewField is walked. Its
-                            // grandchildren are the field references, so two levels of ChildNodes
-                            // are visited.
+                            // children are the field references.
                             if (field.Name == Core.Utilities.Constants.ViewField)
                             {
-                                foreach (XmlNode fieldItem in field.ChildNodes)
+                                foreach (XmlNode fieldItemName in field.ChildNodes)
                                 {
                                     if (_sourceHandler.Token.IsCancellationRequested)
                                         return;
-                                    foreach (XmlNode fieldItemName in fieldItem.ChildNodes)
+                                    // A missing attribute yields an empty string, which then
+                                    // matches no cached field.
+                                    string fieldName = GetAttributeValueAsString(Core.Utilities.Constants.DisplayName, fieldItemName);
+                                    Pelvera.DocKIT.Core.SharePoint.SPFieldCache spField = list.CachedFields.Where(i => string.Equals(i.InternalName, fieldName, StringComparison.InvariantCultureIgnoreCase)).FirstOrDefault();
+                                    if (spField != null)
                                     {
-                                        if (_sourceHandler.Token.IsCancellationRequested)
-                                            return;
-                                        // A missing attribute yields an empty string, which then
-                                        // matches no cached field.
-                                        string fieldName = GetAttributeValueAsString(Core.Utilities.Constants.DisplayName, fieldItemName);
-                                        Pelvera.DocKIT.Core.SharePoint.SPFieldCache spField = list.CachedFields.Where(i => string.Equals(i.InternalName, fieldName, StringComparison.InvariantCultureIgnoreCase)).FirstOrDefault();
-                                        if (spField != null)
+                                        Pelvera.DocKIT.Core.SharePoint.SPFieldCache targetField = null;
+                                        // The target lookup compares the target InternalName
+                                        // with the source DisplayName, not the source
+                                        // InternalName. A field whose internal and display
+                                        // names differ is matched by display name.
+                                        if (targetList != null) targetField = targetList.CachedFields.Where(i => string.Equals(i.InternalName, spField.DisplayName, StringComparison.InvariantCultureIgnoreCase)).FirstOrDefault();
+                                        // Falls back to the site-level fields when the list
+                                        // itself does not define the field.
+                                        if (targetField == null)
                                         {
-                                            Pelvera.DocKIT.Core.SharePoint.SPFieldCache targetField = null;
-                                            // The target lookup compares the target InternalName
-                                            // with the source DisplayName, not the source
-                                            // InternalName. A field whose internal and display
-                                            // names differ is matched by display name.
-                                            if (targetList != null) targetField = targetList.CachedFields.Where(i => string.Equals(i.InternalName, spField.DisplayName, StringComparison.InvariantCultureIgnoreCase)).FirstOrDefault();
-                                            // Falls back to the site-level fields when the list
-                                            // itself does not define the field.
-                                            if (targetField == null)
-                                            {
-                                                var webfields=await targetWeb.WebCacheFields;
-                                                targetField = webfields.Where(i => string.Equals(i.InternalName, spField.DisplayName, StringComparison.InvariantCultureIgnoreCase)).FirstOrDefault();
-                                            }                                            
-                                            // Fields whose display name equals the
-                                            // Constants.DisplayName value are skipped. A field
-                                            // found on neither the list nor the web is not
-                                            // reported.
-                                            if (targetField != null && !string.Equals(spField.FieldType, targetField.FieldType, StringComparison.InvariantCultureIgnoreCase)&& spField.DisplayName !=Core.Utilities.Constants.DisplayName)
-                                            {
-                                                // This is async void and is not awaited, so failures
-                                                // may be recorded after ValidateListView has
-                                                // returned. Exceptions thrown inside it are not
-                                                // caught by the try above.
-                                                ShareViewValidationStatus(list, targetWeb, spField, targetField);
-                                            }
+                                            var webfields=await targetWeb.WebCacheFields;
+                                            targetField = webfields.Where(i => string.Equals(i.InternalName, spField.DisplayName, StringComparison.InvariantCultureIgnoreCase)).FirstOrDefault();
+                                        }                                            
+                                        // Fields whose display name equals the
+                                        // Constants.DisplayName value are skipped. A field
+                                        // found on neither the list nor the web is not
+                                        // reported.
+                                        if (targetField != null && !string.Equals(spField.FieldType, targetField.FieldType, StringComparison.InvariantCultureIgnoreCase)&& spField.DisplayName !=Core.Utilities.Constants.DisplayName)
+                                        {
+                                            // This is async void and is not awaited, so failures
+                                            // may be recorded after ValidateListView has
+                                            // returned. Exceptions thrown inside it are not
+                                            // caught by the try above.
+                                            ShareViewValidationStatus(list, targetWeb, spField, targetField);
                                         }
                                     }
                                 }
