@@ -32,7 +32,11 @@ namespace Pelvera.Dockit.Planner.Core.Tests
             GeneralSettings loaded = GeneralSettings.Load();
             Assert.True(loaded.VerboseLoggingEnabled);
             Assert.Equal(6060, loaded.ListenerHubPortNumber);
-            Assert.Contains(".docx", loaded.ServerRenderingFileExtensions);
+            // Saved and loaded again, the extensions are the saved ones, without the defaults added again.
+            loaded.ServerRenderingFileExtensions = new[] { ".docx", ".pdf" };
+            loaded.Save();
+            GeneralSettings.Load().Save();
+            Assert.Equal(new[] { ".docx", ".pdf" }, GeneralSettings.Load().ServerRenderingFileExtensions);
         }
     }
 }

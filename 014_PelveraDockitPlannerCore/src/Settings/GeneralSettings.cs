@@ -24,15 +24,8 @@ namespace Pelvera.Dockit.Planner.Core.Settings
         {
             VerboseLoggingEnabled = false;
             ListenerHubPortNumber = 5050;
-            // XmlSerializer appends to a list that already exists, so loaded files may end up with
-            // these five defaults plus their own entries, giving duplicates after a save and
-            // reload.
-            ServerRenderingFileExtensions = new List<string>();
-            ServerRenderingFileExtensions.Add(".doc");
-            ServerRenderingFileExtensions.Add(".docx");
-            ServerRenderingFileExtensions.Add(".ppt");
-            ServerRenderingFileExtensions.Add(".pptx");
-            ServerRenderingFileExtensions.Add(".vsd");
+            // An array, unlike a list, is replaced by the file's own when it has one.
+            ServerRenderingFileExtensions = new[] { ".doc", ".docx", ".ppt", ".pptx", ".vsd" };
         }
 
         [XmlElement]
@@ -50,7 +43,7 @@ namespace Pelvera.Dockit.Planner.Core.Settings
         }
       
         [XmlArray("ServerRenderingFileExtensions"), XmlArrayItem("FileExtension")]
-        public List<string> ServerRenderingFileExtensions
+        public string[] ServerRenderingFileExtensions
         {
             get;
             set;
