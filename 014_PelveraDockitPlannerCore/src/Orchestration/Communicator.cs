@@ -83,10 +83,10 @@ namespace Pelvera.Dockit.Planner.Core.Orchestration
         }
 
         /// <summary>
-        /// This does the same thing as ReportProgress; both forward to Monitor.ProcessIndicator,
-        /// which is assumed to be set before any client calls in.
+        /// Like ReportProgress, this forwards to Monitor.ProcessIndicator, which is assumed to be
+        /// set before any client calls in.
         /// </summary>
-        public void ReportStatistics(SharePointSourceHandler report)
+        public void ReportStatistics(SharePointStatisticsReport report)
         {
             Monitor.ProcessIndicator.ReportProgress(report);
         }

@@ -7,6 +7,7 @@ namespace Pelvera.Dockit.Planner.Core.Orchestration
     /// </summary>
     public interface IProcessIndicator
     {
+        void ReportProgress(SharePointStatisticsReport statistics);
         void ReportProgress(SharePointSourceHandler progress);
     }
 }
