@@ -21,7 +21,7 @@ namespace Pelvera.Dockit.Planner.Core.Tests
         private static readonly string Farm = "{\"Version\":\"16.0.0.5000\",\"Sites\":["
             + "{\"Users\":[{\"Id\":8,\"LoginName\":\"i:0#.w|standin\\\\bob\",\"Title\":\"Bob\"}],\"Groups\":[{\"Id\":3,\"Title\":\"Team\"},{\"Id\":4,\"Title\":\"Old readers\"}],"
             + "\"RootWeb\":{\"Title\":\"Old team\",\"ServerRelativeUrl\":\"/sites/old\",\"LastItemModifiedDate\":\"2020-01-01T00:00:00Z\","
-            + "\"Lists\":[{\"Title\":\"Docs\",\"RootFolderUrl\":\"/sites/old/Docs\",\"BaseTemplate\":101,\"HasUniqueRoleAssignments\":true,\"WorkflowAssociations\":{\"Approval\":\"ContentApprovalFeature\"},"
+            + "\"Lists\":[{\"Title\":\"Docs\",\"RootFolderUrl\":\"/sites/old/Docs\",\"BaseTemplate\":101,\"HasUniqueRoleAssignments\":true,\"WorkflowAssociations\":{\"Signatures\":\"77c71f43-f403-484b-bcb2-303710e00409\"},"
             + "\"Items\":[{\"Values\":{\"FileLeafRef\":\"a.docx\"}},{\"Values\":{\"FileLeafRef\":\"b.docx\"}}]}," + Regions("Text") + "]}},"
             + "{\"Groups\":[{\"Id\":5,\"Title\":\"Team\"}],\"RootWeb\":{\"Title\":\"New team\",\"ServerRelativeUrl\":\"/sites/new\",\"Lists\":[" + Regions("Choice") + "]}}]}";
 
@@ -120,9 +120,10 @@ namespace Pelvera.Dockit.Planner.Core.Tests
         {
             var handler = new SharePointSourceHandler(_folder, _folder);
             SPWebCache source = await MountWebAsync("/sites/old");
+            // The list's association is built on the template id SharePoint reports for its signatures workflow.
             await new WorkflowValidation(handler).ValidateWorkflowsAsyc(source, await MountWebAsync("/sites/new"), await MountListAsync(source));
 
-            Assert.Equal(new[] { "Docs: ContentApproval (ContentApprovalFeature)" }, await ReadFindingsAsync("Workflows"));
+            Assert.Equal(new[] { "Docs: CollectSignatures (77c71f43-f403-484b-bcb2-303710e00409)" }, await ReadFindingsAsync("Workflows"));
             handler.CloseSQLiteConnection();
         }
 

@@ -96,37 +96,39 @@ namespace Pelvera.Dockit.Planner.Core.Utilities
         public const string LastModifiedValidationRemarks1 = "The site ";
         public const string LastModifiedValidationRemarks2 = " has not been modified in the last 30 days.";
 
-        // Built-in workflows by name, and the features each one needs (by feature id, as the
-        // activated-feature scans and the feature names read them).
+        // Built-in workflows. Each name is the key a SharePoint 2007 source's template id is matched
+        // with; the value is the id that later versions report for SharePoint's template of that
+        // name (the Workflow service's BaseId), empty where SharePoint has no such template. The
+        // features some of them need are SharePoint's feature ids.
         public const string WorkflowActionsId = "WorkflowActions";
-        public const string WorkflowActionsFeatureId = "WorkflowActionsFeature";
+        public const string WorkflowActionsFeatureId = "";
         public const string WorkflowActionsDependencyFeatureId = "0af5989a-3aea-4519-8ab0-85d91abe39ff";
         public const string DropOffId = "DropOff";
-        public const string DropOffFeatureId = "DropOffFeature";
+        public const string DropOffFeatureId = "";
         public const string ContentApprovalId = "ContentApproval";
-        public const string ContentApprovalFeatureId = "ContentApprovalFeature";
+        public const string ContentApprovalFeatureId = "";
         public const string ContentApprovalDependencyFeatureId = "02464c6a-9d07-4f30-ba04-e9035cf54392";
         public const string CollectFeedbackId = "CollectFeedback";
-        public const string CollectFeedbackFeatureId = "CollectFeedbackFeature";
+        public const string CollectFeedbackFeatureId = "3bfb07cb-5c6a-4266-849b-8d6711700409";
         public const string CollectSignaturesId = "CollectSignatures";
-        public const string CollectSignaturesFeatureId = "CollectSignaturesFeature";
+        public const string CollectSignaturesFeatureId = "77c71f43-f403-484b-bcb2-303710e00409";
         public const string CollectSignaturesDependencyFeatureId = "6c09612b-46af-4b2f-8dfc-59185c962a29";
         public const string DisposalId = "Disposal";
-        public const string DisposalFeatureId = "DisposalFeature";
+        public const string DisposalFeatureId = "dd19a800-37c1-43c0-816d-f8eb5f4a4145";
         public const string DisposalDependencyFeatureId = "c85e5759-f323-4efb-b548-443d2216efb5";
         public const string IssueTrackingId = "IssueTracking";
-        public const string IssueTrackingFeatureId = "IssueTrackingFeature";
+        public const string IssueTrackingFeatureId = "";
         public const string TranslationId = "Translation";
-        public const string TranslationFeatureId = "TranslationFeature";
+        public const string TranslationFeatureId = "";
         public const string TranslationDependencyFeatureId = "c6561405-ea03-40a9-a57f-f25472942a22";
         public const string ApprovalId = "Approval";
-        public const string ApprovalFeatureId = "ApprovalFeature";
+        public const string ApprovalFeatureId = "8ad4d8f0-93a7-4941-9657-cf3706f00409";
         public const string NewsletterId = "Newsletter";
-        public const string NewsletterFeatureId = "NewsletterFeature";
+        public const string NewsletterFeatureId = "";
         public const string ReimbursementId = "Reimbursement";
-        public const string ReimbursementFeatureId = "ReimbursementFeature";
+        public const string ReimbursementFeatureId = "";
         public const string UpgradeId = "Upgrade";
-        public const string UpgradeFeatureId = "UpgradeFeature";
+        public const string UpgradeFeatureId = "";
         public const string UpgradeDependencyFeatureId = "c845ed8d-9ce5-448c-bd3e-ea71350ce45b";
 
         // Planner window: connecting the source. A saved profile or the signed-in account needs
