@@ -138,28 +138,7 @@ namespace Pelvera.DocKIT.Core.Tests
             string farm = Path.Combine(Product.HistoriesFolderPath, "farm-onprem");
             using (var server = StandInServer.StartOnFreePort(farm))
             {
-                Directory.CreateDirectory(Path.Combine(farm, "files"));
-                File.WriteAllText(Path.Combine(farm, "files", "plan"), "plan");
-                File.WriteAllText(Path.Combine(farm, "files", "notes"), "notes");
-                server.Seed("{\"Sites\":[{\"RootWeb\":{\"Title\":\"Source\",\"ServerRelativeUrl\":\"/sites/s\",\"Lists\":[{\"Title\":\"Docs\",\"BaseTemplate\":101,\"RootFolderUrl\":\"/sites/s/Docs\",\"Items\":["
-                    + "{\"Values\":{\"FileLeafRef\":\"Plans\",\"FSObjType\":1}},"
-                    + "{\"Values\":{\"FileLeafRef\":\"plan.txt\",\"FileDirRef\":\"/sites/s/Docs/Plans\",\"Modified\":\"2020-03-04T05:06:07Z\"},\"ContentFile\":\"plan\",\"Size\":4},"
-                    + "{\"Values\":{\"FileLeafRef\":\"notes.txt\"},\"ContentFile\":\"notes\",\"Size\":5}]}]}},"
-                    + "{\"RootWeb\":{\"Title\":\"Target\",\"ServerRelativeUrl\":\"/sites/t\",\"Lists\":[{\"Title\":\"Documents\",\"BaseTemplate\":101,\"RootFolderUrl\":\"/sites/t/Shared Documents\"}]}}]}");
-                var project = await CreateShareProjectAsync("OnPrem", server.BaseUrl + "/sites/t/Shared Documents");
-                project.MigrationJobType = JobType.SPOnPremises;
-                project.AzureStorage.UseFreeAzureStorage = true;
-                File.WriteAllLines(project.BatchFile, new[] { "SourcePath,TargetPath", server.BaseUrl + "/sites/s/Docs," + server.BaseUrl + "/sites/t/Shared Documents" });
-                var cookies = new CookieContainer();
-                cookies.Add(new Uri(server.BaseUrl), new Cookie("StandInUser", "ann"));
-                using (var source = await SPClaimsContext.CreateContextAsync(server.BaseUrl + "/sites/s", new NetworkCredential("admin", "secret", "standin")))
-                using (var target = await SPOnlineClaimsContext.CreateContextAsync(server.BaseUrl + "/sites/t", cookies))
-                using (var client = new CMPackageCloudStorageClient(target, source, project) { ProgressReporter = new SynchronousProgress<CMPackageCloudUploadProgressReport>(r => { }) })
-                {
-                    await client.LoadEntitiesAsync();
-                    await client.ExecuteAsync();
-                    Assert.Equal(ExecutionResult.Completed, await client.CompleteExecutionAsync());
-                }
+                Assert.Equal(ExecutionResult.Completed, await MigrateSourceSiteAsync(server, farm, "OnPrem"));
 
                 using (var ctx = new ClientContext(server.BaseUrl + "/sites/t"))
                 {
@@ -169,6 +148,60 @@ namespace Pelvera.DocKIT.Core.Tests
                     Assert.Equal(new[] { "/sites/t/Shared Documents/Plans", "/sites/t/Shared Documents/Plans/plan.txt", "/sites/t/Shared Documents/notes.txt" }, items.Select(i => (string)i["FileRef"]).OrderBy(u => u, StringComparer.Ordinal));
                     Assert.Equal(new DateTime(2020, 3, 4, 5, 6, 7, DateTimeKind.Utc), ((DateTime)items.Single(i => (string)i["FileLeafRef"] == "plan.txt")["Modified"]).ToUniversalTime());
                 }
+            }
+        }
+
+        /// <summary>The data allowance holds for a source site too: with it used up, no file goes and the job ends at the limit.</summary>
+        [Fact]
+        public async Task ASourceSitesUploadStopsWhenTheDataAllowanceIsUsedUp()
+        {
+            string farm = Path.Combine(Product.HistoriesFolderPath, "farm-limited");
+            using (var server = StandInServer.StartOnFreePort(farm))
+            {
+                EvalRestrictor.Open();
+                try
+                {
+                    Assert.Equal(ExecutionResult.EvalLimitReached, await MigrateSourceSiteAsync(server, farm, "OnPremLimited"));
+                }
+                finally
+                {
+                    EvalRestrictor.Close();
+                }
+
+                using (var ctx = new ClientContext(server.BaseUrl + "/sites/t"))
+                {
+                    var items = ctx.Web.Lists.GetByTitle("Documents").GetItems(new CamlQuery { ViewXml = "<View Scope=\"RecursiveAll\"></View>" });
+                    ctx.Load(items);
+                    ctx.ExecuteQuery();
+                    Assert.DoesNotContain(items, i => Convert.ToInt32(i["FSObjType"]) == 0);
+                }
+            }
+        }
+
+        /// <summary>Runs a job that sends a source site's library (a folder and two files) to the target site's library.</summary>
+        private static async Task<ExecutionResult> MigrateSourceSiteAsync(StandInServer server, string farm, string name)
+        {
+            Directory.CreateDirectory(Path.Combine(farm, "files"));
+            File.WriteAllText(Path.Combine(farm, "files", "plan"), "plan");
+            File.WriteAllText(Path.Combine(farm, "files", "notes"), "notes");
+            server.Seed("{\"Sites\":[{\"RootWeb\":{\"Title\":\"Source\",\"ServerRelativeUrl\":\"/sites/s\",\"Lists\":[{\"Title\":\"Docs\",\"BaseTemplate\":101,\"RootFolderUrl\":\"/sites/s/Docs\",\"Items\":["
+                + "{\"Values\":{\"FileLeafRef\":\"Plans\",\"FSObjType\":1}},"
+                + "{\"Values\":{\"FileLeafRef\":\"plan.txt\",\"FileDirRef\":\"/sites/s/Docs/Plans\",\"Modified\":\"2020-03-04T05:06:07Z\"},\"ContentFile\":\"plan\",\"Size\":4},"
+                + "{\"Values\":{\"FileLeafRef\":\"notes.txt\"},\"ContentFile\":\"notes\",\"Size\":5}]}]}},"
+                + "{\"RootWeb\":{\"Title\":\"Target\",\"ServerRelativeUrl\":\"/sites/t\",\"Lists\":[{\"Title\":\"Documents\",\"BaseTemplate\":101,\"RootFolderUrl\":\"/sites/t/Shared Documents\"}]}}]}");
+            var project = await CreateShareProjectAsync(name, server.BaseUrl + "/sites/t/Shared Documents");
+            project.MigrationJobType = JobType.SPOnPremises;
+            project.AzureStorage.UseFreeAzureStorage = true;
+            File.WriteAllLines(project.BatchFile, new[] { "SourcePath,TargetPath", server.BaseUrl + "/sites/s/Docs," + server.BaseUrl + "/sites/t/Shared Documents" });
+            var cookies = new CookieContainer();
+            cookies.Add(new Uri(server.BaseUrl), new Cookie("StandInUser", "ann"));
+            using (var source = await SPClaimsContext.CreateContextAsync(server.BaseUrl + "/sites/s", new NetworkCredential("admin", "secret", "standin")))
+            using (var target = await SPOnlineClaimsContext.CreateContextAsync(server.BaseUrl + "/sites/t", cookies))
+            using (var client = new CMPackageCloudStorageClient(target, source, project) { ProgressReporter = new SynchronousProgress<CMPackageCloudUploadProgressReport>(r => { }) })
+            {
+                await client.LoadEntitiesAsync();
+                await client.ExecuteAsync();
+                return await client.CompleteExecutionAsync();
             }
         }
 

@@ -200,6 +200,20 @@ namespace Pelvera.DocKIT.Core.Azure
             }
 
             public abstract Task HandleAsync();
+
+            /// <summary>
+            /// A file goes only while the run's data allowance (opened by the job runner) lasts;
+            /// past it the run ends at the limit.
+            /// </summary>
+            protected bool IsAllowanceUsedUp(bool isDirectory, string path)
+            {
+                var allowance = EvalRestrictor.Statistics;
+                if (isDirectory || allowance == null || allowance.CanProceed)
+                    return false;
+                _client._evalLimitReached = _client._statistics._isEvalLimitReached = true;
+                LogService.ActiveLogWriter.WriteWarning(_client._correlationId, GetType().Name, nameof(HandleAsync), path);
+                return true;
+            }
         }
 
         public sealed partial class FileSystemSourceHandler
@@ -258,16 +272,10 @@ namespace Pelvera.DocKIT.Core.Azure
                 }
             }
 
-            /// <summary>A file goes only while the run's data allowance (opened by the job runner) lasts.</summary>
             private async Task SendAsync(FileSystemInfoCache info, string relative)
             {
-                var allowance = EvalRestrictor.Statistics;
-                if (!info.IsDirectory && allowance != null && !allowance.CanProceed)
-                {
-                    _client._evalLimitReached = _client._statistics._isEvalLimitReached = true;
-                    LogService.ActiveLogWriter.WriteWarning(_client._correlationId, nameof(FileSystemSourceHandler), nameof(HandleAsync), info.FullName);
+                if (IsAllowanceUsedUp(info.IsDirectory, info.FullName))
                     return;
-                }
 
                 try
                 {
@@ -355,6 +363,8 @@ namespace Pelvera.DocKIT.Core.Azure
                     if (!_client.CanProceed)
                         return;
                     string url = (string)item["FileRef"];
+                    if (IsAllowanceUsedUp(Convert.ToInt32(item["FSObjType"]) == 1, url))
+                        continue;
                     string relative = url.Substring(path.Length + 1);
                     try
                     {
