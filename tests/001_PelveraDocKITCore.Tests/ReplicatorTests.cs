@@ -18,8 +18,8 @@ namespace Pelvera.DocKIT.Core.Tests
     {
         /// <summary>
         /// J001-3: a web entity of an on-premises source site goes through the site replicator: the
-        /// target web is found (the claims context answers with its own web), and the source web's
-        /// site columns are created on it from their schema.
+        /// target web is found, and the source web's site columns are created on it from their
+        /// schema. A second row's sub-site goes into its own target web, not the first row's.
         /// </summary>
         [Fact]
         public async Task ASourceWebsSiteColumnsAreReplicatedIntoTheTargetWeb()
@@ -28,14 +28,15 @@ namespace Pelvera.DocKIT.Core.Tests
             using (var server = StandInServer.StartOnFreePort(farm))
             {
                 server.Seed("{\"Sites\":[{\"RootWeb\":{\"Title\":\"Source\",\"ServerRelativeUrl\":\"/sites/s\",\"Fields\":["
-                    + "{\"InternalName\":\"Region\",\"Title\":\"Region\",\"TypeAsString\":\"Text\",\"Group\":\"Sales\",\"SchemaXml\":\"<Field Type='Text' Name='Region' StaticName='Region' DisplayName='Region' Group='Sales' />\"}]}},"
-                    + "{\"RootWeb\":{\"Title\":\"Target\",\"ServerRelativeUrl\":\"/sites/t\"}}]}");
+                    + "{\"InternalName\":\"Region\",\"Title\":\"Region\",\"TypeAsString\":\"Text\",\"Group\":\"Sales\",\"SchemaXml\":\"<Field Type='Text' Name='Region' StaticName='Region' DisplayName='Region' Group='Sales' />\"}],"
+                    + "\"Webs\":[{\"Title\":\"Sub\",\"ServerRelativeUrl\":\"/sites/s/sub\",\"Fields\":[{\"InternalName\":\"Budget\",\"Title\":\"Budget\",\"TypeAsString\":\"Number\",\"SchemaXml\":\"<Field Type='Number' Name='Budget' StaticName='Budget' DisplayName='Budget' />\"}]}]}},"
+                    + "{\"RootWeb\":{\"Title\":\"Target\",\"ServerRelativeUrl\":\"/sites/t\",\"Webs\":[{\"Title\":\"Target sub\",\"ServerRelativeUrl\":\"/sites/t/sub\"}]}}]}");
                 var project = new ProjectSettings { Name = "Replicate" };
                 project.AzureStorage.UseFreeAzureStorage = true;
                 project.MigrationJobType = JobType.SPOnPremises;
                 await project.SaveAsync();
                 Product.Project = project;
-                File.WriteAllLines(project.BatchFile, new[] { "SourcePath,TargetPath,SourceItemType", server.BaseUrl + "/sites/s," + server.BaseUrl + "/sites/t,1" });
+                File.WriteAllLines(project.BatchFile, new[] { "SourcePath,TargetPath,SourceItemType", server.BaseUrl + "/sites/s," + server.BaseUrl + "/sites/t,1", server.BaseUrl + "/sites/s/sub," + server.BaseUrl + "/sites/t/sub,1" });
                 var cookies = new CookieContainer();
                 cookies.Add(new Uri(server.BaseUrl), new Cookie("StandInUser", "ann"));
                 using (var source = await SPClaimsContext.CreateContextAsync(server.BaseUrl + "/sites/s", new NetworkCredential("admin", "secret", "standin")))
@@ -62,6 +63,14 @@ namespace Pelvera.DocKIT.Core.Tests
                     ctx.ExecuteQuery();
                     Assert.Equal("Target", web.Title);
                     Assert.Contains(fields, f => f.InternalName == "Region" && f.Group == "Sales");
+                    Assert.DoesNotContain(fields, f => f.InternalName == "Budget");
+                }
+                using (var ctx = new ClientContext(server.BaseUrl + "/sites/t/sub"))
+                {
+                    var fields = ctx.Web.Fields;
+                    ctx.Load(fields);
+                    ctx.ExecuteQuery();
+                    Assert.Contains(fields, f => f.InternalName == "Budget");
                 }
             }
         }

@@ -976,38 +976,26 @@ namespace Pelvera.DocKIT.Core.SharePoint
         public SPSiteCache Site => _site;
 
         /// <summary>
-        /// Only the first call builds the cache. Later calls return it even when they pass a
-        /// different url.
+        /// The web at url. The first web read stays as the context's web and answers only for its
+        /// own address; another address reads its own web.
         /// </summary>
         public async Task<SPWebCache> GetWebAsync(string url)
         {
+            if (_web != null && string.Equals(_web.Url?.TrimEnd('/'), url.TrimEnd('/'), StringComparison.OrdinalIgnoreCase))
+                return _web;
+            var cache = new SPWebCache(this, new Uri(url));
+            cache.ClientContext = CreateClientContext(url);
+            Microsoft.SharePoint.Client.Web web = cache.ClientContext.Web;
+            cache.ClientContext.Load(web);
+            await cache.ClientContext.ExecuteQueryAsync();
+            // The cache's id, address and title are read from the web itself.
+            await cache.MountAsync();
             if (_web == null)
-            {
-                _web = new SPWebCache(this, new Uri(url));
-                _web.ClientContext = CreateClientContext(url);
-                Microsoft.SharePoint.Client.Web web = _web.ClientContext.Web;
-                _web.ClientContext.Load(web);
-                await _web.ClientContext.ExecuteQueryAsync();
-                // The cache's id, address and title are read from the web itself.
-                await _web.MountAsync();
-            }
-            return _web;
+                _web = cache;
+            return cache;
         }
 
-        public async Task<SPWebCache> GetWebAsync(string url, string webEntityName)
-        {
-            if (_web == null)
-            {
-                _web = new SPWebCache(this, new Uri(url));
-                _web.ClientContext = CreateClientContext(url);
-                Microsoft.SharePoint.Client.Web web = _web.ClientContext.Web;
-                _web.ClientContext.Load(web);
-                await _web.ClientContext.ExecuteQueryAsync();
-                // The cache's id, address and title are read from the web itself.
-                await _web.MountAsync();
-            }
-            return _web;
-        }
+        public Task<SPWebCache> GetWebAsync(string url, string webEntityName) => GetWebAsync(url);
 
         public string LoginName { get; private set; }
 
