@@ -569,20 +569,16 @@ namespace Pelvera.DMS
             else if (_fileToLoad.EndsWith(".xlsx", StringComparison.InvariantCultureIgnoreCase))
             {
                 m_ExtractedMetadataTable.Rows.Clear();
-                // Spreadsheet rows start at 1. When startIndex is 1 the header is reloaded, and
-                // then the page is read starting at startIndex + 1.
+                // Spreadsheet row 1 holds the headers, so data line n is sheet row n + 1. The first
+                // page reloads the header.
                 if (startIndex == 0)
-                {
-                    startIndex++;
-                }
-                if (startIndex == 1)
                 {
                     m_ExtractedMetadataTable.Columns.Clear();
                     m_ExtractedMetadataTable = OpenXmlManager.GetExtractedMetadataTable(_fileToLoad, sheetName, 1, 1, ref errorMessage);
                 }
                 // Whether this result still has the header columns just loaded depends on
                 // OpenXmlManager.
-                m_ExtractedMetadataTable = OpenXmlManager.GetExtractedMetadataTable(_fileToLoad, sheetName, startIndex + 1, count, ref errorMessage);
+                m_ExtractedMetadataTable = OpenXmlManager.GetExtractedMetadataTable(_fileToLoad, sheetName, startIndex + 2, count, ref errorMessage);
             }
             else
             {

@@ -1,5 +1,8 @@
 using System.IO;
 using System.Linq;
+using DocumentFormat.OpenXml;
+using DocumentFormat.OpenXml.Packaging;
+using DocumentFormat.OpenXml.Spreadsheet;
 using Xunit;
 
 namespace Pelvera.DMS.Tests
@@ -20,6 +23,35 @@ namespace Pelvera.DMS.Tests
             Assert.Equal(new[] { "Path", "Title", "Owner" }, page.Columns.Cast<System.Data.DataColumn>().Select(c => c.ColumnName));
             Assert.Equal(new[] { "a.doc", "b.doc" }, page.Rows.Cast<System.Data.DataRow>().Select(r => (string)r["Path"]));
             Assert.Equal("Beta, second", page.Rows[1]["Title"]);
+
+            FileInfoFetcher.ReadMetadataFileAsPage(2, 2);
+            Assert.Equal(new[] { "c.doc", "d.doc" }, FileInfoFetcher.ExtractedMetadataTable().Rows.Cast<System.Data.DataRow>().Select(r => (string)r["Path"]));
+        }
+
+        // An Excel metadata sheet is read a page at a time too, its first row naming the columns.
+        [Fact]
+        public void XlsxIsReadPageByPage()
+        {
+            Directory.CreateDirectory(Folder);
+            string file = Path.Combine(Folder, "metadata.xlsx");
+            var cells = new[] { "Path", "Title", "a.doc", "Alpha", "b.doc", "Beta", "c.doc", "Gamma", "d.doc", "Delta" };
+            using (var document = SpreadsheetDocument.Create(file, SpreadsheetDocumentType.Workbook))
+            {
+                var workbook = document.AddWorkbookPart();
+                workbook.Workbook = new Workbook();
+                workbook.AddNewPart<SharedStringTablePart>().SharedStringTable = new SharedStringTable(cells.Select(c => new SharedStringItem(new Text(c))));
+                var sheet = workbook.AddNewPart<WorksheetPart>();
+                sheet.Worksheet = new Worksheet(new SheetData(Enumerable.Range(0, 5).Select(r => new Row(
+                    new Cell { CellReference = "A" + (r + 1), DataType = CellValues.SharedString, CellValue = new CellValue((2 * r).ToString()) },
+                    new Cell { CellReference = "B" + (r + 1), DataType = CellValues.SharedString, CellValue = new CellValue((2 * r + 1).ToString()) }) { RowIndex = (uint)(r + 1) })));
+                workbook.Workbook.AppendChild(new Sheets(new Sheet { Id = workbook.GetIdOfPart(sheet), SheetId = 1, Name = "Metadata" }));
+            }
+            FileInfoFetcher.MetadataFile = file;
+            FileInfoFetcher.MetaddataSheetName = "Metadata";
+
+            FileInfoFetcher.ReadMetadataFileAsPage(0, 2);
+            Assert.Equal(new[] { "Path", "Title" }, FileInfoFetcher.ExtractedMetadataTable().Columns.Cast<System.Data.DataColumn>().Select(c => c.ColumnName));
+            Assert.Equal(new[] { "a.doc", "b.doc" }, FileInfoFetcher.ExtractedMetadataTable().Rows.Cast<System.Data.DataRow>().Select(r => (string)r["Path"]));
 
             FileInfoFetcher.ReadMetadataFileAsPage(2, 2);
             Assert.Equal(new[] { "c.doc", "d.doc" }, FileInfoFetcher.ExtractedMetadataTable().Rows.Cast<System.Data.DataRow>().Select(r => (string)r["Path"]));

@@ -81,8 +81,8 @@ namespace Pelvera.DocKIT.Core.Utilities
             DataTable tableData = null;
             errorMessage = string.Empty;
             int currentRowIndex = startIndex;
-            // This bound is inclusive, so count rows are loaded. Row 1 also advances
-            // currentRowIndex when it is read, and it counts toward the window like any other row.
+            // This bound is inclusive, so count rows are loaded. Row 1 counts toward the window
+            // only when the window starts there.
             int endIndex = currentRowIndex + count - 1;
 
             try
@@ -173,7 +173,8 @@ namespace Pelvera.DocKIT.Core.Utilities
                                             cellcount++;
                                             columnsCount = tableData.Columns.Count;
                                         }
-                                        currentRowIndex++;
+                                        if (currentRowIndex == 1)
+                                            currentRowIndex++;
                                     }
                                     else
                                     {
