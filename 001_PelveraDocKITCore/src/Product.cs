@@ -178,7 +178,7 @@ namespace Pelvera.DocKIT.Core
                     { "JobId", JobId.ToString() },
                     { "LogFolder", TimestampLogsFolder }
                 };
-                LogService.CreateLogWriter(TimestampLogsFolder, ShortName + ".log", headers);
+                LogService.CreateLogWriter(TimestampLogsFolder, ShortName, headers);
                 return true;
             }
             catch

@@ -31,6 +31,7 @@ namespace Pelvera.DocKIT.Core.Tests
                 var information = XmlSerializationManager<JobExecutionInformation>.Deserialize(outcome);
                 Assert.Equal(ExecutionResult.EvalExpired, information.Result);
                 Assert.Equal("Nightly", information.Project);
+                Assert.True(File.Exists(Path.Combine(Path.GetDirectoryName(outcome), Product.ShortName + ".log")));
             }
             finally
             {
