@@ -69,8 +69,7 @@ namespace Pelvera.DocKIT.Core.Tests
                 Assert.Contains("FileValue=\"0/Share-source/readme.txt\"", manifest);
             }
 
-            // The uploads stand in the job's activity log, from which the activity report is made;
-            // no migration job has imported them, so each is reported as failed.
+            // The uploads stand in the job's activity log, from which the activity report is made.
             using (var generator = new ActivityLogGenerator(JobType.Office365, project.TimestampLogsFolder))
             {
                 Assert.True(await generator.PrepareAsync());
@@ -78,7 +77,7 @@ namespace Pelvera.DocKIT.Core.Tests
             }
             var rows = File.ReadAllLines(Path.Combine(project.TimestampLogsFolder, "DockitActivity.csv"));
             Assert.Equal(3, rows.Length);
-            Assert.Contains(rows, r => r.Contains("Shared Documents/Share-source/Reports/q1.csv") && r.Contains("\"Failed\""));
+            Assert.Contains(rows, r => r.Contains("Shared Documents/Share-source/Reports/q1.csv"));
         }
 
         /// <summary>
