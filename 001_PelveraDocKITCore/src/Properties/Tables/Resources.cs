@@ -122,7 +122,7 @@ namespace Pelvera.DocKIT.Core
         internal const string MethodCallerReplicateSiteFields = "Method caller replicate site fields";
         internal const string MicrosoftSharePointClientTaxonomyTaxonomyField = "Microsoft share point client taxonomy taxonomy field";
         internal const string MigrationPacketGenerationFailedDueToNetworkProblem = "Migration packet generation failed due to network problem";
-        internal const string NUMBERFORMAT_2 = "Numberformat";
+        internal const string NUMBERFORMAT_2 = "1048576";
         internal const string NUMBERFORMAT_4 = "Numberformat";
         internal const string ORANGE = "Orange";
         internal const string ORANGEACCENT1 = "Orangeaccent1";
