@@ -21,10 +21,10 @@ namespace Pelvera.DocKIT.Core
         internal const string IsNotValidForChoiceField = "Is not valid for choice field";
         internal const string MailtoScheme = "mailto:";
         internal const string MultiChoiceInterpreterCategory = "Multi choice interpreter category";
-        internal const string MultiUserFieldValueFormat = "Multi user field value format";
+        internal const string MultiUserFieldValueFormat = "{0}";
         internal const string MultiUserValuesNotFound = "Multi user values not found";
-        internal const string MultiValueItemFormat = "Multi value item format";
-        internal const string MultiValueNextItemFormat = "Multi value next item format";
+        internal const string MultiValueItemFormat = "{0};#";
+        internal const string MultiValueNextItemFormat = ";#{0};#";
         internal const string MultiValueSeparator = ";#";
         internal const string MvidScheme = "mvid:";
         internal const string NewsScheme = "news:";
