@@ -69,12 +69,7 @@ namespace Pelvera.DocKIT.Core.Tests
                 Assert.Contains("FileValue=\"0/Share-source/readme.txt\"", manifest);
             }
 
-            // The uploads stand in the job's activity log, from which the activity report is made.
-            using (var generator = new ActivityLogGenerator(JobType.Office365, project.TimestampLogsFolder))
-            {
-                Assert.True(await generator.PrepareAsync());
-                await generator.GenerateAsync();
-            }
+            // The run's end makes the activity report from the uploads in its activity log.
             var rows = File.ReadAllLines(Path.Combine(project.TimestampLogsFolder, "DockitActivity.csv"));
             Assert.Equal(3, rows.Length);
             Assert.Contains(rows, r => r.Contains("Shared Documents/Share-source/Reports/q1.csv"));
