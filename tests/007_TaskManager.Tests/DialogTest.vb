@@ -19,6 +19,9 @@ Public MustInherit Class DialogTest
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        ' The closed forms' last window messages are handled here, so that the next test's modal
+        ' dialog does not take them for its own.
+        Application.DoEvents()
         If Directory.Exists(Folder) Then Directory.Delete(Folder, True)
     End Sub
 
@@ -30,6 +33,26 @@ Public MustInherit Class DialogTest
     Protected Shared Function Field(Of T)(dialog As Form, name As String) As T
         Return CType(dialog.GetType().GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(dialog), T)
     End Function
+
+    ' Clicks a schedule dialog's OK. The password dialog it opens is answered as a user answers it:
+    ' the password twice, then OK; each message box is closed.
+    Protected Shared Sub ClickScheduleOk(dialog As Form, password As String)
+        Using timer As New Timer With {.Interval = 100}
+            AddHandler timer.Tick, Sub()
+                                       For Each open In Application.OpenForms.Cast(Of Form)().ToList()
+                                           If TypeOf open Is Global.TaskManager.Dialogs.SchedulePasswordDialog Then
+                                               Field(Of TextBox)(open, "txtPassword").Text = password
+                                               Field(Of TextBox)(open, "txtConfirmPassword").Text = password
+                                               Click(open, "cmdOk_Click")
+                                           ElseIf open.GetType().Name = "MessageBoxForm" Then
+                                               open.Close()
+                                           End If
+                                       Next
+                                   End Sub
+            timer.Start()
+            Click(dialog, "cmdOK_Click")
+        End Using
+    End Sub
 
     ' Runs an action, closing each message box it shows.
     Protected Shared Sub DismissingMessages(action As Action)

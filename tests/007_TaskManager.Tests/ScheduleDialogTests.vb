@@ -3,19 +3,20 @@ Imports QuanoVex
 Public Class ScheduleDialogTests
     Inherits DialogTest
 
-    ' J007-3: OK registers the weekly schedule with the task scheduler and writes the schedule details file.
+    ' J007-3: OK asks for the run-as account's password and registers the weekly schedule with the
+    ' task scheduler, writing the schedule details file.
     <Fact>
     Public Sub OkSavesTheWeeklySchedule()
         Dim taskFolder = Path.Combine(Pelvera.DMS.TaskManager.TasksFolderPath, "Import A")
         Directory.CreateDirectory(taskFolder)
         Using dialog As New Global.TaskManager.CreateScheduleTaskDialog("Import A", "Import")
+            dialog.Show()
             Field(Of ComboBox)(dialog, "cmbScheduledTask").SelectedIndex = 1
             Field(Of NumericUpDown)(dialog, "nudWeek").Value = 2
             Field(Of CheckBox)(dialog, "chkFri").Checked = True
-            dialog.ScheduleSettings.UserName = Field(Of TextBox)(dialog, "txtRunAs").Text
-            dialog.ScheduleSettings.Password = "secret"
-            Click(dialog, "cmdOK_Click")
+            ClickScheduleOk(dialog, "secret")
             Assert.Equal(DialogResult.OK, dialog.DialogResult)
+            Assert.Equal("secret", dialog.ScheduleSettings.Password)
         End Using
 
         Dim saved = New ScheduleTaskSettings().LoadScheduleSettings("Import A")
@@ -31,8 +32,7 @@ Public Class ScheduleDialogTests
     Private Shared Function OpenDialog() As Global.TaskManager.CreateScheduleTaskDialog
         Directory.CreateDirectory(Path.Combine(Pelvera.DMS.TaskManager.TasksFolderPath, "Import A"))
         Dim dialog As New Global.TaskManager.CreateScheduleTaskDialog("Import A", "Import")
-        dialog.ScheduleSettings.UserName = Field(Of TextBox)(dialog, "txtRunAs").Text
-        dialog.ScheduleSettings.Password = "secret"
+        dialog.Show()
         Return dialog
     End Function
 
@@ -46,7 +46,7 @@ Public Class ScheduleDialogTests
         Using dialog = OpenDialog()
             Field(Of ComboBox)(dialog, "cmbScheduledTask").SelectedIndex = index
             Field(Of CheckBox)(dialog, "chkFri").Checked = True
-            Click(dialog, "cmdOK_Click")
+            ClickScheduleOk(dialog, "secret")
             Assert.Equal(DialogResult.OK, dialog.DialogResult)
         End Using
 
@@ -61,7 +61,6 @@ Public Class ScheduleDialogTests
     <Fact>
     Public Sub WeeklyScheduleWithoutDaysIsRefused()
         Using dialog = OpenDialog()
-            dialog.Show()
             Field(Of ComboBox)(dialog, "cmbScheduledTask").SelectedIndex = 1
             For Each day In {"chkMon", "chkTue", "chkWed", "chkThu", "chkFri", "chkSat", "chkSun"}
                 Field(Of CheckBox)(dialog, day).Checked = False
