@@ -387,8 +387,8 @@ Public Class CreateScheduleTaskDialog
             Dim booleanWeek As Boolean = True
             If _scheduleSettings.Triggers IsNot Nothing AndAlso _scheduleSettings.Triggers.Count > 0 Then
                 Dim scheduleTaskTrigger As Object = _scheduleSettings.Triggers(0)
-                If scheduleTaskTrigger.ScheduleMonth IsNot Nothing Then
-                    Dim monthsArray As String() = scheduleTaskTrigger.ScheduleMonth.Split(New Char() {"|"c})
+                If scheduleTaskTrigger.SelectedMonths IsNot Nothing Then
+                    Dim monthsArray As String() = scheduleTaskTrigger.SelectedMonths.Split(New Char() {"|"c})
                     Dim monthnumber As Integer
                     For monthnumber = 0 To monthsArray.Length - 1 Step 1
                         ' Tries the chosen day against each stored month in the current year. For

@@ -118,7 +118,7 @@ Friend NotInheritable Class DialogResources
     Friend Const Seperator1Name As String = "Seperator1 name"
     Friend Const SerializeSettingsSource As String = "Serialize settings source"
     Friend Const SingleDayStr As String = "day"
-    Friend Const SpaceString As String = "Space string"
+    Friend Const SpaceString As String = " "
     Friend Const StarInExecutingScheduleTasksOn As String = "Star in executing schedule tasks on"
     Friend Const StartTimeFormat As String = "hh:mm tt"
     Friend Const StartTimeLabelName As String = "Start time label name"

@@ -57,6 +57,26 @@ Public Class ScheduleDialogTests
         End Using
     End Sub
 
+    ' A monthly schedule by day of month is kept only when the day falls in one of the months the
+    ' task's schedule runs in.
+    <Theory>
+    <InlineData("JANUARY|MARCH", True)>
+    <InlineData("FEBRUARY|APRIL", False)>
+    Public Sub MonthlyDayMustFallInAScheduledMonth(months As String, kept As Boolean)
+        Dim monthly As New ScheduleTrigger With {.ScheduleRunType = ScheduleTaskRunType.RunMonthly, .EnableSchedule = True,
+            .SelectedMonths = months, .DaysOfMonth = "1", .StartDateTime = DateTime.Now}
+        Dim schedule As New ScheduleTaskSettings With {.ScheduleTaskName = "Import A", .UserName = "tester", .RunOnlyWhenUserIsLoggedOn = True, .EnableSchedule = True,
+            .Triggers = New List(Of ScheduleTrigger) From {monthly}, .Actions = New List(Of ScheduleTaskAction)}
+        Assert.True(schedule.SaveSettings(""))
+
+        Using dialog = OpenDialog()
+            Field(Of NumericUpDown)(dialog, "nudMonthDay").Value = 31
+            ClickScheduleOk(dialog, "secret")
+            Assert.Equal(kept, dialog.DialogResult = DialogResult.OK)
+        End Using
+        Assert.Equal(If(kept, "31", "1"), Assert.Single(New ScheduleTaskSettings().LoadScheduleSettings("Import A").Triggers).DaysOfMonth.Trim())
+    End Sub
+
     ' A weekly schedule with no day chosen is refused and nothing is registered.
     <Fact>
     Public Sub WeeklyScheduleWithoutDaysIsRefused()
