@@ -107,7 +107,9 @@ Friend NotInheritable Class DialogResources
     Friend Const ScheduleTaskRunTypeMonthly As String = "Monthly"
     Friend Const ScheduleTaskRunTypeOnce As String = "Once"
     Friend Const ScheduleTaskRunTypeWeekly As String = "Weekly"
-    Friend Const ScheduleTaskRunner As String = "\PelveraDockit.exe"
+    ' The program that runs a job list task: 008's job list starts it by a hidden name (awx), so
+    ' it stays empty here.
+    Friend Const ScheduleTaskRunner As String = ""
     Friend Const ScheduledTaskComboName As String = "Scheduled task combo name"
     Friend Const ScheduledTaskLabelName As String = "Scheduled task label name"
     Friend Const ScheduledTaskLabelText As String = "Scheduled task label text"
