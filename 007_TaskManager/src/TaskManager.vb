@@ -54,6 +54,7 @@ Public Class TaskManager
                         ' the current culture. One that does not parse throws before Save, so
                         ' neither the settings nor the files are copied.
                         taskSettingsExporting.ScheduleSettings.StartDateTime = Convert.ToDateTime(taskSettingsExporting.ScheduleSettings.StartDateTime).ToString("HH:mm")
+                        UseOwnActions(taskSettingsExporting.ScheduleSettings, sourceTaskName, destinationTaskName)
                         taskSettingsExporting.Save(True)
                     Else
                         taskSettings.TaskName = destinationTaskName
@@ -63,6 +64,7 @@ Public Class TaskManager
                         ' Same time-of-day conversion as in the exporting branch, with the same
                         ' failure if the value does not parse.
                         taskSettings.ScheduleSettings.StartDateTime = Convert.ToDateTime(taskSettings.ScheduleSettings.StartDateTime).ToString("HH:mm")
+                        UseOwnActions(taskSettings.ScheduleSettings, sourceTaskName, destinationTaskName)
                         'Passing Changes settings to task.xml file
                         taskSettings.Save(True)
                     End If
@@ -75,6 +77,7 @@ Public Class TaskManager
                     ' Same time-of-day conversion as in the other branches, with the same failure
                     ' if the value does not parse.
                     taskSettingsObject.ScheduleSettings.StartDateTime = Convert.ToDateTime(taskSettingsObject.ScheduleSettings.StartDateTime).ToString("HH:mm")
+                    UseOwnActions(taskSettingsObject.ScheduleSettings, sourceTaskName, destinationTaskName)
                     ' The validation last run property has been added. But this should not copy along with the other properties.
                     taskSettingsObject.ValidationLastRun = ""
                     'Passing Changes settings to task.xml file
@@ -121,6 +124,19 @@ Public Class TaskManager
         End Try
         Return True
     End Function
+
+    ''' <summary>
+    ''' The copy's schedule runs the copy: its actions' arguments name the new task where they named
+    ''' the source, quoted as the schedule dialog writes it.
+    ''' </summary>
+    Private Shared Sub UseOwnActions(ByVal schedule As QuanoVex.ScheduleTaskSettings, ByVal sourceTaskName As String, ByVal destinationTaskName As String)
+        If schedule.Actions Is Nothing Then Return
+        For Each action As QuanoVex.ScheduleTaskAction In schedule.Actions
+            If action.ScheduleTaskRunnerArguments IsNot Nothing Then
+                action.ScheduleTaskRunnerArguments = action.ScheduleTaskRunnerArguments.Replace(DialogResources.ScheduleSetting & sourceTaskName & DialogResources.ScheduleSetting, DialogResources.ScheduleSetting & destinationTaskName & DialogResources.ScheduleSetting)
+            End If
+        Next
+    End Sub
 
     ''' <summary>
     ''' Check wheather the name of naming rule already used in other tasks

@@ -25,6 +25,28 @@ Public Class CopyTaskDialogTests
         Assert.True(File.Exists(Path.Combine(Pelvera.DMS.TaskManager.TasksFolderPath, "Shares B", "report.csv")))
     End Sub
 
+    ' The copy of a scheduled task is scheduled to run the copy, not its source.
+    <Fact>
+    Public Sub CopyOfAScheduledTaskRunsTheCopy()
+        Call New Pelvera.Dockit.Importing.Model.TaskSettings("Shares A", "Dockit.Import").Save(False)
+        Using schedule As New Global.TaskManager.CreateScheduleTaskDialog("Shares A", "Dockit.Import")
+            schedule.Show()
+            ClickScheduleOk(schedule, "secret")
+            Assert.Equal(DialogResult.OK, schedule.DialogResult)
+        End Using
+
+        Using dialog As New Global.TaskManager.Dialogs.CopyTaskDialog("Shares A", "Dockit.Import")
+            Field(Of TextBox)(dialog, "txtDestinationName").Text = "Shares B"
+            Field(Of TextBox)(dialog, "txtPassword").Text = "secret"
+            Click(dialog, "cmdOK_Click")
+            Assert.Equal(DialogResult.OK, dialog.DialogResult)
+        End Using
+
+        Dim copied = New QuanoVex.ScheduleTaskSettings().LoadScheduleSettings("Shares B")
+        Assert.Equal("""Shares B""", Assert.Single(copied.Actions).ScheduleTaskRunnerArguments)
+        Assert.Equal("""Shares A""", Assert.Single(New QuanoVex.ScheduleTaskSettings().LoadScheduleSettings("Shares A").Actions).ScheduleTaskRunnerArguments)
+    End Sub
+
     ' A copy is refused for an empty name, the source's own name in any case, a
     ' name that leaves the tasks folder, a task that exists, or a scheduled source with no run-as account.
     <Theory>
