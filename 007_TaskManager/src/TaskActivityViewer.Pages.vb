@@ -9,6 +9,7 @@ Partial Public Class TaskActivityViewer
     Public Const SummaryPageName As String = "Summary"
     Public Const ErrorsPageName As String = "Errors"
     Public Const DetailedLogPageName As String = "Detailed Log"
+    Public Const SettingsPageName As String = "Settings"
 
     Public Sub New(taskName As String, taskType As String)
         Me.TaskName = taskName
@@ -37,7 +38,9 @@ Partial Public Class TaskActivityViewer
             AddHandler filterButton.Click, Sub() LoadDetailedActivityLog(_detailedErrorActivityFilterCheckbox.Checked, _detailedWarningActivityFilterCheckbox.Checked, _detailedIgnoredActivityFilterCheckbox.Checked, _detailedSuccessActivityFilterCheckbox.Checked)
         Next
 
-        TaskActivityPages = New List(Of IActivityPageView) From {_taskStatisticsView, _summaryActivityView, _errorActivityView, _detailedActivityView}
+        _settingsActivityView = New BrowserPageView(SettingsPageName)
+
+        TaskActivityPages = New List(Of IActivityPageView) From {_taskStatisticsView, _summaryActivityView, _errorActivityView, _detailedActivityView, _settingsActivityView}
     End Sub
 
     ''' <summary>Gives a grid page its columns the first time it is shown.</summary>
@@ -67,8 +70,44 @@ Partial Public Class TaskActivityViewer
                 If TaskType IsNot Nothing AndAlso TaskType.Contains("XPlica") Then LoadTaskResults() Else LoadSummaryActivityLog()
             Case ErrorsPageName : LoadErrorsActivityLog()
             Case DetailedLogPageName : LoadDetailedActivityLog()
+            Case SettingsPageName : LoadTaskSettings()
         End Select
     End Sub
+
+    ''' <summary>A page whose content is a browser, for the task summary's HTML.</summary>
+    Private Class BrowserPageView
+        Inherits UserControl
+        Implements IActivityPageView
+
+        Private ReadOnly _browser As New WebBrowser With {.Dock = DockStyle.Fill}
+        Private ReadOnly _pageViewName As String
+
+        Public Sub New(pageViewName As String)
+            _pageViewName = pageViewName
+            Controls.Add(_browser)
+        End Sub
+
+        Public ReadOnly Property PageViewName As String Implements IActivityPageView.PageViewName
+            Get
+                Return _pageViewName
+            End Get
+        End Property
+
+        Public Property Description As String = String.Empty Implements IActivityPageView.Description
+        Public Property IsLoaded As Boolean Implements IActivityPageView.IsLoaded
+
+        Public ReadOnly Property ContentView As Object Implements IActivityPageView.ContentView
+            Get
+                Return _browser
+            End Get
+        End Property
+
+        Public ReadOnly Property View As Object Implements IActivityPageView.View
+            Get
+                Return Me
+            End Get
+        End Property
+    End Class
 
     ''' <summary>Every page saves the whole activity log as one workbook.</summary>
     Public Overrides Sub Serialize(pageViewName As String, fileName As String)

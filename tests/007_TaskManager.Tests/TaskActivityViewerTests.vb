@@ -11,7 +11,7 @@ Public Class TaskActivityViewerTests
         File.WriteAllText(Path.Combine(runFolder, "TaskStatistics.xml"), "<Statistics>" & library("Documents", 12) & library("Archive", 3) & "</Statistics>")
 
         Dim viewer As New Global.TaskManager.TaskActivityViewer("Shares A", "Dockit.Import")
-        Assert.Equal({"Statistics", "Summary", "Errors", "Detailed Log"}, viewer.TaskActivityPages.Select(Function(p) p.PageViewName).ToArray())
+        Assert.Equal({"Statistics", "Summary", "Errors", "Detailed Log", "Settings"}, viewer.TaskActivityPages.Select(Function(p) p.PageViewName).ToArray())
         Assert.IsType(Of Pelvera.Dockit.AllList.Controls.FilterableActivityPageView)(viewer.TaskActivityPages(2))
 
         Dim page = CType(viewer.TaskActivityPages(0), Control)
