@@ -2,6 +2,9 @@ namespace DMSHome.Pages
 {
     #region Using Directives
 
+    using System.Data;
+    using System.IO;
+    using System.Linq;
     using System.Windows;
     using System.Windows.Controls;
     using System.Windows.Forms;
@@ -79,8 +82,8 @@ namespace DMSHome.Pages
         {
         }
         /// <summary>
-        /// Always zero, with every item read as unread and unlocked, and every history field empty,
-        /// whatever the log holds.
+        /// Always zero, with every item read as unread and unlocked, and every history field but
+        /// the run's folder empty, whatever the log holds.
         /// </summary>
         int ITaskActivityController.UnreadItemCount
         {
@@ -116,9 +119,20 @@ namespace DMSHome.Pages
             get { return ""; }
         }
 
+        /// <summary>
+        /// The folder of the task's latest run in the task history, as the job list names a run's
+        /// folder; empty while the task has no run.
+        /// </summary>
         string ITaskHistory.ActivityLogPath
         {
-            get { return ""; }
+            get
+            {
+                DataRow run = new Pelvera.DMS.TaskManager().TaskHistoryTable.Rows.Cast<DataRow>()
+                    .Where(row => row[constants.TaskName].ToString() == taskname)
+                    .OrderByDescending(row => row[constants.ExecutedOn] as System.DateTime?)
+                    .FirstOrDefault();
+                return run == null ? "" : Path.Combine(Pelvera.DMS.TaskManager.TaskHistoryFolderPath, run[constants.InstanceFolderPath].ToString());
+            }
         }
 
         bool ITaskHistory.Unread
