@@ -48,4 +48,32 @@ Public Class LicenseManagerTests
         Directory.Delete(folder, True)
     End Sub
 
+    ' J016-2: the registration form opens from the manager and refuses a key typed into it: the
+    ' key is read with the licence cipher, whose keys are hidden, so no key passes the check.
+    <Fact>
+    Public Sub RegistrationFormRefusesAKey()
+        Dim manager As New LicenseManager()
+        manager.ApplicationName = "Dockit"
+        Dim answered As DialogResult? = Nothing
+        Using messages As New Timer With {.Interval = 100}, registration As New Timer With {.Interval = 100}
+            AddHandler messages.Tick, Sub()
+                                          For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList()
+                                              box.Close()
+                                          Next
+                                      End Sub
+            AddHandler registration.Tick, Sub()
+                                              Dim form = Application.OpenForms.OfType(Of LicenseRegistrationForm)().FirstOrDefault()
+                                              If form Is Nothing OrElse answered.HasValue Then Return
+                                              form.txtFirst.Text = "AAAAA-BBBBB-CCCCC-DDDDD"
+                                              form.cmdOk.PerformClick()
+                                              answered = form.DialogResult
+                                              form.cmdCancel.PerformClick()
+                                          End Sub
+            messages.Start()
+            registration.Start()
+            manager.ShowRegistrationForm()
+        End Using
+        Assert.Equal(DialogResult.None, answered)
+    End Sub
+
 End Class
