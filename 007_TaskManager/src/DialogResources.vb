@@ -107,7 +107,9 @@ Friend NotInheritable Class DialogResources
     Friend Const ScheduleTaskRunTypeMonthly As String = "Monthly"
     Friend Const ScheduleTaskRunTypeOnce As String = "Once"
     Friend Const ScheduleTaskRunTypeWeekly As String = "Weekly"
-    Friend Const ScheduleTaskRunner As String = "\PelveraDockit.exe"
+    ' The program that runs a job list task: 008's job list starts it by a hidden name (awx), so
+    ' it stays empty here.
+    Friend Const ScheduleTaskRunner As String = ""
     Friend Const ScheduledTaskComboName As String = "Scheduled task combo name"
     Friend Const ScheduledTaskLabelName As String = "Scheduled task label name"
     Friend Const ScheduledTaskLabelText As String = "Scheduled task label text"
@@ -118,7 +120,7 @@ Friend NotInheritable Class DialogResources
     Friend Const Seperator1Name As String = "Seperator1 name"
     Friend Const SerializeSettingsSource As String = "Serialize settings source"
     Friend Const SingleDayStr As String = "day"
-    Friend Const SpaceString As String = "Space string"
+    Friend Const SpaceString As String = " "
     Friend Const StarInExecutingScheduleTasksOn As String = "Star in executing schedule tasks on"
     Friend Const StartTimeFormat As String = "hh:mm tt"
     Friend Const StartTimeLabelName As String = "Start time label name"

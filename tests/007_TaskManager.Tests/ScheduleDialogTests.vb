@@ -3,19 +3,20 @@ Imports QuanoVex
 Public Class ScheduleDialogTests
     Inherits DialogTest
 
-    ' J007-3: OK registers the weekly schedule with the task scheduler and writes the schedule details file.
+    ' J007-3: OK asks for the run-as account's password and registers the weekly schedule with the
+    ' task scheduler, writing the schedule details file.
     <Fact>
     Public Sub OkSavesTheWeeklySchedule()
         Dim taskFolder = Path.Combine(Pelvera.DMS.TaskManager.TasksFolderPath, "Import A")
         Directory.CreateDirectory(taskFolder)
         Using dialog As New Global.TaskManager.CreateScheduleTaskDialog("Import A", "Import")
+            dialog.Show()
             Field(Of ComboBox)(dialog, "cmbScheduledTask").SelectedIndex = 1
             Field(Of NumericUpDown)(dialog, "nudWeek").Value = 2
             Field(Of CheckBox)(dialog, "chkFri").Checked = True
-            dialog.ScheduleSettings.UserName = Field(Of TextBox)(dialog, "txtRunAs").Text
-            dialog.ScheduleSettings.Password = "secret"
-            Click(dialog, "cmdOK_Click")
+            ClickScheduleOk(dialog, "secret")
             Assert.Equal(DialogResult.OK, dialog.DialogResult)
+            Assert.Equal("secret", dialog.ScheduleSettings.Password)
         End Using
 
         Dim saved = New ScheduleTaskSettings().LoadScheduleSettings("Import A")
@@ -31,8 +32,7 @@ Public Class ScheduleDialogTests
     Private Shared Function OpenDialog() As Global.TaskManager.CreateScheduleTaskDialog
         Directory.CreateDirectory(Path.Combine(Pelvera.DMS.TaskManager.TasksFolderPath, "Import A"))
         Dim dialog As New Global.TaskManager.CreateScheduleTaskDialog("Import A", "Import")
-        dialog.ScheduleSettings.UserName = Field(Of TextBox)(dialog, "txtRunAs").Text
-        dialog.ScheduleSettings.Password = "secret"
+        dialog.Show()
         Return dialog
     End Function
 
@@ -46,7 +46,7 @@ Public Class ScheduleDialogTests
         Using dialog = OpenDialog()
             Field(Of ComboBox)(dialog, "cmbScheduledTask").SelectedIndex = index
             Field(Of CheckBox)(dialog, "chkFri").Checked = True
-            Click(dialog, "cmdOK_Click")
+            ClickScheduleOk(dialog, "secret")
             Assert.Equal(DialogResult.OK, dialog.DialogResult)
         End Using
 
@@ -57,11 +57,30 @@ Public Class ScheduleDialogTests
         End Using
     End Sub
 
+    ' A monthly schedule by day of month is kept only when the day falls in one of the months the
+    ' task's schedule runs in.
+    <Theory>
+    <InlineData("JANUARY|MARCH", True)>
+    <InlineData("FEBRUARY|APRIL", False)>
+    Public Sub MonthlyDayMustFallInAScheduledMonth(months As String, kept As Boolean)
+        Dim monthly As New ScheduleTrigger With {.ScheduleRunType = ScheduleTaskRunType.RunMonthly, .EnableSchedule = True,
+            .SelectedMonths = months, .DaysOfMonth = "1", .StartDateTime = DateTime.Now}
+        Dim schedule As New ScheduleTaskSettings With {.ScheduleTaskName = "Import A", .UserName = "tester", .RunOnlyWhenUserIsLoggedOn = True, .EnableSchedule = True,
+            .Triggers = New List(Of ScheduleTrigger) From {monthly}, .Actions = New List(Of ScheduleTaskAction)}
+        Assert.True(schedule.SaveSettings(""))
+
+        Using dialog = OpenDialog()
+            Field(Of NumericUpDown)(dialog, "nudMonthDay").Value = 31
+            ClickScheduleOk(dialog, "secret")
+            Assert.Equal(kept, dialog.DialogResult = DialogResult.OK)
+        End Using
+        Assert.Equal(If(kept, "31", "1"), Assert.Single(New ScheduleTaskSettings().LoadScheduleSettings("Import A").Triggers).DaysOfMonth.Trim())
+    End Sub
+
     ' A weekly schedule with no day chosen is refused and nothing is registered.
     <Fact>
     Public Sub WeeklyScheduleWithoutDaysIsRefused()
         Using dialog = OpenDialog()
-            dialog.Show()
             Field(Of ComboBox)(dialog, "cmbScheduledTask").SelectedIndex = 1
             For Each day In {"chkMon", "chkTue", "chkWed", "chkThu", "chkFri", "chkSat", "chkSun"}
                 Field(Of CheckBox)(dialog, day).Checked = False
