@@ -381,6 +381,14 @@ namespace SharePointStandIn
                     else r[kv.Key] = Plain(kv.Value);
                 }
                 r["OData__UIVersionString"] = n.Item.Value("_UIVersionString");
+                r["ServerRedirectedEmbedUrl"] = "";
+                return r;
+            }
+            if (n.Kind == "itemversion")
+            {
+                var v = (VersionData)n.Data;
+                var r = new Dictionary<string, object> { ["VersionId"] = v.VersionId, ["VersionLabel"] = v.Label, ["IsCurrentVersion"] = n.Item.Versions.Last() == v, ["Created"] = v.Created };
+                foreach (var kv in v.Values) r[kv.Key] = Plain(kv.Value);
                 return r;
             }
             if (n.Kind == "fieldtext") return d;
