@@ -91,6 +91,8 @@ Namespace Pelvera.DocKIT.Utilities
             End If
             Me._title = GetAttributeValue(Strings.WebTitleAttribute, node)
             Me._url = GetAttributeValue(Strings.WebUrlAttribute, node)
+            Dim webUri As Uri = Nothing
+            If Uri.TryCreate(Me._url, UriKind.Absolute, webUri) Then Me._serverRelativeUrl = Uri.UnescapeDataString(webUri.AbsolutePath)
             Me._description = GetAttributeValue(Strings.WebDescriptionAttribute, node)
             If node.HasAttribute(Strings.WebLanguageAttribute) = True Then
                 Me._language = Convert.ToInt32(node.Attributes(Strings.WebLanguageAttribute).Value)
