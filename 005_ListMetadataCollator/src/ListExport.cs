@@ -46,7 +46,13 @@ namespace ListMetadataCollator
         internal Pelvera.SharePoint.Core.SPListCache _listCache;
         internal CsvMetadataExtractor _csvMetadataExtractor;
         internal CsvFileWriter _csvFileWriter;
-        internal SPConnectionPageView _spConnectionPage;
+        internal ListMetadataCollatorSettings _settings;
+        internal CancellationTokenSource _cts;
+        internal ConcurrentDictionary<Guid, SPListCache> _allListsCache;
+        /// <summary>
+        /// Shows each item's progress; the export page sets it, and without a window it stays null.
+        /// </summary>
+        internal Func<Task> ShowProgress;
         public int ItemCount = 0;
         CancellationToken token;
 
@@ -62,15 +68,17 @@ namespace ListMetadataCollator
         
 
      
-        public ListExport(SPConnectionPageView spConnectionPage,  XlsxMetadataExtractor xlsxMetadataExtractor, SPListCache listCache)
+        public ListExport(ListMetadataCollatorSettings settings, CancellationTokenSource cts, ConcurrentDictionary<Guid, SPListCache> allListsCache, XlsxMetadataExtractor xlsxMetadataExtractor, SPListCache listCache)
         {
-            _spConnectionPage = spConnectionPage;          
+            _settings = settings;
+            _cts = cts;
+            _allListsCache = allListsCache;
             _xlsxMetadataExtractor = xlsxMetadataExtractor;                     
             _listCache = listCache;
           
             // The pipelines differ only in which writer receives the rows, and the file type
             // chosen in the settings decides which one is built.
-            if (_spConnectionPage._settings.MetadataFile.FileType == FileTypeOption.XLSX )
+            if (_settings.MetadataFile.FileType == FileTypeOption.XLSX )
             {
                 IntializeBufferAndActionBlocks();
             }
@@ -135,14 +143,14 @@ namespace ListMetadataCollator
         {
             if (fileinfo.IsFolder == true)
             {
-                if (_spConnectionPage._settings.FolderOptions.TraversalOption != FolderTraversalOption.FilesOnly)
+                if (_settings.FolderOptions.TraversalOption != FolderTraversalOption.FilesOnly)
                 {
                     await EnumerateFolders(fileinfo);
                 }
             }
             else if(_listCache.BaseType == SPBaseType.DocumentLibrary)
             {
-                if (_spConnectionPage._settings.FolderOptions.TraversalOption == FolderTraversalOption.TopLevelFoldersAndFilesOnly)
+                if (_settings.FolderOptions.TraversalOption == FolderTraversalOption.TopLevelFoldersAndFilesOnly)
                 {
                     await InitializeFileInfo(fileinfo);
                     // Files whose URL contains any recorded top-level folder name are skipped.
@@ -151,7 +159,7 @@ namespace ListMetadataCollator
                     if (!Folders.Any(fileinfo.serverRelativeURL.Contains))
                         await EnumerateFiles(fileinfo);
                 }
-                else if (_spConnectionPage._settings.FolderOptions.TraversalOption != FolderTraversalOption.FoldersOnly)
+                else if (_settings.FolderOptions.TraversalOption != FolderTraversalOption.FoldersOnly)
                 {
                     await EnumerateFiles(fileinfo);
                 }
@@ -159,13 +167,13 @@ namespace ListMetadataCollator
             }
             else
             {
-                if (_spConnectionPage._settings.FolderOptions.TraversalOption == FolderTraversalOption.TopLevelFoldersAndFilesOnly)
+                if (_settings.FolderOptions.TraversalOption == FolderTraversalOption.TopLevelFoldersAndFilesOnly)
                 {
                     await InitializeListItem(fileinfo);
                     if (!Folders.Any(fileinfo.serverRelativeURL.Contains))
                         await EnumerateListItem(fileinfo);
                 }
-                else if (_spConnectionPage._settings.FolderOptions.TraversalOption != FolderTraversalOption.FoldersOnly)
+                else if (_settings.FolderOptions.TraversalOption != FolderTraversalOption.FoldersOnly)
                 {
                     await EnumerateListItem(fileinfo);
                 }
@@ -188,7 +196,7 @@ namespace ListMetadataCollator
                 {
                     try
                     {
-                        var serverRelativeURL = navigator.SelectSingleNode("////d:ServerRedirectedEmbedUrl", SPClaimsContext.DefaultNamespaces).Value;
+                        var serverRelativeURL = navigator.SelectSingleNode("d:ServerRedirectedEmbedUrl", SPClaimsContext.DefaultNamespaces).Value;
                         listitemInfo.serverRelativeURL = serverRelativeURL;
                     }
                     catch (Exception ex)
@@ -214,7 +222,7 @@ namespace ListMetadataCollator
                 {
                     try
                     {
-                        var serverRelativeURL = navigator.SelectSingleNode("////d:ServerRedirectedEmbedUrl", SPClaimsContext.DefaultNamespaces).Value;
+                        var serverRelativeURL = navigator.SelectSingleNode("d:ServerRedirectedEmbedUrl", SPClaimsContext.DefaultNamespaces).Value;
                         listitemInfo.serverRelativeURL = serverRelativeURL;
                         // A URL without '/' makes Substring throw, and the catch below logs it and
                         // leaves Path empty.
@@ -283,7 +291,7 @@ namespace ListMetadataCollator
                     {
                         try
                         {
-                            var serverRelativeURL = navigator3.SelectSingleNode("////d:ServerRedirectedEmbedUrl", filenamespacemanager).Value;                            
+                            var serverRelativeURL = navigator3.SelectSingleNode("d:ServerRedirectedEmbedUrl", filenamespacemanager).Value;                            
                             fileInfo.serverRelativeURL = serverRelativeURL;                           
                         }
                         catch (Exception exception)
@@ -365,7 +373,7 @@ namespace ListMetadataCollator
                         folderNames = navigator.SelectSingleNode("//d:FileLeafRef", SPClaimsContext.DefaultNamespaces).Value;
                         itemInfo.Name = folderNames;
                         serverRelativeUrl = navigator.SelectSingleNode("//d:ServerRedirectedEmbedUrl", SPClaimsContext.DefaultNamespaces).Value;
-                        if (_spConnectionPage._settings.FolderOptions.TraversalOption == FolderTraversalOption.TopLevelFoldersAndFilesOnly)
+                        if (_settings.FolderOptions.TraversalOption == FolderTraversalOption.TopLevelFoldersAndFilesOnly)
                         {
                             _foldername = navigator.SelectSingleNode("//d:ServerRedirectedEmbedUrl", SPClaimsContext.DefaultNamespaces).Value;
                             _foldername = _foldername.Substring(0, _foldername.LastIndexOf("/"));
@@ -474,7 +482,7 @@ namespace ListMetadataCollator
                     {
                         try
                         {
-                            if (_spConnectionPage._cts.Token.IsCancellationRequested)
+                            if (_cts.Token.IsCancellationRequested)
                                 return;
 
                             
@@ -545,14 +553,14 @@ namespace ListMetadataCollator
 
                 //All versions part
 
-                if (_spConnectionPage._settings.VersionOption.VersionOption == VersionType.Allversions)
+                if (_settings.VersionOption.VersionOption == VersionType.Allversions)
                 {
                     foreach (XPathNavigator itemversionNavigator in itemversioniterator)
                     {
                         try
                         {
 
-                            if (_spConnectionPage._cts.Token.IsCancellationRequested)
+                            if (_cts.Token.IsCancellationRequested)
                                 return;
 
                             int filesizeforallversions = 0;
@@ -605,7 +613,7 @@ namespace ListMetadataCollator
 
                     }
 
-                    if (!_spConnectionPage._cts.Token.IsCancellationRequested)
+                    if (!_cts.Token.IsCancellationRequested)
                     {
                         // Version metadata is assembled only once the file's URL is known.
                         if (fileinfo.serverRelativeURL != null)
@@ -638,14 +646,14 @@ namespace ListMetadataCollator
             var metadataCollection = FileMetadataCollection.CreateInstance(true, "");
             try
             {
-                if (!_spConnectionPage._cts.Token.IsCancellationRequested)
+                if (!_cts.Token.IsCancellationRequested)
                 {
                     // A fresh Lists client is created for this call and disposed at the end of it.
                     // The field listservice holds the new instance afterwards.
                     using (listservice = new Pelvera.DocKIT.Utilities.ListManagement.Lists(SPClaimsContext.CurrentContext))
                     {                        
                         listservice.Url = metadatafileversionInfo.URL + "/_vti_bin/Lists.asmx";
-                        var list = _spConnectionPage._exportPage._allListsCache[new Guid(metadatafileversionInfo.ListID)];
+                        var list = _allListsCache[new Guid(metadatafileversionInfo.ListID)];
                         if(list!=null)
                         {                            
                              var resultMetadata = listservice.GetVersionCollection(metadatafileversionInfo.ListID, metadatafileversionInfo.Splititemid, "@ows_UIVersionString");                            
@@ -955,7 +963,7 @@ namespace ListMetadataCollator
         {
             try
             {
-                if (!_spConnectionPage._cts.Token.IsCancellationRequested)
+                if (!_cts.Token.IsCancellationRequested)
                 {
 
                     Guid guid = Guid.NewGuid();
@@ -1049,7 +1057,7 @@ namespace ListMetadataCollator
                         try
                         {
                             string urlvalue = HttpUtility.UrlDecode(fileInfo.SourcePath);
-                            if (!_spConnectionPage._settings.ExportFile.ExportAbsolute)
+                            if (!_settings.ExportFile.ExportAbsolute)
                             {
                                 // Unless absolute paths are requested, the last URL segment is cut
                                 // off so that only the containing path is written. Decoding
@@ -1141,33 +1149,8 @@ namespace ListMetadataCollator
                         // export keys its rows by version label instead.
                         dictData.Add("", data);//latest version contents
 
-                        // Progress controls can only be touched on the UI thread. ItemCount is
-                        // also incremented inside the dispatcher call, so it is only changed on
-                        // that thread.
-                        await Application.Current.Dispatcher.BeginInvoke(new Action(() =>
-                        {
-
-
-                            try
-                            {
-                                var connection = new SPConnection();
-                                _spConnectionPage._statusPageView.statusGrid.Visibility = Visibility.Visible;
-                                _spConnectionPage._statusPageView.LoadingGrid.Visibility = Visibility.Collapsed;
-                                _spConnectionPage._statusPageView.tbItemCount.Visibility = Visibility.Visible;
-                                ItemCount++;
-                                _spConnectionPage._statusPageView.tbItemCount.Text = ItemCount + " of " + _listCache.ItemCount;
-                                _spConnectionPage._statusPageView.totalItemsProcessed.Text = ItemCount.ToString();
-                                _spConnectionPage._statusPageView.totalItems.Text = _listCache.ItemCount.ToString();
-                                connection.SkippedItems = connection.listCache.ItemCount - connection.ItemsProcessed;
-
-                            }
-                            catch (Exception)
-                            {
-                                
-                            }
-
-
-                        }));
+                        if (ShowProgress != null)
+                            await ShowProgress();
                         // The row is queued only after the progress update has been dispatched.
                         // This waits while the bounded write buffer is full.
                         await _writeMetadataIntoExcelBufferBlock.SendAsync(new Tuple<Dictionary<string, Dictionary<string, string>>, EnumerateFileInfo>(dictData, fileInfo)).ConfigureAwait(continueOnCapturedContext: false);
@@ -1512,7 +1495,7 @@ namespace ListMetadataCollator
                     newFilePath = fileinfo.path + @"\" + str2;
 
                     // Directories are created here only when long-path support is on.
-                    if (_spConnectionPage._settings.SupportLongPath)
+                    if (_settings.SupportLongPath)
                     {
                        Native.Directory.CreateDirectory(destinationpath);
                     }
@@ -1524,7 +1507,7 @@ namespace ListMetadataCollator
                     var destinationpath1 = fileinfo.path + @"\_VersionControl" + @"\" + info.Version;
                     var newFilePath1 = fileinfo.path;
 
-                    if (_spConnectionPage._settings.SupportLongPath)
+                    if (_settings.SupportLongPath)
                     {
                         Native.Directory.CreateDirectory(destinationpath1);
                     }
@@ -1545,7 +1528,7 @@ namespace ListMetadataCollator
            // From here on, path is the destination file rather than the export folder.
            info.path = destinationFile;
             
-            if (!_spConnectionPage._cts.Token.IsCancellationRequested)
+            if (!_cts.Token.IsCancellationRequested)
             {                              
                 await DownloadLatestVersion(info);
                 fileinfo.isLatestVersionDownloaded = true;
@@ -1567,7 +1550,7 @@ namespace ListMetadataCollator
                 var serverrelativeURl = serverRelativeUrl.Replace(itemInfo.ListServerRelativeUrl, "").Trim('/').Replace("/", @"\");
 
 
-                if (_spConnectionPage._settings.SupportLongPath)
+                if (_settings.SupportLongPath)
                 {
                     Native.Directory.CreateDirectory(itemInfo.path);
                 }
@@ -1639,7 +1622,7 @@ namespace ListMetadataCollator
                     destinationpath = fileinfo.path + @"\_VersionControl" + @"\" + fileinfo.VersionLabel;
                 }
 
-                if (_spConnectionPage._settings.SupportLongPath)
+                if (_settings.SupportLongPath)
                 {
                     Native.Directory.CreateDirectory(destinationpath);
                 }
@@ -1690,7 +1673,7 @@ namespace ListMetadataCollator
         private FileStream CreateFile(string filePath)
         {
             FileStream fileStream = null;
-            if (!_spConnectionPage._settings.SupportLongPath)         
+            if (!_settings.SupportLongPath)         
                 fileStream = System.IO.File.Create(filePath);
            
             return fileStream;
@@ -1722,7 +1705,7 @@ namespace ListMetadataCollator
             try
             {
 
-                if (!_spConnectionPage._cts.Token.IsCancellationRequested)
+                if (!_cts.Token.IsCancellationRequested)
                 {
                     Guid guid = Guid.NewGuid();
                     this._guid = guid.ToString();
@@ -1757,7 +1740,7 @@ namespace ListMetadataCollator
                     }
                     // Unless absolute paths are requested, the file name is cut off the source
                     // path.
-                    if (!_spConnectionPage._settings.ExportFile.ExportAbsolute)
+                    if (!_settings.ExportFile.ExportAbsolute)
                     {
                         pathurl = pathurl.Substring(0, pathurl.LastIndexOf("/"));
                     }
@@ -1896,26 +1879,26 @@ namespace ListMetadataCollator
                       
                         try
                         {
-                            if (_spConnectionPage._cts.Token.IsCancellationRequested)
+                            if (_cts.Token.IsCancellationRequested)
                                 return;
 
-                            _fsobjectType = item.SelectSingleNode("//d:FSObjType", SPClaimsContext.DefaultNamespaces).Value;
-                            _itemid = item.SelectSingleNode("//d:Id", SPClaimsContext.DefaultNamespaces).Value;
+                            _fsobjectType = item.SelectSingleNode("d:FSObjType", SPClaimsContext.DefaultNamespaces).Value;
+                            _itemid = item.SelectSingleNode("d:Id", SPClaimsContext.DefaultNamespaces).Value;
                           
-                            if (item.SelectSingleNode("//d:Title", SPClaimsContext.DefaultNamespaces) != null)
+                            if (item.SelectSingleNode("d:Title", SPClaimsContext.DefaultNamespaces) != null)
                             {
-                                folderName = item.SelectSingleNode("//d:Title", SPClaimsContext.DefaultNamespaces).Value;
+                                folderName = item.SelectSingleNode("d:Title", SPClaimsContext.DefaultNamespaces).Value;
                             }
                            
-                            if (item.SelectSingleNode("//d:Modified", SPClaimsContext.DefaultNamespaces) != null)
+                            if (item.SelectSingleNode("d:Modified", SPClaimsContext.DefaultNamespaces) != null)
                             {
-                                string itemTimeLastModified = item.SelectSingleNode("//d:Modified", SPClaimsContext.DefaultNamespaces).Value;
+                                string itemTimeLastModified = item.SelectSingleNode("d:Modified", SPClaimsContext.DefaultNamespaces).Value;
                                 listInfo.TimeLastModified = itemTimeLastModified;
                             }
 
-                            if (item.SelectSingleNode("//d:Created", SPClaimsContext.DefaultNamespaces) != null)
+                            if (item.SelectSingleNode("d:Created", SPClaimsContext.DefaultNamespaces) != null)
                             {
-                                string itemTimeCreated = item.SelectSingleNode("//d:Created", SPClaimsContext.DefaultNamespaces).Value;
+                                string itemTimeCreated = item.SelectSingleNode("d:Created", SPClaimsContext.DefaultNamespaces).Value;
                                 listInfo.TimeCreated = itemTimeCreated;
                             }
                         }
@@ -1980,7 +1963,7 @@ namespace ListMetadataCollator
                     listInfo.URL = link != null ? link.GetAttribute("href", SPClaimsContext.DefaultNamespaces.DefaultNamespace) : "";
                     if (listInfo.URL != "")
                     {
-                        if (_spConnectionPage._cts.Token.IsCancellationRequested)
+                        if (_cts.Token.IsCancellationRequested)
                             return;
                         await RetrieveFileWithVersions(listInfo);
                     }
@@ -2044,8 +2027,9 @@ namespace ListMetadataCollator
         {
             try
             {
-                string _siteUserInfoTitle = properties.SelectSingleNode("//d:Title", SPClaimsContext.DefaultNamespaces).Value;               
-                int _id = int.Parse(properties.SelectSingleNode("//d:Id", SPClaimsContext.DefaultNamespaces).Value);
+                // ListData.svc publishes the user's title (display name) as Name; its Title is the job title.
+                string _siteUserInfoTitle = properties.SelectSingleNode("d:Name", SPClaimsContext.DefaultNamespaces).Value;               
+                int _id = int.Parse(properties.SelectSingleNode("d:Id", SPClaimsContext.DefaultNamespaces).Value);
                 // When several users share a title, the first id is kept.
                 if ((from p in userinfo where p.Key == _siteUserInfoTitle select p).Count() == 0)
                 {
@@ -2066,14 +2050,14 @@ namespace ListMetadataCollator
         /// </summary>
         internal async Task ExportMetadata(EnumerateFileInfo info)
         {
-            if (_spConnectionPage._settings.MetadataFile.FileType == FileTypeOption.XLSX)
+            if (_settings.MetadataFile.FileType == FileTypeOption.XLSX)
             {
                 _xlsxMetadataExtractor = new XlsxMetadataExtractor();
 
-                var path = Path.Combine(_spConnectionPage._settings.ExportFile.MetadatafilePath, _spConnectionPage._settings.MetadataFile.FileName);
+                var path = Path.Combine(_settings.ExportFile.MetadatafilePath, _settings.MetadataFile.FileName);
                 // The file name is the configured name plus the file type option's name as
                 // extension.
-                this._xlsxMetadataExtractor._fileName = path + "." + _spConnectionPage._settings.MetadataFile.FileType;
+                this._xlsxMetadataExtractor._fileName = path + "." + _settings.MetadataFile.FileType;
                 this._xlsxMetadataExtractor.CreateDocument();
 
                 this._xlsxFileWriter = new XlsxFileWriter(info.ListName, this._xlsxMetadataExtractor, info.fields, info.DisplayFields);
@@ -2085,8 +2069,8 @@ namespace ListMetadataCollator
             {
 
                 _csvMetadataExtractor = new CsvMetadataExtractor();
-                var csvpath = Path.Combine(_spConnectionPage._settings.ExportFile.MetadatafilePath, _spConnectionPage._settings.MetadataFile.FileName);
-                this._csvMetadataExtractor._fileName = csvpath + "." + _spConnectionPage._settings.MetadataFile.FileType;
+                var csvpath = Path.Combine(_settings.ExportFile.MetadatafilePath, _settings.MetadataFile.FileName);
+                this._csvMetadataExtractor._fileName = csvpath + "." + _settings.MetadataFile.FileType;
                 this._csvFileWriter = new CsvFileWriter(info.ListName, this._csvMetadataExtractor, info.fields, info.DisplayFields, _csvMetadataExtractor._fileName);
                 this._csvFileWriter.CreateDocument(_csvMetadataExtractor._fileName, info.fields, info.DisplayFields);
                 this._csvFileWriter.WriteColumnsInSheet();

@@ -15,6 +15,7 @@ namespace ListMetadataCollator.Tests
     /// The connect step against the SharePoint stand-in server: the context signs in and the
     /// library typed in the URL is mounted with the columns the export page offers.
     /// </summary>
+    [Collection(StandInSiteTest.Context)]
     public class ListReaderTests : StandInSiteTest
     {
         private const string Farm = "{\"Sites\":[{\"RootWeb\":{\"Title\":\"Team\",\"ServerRelativeUrl\":\"/sites/team\",\"Lists\":[{\"Title\":\"Docs\",\"BaseTemplate\":101,\"RootFolderUrl\":\"/sites/team/Docs\","

@@ -12,6 +12,9 @@ namespace ListMetadataCollator.Tests
     /// </summary>
     public abstract class StandInSiteTest : IDisposable
     {
+        /// <summary>The collection of the tests that connect: the parts' code reads the one current SharePoint context.</summary>
+        public const string Context = "SharePoint context";
+
         protected readonly string _folder = Path.Combine(Path.GetTempPath(), "lmc-standin-" + Guid.NewGuid().ToString("N"));
         protected readonly StandInServer _server;
 

@@ -365,6 +365,38 @@ namespace ListMetadataCollator.View
             listExport._xlsxMetadataExtractor.CloseDocument();
         }
         /// <summary>
+        /// Counts one exported item and shows it on the status page. Progress controls can only be
+        /// touched on the UI thread, so ItemCount is only changed on that thread.
+        /// </summary>
+        private async Task ShowProgress(ListExport export)
+        {
+            await Application.Current.Dispatcher.BeginInvoke(new Action(() =>
+            {
+
+
+                try
+                {
+                    var connection = new SPConnection();
+                    _spConnectionPage._statusPageView.statusGrid.Visibility = Visibility.Visible;
+                    _spConnectionPage._statusPageView.LoadingGrid.Visibility = Visibility.Collapsed;
+                    _spConnectionPage._statusPageView.tbItemCount.Visibility = Visibility.Visible;
+                    export.ItemCount++;
+                    _spConnectionPage._statusPageView.tbItemCount.Text = export.ItemCount + " of " + export._listCache.ItemCount;
+                    _spConnectionPage._statusPageView.totalItemsProcessed.Text = export.ItemCount.ToString();
+                    _spConnectionPage._statusPageView.totalItems.Text = export._listCache.ItemCount.ToString();
+                    connection.SkippedItems = connection.listCache.ItemCount - connection.ItemsProcessed;
+
+                }
+                catch (Exception)
+                {
+                    
+                }
+
+
+            }));
+        }
+
+        /// <summary>
         /// Checks the inputs in a fixed order and shows only the first failing message. Returns
         /// true only when every check passes and Checkdestination accepts the path, and the user
         /// may have been asked to overwrite or create a folder. Any exception yields false.
@@ -673,8 +705,9 @@ namespace ListMetadataCollator.View
                         // The await runs on the UI thread context while the export proceeds;
                         // disposal happens only after the writer was closed in
                         // CompleteSharePointExportForLibrary.
-                        using (ListExport exportlibrary = new ListExport(_spConnectionPage, _metadataExtractor, connectionViewModel.listCache))
+                        using (ListExport exportlibrary = new ListExport(_spConnectionPage._settings, _spConnectionPage._cts, _allListsCache, _metadataExtractor, connectionViewModel.listCache))
                         {
+                            exportlibrary.ShowProgress = () => ShowProgress(exportlibrary);
                             exportlibrary.ItemCount = 0;
                                 await exportlibrary.ExportMetadata(info);
                                 await CompleteSharePointExportForLibrary(exportlibrary, info);
