@@ -9,7 +9,9 @@ Imports SharePointStandIn
 Public Class SharePointReadTests
     Implements IDisposable
 
-    Private Const Farm As String = "{""Sites"":[{""RootWeb"":{""Title"":""Team"",""ServerRelativeUrl"":""/sites/team"",""Webs"":[{""Title"":""Projects"",""ServerRelativeUrl"":""/sites/team/projects""}]}}]}"
+    Private Const Farm As String = "{""Sites"":[{""RootWeb"":{""Title"":""Team"",""ServerRelativeUrl"":""/sites/team"",""Features"":[""" & SiteFeature & """],""Webs"":[{""Title"":""Projects"",""ServerRelativeUrl"":""/sites/team/projects"",""Features"":[""" & WebFeature & """]}]}}]}"
+    Private Const SiteFeature As String = "B21B090C-C796-4B0F-AC0F-7EF1659C20AE"
+    Private Const WebFeature As String = "94C94CA6-B32F-4DA9-A9E3-1F3D343D7ECB"
 
     Private ReadOnly _folder As String = Path.Combine(Path.GetTempPath(), "standin-" & Guid.NewGuid().ToString("N"))
     Private ReadOnly _server As StandInServer
@@ -59,6 +61,25 @@ Public Class SharePointReadTests
                                            Return Task.CompletedTask
                                        End Function, CancellationToken.None).Wait()
             Assert.Contains("Title", columns)
+        End Using
+    End Sub
+
+    ' J015-2: a subweb's own features and its site collection's come back apart, with their scope.
+    <Fact>
+    Public Sub WebReadsItsOwnAndItsSiteFeatures()
+        Using context = SPClaimsContext.CreateContextAsync(_server.BaseUrl & "/sites/team/projects", New NetworkCredential("admin", "secret", "standin")).Result
+            Dim webFeatures As New List(Of String)
+            Dim siteFeatures As New List(Of String)
+            context.Web.GetActivatedWebFeaturesAsync(Function(id)
+                                                         webFeatures.Add(id)
+                                                         Return Task.CompletedTask
+                                                     End Function, CancellationToken.None).Wait()
+            context.Web.GetActivatedSiteFeaturesAsync(Function(id)
+                                                          siteFeatures.Add(id)
+                                                          Return Task.CompletedTask
+                                                      End Function, CancellationToken.None).Wait()
+            Assert.Equal({WebFeature}, webFeatures)
+            Assert.Equal({SiteFeature}, siteFeatures)
         End Using
     End Sub
 

@@ -18,8 +18,6 @@ Namespace c
         Friend Const FeatureTraceFormat As String = "Feature {1} is active on the {2} {0}"
         Friend Const SiteLabel As String = "site"
         Friend Const WebLabel As String = "web"
-        Friend Const Features As String = "0"
-        Friend Const SitePrefix As String = "S"
         Friend Const OnQuickLaunchAttribute As String = "Type"
         Friend Const NameAttribute As String = "DisplayName"
         Friend Const TypeAttribute As String = "Name"

@@ -21,8 +21,8 @@ Namespace c
         End Enum
 
         ''' <summary>
-        ''' Every non-blank feature is traced, but only those whose scope matches featureScope reach
-        ''' func. Cancellation is checked once per feature and ends the loop without throwing.
+        ''' Every non-blank feature of featureScope is traced and reaches func. Cancellation is
+        ''' checked once per feature and ends the loop without throwing.
         ''' </summary>
         Friend Async Function GetFeaturesAsync(web As SPWebInfo, featureScope As FeatureType, ByVal func As Func(Of String, Task), ByVal ct As CancellationToken) As Task
 
@@ -32,7 +32,9 @@ Namespace c
 
                 Dim features As Object = Await SoapTaskAdapter.GetActivatedFeaturesTask(sp2013Features)
                 Dim processedFeatures As New List(Of String)()
-                For Each feature As String In features.ChildNodes(Resources.Features)
+                ' The answer lists the web's features, then after a tab the site collection's, each
+                ' comma separated; FeatureType numbers the two parts in that order.
+                For Each feature As String In CStr(features).Split(ControlChars.Tab)(featureScope).Split(","c)
                     If ct.IsCancellationRequested Then
 
                         Exit For
@@ -42,9 +44,7 @@ Namespace c
                     ' count as different features.
                     If processedFeatures.Contains(feature) OrElse String.IsNullOrWhiteSpace(feature) Then Continue For
 
-                    ' The prefix is tested before trimming, so a name with leading whitespace
-                    ' counts as a web feature.
-                    Dim featureLevel As FeatureType = CType(IIf(feature.StartsWith(Resources.SitePrefix), FeatureType.SiteFeature, FeatureType.WebFeature), FeatureType)
+                    Dim featureLevel As FeatureType = featureScope
                     Dim featureName As String = feature.Trim()
                     LogService.Trace(Sub() LogService.ActiveLogWriter.WriteLine(Guid.Empty, Resources.TraceSource, Resources.FeatureTraceFormat, web.Url, featureName, CStr(IIf(featureLevel <> FeatureType.WebFeature, Resources.SiteLabel, Resources.WebLabel))))
                     If featureScope = featureLevel Then
