@@ -196,10 +196,11 @@ namespace SharePointStandIn
         public void SetAuthCookies(string user)
         {
             var v = Uri.EscapeDataString(user ?? "");
-            _ctx.Response.AppendCookie(new Cookie("FedAuth", Convert.ToBase64String(Encoding.UTF8.GetBytes(user ?? ""))) { Path = "/" });
-            _ctx.Response.AppendCookie(new Cookie("rtFa", Guid.NewGuid().ToString("N")) { Path = "/" });
-            _ctx.Response.AppendCookie(new Cookie("StandInUser", v) { Path = "/" });
-            _ctx.Response.AppendCookie(new Cookie("SPOIDCRL", v) { Path = "/" });
+            // One Set-Cookie header each: Mono's listener sends only the last of the cookies appended.
+            _ctx.Response.Headers.Add("Set-Cookie", "FedAuth=" + Convert.ToBase64String(Encoding.UTF8.GetBytes(user ?? "")) + "; path=/");
+            _ctx.Response.Headers.Add("Set-Cookie", "rtFa=" + Guid.NewGuid().ToString("N") + "; path=/");
+            _ctx.Response.Headers.Add("Set-Cookie", "StandInUser=" + v + "; path=/");
+            _ctx.Response.Headers.Add("Set-Cookie", "SPOIDCRL=" + v + "; path=/");
         }
 
         public void Send(int status, string contentType, string text, string version = "16.0.0.0") => Send(status, contentType, Encoding.UTF8.GetBytes(text ?? ""), version);

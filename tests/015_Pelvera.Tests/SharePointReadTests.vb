@@ -118,6 +118,18 @@ Public Class SharePointReadTests
         End Using
     End Sub
 
+    ' J015-1 with the forms sign-in: the login gives the site's authentication cookie, which opens the context.
+    <Fact>
+    Public Sub FormsSignInGivesTheCookie()
+        Dim cookie = SPClaimsContext.GetCookie(_server.BaseUrl & "/sites/team", RequestManagement.SPAuthenticationMode.Forms, New NetworkCredential("ann", "secret"))
+        Assert.NotNull(cookie)
+        Dim cookies As New CookieContainer()
+        cookies.Add(cookie)
+        Using context = SPClaimsContext.CreateContextAsync(_server.BaseUrl & "/sites/team", cookies).Result
+            Assert.Equal("Team", context.Web.Title)
+        End Using
+    End Sub
+
     ' J015-1 online: the sign-in with a user name gives the site's cookie, and the context works as that user.
     <Fact>
     Public Sub OnlineSignInActsAsTheGivenUser()
