@@ -15,10 +15,12 @@ using Xunit;
 namespace ListMetadataCollator.Tests
 {
     /// <summary>
-    /// The legacy export of a SharePoint 2010 library against the stand-in server, driven the way
-    /// the connect page and the export page drive it: organizer connect, the chosen fields, the
-    /// workbook writer, then ExportMetadata, and the workbook read back.
+    /// J005-3: the legacy export of a SharePoint 2010 library against the stand-in server, driven the
+    /// way the connect page and the export page drive it: the sign-in, which finds a site without
+    /// the REST API, then the organizer connect, the chosen fields, the workbook writer, then
+    /// ExportMetadata, and the workbook read back.
     /// </summary>
+    [Collection(StandInSiteTest.Context)]
     public class LegacyExportTests : StandInSiteTest
     {
         private const string Farm = "{\"Version\":\"14.0.0.7015\",\"Sites\":[{\"Users\":[{\"Id\":7,\"LoginName\":\"standin\\\\ann\",\"Title\":\"Ann\"},{\"Id\":8,\"LoginName\":\"standin\\\\bob\",\"Title\":\"Bob\"}],"
@@ -34,9 +36,17 @@ namespace ListMetadataCollator.Tests
 
         private string[][] Export(bool allVersions)
         {
+            string url = _server.BaseUrl + "/sites/team/Docs/Forms/AllItems.aspx";
+            var credential = new NetworkCredential("ann", "secret", "standin");
+            using (var context = Pelvera.DocKIT.Utilities.SPClaimsContext.CreateContextAsync(url, credential).Result)
+            {
+                Assert.False(Pelvera.DocKIT.Utilities.SPClaimsContext.IsRestApiAvailable(context.Web));
+                Assert.Equal(Pelvera.DocKIT.Utilities.SPVersionFamily.SharePoint2010, context.VersionFamily);
+            }
+
             var organizer = new SPOrganizer();
-            organizer.Connect(new SPOrganizerSettings { ConnectionSettings = new Dictionary<string, string>(), Credentials = new NetworkCredential("ann", "secret", "standin") });
-            Assert.True(organizer.ConnectSourceSharePoint(_server.BaseUrl + "/sites/team/Docs/Forms/AllItems.aspx", StsProvider.Sts2007, SPAuthenticationMode.Windows, _folder));
+            organizer.Connect(new SPOrganizerSettings { ConnectionSettings = new Dictionary<string, string>(), Credentials = credential });
+            Assert.True(organizer.ConnectSourceSharePoint(url, StsProvider.Sts2007, SPAuthenticationMode.Windows, _folder));
             ListCache list = organizer.GetList();
             Assert.Equal("Docs", list.Title());
 

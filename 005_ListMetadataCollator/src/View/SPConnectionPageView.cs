@@ -516,7 +516,9 @@ namespace ListMetadataCollator.View
                 connectionViewModel.ListItems.Clear();
                 this.loadingProgressBar.Visibility = Visibility.Visible;
 
-                if (await ConnectSourceSharePoint(connectionViewModel))
+                // The list is found and read over REST (/_api), which SharePoint 2010 and older
+                // do not have; such a site takes the legacy path below.
+                if (await ConnectSourceSharePoint(connectionViewModel) && SPClaimsContext.IsRestApiAvailable(connectionViewModel._context.Web))
                 {
                     connectionViewModel.SPOConnectionTextBoxValue = connectionViewModel.SPSiteConnectionUrl;
                     if (connectionViewModel._context != null && connectionViewModel._context.Web != null && connectionViewModel._context.Web.Title != null
@@ -577,8 +579,9 @@ namespace ListMetadataCollator.View
                 }
                 else
                 {
-                    // When the normal connect fails and the server reports SharePoint 2010 or
-                    // older, the legacy remoting path is tried with the same credentials.
+                    // When the normal connect fails or finds no REST API, and the server reports
+                    // SharePoint 2010 or older, the legacy remoting path is tried with the same
+                    // credentials.
                     if ((int)connectionViewModel._context.VersionFamily <= (int)SPVersionFamily.SharePoint2010)
                     {
                         errormsgPanel.Visibility = Visibility.Collapsed;
