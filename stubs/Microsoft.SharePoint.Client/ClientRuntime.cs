@@ -355,8 +355,6 @@ namespace Microsoft.SharePoint.Client
                     clientObjects.Expression, Expression.NewArrayInit(typeof(Expression<Func<T, object>>), retrievals.Select(r => (Expression)Expression.Quote(r)))));
             return clientObjects;
         }
-        public static IQueryable<T> IncludeWithDefaultProperties<T>(this IQueryable<T> clientObjects, params Expression<Func<T, object>>[] retrievals) where T : ClientObject
-            => Include(clientObjects, retrievals);
     }
 
     internal static class ClientQuery
@@ -365,7 +363,7 @@ namespace Microsoft.SharePoint.Client
         internal static void AddRetrieval(Dictionary<string, object> spec, Expression e)
         {
             while (e is UnaryExpression u) e = u.Operand;
-            if (e is MethodCallExpression mc && (mc.Method.Name == "Include" || mc.Method.Name == "IncludeWithDefaultProperties"))
+            if (e is MethodCallExpression mc && mc.Method.Name == "Include")
             {
                 var target = Walk(spec, mc.Arguments[0]);
                 var items = target.TryGetValue("_items", out var it) ? (Dictionary<string, object>)it : new Dictionary<string, object>();
@@ -416,7 +414,7 @@ namespace Microsoft.SharePoint.Client
         {
             if (e is MethodCallExpression mc)
             {
-                if (mc.Method.Name == "Include" || mc.Method.Name == "IncludeWithDefaultProperties")
+                if (mc.Method.Name == "Include")
                 {
                     var items = spec.TryGetValue("_items", out var it) ? (Dictionary<string, object>)it : new Dictionary<string, object>();
                     spec["_items"] = items;

@@ -150,7 +150,6 @@ namespace Microsoft.SharePoint.Client
 
     public class Feature : ClientObject
     {
-        public Guid DefinitionId => Get<Guid>("DefinitionId");
         public string DisplayName => Get<string>("DisplayName");
     }
 
@@ -268,8 +267,6 @@ namespace Microsoft.SharePoint.Client
         }
 
         public void Update() => Invoke("Update");
-        public void SystemUpdate() => Invoke("SystemUpdate");
-        public void UpdateOverwriteVersion() => Invoke("UpdateOverwriteVersion");
         public void DeleteObject() => Invoke("DeleteObject");
     }
 
@@ -518,11 +515,8 @@ namespace Microsoft.SharePoint.Client
         public string CheckInComment => Get<string>("CheckInComment");
         public User Author => Child<User>("Author");
         public User ModifiedBy => Child<User>("ModifiedBy");
-        public User CheckedOutByUser => Child<User>("CheckedOutByUser");
         public ListItem ListItemAllFields => Child<ListItem>("ListItemAllFields");
         public FileVersionCollection Versions => Child<FileVersionCollection>("Versions");
-        public void CheckIn(string comment, CheckinType checkInType) => Invoke("CheckIn", comment, checkInType);
-        public void UndoCheckOut() => Invoke("UndoCheckOut");
         public void Publish(string comment) => Invoke("Publish", comment);
         public void Approve(string comment) => Invoke("Approve", comment);
         public void DeleteObject() => Invoke("DeleteObject");
@@ -545,7 +539,6 @@ namespace Microsoft.SharePoint.Client
     }
 
     public enum CheckOutType { Online = 0, Offline = 1, None = 2 }
-    public enum CheckinType { MinorCheckIn = 0, MajorCheckIn = 1, OverwriteCheckIn = 2 }
 
     public class FileCollection : ClientObjectCollection<File> { }
 
@@ -596,7 +589,6 @@ namespace Microsoft.SharePoint.Client
         public string Description { get => Get<string>("Description"); set => Set("Description", value); }
         public Principal Owner { get => Child<Principal>("Owner"); set => Set("Owner", value); }
         public UserCollection Users => Child<UserCollection>("Users");
-        public bool AllowMembersEditMembership { get => Get<bool>("AllowMembersEditMembership"); set => Set("AllowMembersEditMembership", value); }
         public bool OnlyAllowMembersViewMembership { get => Get<bool>("OnlyAllowMembersViewMembership"); set => Set("OnlyAllowMembersViewMembership", value); }
         public void Update() => Invoke("Update");
     }
@@ -692,13 +684,6 @@ namespace Microsoft.SharePoint.Client
             int bit = (int)perm - 1;
             if (bit < 0 || bit > 63) return;
             if (bit < 32) Low &= ~(1u << bit); else High &= ~(1u << (bit - 32));
-        }
-        public bool Has(PermissionKind perm)
-        {
-            if (perm == PermissionKind.EmptyMask) return true;
-            if (perm == PermissionKind.FullMask) return Low == uint.MaxValue && High == uint.MaxValue;
-            int bit = (int)perm - 1;
-            return bit < 32 ? (Low & (1u << bit)) != 0 : (High & (1u << (bit - 32))) != 0;
         }
     }
 
