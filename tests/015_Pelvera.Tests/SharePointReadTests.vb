@@ -9,7 +9,9 @@ Imports SharePointStandIn
 Public Class SharePointReadTests
     Implements IDisposable
 
-    Private Const Farm As String = "{""Sites"":[{""RootWeb"":{""Title"":""Team"",""ServerRelativeUrl"":""/sites/team"",""Webs"":[{""Title"":""Projects"",""ServerRelativeUrl"":""/sites/team/projects""}]}}]}"
+    Private Const Farm As String = "{""Sites"":[{""RootWeb"":{""Title"":""Team"",""ServerRelativeUrl"":""/sites/team"",""Features"":[""" & SiteFeature & """],""Webs"":[{""Title"":""Projects"",""ServerRelativeUrl"":""/sites/team/projects"",""Features"":[""" & WebFeature & """]}]}}]}"
+    Private Const SiteFeature As String = "B21B090C-C796-4B0F-AC0F-7EF1659C20AE"
+    Private Const WebFeature As String = "94C94CA6-B32F-4DA9-A9E3-1F3D343D7ECB"
 
     Private ReadOnly _folder As String = Path.Combine(Path.GetTempPath(), "standin-" & Guid.NewGuid().ToString("N"))
     Private ReadOnly _server As StandInServer
@@ -62,6 +64,25 @@ Public Class SharePointReadTests
         End Using
     End Sub
 
+    ' J015-2: a subweb's own features and its site collection's come back apart, with their scope.
+    <Fact>
+    Public Sub WebReadsItsOwnAndItsSiteFeatures()
+        Using context = SPClaimsContext.CreateContextAsync(_server.BaseUrl & "/sites/team/projects", New NetworkCredential("admin", "secret", "standin")).Result
+            Dim webFeatures As New List(Of String)
+            Dim siteFeatures As New List(Of String)
+            context.Web.GetActivatedWebFeaturesAsync(Function(id)
+                                                         webFeatures.Add(id)
+                                                         Return Task.CompletedTask
+                                                     End Function, CancellationToken.None).Wait()
+            context.Web.GetActivatedSiteFeaturesAsync(Function(id)
+                                                          siteFeatures.Add(id)
+                                                          Return Task.CompletedTask
+                                                      End Function, CancellationToken.None).Wait()
+            Assert.Equal({WebFeature}, webFeatures)
+            Assert.Equal({SiteFeature}, siteFeatures)
+        End Using
+    End Sub
+
     ' J015-11: the list templates the site offers.
     <Fact>
     Public Sub WebListsItsListTemplates()
@@ -94,6 +115,18 @@ Public Class SharePointReadTests
         Using context = SPClaimsContext.CreateContextAsync(_server.BaseUrl & "/sites/team", cookies).Result
             Dim web = context.GetDocumentAsyncWithRetry("/sites/team/_api/web").Result
             Assert.Equal("Team", web.CreateNavigator().SelectSingleNode("//m:properties/d:Title", SPClaimsContext.DefaultNamespaces).Value)
+        End Using
+    End Sub
+
+    ' J015-1 with the forms sign-in: the login gives the site's authentication cookie, which opens the context.
+    <Fact>
+    Public Sub FormsSignInGivesTheCookie()
+        Dim cookie = SPClaimsContext.GetCookie(_server.BaseUrl & "/sites/team", RequestManagement.SPAuthenticationMode.Forms, New NetworkCredential("ann", "secret"))
+        Assert.NotNull(cookie)
+        Dim cookies As New CookieContainer()
+        cookies.Add(cookie)
+        Using context = SPClaimsContext.CreateContextAsync(_server.BaseUrl & "/sites/team", cookies).Result
+            Assert.Equal("Team", context.Web.Title)
         End Using
     End Sub
 
