@@ -4,7 +4,7 @@ Public Class ScheduleDialogTests
     Inherits DialogTest
 
     ' J007-3: OK asks for the run-as account's password and registers the weekly schedule with the
-    ' task scheduler, writing the schedule details file.
+    ' task scheduler, writing the schedule details file whole.
     <Fact>
     Public Sub OkSavesTheWeeklySchedule()
         Dim taskFolder = Path.Combine(Pelvera.DMS.TaskManager.TasksFolderPath, "Import A")
@@ -26,7 +26,10 @@ Public Class ScheduleDialogTests
         Assert.Contains("Monday", trigger.SelectedWeekDays)
         Assert.Contains("Friday", trigger.SelectedWeekDays)
         Assert.EndsWith("""Import A""", Assert.Single(saved.Actions).ScheduleTaskRunnerArguments)
-        Assert.True(File.Exists(Path.Combine(taskFolder, "ScheduleDetails.xml")))
+        Using details = File.OpenRead(Path.Combine(taskFolder, "ScheduleDetails.xml"))
+            Dim written = CType(New Xml.Serialization.XmlSerializer(GetType(ScheduleTaskSettings)).Deserialize(details), ScheduleTaskSettings)
+            Assert.Equal("MONDAY|FRIDAY", Assert.Single(written.Triggers).SelectedWeekDays)
+        End Using
     End Sub
 
     Private Shared Function OpenDialog() As Global.TaskManager.CreateScheduleTaskDialog

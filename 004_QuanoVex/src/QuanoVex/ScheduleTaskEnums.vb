@@ -41,9 +41,10 @@ Namespace QuanoVex
 
     ''' <summary>
     ''' Numbers follow the session state change types of the task scheduler, because a trigger
-    ''' stores this value as it is.
+    ''' stores this value as it is. A trigger of another kind holds None.
     ''' </summary>
     Public Enum ScheduleTaskSessionChangeState
+        None = 0
         ConsoleConnect = 1
         ConsoleDisconnect = 2
         RemoteConnect = 3
