@@ -1,3 +1,4 @@
+using System.Linq;
 using System.Xml.Serialization;
 using Pelvera.DocKIT.Utilities.RequestManagement;
 
@@ -24,5 +25,11 @@ namespace Pelvera.DocKIT.Core.Settings
 
         [XmlElement("TargetProfileName")]
         public string TargetProfileName = string.Empty;
+
+        /// <summary>
+        /// The source mode under its first name (Windows, Forms, Federated...), the name the planner
+        /// window compares; ToString may give any other name that the value has.
+        /// </summary>
+        public string SourceAuthenticationModeName() => typeof(SPAuthenticationMode).GetFields().First(f => f.IsLiteral && SourceAuthenticationMode.Equals(f.GetValue(null))).Name;
     }
 }

@@ -452,7 +452,7 @@ namespace Pelvera.DocKIT.UX.View
                             Result = true;
                         }
                     }
-                    else if (authMode == SPAuthenticationMode.Claims)
+                    else if (authMode == SPAuthenticationMode.Forms)
                     {
                         // The claims cookie is fetched with the same credentials that are then
                         // kept. Both come from GetCredentails, which is evaluated again on each
@@ -535,7 +535,7 @@ namespace Pelvera.DocKIT.UX.View
                     break;
                 case SPAuthenticationMode.Default:                    
                     break;
-                case SPAuthenticationMode.Claims:
+                case SPAuthenticationMode.Forms:
                     break;
                 case SPAuthenticationMode.MSOnline:
                     // Switching to Office 365 clears the field. Through PasswordChanged this also
@@ -570,7 +570,7 @@ namespace Pelvera.DocKIT.UX.View
     /// </summary>
     public static class CredentialDialogModes
     {
-        private static readonly SPAuthenticationMode[] Modes = { SPAuthenticationMode.Default, SPAuthenticationMode.Claims, SPAuthenticationMode.MSOnline, SPAuthenticationMode.ForAccessToken };
+        private static readonly SPAuthenticationMode[] Modes = { SPAuthenticationMode.Default, SPAuthenticationMode.Forms, SPAuthenticationMode.MSOnline, SPAuthenticationMode.ForAccessToken };
 
         /// <summary>The mode at a position; a position off the list (none chosen) stays as it is.</summary>
         public static SPAuthenticationMode ModeAt(int position) => position >= 0 && position < Modes.Length ? Modes[position] : (SPAuthenticationMode)position;

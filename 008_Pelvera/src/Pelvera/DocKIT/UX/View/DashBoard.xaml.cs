@@ -741,7 +741,7 @@ namespace Pelvera.DocKIT.UX.View
                         SourceUrl = settingsInternal.SourceUrl,
                         TargetUrl = settingsInternal.Url,
                         TargetAuthenticationMode = "Online",
-                        SourceAuthenticationMode = settingsInternal.profileManager.SourceAuthenticationMode.ToString(),
+                        SourceAuthenticationMode = settingsInternal.profileManager.SourceAuthenticationModeName(),
                         SourceUserName = settingsInternal.profileManager.SourceProfileName,
                         FolderPath = _dashBoardViewModel.SelectedJob.ProjectFilePath,
                         SettingsFolderPath = Pelvera.DocKIT.Core.Product.SettingsFolderPath,
