@@ -165,15 +165,18 @@ namespace Pelvera.DocKIT.Core.Tests
             Assert.Empty(window.Content.Rows.Cast<System.Data.DataRow>());
         }
 
-        // J001-7: the validation report's sheet (as the validation screen exports it) is a valid
-        // workbook whose filter spans the header row's columns.
+        // J001-7: the validation report's sheets (as the validation screen exports them) make a
+        // valid workbook whose filter spans the header row's columns.
         [Fact]
         public void AnExportedReportSheetIsValidAndFiltersItsColumns()
         {
             string file = Path.Combine(folders.Root, "Validation.xlsx");
             Directory.CreateDirectory(folders.Root);
             var items = new[] { new { Source = @"C:\Share\a#.docx", Destination = "Shared Documents/a#.docx", Remarks = "Invalid name" } };
-            new Utilities.XlsxExporter { excelFileName = file }.CreateExcelDocument("Names", items, "Names SharePoint refuses", null, null, null, default(System.Threading.CancellationToken), null);
+            var exporter = new Utilities.XlsxExporter { excelFileName = file };
+            exporter.CreateExcelDocument("Names", items, "Names SharePoint refuses", null, null, null, default(System.Threading.CancellationToken), null);
+            // A second failing check adds its own sheet, as the screen's export does.
+            Assert.True(exporter.UpdateExcelDifferentSheet("Folders", items, 2, "Folders that are missing", default(System.Threading.CancellationToken), null));
 
             using (var document = SpreadsheetDocument.Open(file, false))
             {
@@ -181,7 +184,7 @@ namespace Pelvera.DocKIT.Core.Tests
                 // validator's fixed order is left aside.
                 var errors = new DocumentFormat.OpenXml.Validation.OpenXmlValidator().Validate(document).Where(e => !(e.Node is Font)).Select(e => e.Path?.XPath + " " + e.Description).ToList();
                 Assert.True(errors.Count == 0, string.Join("\n", errors));
-                var range = System.Text.RegularExpressions.Regex.Match(document.WorkbookPart.WorksheetParts.Single().Worksheet.Elements<AutoFilter>().Single().Reference.Value, @"^A4:C(\d+)$");
+                var range = System.Text.RegularExpressions.Regex.Match(document.WorkbookPart.WorksheetParts.First().Worksheet.Elements<AutoFilter>().Single().Reference.Value, @"^A4:C(\d+)$");
                 Assert.True(range.Success && int.Parse(range.Groups[1].Value) >= 5);
             }
         }

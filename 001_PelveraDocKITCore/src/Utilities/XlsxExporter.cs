@@ -433,6 +433,7 @@ namespace Pelvera.DocKIT.Core.Utilities
                         itemAttribute.Add(new OpenXmlAttribute("min", null, "1"));// Column to which custom width setting to apply
                         itemAttribute.Add(new OpenXmlAttribute("width", null, "20"));// Column width
                         itemAttribute.Add(new OpenXmlAttribute("customWidth", null, "1"));
+                        itemAttribute.Add(new OpenXmlAttribute("max", null, "1"));
                         writer.WriteStartElement(new Column(), itemAttribute);
                         writer.WriteEndElement();
                         writer.WriteEndElement();
