@@ -41,16 +41,21 @@ namespace DockitMigrator.Tests
                 Assert.True(completed);
                 Assert.False(results[ValidatorType.ValidNames]);
                 Assert.True(results[ValidatorType.UrlLength]);
-                var reloaded = new ProjectSettings { Name = "Checked", ProjectValidationFolder = project.ProjectValidationFolder };
+                // Opened again as the dashboard opens it; the screen it is handed to sets the folder
+                // in its constructor, which Mono cannot load (WPF's BindingOperations), so the
+                // test sets it as that constructor does.
+                var reloaded = await ProjectSettings.LoadProjectAsync("Checked");
+                reloaded.ProjectValidationFolder = Path.Combine(Product.ProjectsFolderPath, reloaded.Name, ProjectSettings.VALIDATION_FOLDER_NAME);
                 Assert.Equal(Path.Combine(share, "q#2.csv"), Assert.Single(await new ValidationActvityViewer(ValidatorType.ValidNames, reloaded).ReadLogs()).Source);
                 Assert.Empty(await new ValidationActvityViewer(ValidatorType.UrlLength, reloaded).ReadLogs());
 
                 // The job screens' own checks keep their findings too: a source that is gone fails
-                // the source location check, whose report names it.
-                string gone = Path.Combine(_data, "gone");
-                File.WriteAllLines(project.BatchFile, new[] { "SourcePath,TargetPath", gone + ",https://tenant.example/sites/t/Shared Documents" });
+                // the source location check, whose report names it whole, comma and all.
+                string gone = Path.Combine(_data, "Smith, John");
+                File.WriteAllLines(project.BatchFile, new[] { "SourcePath,TargetPath", "\"" + gone + "\",https://tenant.example/sites/t/Shared Documents" });
                 await new ValidatorService(project, new List<ValidatorType> { ValidatorType.SourceContainer }, null, null, new CancellationTokenSource()).StartAsync(null, null);
-                Assert.Equal(gone, Assert.Single(await new ValidationActvityViewer(ValidatorType.SourceContainer, reloaded).ReadLogs()).Source);
+                var row = Assert.Single(await new ValidationActvityViewer(ValidatorType.SourceContainer, reloaded).ReadLogs());
+                Assert.Equal(new[] { gone, "https://tenant.example/sites/t/Shared Documents" }, new[] { row.Source, row.Destination });
             }
             finally
             {

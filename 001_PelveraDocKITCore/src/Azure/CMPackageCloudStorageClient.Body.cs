@@ -488,7 +488,8 @@ namespace Pelvera.DocKIT.Core.Azure
         /// Runs the check the validator's type names over every entity: its source must exist, and
         /// for names, URL length and file size each file that goes must pass; reports the share of
         /// entities checked. Its findings go to the check's report in the project's validation
-        /// folder, where the validation screen reads them: a line of column names, then one line each.
+        /// folder, where the validation screen reads them: a line of column names, then one line each,
+        /// its values in double quotes (inner quotes doubled), so a value may hold a comma.
         /// </summary>
         public Task<bool> ValidateAsync()
         {
@@ -504,7 +505,7 @@ namespace Pelvera.DocKIT.Core.Azure
                 {
                     valid = false;
                     LogService.ActiveLogWriter.WriteWarning(_correlationId, nameof(CMPackageCloudStorageClient), nameof(ValidateAsync), ValidatorType.ToString(), failure);
-                    findings.Add(string.Join(",", failure, entity.TargetPath, Pelvera.DocKIT.UX.View.EnumDescriptions.ToDescription(ValidatorType)));
+                    findings.Add(string.Join(",", new[] { failure, entity.TargetPath, Pelvera.DocKIT.UX.View.EnumDescriptions.ToDescription(ValidatorType) }.Select(v => v.DoubleQuoted())));
                 }
 
                 ValidationReport?.Report((i + 1) * 100.0 / _entities.Count);

@@ -13,7 +13,8 @@ namespace Pelvera.DocKIT.UX.ViewModel
     /// <summary>
     /// The problems one check of a project's validation found, as the check's log in the
     /// project's validation folder lists them: a first line naming the columns, comma separated,
-    /// then one line per problem. A column is read into the result's field of the same name.
+    /// then one line per problem; a value in double quotes may hold commas. A column is read
+    /// into the result's field of the same name.
     /// </summary>
     public class ValidationActvityViewer
     {
@@ -27,38 +28,27 @@ namespace Pelvera.DocKIT.UX.ViewModel
         }
 
         /// <summary>The check's results; none when it left no log.</summary>
-        public async Task<List<ReportItems>> ReadLogs()
+        public Task<List<ReportItems>> ReadLogs()
         {
             var items = new List<ReportItems>();
             string path = _settings.GetValidationLogFullPath(_validatorType, true);
             if (!File.Exists(path))
             {
-                return items;
+                return Task.FromResult(items);
             }
-            string text;
-            using (StreamReader reader = File.OpenText(path))
+            using (var parser = new DelimitedTextFileParser(path))
             {
-                text = await reader.ReadToEndAsync();
-            }
-            string[] lines = text.Split(new[] { "\r\n", "\n" }, StringSplitOptions.RemoveEmptyEntries);
-            if (lines.Length == 0)
-            {
-                return items;
-            }
-            PropertyInfo[] columns = lines[0].Split(',')
-                .Select(name => typeof(ReportItems).GetProperty(name.Trim(), BindingFlags.Public | BindingFlags.Instance | BindingFlags.IgnoreCase))
-                .ToArray();
-            foreach (string line in lines.Skip(1))
-            {
-                string[] values = line.Split(',');
-                var item = new ReportItems();
-                for (int i = 0; i < columns.Length && i < values.Length; i++)
+                parser.Open();
+                while (parser.State == ParserState.Open)
                 {
-                    columns[i]?.SetValue(item, values[i].Trim());
+                    var item = new ReportItems();
+                    if (parser.ReadAndParseLine((column, value) => typeof(ReportItems).GetProperty(column.Trim(), BindingFlags.Public | BindingFlags.Instance | BindingFlags.IgnoreCase)?.SetValue(item, value.Trim())))
+                    {
+                        items.Add(item);
+                    }
                 }
-                items.Add(item);
             }
-            return items;
+            return Task.FromResult(items);
         }
     }
 }

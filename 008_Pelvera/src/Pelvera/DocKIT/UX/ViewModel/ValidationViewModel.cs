@@ -79,6 +79,9 @@ namespace Pelvera.DocKIT.UX.ViewModel
         public ValidationViewModel(ProjectSettings projectSettings)
         {
                 this._projectSettings = projectSettings;
+                // The folder is not saved with the project, so a project loaded from disk gets it
+                // here, as a run sets it, before the screen reads the checks' reports.
+                this._projectSettings.ProjectValidationFolder = Path.Combine(Pelvera.DocKIT.Core.Product.ProjectsFolderPath, this._projectSettings.Name, ProjectSettings.VALIDATION_FOLDER_NAME);
                 this.validators = new ObservableCollection<ValidatorItem>();
                 // Validators is filled from worker threads as well as the UI thread, so bindings
                 // are told to take lockObj before reading the collection; any other code that
