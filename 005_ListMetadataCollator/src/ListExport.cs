@@ -564,27 +564,25 @@ namespace ListMetadataCollator
                                 return;
 
                             int filesizeforallversions = 0;
-                            string Urlproperty = itemversionNavigator.SelectSingleNode("//d:Url", namespacemanager).Value;
+                            // An item version carries the file's server-relative FileRef; the URL is kept relative to the web.
+                            string Urlproperty = itemversionNavigator.SelectSingleNode("d:FileRef", namespacemanager).Value.Substring(SPClaimsContext.CurrentContext.Web.ServerRelativeUrl.TrimEnd('/').Length + 1);
                             fileinfo.urlProperty = Urlproperty;
-
-                            string size = itemversionNavigator.SelectSingleNode("//d:Size", namespacemanager).Value;
-                            fileinfo.size = Int64.Parse(size);
                           
-                            string itemTimeLastModified = itemversionNavigator.SelectSingleNode("//d:Created", namespacemanager).Value;
+                            string itemTimeLastModified = itemversionNavigator.SelectSingleNode("d:Created", namespacemanager).Value;
                             fileinfo.TimeLastModified = itemTimeLastModified;
 
-                            if (itemversionNavigator.SelectSingleNode("//d:File_x0020_Size", SPClaimsContext.DefaultNamespaces) != null)
+                            if (itemversionNavigator.SelectSingleNode("d:File_x0020_Size", SPClaimsContext.DefaultNamespaces) != null)
                             {
-                                string versionSize = itemversionNavigator.SelectSingleNode("//d:File_x0020_Size", filenamespacemanager).Value;
+                                string versionSize = itemversionNavigator.SelectSingleNode("d:File_x0020_Size", filenamespacemanager).Value;
                                 filesizeforallversions = Int32.Parse(versionSize);
                             }
 
-                            var _versionHistory = itemversionNavigator.SelectSingleNode("//d:Id", namespacemanager).Value;
+                            var _versionHistory = itemversionNavigator.SelectSingleNode("d:VersionId", namespacemanager).Value;
                             fileinfo.VersionHistory = _versionHistory;
-                            var _versionLabel = itemversionNavigator.SelectSingleNode("//d:OData__x005f_UIVersionString", SPClaimsContext.DefaultNamespaces).Value;
+                            var _versionLabel = itemversionNavigator.SelectSingleNode("d:OData__x005f_UIVersionString", SPClaimsContext.DefaultNamespaces).Value;
                             fileinfo.VersionLabel = _versionLabel;
 
-                            XPathDocument itemVersionDocument= await SPClaimsContext.CurrentContext.GetDocumentAsyncWithRetry(fileinfo.URL + "/_api/web/lists(guid'" + fileinfo.ListID + "')/GetItemById(" + fileinfo.Splititemid + ")/versions/" +_versionHistory+ "/fields", this.token);
+                            XPathDocument itemVersionDocument= await SPClaimsContext.CurrentContext.GetDocumentAsyncWithRetry(fileinfo.URL + "/_api/web/lists(guid'" + fileinfo.ListID + "')/GetItemById(" + fileinfo.Splititemid + ")/versions(" +_versionHistory+ ")/fields", this.token);
                             //user Id
                             XPathNavigator itemversionfieldsNavigator = itemVersionDocument.CreateNavigator();
                             string userId = string.Empty;
@@ -656,7 +654,7 @@ namespace ListMetadataCollator
                         var list = _allListsCache[new Guid(metadatafileversionInfo.ListID)];
                         if(list!=null)
                         {                            
-                             var resultMetadata = listservice.GetVersionCollection(metadatafileversionInfo.ListID, metadatafileversionInfo.Splititemid, "@ows_UIVersionString");                            
+                             var resultMetadata = listservice.GetVersionCollection(metadatafileversionInfo.ListID, metadatafileversionInfo.Splititemid, "_UIVersionString");                            
                             foreach (var field in list.CachedFields)
                             {
                                 // Modified is left out of the per-field pass. It is added for
@@ -674,9 +672,9 @@ namespace ListMetadataCollator
                                                 try
                                                 {
                                                     var uiversion = string.Empty;
-                                                    if (metadataNode.Attributes["@ows_UIVersionString"] != null)
+                                                    if (metadataNode.Attributes["_UIVersionString"] != null)
                                                     {
-                                                        uiversion = metadataNode.Attributes["@ows_UIVersionString"].Value;
+                                                        uiversion = metadataNode.Attributes["_UIVersionString"].Value;
                                                         // Field values are collected only for versions that
                                                         // were downloaded. The index still advances for
                                                         // every node, so positions stay aligned with the
@@ -708,9 +706,9 @@ namespace ListMetadataCollator
                             foreach (XmlElement metadataNode in resultMetadata.ChildNodes)
                             {
                                 var uiversion = string.Empty;
-                                if (metadataNode.Attributes["@ows_UIVersionString"] != null)
+                                if (metadataNode.Attributes["_UIVersionString"] != null)
                                 {
-                                    uiversion = metadataNode.Attributes["@ows_UIVersionString"].Value;
+                                    uiversion = metadataNode.Attributes["_UIVersionString"].Value;
                                     if (metadatafileversionInfo.versionDownloadedCount.Values.Contains(uiversion))
                                     {
                                        await WriteModifiedDateInMetadata(metadataNode, metadataCollection);
@@ -845,9 +843,9 @@ namespace ListMetadataCollator
             try
             {
                 DateTime modifiedValue = DateTime.MinValue;
-                    if (!TryParse(metadataNode.Attributes["@ows_Modified"].Value, out modifiedValue))
+                    if (!TryParse(metadataNode.Attributes["Modified"].Value, out modifiedValue))
                     {
-                        modifiedValue = DateTime.Parse(metadataNode.Attributes["@ows_Modified"].Value);
+                        modifiedValue = DateTime.Parse(metadataNode.Attributes["Modified"].Value);
                     }
 
                 TimeZoneInfo timeZoneInfo = await _listCache.ParentWeb.TimeZone;
@@ -870,7 +868,7 @@ namespace ListMetadataCollator
                     fileMetadata._FieldValue = localTime.ToString();
                 }
               
-                fileMetadata._UIVersionLabel = metadataNode.Attributes["@ows_UIVersionString"].Value;
+                fileMetadata._UIVersionLabel = metadataNode.Attributes["_UIVersionString"].Value;
                 metadataCollection.MetadataCollection.Add(fileMetadata);
                 }
                 catch (Exception exception)
@@ -1175,13 +1173,13 @@ namespace ListMetadataCollator
             {
                 FileMetadata fileMetadata = new FileMetadata();
                 fileMetadata._FieldName = field.InternalName;
-                if (metadataNode.Attributes["@ows_Modified"] != null)
+                if (metadataNode.Attributes["Modified"] != null)
                 {
-                    fileMetadata._ModifiedValue = metadataNode.Attributes["@ows_Modified"].Value;
+                    fileMetadata._ModifiedValue = metadataNode.Attributes["Modified"].Value;
                 }
-                if (metadataNode.Attributes["@ows_UIVersionString"] != null)
+                if (metadataNode.Attributes["_UIVersionString"] != null)
                 {
-                    fileMetadata._UIVersionLabel = metadataNode.Attributes["@ows_UIVersionString"].Value;
+                    fileMetadata._UIVersionLabel = metadataNode.Attributes["_UIVersionString"].Value;
                 }
                 if (result.ChildNodes.Count > 0)
                 {
@@ -1194,7 +1192,7 @@ namespace ListMetadataCollator
                         {
                             // A child node counts as the same version only when its Modified time
                             // matches this version's time, ignoring milliseconds.
-                            if (metadataChildNode.Attributes["@ows_Modified"] != null && DateTime.Equals(Convert.ToDateTime(metadataChildNode.Attributes["@ows_Modified"].Value).TrimMilliseconds(), Convert.ToDateTime(fileMetadata._ModifiedValue).TrimMilliseconds()))
+                            if (metadataChildNode.Attributes["Modified"] != null && DateTime.Equals(Convert.ToDateTime(metadataChildNode.Attributes["Modified"].Value).TrimMilliseconds(), Convert.ToDateTime(fileMetadata._ModifiedValue).TrimMilliseconds()))
                             {
 
                                     if ((metadataChildNode.Attributes[field.InternalName]) != null)

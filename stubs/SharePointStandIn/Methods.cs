@@ -92,6 +92,7 @@ namespace SharePointStandIn
                         Changed = true; return ListNode(n.Site, n.Web, l);
                     }
                 case "list.DeleteObject": n.Web.Lists.Remove(n.List); Changed = true; return null;
+                case "versions.GetById": return n.ItemsFn().FirstOrDefault(x => ((VersionData)x.Data).VersionId == Int(a[0])) ?? Null(n.Parent.Kind == "file" ? "version" : "itemversion");
                 case "list.GetItemById": case "items.GetById": return ItemNode(ListNode(n.Site, n.Web, n.List), n.List.Items.FirstOrDefault(i => i.Id == Int(a[0])));
                 case "list.GetItems":
                     {

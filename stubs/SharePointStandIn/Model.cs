@@ -200,6 +200,7 @@ namespace SharePointStandIn
                 case "item.File": return n.Item.IsFolder ? Null("file") : FileNode(n, n.Item.FileRef);
                 case "item.Folder": return n.Item.IsFolder ? FolderNode(n, n.Item.FileRef) : Null("folder");
                 case "item.AttachmentFiles": return Coll(n, name, "attachments", () => n.Item.Attachments.Select(a => Sub(n, "attachment", null, a)).ToList());
+                case "itemversion.Fields": return Coll(n, name, "fields", () => n.List.Fields.Select(f => FieldNode(ListNode(n.Site, n.Web, n.List), f)).ToList());
                 case "item.Versions": return Coll(n, name, "versions", () => Enumerable.Reverse(n.Item.Versions).Select(v => Sub(n, "itemversion", null, v)).ToList());
                 case "folder.Folders": return Coll(n, name, "folders", () => Children(n).Where(i => i.IsFolder).Select(i => FolderNode(n, i.FileRef)).Concat(SubFoldersOfWeb(n)).ToList());
                 case "folder.Files": return Coll(n, name, "files", () => Children(n).Where(i => !i.IsFolder).Select(i => FileNode(n, i.FileRef)).ToList());

@@ -381,14 +381,16 @@ namespace SharePointStandIn
                     else r[kv.Key] = Plain(kv.Value);
                 }
                 r["OData__UIVersionString"] = n.Item.Value("_UIVersionString");
+                if (n.List.BaseType == 1 && !n.Item.IsFolder) { r["File_x0020_Size"] = n.Item.Size; r["OData__UIVersion"] = n.Item.Versions.Last().VersionId; }
                 r["ServerRedirectedEmbedUrl"] = "";
                 return r;
             }
             if (n.Kind == "itemversion")
             {
                 var v = (VersionData)n.Data;
-                var r = new Dictionary<string, object> { ["VersionId"] = v.VersionId, ["VersionLabel"] = v.Label, ["IsCurrentVersion"] = n.Item.Versions.Last() == v, ["Created"] = v.Created };
-                foreach (var kv in v.Values) r[kv.Key] = Plain(kv.Value);
+                var r = new Dictionary<string, object> { ["VersionId"] = v.VersionId, ["VersionLabel"] = v.Label, ["IsCurrentVersion"] = n.Item.Versions.Last() == v, ["Created"] = v.Created, ["FileRef"] = n.Item.FileRef };
+                foreach (var kv in v.Values) r[kv.Key.StartsWith("_") ? "OData__x005f_" + kv.Key.Substring(1) : kv.Key] = Plain(kv.Value);
+                r["OData__x005f_UIVersionString"] = v.Label;
                 return r;
             }
             if (n.Kind == "fieldtext") return d;
@@ -537,7 +539,7 @@ namespace SharePointStandIn
             if (r is Node n) { values = Props(n); type = TypeName(n); id = Uri(n); }
             else { values = ((Dictionary<string, object>)r).Where(kv => !kv.Key.StartsWith("__")).ToDictionary(kv => kv.Key, kv => kv.Value); type = ((Dictionary<string, object>)r).TryGetValue("__type", out var t) ? (string)t : "SP.Data"; id = ""; }
             foreach (var kv in values.Where(kv => select.Count == 0 || select.Any(s => s.Split('/')[0].Equals(kv.Key, StringComparison.OrdinalIgnoreCase))))
-                props.Add(new XElement(D + System.Xml.XmlConvert.EncodeLocalName(kv.Key), AtomValue(kv.Value)));
+                props.Add(new XElement(D + (kv.Key.All(System.Xml.XmlConvert.IsNCNameChar) && System.Xml.XmlConvert.IsStartNCNameChar(kv.Key[0]) ? kv.Key : System.Xml.XmlConvert.EncodeLocalName(kv.Key)), AtomValue(kv.Value)));
             var entry = new XElement(Atom + "entry", top ? NsAttrs() : null, new XElement(Atom + "id", id), new XElement(Atom + "category", new XAttribute("term", type), new XAttribute("scheme", "http://schemas.microsoft.com/ado/2007/08/dataservices/scheme")),
                 new XElement(Atom + "title"), new XElement(Atom + "updated", DateTime.UtcNow.ToString("o")));
             if (r is Node node)

@@ -106,9 +106,9 @@ namespace SharePointStandIn
                         return Result(method, E("Versions", Enumerable.Reverse(it.Versions).Select(v =>
                         {
                             var ed = site.Users.FirstOrDefault(u => u.Id == v.CreatedBy);
-                            var val = v.Values.TryGetValue(field, out var x) ? x : null;
-                            var tmp = new ItemData { Id = it.Id, Values = v.Values };
-                            return E("Version", new XAttribute(field, f != null ? _m.ValueText(l, tmp, f) ?? "" : Convert.ToString(val, CultureInfo.InvariantCulture) ?? ""),
+                            var tmp = new ItemData { Id = it.Id, Values = new Dictionary<string, object>(v.Values) { ["_UIVersionString"] = v.Label } };
+                            var val = tmp.Value(field);
+                            return E("Version", field == "Modified" || field == "Editor" ? null : new XAttribute(field, f != null ? _m.ValueText(l, tmp, f) ?? "" : Convert.ToString(val, CultureInfo.InvariantCulture) ?? ""),
                                 new XAttribute("Modified", v.Created.ToUniversalTime().ToString("yyyy-MM-ddTHH:mm:ssZ")),
                                 new XAttribute("Editor", v.CreatedBy + ";#" + ed?.Title + ",#" + ed?.LoginName + ",#" + ed?.Email + ",#,#" + ed?.Title));
                         })));
