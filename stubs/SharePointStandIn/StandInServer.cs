@@ -88,10 +88,13 @@ namespace SharePointStandIn
                 var path = req.Path;
                 int cut;
                 if (path.StartsWith("/_standin/", StringComparison.OrdinalIgnoreCase)) Admin(req);
-                // SharePoint 2010 (version 14) and older have no REST API: /_api is a page that is not there.
-                else if (int.Parse(Store.Farm.Version.Split('.')[0]) < 15 && (path.IndexOf("/_api/", StringComparison.OrdinalIgnoreCase) >= 0 || path.EndsWith("/_api", StringComparison.OrdinalIgnoreCase))) req.Send(404, "text/html", "<html><body>404 NOT FOUND</body></html>", Store.Farm.Version);
                 else if ((cut = path.IndexOf("/_vti_bin/client.svc/ProcessQuery", StringComparison.OrdinalIgnoreCase)) >= 0) new CsomHandler(this, req, path.Substring(0, cut)).Run();
-                else if ((cut = path.IndexOf("/_api/", StringComparison.OrdinalIgnoreCase)) >= 0 || path.EndsWith("/_api", StringComparison.OrdinalIgnoreCase)) new RestHandler(this, req, path.Substring(0, Math.Max(0, cut < 0 ? path.Length - 5 : cut))).Run(path.Substring(cut < 0 ? path.Length : cut + 5));
+                else if ((cut = path.IndexOf("/_api/", StringComparison.OrdinalIgnoreCase)) >= 0 || path.EndsWith("/_api", StringComparison.OrdinalIgnoreCase))
+                {
+                    // SharePoint 2010 (version 14) and older have no REST API: /_api is a page that is not there.
+                    if (int.Parse(Store.Farm.Version.Split('.')[0]) < 15) req.Send(404, "text/html", "<html><body>404 NOT FOUND</body></html>", Store.Farm.Version);
+                    else new RestHandler(this, req, path.Substring(0, Math.Max(0, cut < 0 ? path.Length - 5 : cut))).Run(path.Substring(cut < 0 ? path.Length : cut + 5));
+                }
                 else if ((cut = path.IndexOf("/_layouts/15/getcontextwebinformation.aspx", StringComparison.OrdinalIgnoreCase)) >= 0) new RestHandler(this, req, path.Substring(0, cut)).Run("/contextinfo");
                 else if ((cut = path.IndexOf("/_vti_bin/listdata.svc", StringComparison.OrdinalIgnoreCase)) >= 0) new RestHandler(this, req, path.Substring(0, cut)).RunListData(path.Substring(cut + "/_vti_bin/listdata.svc".Length));
                 else if ((cut = path.IndexOf("/_vti_bin/shtml.dll/_vti_rpc", StringComparison.OrdinalIgnoreCase)) >= 0 || (cut = path.IndexOf("/_vti_bin/_vti_aut/author.dll", StringComparison.OrdinalIgnoreCase)) >= 0) new RpcHandler(this, req, path.Substring(0, cut)).Run();
