@@ -75,8 +75,15 @@ namespace DockitMigrator.Tests
 
                     schedule.Start("Nightly");
 
-                    for (int waited = 0; JobRun.LastOutcome("Nightly") == null && waited < 1200; waited++) Thread.Sleep(100);
-                    Assert.Equal(ExecutionResult.EvalExpired, JobRun.LastOutcome("Nightly").Result);
+                    // The runner records Incomplete when it starts and its result when it ends; a
+                    // record read while it is being written is read again.
+                    JobExecutionInformation outcome = null;
+                    for (int waited = 0; (outcome?.Result ?? ExecutionResult.Incomplete) == ExecutionResult.Incomplete && waited < 1200; waited++)
+                    {
+                        Thread.Sleep(100);
+                        try { outcome = JobRun.LastOutcome("Nightly"); } catch (Exception) { }
+                    }
+                    Assert.Equal(ExecutionResult.EvalExpired, outcome?.Result);
                 });
             }
             finally
