@@ -583,6 +583,7 @@ SELECT SourceIndex, WebID, UniqueID, Path, Type, Status, ActionResult FROM docki
                         }
                         else
                         {
+                            file = null;
                             if (!buildMigFailedIndex.Contains(record.ContainerIndex))
                             {
                                 var temp = await ReadLogAsync(record.ContainerIndex);
@@ -1040,7 +1041,7 @@ SELECT SourceIndex, WebID, UniqueID, Path, Type, Status, ActionResult FROM docki
             // This uses the current record's container index, so it is only valid while
             // GenerateAsync is positioned on that container.
             var list = await ReadPackageMigrationStatisticsCollectionAsync(record.ContainerIndex, storageInformation.JobID);
-            return Merge(list);
+            return list.Any(x => x != null) ? Merge(list) : null;
         }
 
         async Task<IEnumerable<CMPackageMigrationStatistics>> ReadPackageMigrationStatisticsCollectionAsync(int index, Guid jobId)
