@@ -180,6 +180,11 @@ namespace Pelvera.DocKIT.Core.Azure
                     //for each of the user entries in the list, setup a storage client & add it for processing
                     foreach (var candidateUser in m_OneDriveUsers)
                     {
+                        string personalSiteUrl = null;
+                        bool performOperationAsSiteAdmin = false;
+                        SPOnlineClaimsContext personalSiteContext = null;
+                        CMPackageCloudStorageClient client = null;
+                        bool submitted = false;
                         // Errors for one user are logged and the loop goes on to the next user.
                         try
                         {
@@ -187,7 +192,7 @@ namespace Pelvera.DocKIT.Core.Azure
                                 break;
 
                             //Retrieve the Personal site URL from his login name
-                            string personalSiteUrl = candidateUser.PersonalUrl;
+                            personalSiteUrl = candidateUser.PersonalUrl;
 
                             // Falls back to a lookup by login name only when the settings file
                             // held no URL.
@@ -223,10 +228,10 @@ namespace Pelvera.DocKIT.Core.Azure
 
                             // Records whether this job granted admin rights, so
                             // SubmitForExecutionAsync revokes only rights it added itself.
-                            bool performOperationAsSiteAdmin = false;
+                            performOperationAsSiteAdmin = false;
                             // This context is later owned by the submission record and disposed in
                             // SubmitForExecutionAsync once the client is done.
-                            SPOnlineClaimsContext personalSiteContext = await SPOnlineClaimsContext.CreateContextAsync(personalSiteUrl, m_AdminContext, true);
+                            personalSiteContext = await SPOnlineClaimsContext.CreateContextAsync(personalSiteUrl, m_AdminContext, true);
                             if (!personalSiteContext.IsSiteAdmin)
                             {
                                 LogService.Trace(() =>
@@ -279,7 +284,7 @@ namespace Pelvera.DocKIT.Core.Azure
                             project.MigrationJobType = Pelvera.DocKIT.Core.Settings.JobType.PersonalSite;
 
                             //Provision a new storage client
-                            CMPackageCloudStorageClient client = new CMPackageCloudStorageClient(personalSiteContext, project, this);
+                            client = new CMPackageCloudStorageClient(personalSiteContext, project, this);
 
                             //Associate the client for global reporting, cancellation etc.
                             //This doesn't necesssarily block.
@@ -291,9 +296,8 @@ namespace Pelvera.DocKIT.Core.Azure
                             //Check for eligibility
                             if (client.Entities.Count == 0)
                             {
-                                // When a user is skipped here, the context and client are neither
-                                // submitted nor disposed, and rights granted above are not
-                                // revoked.
+                                // When a user is skipped here, the finally block below disposes the
+                                // context and client and revokes rights granted above.
                                 LogService.ActiveLogWriter.WriteWarning(client.CorrelationID, Strings.CMPackageCloudMigratorClassName,
                                     Strings.CMPackageCloudMigratorMethodExecute,
                                     Strings.UserDrivesOneDriveNotAccessible, project.Url, project.PersonalSiteUserID, candidateUser.LoginName);
@@ -321,7 +325,7 @@ namespace Pelvera.DocKIT.Core.Azure
                             // Hands over the client, its context, its execution scope and whether
                             // rights must be revoked; from here on SubmitForExecutionAsync owns
                             // them.
-                            await TryAddAsync(new StorageClientSubmissionInformation()
+                            submitted = await TryAddAsync(new StorageClientSubmissionInformation()
                             {
                                 ClientID = client.CorrelationID.ToString(),
                                 StorageClient = client,
@@ -334,6 +338,13 @@ namespace Pelvera.DocKIT.Core.Azure
                         {
                             LogService.ActiveLogWriter.WriteError(m_CorrelationID, Strings.CMPackageCloudStorageClientPoolClassName,
                                      Strings.CMPackageCloudStorageClientPoolMethodExecute, ex.Message);
+                        }
+                        finally
+                        {
+                            // A client that was not handed over is released here, and rights
+                            // granted for it are revoked.
+                            if (!submitted && (personalSiteContext != null || performOperationAsSiteAdmin))
+                                ReleaseClientAccess(performOperationAsSiteAdmin, personalSiteUrl, candidateUser.LoginName, personalSiteContext, client);
                         }
                     }
 
@@ -389,11 +400,12 @@ namespace Pelvera.DocKIT.Core.Azure
         /// <summary>
         /// Action-block body: finishes one client, records its result in its own scope and the
         /// global scope, revokes temporary rights, then disposes the client and context. If an
-        /// earlier step throws, the revoke and dispose steps are skipped and only the error is
-        /// logged.
+        /// earlier step throws, the error is logged and the rights are still revoked and the
+        /// client and context disposed.
         /// </summary>
         private async Task SubmitForExecutionAsync(StorageClientSubmissionInformation information)
         {
+            bool released = false;
             try
             {
                 LogService.Trace(() =>
@@ -412,6 +424,7 @@ namespace Pelvera.DocKIT.Core.Azure
                 information.ClientJobExecution.Persist(result);
                 JobExecution.GlobalScope.Persist(result);
 
+                released = true;
                 if (information.TemporaryAccessGranted)
                 {
                     string personalSiteUrl = information.Context.Web.Url;
@@ -442,6 +455,8 @@ namespace Pelvera.DocKIT.Core.Azure
                 LogService.ActiveLogWriter.WriteError(m_CorrelationID, Strings.CMPackageCloudStorageClientPoolClassName,
                     Strings.CMPackageCloudStorageClientPoolMethodSubmitForExecution,
                     Strings.StorageClientSubmissionMessage, information.ClientID, ex.Message);
+                if (!released)
+                    ReleaseClientAccess(information.TemporaryAccessGranted, null, null, information.Context, information.StorageClient);
             }
         }
 
@@ -467,8 +482,8 @@ namespace Pelvera.DocKIT.Core.Azure
 
                 UniversalStatisticsReporter.Report(m_GlobalStatistics);
 
-                // Runs after the final report, and adds each user's counters into the global
-                // totals again.
+                // Runs after the final report, and recomputes the global totals from each user's
+                // counters.
                 await SaveFinalStatistics().ConfigureAwait(false);
             }
             catch (Exception ex)
@@ -615,8 +630,8 @@ namespace Pelvera.DocKIT.Core.Azure
 
         /// <summary>
         /// Adds every user's counters into the global report and saves it to the pool's timestamp
-        /// logs folder. Only four totals are reset first, so the others, already filled in by
-        /// AggregateGlobalCounters, are added on top of their current values.
+        /// logs folder. The totals already filled in by AggregateGlobalCounters are reset first,
+        /// so they are not added on top of their current values.
         /// </summary>
         private Task SaveFinalStatistics()
         {
@@ -625,6 +640,22 @@ namespace Pelvera.DocKIT.Core.Azure
             m_GlobalStatistics._totalSizeUploaded = 0;
             m_GlobalStatistics._totalFilesMigrated = 0;
             m_GlobalStatistics._totalBytesProcessedDuringMigration = 0;
+            m_GlobalStatistics._totalFilesIgnored = 0;
+            m_GlobalStatistics._totalFilesProcessed = 0;
+            m_GlobalStatistics._totalFilesManifestSucceeded = 0;
+            m_GlobalStatistics._totalFilesManifestFailed = 0;
+            m_GlobalStatistics._totalFilesManifestQualified = 0;
+            m_GlobalStatistics._totalFilesManifestDisqualified = 0;
+            m_GlobalStatistics._totalFoldersUploaded = 0;
+            m_GlobalStatistics._totalFoldersIgnored = 0;
+            m_GlobalStatistics._totalFoldersProcessed = 0;
+            m_GlobalStatistics._totalFoldersManifestSucceeded = 0;
+            m_GlobalStatistics._totalFoldersManifestFailed = 0;
+            m_GlobalStatistics._totalSizeProcessed = 0;
+            m_GlobalStatistics._migrationPackagesCreated = 0;
+            m_GlobalStatistics._migrationPackagesUploaded = 0;
+            m_GlobalStatistics._migrationPackagesSubmitted = 0;
+            m_GlobalStatistics._migrationPackagesCompleted = 0;
 
             //Find the largest end & include it as the head of the report
             foreach (var report in m_StatisticsCollection.Values)
@@ -713,6 +744,53 @@ namespace Pelvera.DocKIT.Core.Azure
         {
             // The timer is paused, not disposed; Dispose does not release it either.
             m_Timer.Change(Timeout.Infinite, Timeout.Infinite);
+        }
+
+        /// <summary>
+        /// Revokes rights this job granted for a personal site, then disposes the client and
+        /// context when given.
+        /// </summary>
+        private void ReleaseClientAccess(bool accessGranted, string personalSiteUrl, string loginName,
+            SPOnlineClaimsContext context, CMPackageCloudStorageClient client)
+        {
+            try
+            {
+                if (accessGranted)
+                {
+                    if (string.IsNullOrWhiteSpace(personalSiteUrl) && context != null)
+                        personalSiteUrl = context.Web.Url;
+                    if (loginName == null && context != null)
+                        loginName = context.LoginName;
+                    string errorMessage = string.Empty;
+                    if (m_AdminContext.Site.RevokeSiteAdminAccess(personalSiteUrl, out errorMessage))
+                        LogService.ActiveLogWriter.WriteLine(m_CorrelationID, Strings.CMPackageCloudStorageClientPoolClassName,
+                            Strings.CMPackageCloudStorageClientPoolMethodManageAccess,
+                            Strings.UserAccessReverted, personalSiteUrl, loginName);
+                    else
+                        LogService.ActiveLogWriter.WriteError(m_CorrelationID, Strings.CMPackageCloudStorageClientPoolClassName,
+                            Strings.CMPackageCloudStorageClientPoolMethodManageAccess,
+                            Strings.FailedToRevokeUserAccess, personalSiteUrl, loginName, errorMessage);
+                }
+            }
+            catch (Exception ex)
+            {
+                LogService.ActiveLogWriter.WriteError(m_CorrelationID, Strings.CMPackageCloudStorageClientPoolClassName,
+                    Strings.CMPackageCloudStorageClientPoolMethodManageAccess,
+                    Strings.FailedToRevokeUserAccess, personalSiteUrl, loginName, ex.Message);
+            }
+
+            try
+            {
+                if (client != null)
+                    client.Dispose();
+                if (context != null)
+                    context.Dispose();
+            }
+            catch (Exception ex)
+            {
+                LogService.ActiveLogWriter.WriteError(m_CorrelationID, Strings.CMPackageCloudStorageClientPoolClassName,
+                    Strings.CMPackageCloudStorageClientPoolMethodManageAccess, ex.Message);
+            }
         }
 
         /// <summary>
@@ -834,10 +912,12 @@ namespace Pelvera.DocKIT.Core.Azure
                     ValidationReport.Report(usersProcessed);
                     // This Progress has no handler, so per-user values passed to it go nowhere.
                     IProgress<double> userReporter = new Progress<double>();
+                    string personalSiteUrl = null;
+                    bool performOperationAsSiteAdmin = false;
 
                     try
                     {
-                        string personalSiteUrl = candidateUser.PersonalUrl;
+                        personalSiteUrl = candidateUser.PersonalUrl;
 
                         if (string.IsNullOrWhiteSpace(personalSiteUrl))
                             personalSiteUrl = await m_AdminContext.GetPersonalSiteUrl(candidateUser.LoginName);
@@ -861,7 +941,7 @@ namespace Pelvera.DocKIT.Core.Azure
                             continue;
                         }
 
-                        bool performOperationAsSiteAdmin = false;
+                        performOperationAsSiteAdmin = false;
                         SPOnlineClaimsContext personalSiteContext = await SPOnlineClaimsContext.CreateContextAsync(personalSiteUrl, m_AdminContext, true);
                         if (!personalSiteContext.IsSiteAdmin)
                         {
@@ -930,9 +1010,9 @@ namespace Pelvera.DocKIT.Core.Azure
                         // user.
                         client.ValidationReport = new Progress<double>(value => userReporter.Report(value));
 
-                        // Rights are revoked only after a successful validation; a failed
-                        // validation, a skipped user or an exception leaves granted rights in
-                        // place. Clients and contexts made here are never disposed.
+                        // Rights are revoked here after a successful validation; otherwise the
+                        // finally block below revokes them. Clients and contexts made here are
+                        // never disposed.
                         if (await client.ValidateAsync().ConfigureAwait(false))
                         {
                             if (performOperationAsSiteAdmin)
@@ -950,6 +1030,7 @@ namespace Pelvera.DocKIT.Core.Azure
                                         Strings.CMPackageCloudStorageClientPoolMethodManageAccess,
                                         Strings.FailedToRevokeUserAccess, personalSiteUrl, "", revokeMessage);
                                 }
+                                performOperationAsSiteAdmin = false;
                             }
                         }
                         else
@@ -963,6 +1044,11 @@ namespace Pelvera.DocKIT.Core.Azure
                     {
                         LogService.ActiveLogWriter.WriteError(m_CorrelationID, Strings.CMPackageCloudStorageClientPoolClassName,
                             Strings.CMPackageCloudStorageClientPoolMethodExecute, ex.Message);
+                    }
+                    finally
+                    {
+                        if (performOperationAsSiteAdmin)
+                            ReleaseClientAccess(true, personalSiteUrl, candidateUser.LoginName, null, null);
                     }
                 }
 
