@@ -19,9 +19,8 @@ namespace Pelvera.DocKIT.Core.Azure
         private Pelvera.DocKIT.Core.Utilities.FileSystemInfoCache _fileInfo;
         private readonly CMPackageCloudStorageClient m_CloudStorageClient;
         /// <summary>
-        /// Shared by every instance. Its columns are built once, from both the file and folder
-        /// filters, on the first successful validation. Filters added to the project after that get
-        /// no column of their own.
+        /// Shared by every instance. Its columns are built from both the file and folder filters
+        /// during validation, and a column is added whenever a filter property has none yet.
         /// </summary>
         private static DataTable _filterResultTable;
         private DataRow _metaInfoRow;
@@ -116,7 +115,11 @@ namespace Pelvera.DocKIT.Core.Azure
                     // Reads the file match mode before the criteria are assigned. The item is
                     // judged against this mode.
                     bool applyAll = m_CloudStorageClient.Project.FileFilterCase.IsSatisfied;
-                    AssignFilterCriteriaValues();
+                    if (!AssignFilterCriteriaValues())
+                    {
+                        FilterContionState = FilterContionState.Failed;
+                        return false;
+                    }
 
                     if (string.IsNullOrWhiteSpace(_filterExpression))
                     {
@@ -191,7 +194,11 @@ namespace Pelvera.DocKIT.Core.Azure
                 // Folder items skip the mount step that file items require. Their values come from
                 // the cached info and the handler.
                 bool applyAll = m_CloudStorageClient.Project.FolderFilterCase.IsSatisfied;
-                AssignFilterCriteriaFolderValues();
+                if (!AssignFilterCriteriaFolderValues())
+                {
+                    FilterContionState = FilterContionState.Failed;
+                    return false;
+                }
 
                 if (string.IsNullOrWhiteSpace(_filterExpression))
                 {
@@ -263,9 +270,12 @@ namespace Pelvera.DocKIT.Core.Azure
                 {
                     _filterResultTable = new DataTable();
                 }
-                // Columns are only added while the shared table has none, so the schema is fixed
-                // after the first item.
-                if (_filterResultTable.Columns.Count == 0)
+                // Columns are added while the shared table has none, or when a filter property
+                // has no column yet.
+                if (_filterResultTable.Columns.Count == 0
+                    || m_CloudStorageClient.Project.FileFilters.Cast<FilterCondition>()
+                        .Concat(m_CloudStorageClient.Project.FolderFilters.Cast<FilterCondition>())
+                        .Any(c => !string.IsNullOrEmpty(c.Property) && !_filterResultTable.Columns.Contains(c.Property)))
                 {
                     foreach (FilterCondition condition in m_CloudStorageClient.Project.FileFilters)
                     {
