@@ -96,7 +96,7 @@ namespace Pelvera.DocKIT.Core.Azure
         /// </summary>
         public System.Data.DataRow GetActivity(string uniqueID)
         {
-            return dataTable.Rows.Find(uniqueID);
+            return dataTable.PrimaryKey.Length == 0 ? null : dataTable.Rows.Find(uniqueID);
         }
 
         public System.Data.DataTable Content => dataTable;
