@@ -270,8 +270,12 @@ namespace Pelvera.DocKIT.UX.View
                 await VerifyCredentials();
                 btnLogin.IsEnabled = true;
             }
-            catch (Exception)
+            catch (Exception ex)
                 {
+                    LogService.ActiveLogWriter.WriteError(Guid.Empty, "Dockit365Lib", "btnLogin_Click ExceptionMessage - ", new string[] { ex.Message });
+                    progressBar.Visibility = Visibility.Collapsed;
+                    stkErrorMessage.Visibility = Visibility.Visible;
+                    btnLogin.IsEnabled = true;
                 }
         }
 
@@ -381,14 +385,14 @@ namespace Pelvera.DocKIT.UX.View
                     if (string.Compare(txbPassword.Tag.ToString(), "T1000", StringComparison.InvariantCultureIgnoreCase) == 0 && string.Compare("·········", txbPassword.Password, StringComparison.InvariantCultureIgnoreCase) == 0)
                     {
                         var cred = ProfileManagerBase.GetNetworkCredential(cmbProfile.Text);
-                        // This is a reference comparison. Only the shared DefaultCredentials
-                        // instance falls through to building a NetworkCredential from the profile
-                        // name.
+                        // This is a reference comparison. A profile whose stored credential is
+                        // the shared DefaultCredentials instance keeps it, since the box holds
+                        // only the prefill value here.
                         if (cred == CredentialCache.DefaultCredentials)
                         {
                             if (ProfileManagerBase.GetUserAndDomainName(cmbProfile.Text.Trim(), ref userName, ref domain))
                             {
-                                return new NetworkCredential(userName, password, domain);
+                                return cred;
                             }
                             else
                             {
@@ -442,7 +446,7 @@ namespace Pelvera.DocKIT.UX.View
                         var msOn = new MsOnlineClaimsHelper(this.sourceUrl, nt.UserName, nt.Password);
                         this.Cookies = msOn.CookieContainer;
                         _userName = nt.UserName;
-                        password = txbPassword.Password;
+                        password = nt.Password;
 
                         // Result is set only when a user name was resolved. Cookies are kept even
                         // when it is empty.
@@ -473,10 +477,11 @@ namespace Pelvera.DocKIT.UX.View
                     else if (authMode == SPAuthenticationMode.Default)
                     {
                         var credential = (NetworkCredential)GetCredentails;
-                        _userName = string.Format(@"{0}\{1}", credential.Domain, credential.UserName);
+                        // The default credentials get an empty name, so no profile is stored.
+                        _userName = ReferenceEquals(credential, CredentialCache.DefaultCredentials) ? string.Empty : string.Format(@"{0}\{1}", credential.Domain, credential.UserName);
                         password = credential.Password;
                         Credentials = credential;
-                        if (credential.UserName != "" && credential.Password != "")
+                        if (ReferenceEquals(credential, CredentialCache.DefaultCredentials) || (credential.UserName != "" && credential.Password != ""))
                         {
                             Result = true;
                         }
