@@ -137,6 +137,11 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                         DataColumn dcFilePath = dtcontent.Columns[FILE_PATH_COLUMN];
                         DataColumn dcFileName = dtcontent.Columns[FILE_NAME_COLUMN];
+                        if (dcFilePath == null || dcFileName == null)
+                        {
+                            LogService.ActiveLogWriter.WriteError(Guid.Empty, Strings.MetadataFile, Strings.FileContentStateInvalid, new string[] { string.Format(Strings.ErrorMsgInitialColumnHeader, FileName) });
+                            return false;
+                        }
                         // With this composite key, a duplicate File Path and File Name pair throws
                         // on Rows.Add inside the loop.
                         dtcontent.PrimaryKey = new DataColumn[] { dcFilePath, dcFileName };
@@ -160,7 +165,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         }
                     }
 
-                    LogService.ActiveLogWriter.WriteError(Guid.Empty, Strings.MetadataFile, Strings.FileContentStateInvalid, new string[] { string.Format(Strings.ErrorMsgInitialColumnHeader, FileName) });
+                    return true;
                 }
 
                 return false;
@@ -222,6 +227,11 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                         DataColumn dcFilePath = dtcontent.Columns[FILE_PATH_COLUMN];
                         DataColumn dcFileName = dtcontent.Columns[FILE_NAME_COLUMN];
+                        if (dcFilePath == null || dcFileName == null)
+                        {
+                            LogService.ActiveLogWriter.WriteError(Guid.Empty, Strings.MetadataFile, Strings.FileContentStateInvalid, new string[] { string.Format(Strings.ErrorMsgInitialColumnHeader, FileName) });
+                            return false;
+                        }
                         dtcontent.PrimaryKey = new DataColumn[] { dcFilePath, dcFileName };
 
                         while (parser.State == ParserState.Open)
@@ -239,7 +249,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         }
                     }
 
-                    LogService.ActiveLogWriter.WriteError(Guid.Empty, Strings.MetadataFile, Strings.FileContentStateInvalid, new string[] { string.Format(Strings.ErrorMsgInitialColumnHeader, FileName) });
+                    return true;
                 }
 
                 return false;
