@@ -144,14 +144,17 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 string listUrl = string.Empty;
 
                 // Lists with BaseTemplate 1 go to the DocLib page. All others go to View1 with the
-                // last four characters of the entity name cut, so "TasksList" becomes "Tasks".
+                // trailing "List" cut from the entity name, so "TasksList" becomes "Tasks".
                 if (templateValue == 1)
                 {
                     listUrl = string.Format("{0}/DocLib?listName={1}", webUrl,listEntityName);
                 }
                 else 
                 {
-                        listEntityName = listEntityName.Substring(0, listEntityName.Length - 4);
+                        if (listEntityName.EndsWith("List", StringComparison.InvariantCultureIgnoreCase))
+                        {
+                            listEntityName = listEntityName.Substring(0, listEntityName.Length - 4);
+                        }
                         listUrl = string.Format("{0}/View1?listName={1}", webUrl, listEntityName);
                 }
 
