@@ -106,9 +106,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             }
                         }), Encoding.UTF8, "application/json");
                     postContent.Headers.Add("X-REQUESTDIGEST", digest);
-                    postContent.Headers.Add("content-type", "application/json;odata=verbose");
+                    postContent.Headers.Remove("content-type");
                     postContent.Headers.ContentType = new MediaTypeHeaderValue("application/json");
-                    postContent.Headers.ContentType.Parameters.Add(new NameValueHeaderValue("A", "B"));
+                    postContent.Headers.ContentType.Parameters.Add(new NameValueHeaderValue("odata", "verbose"));
                     using (HttpResponseMessage createResponse = await _context.PostAsync(requestUri, postContent))
                     {
                         if (createResponse.IsSuccessStatusCode)
