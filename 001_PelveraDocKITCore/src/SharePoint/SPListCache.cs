@@ -206,10 +206,12 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 // Field and content-type caching run together with the two list queries already in
                 // flight. All four must finish before the list rows are read, so any one failure
                 // leaves the list unmounted.
-                await Task.WhenAll(
+                var cacheResults = await Task.WhenAll(
                     CacheFields(), 
                     CacheContentTypes()).ConfigureAwait(false);
                 await Task.WhenAll(fieldDocumentTask, fieldMappingRequest).ConfigureAwait(false);
+                if (cacheResults.Contains(false))
+                    throw new InvalidOperationException(string.Format(Resources.Global.UnableToMountList, _id));
 
                 var document = fieldDocumentTask.Result.CreateNavigator();
                 // The settings properties below read from this node. It stays null until a mount
@@ -259,8 +261,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     try
                     {
                         // A bad content-type row is logged and skipped while the remaining rows
-                        // are still cached. The false result is returned, but MountAsync does not
-                        // check it.
+                        // are still cached. The false result is returned, and MountAsync then
+                        // leaves the list unmounted.
                         CachedContentTypes.Add(new SPContentTypeCache(this, contetnTypeItem));
                     }
 
@@ -708,7 +710,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     targetView.ViewQuery = query;
                     targetView.Update();
                     clientContext.ExecuteQuery();
-                    return new XPathDocument(targetView.HtmlSchemaXml);
+                    return new XPathDocument(new StringReader(targetView.HtmlSchemaXml));
                 }
             }
             catch (Exception exception)
@@ -768,7 +770,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                 var content = new StringContent(JsonConvert.SerializeObject(new
                 {
-                    __metadata = new {type = field.FieldTypeKind == 6 ? "SP.FieldMultiChoice" : "SP.FieldChoice"},
+                    __metadata = new {type = field.FieldTypeKind == 6 ? "SP.FieldChoice" : "SP.FieldMultiChoice"},
                     FieldTypeKind = field.FieldTypeKind, 
                     Choices = new 
                     {
