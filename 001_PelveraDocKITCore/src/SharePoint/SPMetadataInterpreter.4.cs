@@ -281,7 +281,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 Term term = null;
                 error = string.Empty;
 
-                if (Field.FillInChoice)
+                if (shouldFillUnauthoredFillInChoice)
                 {
                     // Empty segments are dropped, so a leading, trailing or doubled path separator
                     // does not yield an empty term name.
@@ -610,11 +610,11 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                             if (term == null)
                             {
-                                // These writes to Result are overwritten after the loop by
-                                // errorCode and status, which stay NoError and Valid. Unresolved
-                                // values appear only in the message.
-                                Result.ErrorCode = SPMetadataErrorCode.NotFound;
-                                Result.Status = SPMetadataStatus.Warning;
+                                // The not-found state is kept in errorCode and status, which are
+                                // written to Result after the loop. Unresolved values are also
+                                // listed in the message.
+                                errorCode = SPMetadataErrorCode.NotFound;
+                                status = SPMetadataStatus.Warning;
                                 fillTermements.Add(value);
                             }
                             else
