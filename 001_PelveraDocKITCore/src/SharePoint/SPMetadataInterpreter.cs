@@ -419,10 +419,10 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     // currency signs and exponents, but only '.' as the decimal point.
                     if (double.TryParse(this.RawValue, NumberStyles.Any, CultureInfo.InvariantCulture, out value))
                     {
-                        // The number is written back with the current culture, so on some machines
-                        // 1.5 comes out as "1,5".
-                        this.Result.Properties[0].Value = value.ToString();
-                        this.Result.Fields[0].Value = value.ToString();
+                        // The number is written back with the invariant culture, so 1.5 comes out
+                        // as "1.5" on every machine.
+                        this.Result.Properties[0].Value = value.ToString(CultureInfo.InvariantCulture);
+                        this.Result.Fields[0].Value = value.ToString(CultureInfo.InvariantCulture);
                         this.Result.ErrorCode = SPMetadataErrorCode.NoError;
                         this.Result.Status = SPMetadataStatus.Valid;
                     }
