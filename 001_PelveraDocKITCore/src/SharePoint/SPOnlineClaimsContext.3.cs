@@ -30,7 +30,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             {
                 try
                 {
-                    foreach (XPathNavigator navigator in document.CreateNavigator().Select("//v:Row[@ServerRef eq '_SharePointEmpty']", DefaultNamespaces))
+                    foreach (XPathNavigator navigator in document.CreateNavigator().Select("//v:Row[@ServerRef = '_SharePointEmpty']", DefaultNamespaces))
                     {
                         // AddPrincipal catches its own exceptions, so one bad row is logged and
                         // skipped while the remaining rows are still read.
