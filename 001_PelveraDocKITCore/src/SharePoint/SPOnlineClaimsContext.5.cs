@@ -208,6 +208,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 var responseStream = response.GetResponseStream();
                 data = null;
                 newValue = null;
+                rsp = true;
             }
             catch (Exception ex)
             {
@@ -225,8 +226,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     request = null;
                 }
             }
-            // This returns rsp exactly as it was set before the try block, and any exception
-            // thrown inside the try is swallowed.
+            // This returns true only when the post completed, and any exception thrown inside
+            // the try is swallowed.
             return rsp;
         }
 
