@@ -117,7 +117,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
         /// <summary>
         /// Pages through the site user list in batches of 50, ordered by Title, and hands each user
-        /// whose Title contains the system account name to the callback. Does nothing when the
+        /// whose Title does not contain the system account name to the callback. Does nothing when the
         /// callback is null. All failures are logged and never reach the caller.
         /// </summary>
         public async Task GetAllUsersAsync(Action<SpoUserInformation> userCallback)
@@ -138,11 +138,11 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             var results = await this.GetDocumentAsync(apiUrl, throwException: true).ConfigureAwait(false);
                             var navigator = results.CreateNavigator();
                             var iterator = navigator.Select("/entry/content/m:properties", DefaultNamespaces);
-                            // If the count or next node is missing, SelectSingleNode returns null
-                            // and this line throws. The inner catch then treats the whole batch as
-                            // failed.
+                            // If the count node is missing, SelectSingleNode returns null and this
+                            // line throws. The inner catch then treats the whole batch as failed.
+                            // A missing next value ends the paging after this batch.
                             count = navigator.SelectSingleNode("/entry/content/m:properties/d:__count", DefaultNamespaces).ValueAsInt;
-                            nextToken = navigator.SelectSingleNode("/entry/content/m:properties/d:__next", DefaultNamespaces).ValueAsInt;
+                            nextToken = navigator.SelectSingleNode("/entry/content/m:properties/d:__next", DefaultNamespaces)?.ValueAsInt ?? 0;
                             // The skip advances by the count the server reports, not by the batch
                             // size. For example, a count of 50 moves the skip from 0 to 50, and
                             // with a next value of 120 the loop fetches again.
@@ -158,7 +158,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                     var name = node.SelectSingleNode("d:Title", DefaultNamespaces).GetNodeValueOrEmpty();
                                     var email = node.SelectSingleNode("d:EMail", DefaultNamespaces).GetNodeValueOrEmpty();
                                     var login = node.SelectSingleNode("d:UserName", DefaultNamespaces).GetNodeValueOrEmpty();
-                                    if (name.IndexOf(@"SHAREPOINT\system", StringComparison.InvariantCultureIgnoreCase) == -1)
+                                    if (name.IndexOf(@"SHAREPOINT\system", StringComparison.InvariantCultureIgnoreCase) != -1)
                                     {
                                         LogService.ActiveLogWriter.WriteLine(Guid.Empty, "SPO Client Context", "getting all users", new string[] { "Removing system user from list.", id, name, email, login });
                                     }
@@ -225,7 +225,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             var navigator = results.CreateNavigator();
                             var iterator = navigator.Select("/entry/content/m:properties", DefaultNamespaces);
                             count = navigator.SelectSingleNode("/entry/content/m:properties/d:__count", DefaultNamespaces).ValueAsInt;
-                            nextToken = navigator.SelectSingleNode("/entry/content/m:properties/d:__next", DefaultNamespaces).ValueAsInt;
+                            nextToken = navigator.SelectSingleNode("/entry/content/m:properties/d:__next", DefaultNamespaces)?.ValueAsInt ?? 0;
                             skipToken += count;
                             while (iterator.MoveNext())
                             {
