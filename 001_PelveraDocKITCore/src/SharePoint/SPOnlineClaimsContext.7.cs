@@ -18,9 +18,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
 			string serverRelativeUrl = null;
 			do
 			{
-				// Each pass asks the current URL for site data; a failed or non-XML reply moves
-				// rootUrl to its parent, so the loop climbs until a site answers with a non-empty
-				// server-relative URL.
+				// Each pass asks the current URL for site data; a failed or non-XML reply, or one
+				// with an empty server-relative URL, moves rootUrl to its parent, so the loop climbs
+				// until a site answers with a non-empty server-relative URL.
 				var requestSiteDataUrl = string.Format(UXConstants.GetSPObjectModelPath(), rootUrl);
 				using (var response = await GetAsync(requestSiteDataUrl))
 				{
@@ -32,6 +32,10 @@ namespace Pelvera.DocKIT.Core.SharePoint
 						{
 							result = new SPWebCache(this, new Uri(rootUrl), new XPathDocument(stream));
 							serverRelativeUrl = result.ServerRelativeUrl;
+							if (string.IsNullOrEmpty(serverRelativeUrl) && !TryFindParentWebUrl(rootUrl, out rootUrl))
+							{
+								return result;
+							}
 						}
 					}
 					else if (!TryFindParentWebUrl(rootUrl, out rootUrl))
