@@ -59,6 +59,10 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     _storageClient._statisticsReport._replicationText = string.Format(ata.lnq());
                     _storageClient.StatisticsReporter.Report(_storageClient._statisticsReport);
                     var exists = CreateListIfNotExists(list.ParentWeb, targetPath);
+                    // The list-creation task is awaited before the field-definition download, so
+                    // the target list exists before its fields are read and before any calculated
+                    // field is recreated under listPath.
+                    await exists;
                    
                     var listFieldCollection = new Dictionary<string, string>();
                     var bigResultTask = SPOnlineClaimsContext.CurrentContext.GetDocumentAsync(string.Format(ata.lnr(), targetPath, _listTitle), true);
@@ -78,10 +82,6 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     _storageClient.ProgressReporter.Report(cloudProgressInfo);
 
                     var listPath = string.Format(ata.hmu(), targetPath, _listTitle);
-                    // The list-creation task runs alongside the field-definition download and is
-                    // awaited only here, so the target list exists before any calculated field is
-                    // recreated under listPath.
-                    await exists;
                     var bcsfields = new Dictionary<string, bool>();
                     var bcsSecondryfields = new Dictionary<string, bool>();
                     var failedLookupFields = new List<string>();
