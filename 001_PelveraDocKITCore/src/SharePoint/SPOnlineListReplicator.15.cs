@@ -171,7 +171,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                 field.EnforceUniqueValues))
                             , string.Format(ApiEnum.GetField.ToDescription(), targetPath, field.DisplayName)))
                             {
-                                isUpdated = streamResponse.IsSuccessStatusCode;
+                                isUpdated = isUpdated && streamResponse.IsSuccessStatusCode;
                             }
                         }
                         else if (!setUserRange && maxValue > 0)
@@ -183,7 +183,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                 field.EnforceUniqueValues))
                             , string.Format(ApiEnum.GetField.ToDescription(), targetPath, field.DisplayName)))
                             {
-                                isUpdated = streamResponse.IsSuccessStatusCode;
+                                isUpdated = isUpdated && streamResponse.IsSuccessStatusCode;
                             }
                         }
                     }
@@ -197,7 +197,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             payload))
                         , string.Format(ApiEnum.GetField.ToDescription(), targetPath, field.InternalName)))
                         {
-                            isUpdated = httpResponse.IsSuccessStatusCode;
+                            isUpdated = isUpdated && httpResponse.IsSuccessStatusCode;
                         }
                     }
                     catch (Exception ex)
