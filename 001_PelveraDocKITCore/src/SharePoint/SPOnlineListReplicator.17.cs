@@ -203,9 +203,9 @@ namespace Pelvera.DocKIT.Core.SharePoint {
                 // reported for a skipped list.
                 if (await IsFolderExistsAsync(list)) return;
 
-                // The parent folder is found by removing "/" plus the list title from the list
-                // URL. For "/sites/a/Docs" with the title "Docs", this gives "/sites/a".
-                SPFolderInfo _siteFolder = new SPFolderInfo(_storageClient.TargetContext, list.Url.Replace("/" + list.Title, ""));
+                // The parent folder is found by removing the last "/" segment from the list
+                // URL. For "/sites/a/Docs", this gives "/sites/a".
+                SPFolderInfo _siteFolder = new SPFolderInfo(_storageClient.TargetContext, list.Url.Substring(0, Math.Max(list.Url.LastIndexOf('/'), 0)));
                 _siteFolder.Fill(SPFolderFillOption.None);
                 var targetPath = targetWeb.Url;
                 Guid listId = new Guid(_listid);
