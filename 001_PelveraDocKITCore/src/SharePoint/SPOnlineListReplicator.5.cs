@@ -120,7 +120,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             // further down. The value "1" goes with the Reactions branch and "2"
                             // with the Votes branch. Keep each value paired with the field set
                             // added in its branch.
-                            existinglist.RootFolder.Properties.FieldValues.Add("vti_voteexperienceoptions", "1");
+                            existinglist.RootFolder.Properties.FieldValues["vti_voteexperienceoptions"] = "1";
                             existinglist.RootFolder.Properties["vti_voteexperienceoptions"] = "1";
 
                         }
@@ -150,7 +150,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             }
                             // Same property as in the Reactions branch but with "2". Whatever the
                             // target stores here must match the Votes field set added just above.
-                            existinglist.RootFolder.Properties.FieldValues.Add("vti_voteexperienceoptions", "2");
+                            existinglist.RootFolder.Properties.FieldValues["vti_voteexperienceoptions"] = "2";
                             existinglist.RootFolder.Properties["vti_voteexperienceoptions"] = "2";
 
                         }
