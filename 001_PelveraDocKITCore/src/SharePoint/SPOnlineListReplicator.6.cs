@@ -201,11 +201,12 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             }
                             else
                             {
-                                TargetTemplateName = mappedTemplateNames.First();
-                                var templateCompatible = templates.Where(c => c.Name == TargetTemplateName).Select(c => c).FirstOrDefault();
+                                var mappedListTemplateName = mappedTemplateNames.First();
+                                var templateCompatible = templates.Where(c => c.Name == mappedListTemplateName).Select(c => c).FirstOrDefault();
                                 // The result is the enum name of ListTemplateTypeKind, not the
                                 // template's display name.
-                                TargetTemplateName = templateCompatible.ListTemplateTypeKind.ToString();
+                                if (templateCompatible != null)
+                                    TargetTemplateName = templateCompatible.ListTemplateTypeKind.ToString();
                             }
                         }
                     }
