@@ -128,16 +128,14 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     {
 
                         // The REST MERGE body needs __metadata.type so the server knows the
-                        // entity. LastModified is sent as text in the form "yyyyMMdd HH:mm", for
-                        // example "20240115 09:30".
+                        // entity. Only the title is sent.
                         var arg = new
                         {
                             __metadata = new
                             {
                                 type = "SP.List"
                             },
-                            Title = listTitle,
-                            LastModified = list.LastModified.ToString("yyyyMMdd HH:mm")
+                            Title = listTitle
                         };
 
                         string obj = JsonConvert.SerializeObject(arg);
