@@ -140,6 +140,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     // Copy all the bindings
                     //
                     var roleBindings = XElement.Parse(roleAssignment.RoleBindings);
+                    var allBindingsGranted = true;
                     // Each child node is cast to XElement, so the bindings XML is expected to
                     // contain only elements; a text or comment node would throw on the cast and is
                     // not covered by the per-binding catch.
@@ -188,11 +189,21 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                         {
                                             // A successful response can carry a fresh form digest,
                                             // which is cached so later POSTs can reuse it; failed
-                                            // responses are otherwise ignored and no error is
-                                            // logged.
+                                            // responses are logged and mark the principal as not
+                                            // fully granted.
                                             if (response.IsSuccessStatusCode)
                                             {
                                                 _storageClient.TargetContext.CacheFormDigestIfAvailable(response);
+                                            }
+                                            else
+                                            {
+                                                allBindingsGranted = false;
+                                                LogService.ActiveLogWriter.WriteError(Guid.Empty, ata.hki(), ata.jej(),
+                                                    string.Format(ata.jek(),
+                                                        roleBindingElm.Attribute(ata.г()).Value,
+                                                        list.Title,
+                                                        targetPath),
+                                                    response.StatusCode.ToString());
                                             }
                                         }
                                         // Moves on to the next comma-separated part, skipping the
@@ -211,6 +222,16 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                         if (response.IsSuccessStatusCode)
                                         {
                                             _storageClient.TargetContext.CacheFormDigestIfAvailable(response);
+                                        }
+                                        else
+                                        {
+                                            allBindingsGranted = false;
+                                            LogService.ActiveLogWriter.WriteError(Guid.Empty, ata.hki(), ata.jej(),
+                                                string.Format(ata.jek(),
+                                                    roleBindingElm.Attribute(ata.г()).Value,
+                                                    list.Title,
+                                                    targetPath),
+                                                response.StatusCode.ToString());
                                         }
                                     }
                                 }
@@ -231,6 +252,16 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                 {
                                     _storageClient.TargetContext.CacheFormDigestIfAvailable(response);
                                 }
+                                else
+                                {
+                                    allBindingsGranted = false;
+                                    LogService.ActiveLogWriter.WriteError(Guid.Empty, ata.hki(), ata.jej(),
+                                        string.Format(ata.jek(),
+                                            roleBindingElm.Attribute(ata.г()).Value,
+                                            list.Title,
+                                            targetPath),
+                                        response.StatusCode.ToString());
+                                }
                             }
                         }
                         catch (Exception ex)
@@ -244,9 +275,14 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         }
                     }
 
-                    // The user mapping and a success audit entry are written even when some or all
-                    // binding requests failed, since their status codes are not checked beyond
-                    // caching the digest.
+                    // A rejected binding request leaves the principal Faulted; the user mapping and
+                    // the success audit entry are written only when every request succeeded.
+                    if (!allBindingsGranted)
+                    {
+                        report.UploadState = CMPackageCloudUploadState.Faulted;
+                        return;
+                    }
+
                     await _storageClient.WriteTargetUsersAsync(new CMPackageCloudStorageClient.MappedUsers()
                     {
                         ListId = new Guid(_listid),
