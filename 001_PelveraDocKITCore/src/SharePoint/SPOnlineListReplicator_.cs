@@ -354,7 +354,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     // A null or empty default stays an empty string. Otherwise the text is parsed
                     // as a decimal under the current culture and re-printed, so text that is not a
                     // number throws. For example, "007" becomes "7".
-                    string defaultValue = string.IsNullOrEmpty(Field.DefaultValue) ? "" : Convert.ToDecimal(Field.DefaultValue).ToString().TrimStart(new char[] { '0', '.' });
+                    string defaultValue = string.IsNullOrEmpty(Field.DefaultValue) ? "" : Convert.ToDecimal(Field.DefaultValue).ToString();
                     double minValue = double.MinValue;
                     double maxValue = double.MaxValue;
 
