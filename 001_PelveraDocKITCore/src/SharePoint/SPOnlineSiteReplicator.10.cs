@@ -163,6 +163,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     // Looks for a site user on the target whose login name matches the source
                     // member exactly.
                     var users = targetWeb.ClientContext.LoadQuery(targetWeb.ClientContext.Web.SiteUsers.Where(e => e.LoginName == roleAssignment.Member.LoginName));
+                    targetWeb.ClientContext.ExecuteQuery();
                     // When no site user matches, the name is tried as a site group; GetByName
                     // throws on ExecuteQuery if no such group exists, which ends the attempt
                     // through the catch below.
