@@ -227,11 +227,14 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
 				result = true;
 
-				progressReport.PercentageCompleted = 100;
+				if (progressReport.UploadState != CMPackageCloudUploadState.Cancelled)
+				{
+					progressReport.PercentageCompleted = 100;
 
-				progressReport.UploadState = CMPackageCloudUploadState.Completed;
+					progressReport.UploadState = CMPackageCloudUploadState.Completed;
 
-				progressReport.Status = Pelvera.DocKIT.UX.View.ata.liq();
+					progressReport.Status = Pelvera.DocKIT.UX.View.ata.liq();
+				}
 			}
 			catch (Exception ex)
 			{
