@@ -292,9 +292,14 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                         }
 
-                        ProgressReport.PercentageCompleted = 100;
+                        if (info.ParentContentType != null)
+                        {
+                            ProgressReport.PercentageCompleted = 100;
 
-                        ProgressReport.UploadState = CMPackageCloudUploadState.Completed;
+                            ProgressReport.UploadState = CMPackageCloudUploadState.Completed;
+                        }
+                        else
+                            ProgressReport.UploadState = CMPackageCloudUploadState.Faulted;
 
                     }
 
@@ -406,6 +411,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                     roleCreationInfo.Order = Convert.ToInt32(s.Order);
 
+                    roleCreationInfo.BasePermissions = new BasePermissions();
+
                     foreach (SPPermissionKindInfo PermissionKind in s.BasePermissionKindInfo.ToList())
 
                     {
@@ -414,10 +421,12 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                     }
 
-                    // The new definition is not added to the loaded RoleDefinitions collection, so
-                    // the lookups below still search the list as it was before this loop and find
-                    // no level created here.
+                    // Add does not put the new definition into the loaded RoleDefinitions
+                    // collection, so the collection is loaded again in the same round trip and
+                    // the lookups below find the level created here.
                     targetContext.Web.RoleDefinitions.Add(roleCreationInfo);
+
+                    targetContext.Load(targetOWeb.RoleDefinitions);
 
                     targetContext.ExecuteQuery();
 
@@ -464,8 +473,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                     var TargetRoleAssignment=targetOWeb.RoleDefinitions.FirstOrDefault(c => c.Name == RoleDefinition);
 
-                    // An assignment is made only when a level with the same name already existed
-                    // on the target when it was loaded; otherwise the identity gets no assignment.
+                    // An assignment is made only when a level with the same name exists on the
+                    // target; otherwise the identity gets no assignment.
                     if (TargetRoleAssignment != null)
                     {
                         binding.Add(TargetRoleAssignment);
