@@ -250,9 +250,12 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 }, _storageClient.Token);
                 // These values are set only after enumeration returns without throwing. An
                 // exception skips them, and the report keeps the 25% InProgress state.
-                progressReport1.PercentageCompleted = 100;
-                progressReport1.UploadState = CMPackageCloudUploadState.Completed;
-                progressReport1.Status = DisplayText.ReplicationStatusReplicated;
+                if (progressReport1.UploadState != CMPackageCloudUploadState.Cancelled)
+                {
+                    progressReport1.PercentageCompleted = 100;
+                    progressReport1.UploadState = CMPackageCloudUploadState.Completed;
+                    progressReport1.Status = DisplayText.ReplicationStatusReplicated;
+                }
             }
             catch (Exception ex)
             {
