@@ -357,8 +357,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
             try
             {
                 RoleDefinition roleDef = roleDefCollection.GetById(Id);
-                targetWeb.Context.CreateClientContext().Load(roleDef, rd => rd.BasePermissions);
-                await Task.Factory.StartNew(() => targetWeb.Context.CreateClientContext().ExecuteQuery());
+                roleDef.Context.Load(roleDef, rd => rd.BasePermissions);
+                await Task.Factory.StartNew(() => roleDef.Context.ExecuteQuery());
             }
             catch (Exception ex)
             {
@@ -372,8 +372,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 // FirstOrDefault returns null when no definition has this id, and the exception
                 // that follows is caught below.
                 VT.ISPRoleDefinition roleDef = roleDefCollection.Where(c => c.ID == Id.ToString()).FirstOrDefault();
-                targetWeb.Context.CreateClientContext().Load(roleDef);
-                await Task.Factory.StartNew(() => targetWeb.Context.CreateClientContext().ExecuteQuery());
+                ClientContext crossRefCtx = targetWeb.Context.CreateClientContext();
+                crossRefCtx.Load(roleDef);
+                await Task.Factory.StartNew(() => crossRefCtx.ExecuteQuery());
             }
             catch (Exception ex)
             {
