@@ -22,6 +22,12 @@ namespace Pelvera.DocKIT.Core.SharePoint
         public SPWebCache(SPOnlineClaimsContext context, Uri url) {
             this.context = context;
             this.url = url;
+
+            this.timeZoneDescription = new AsyncLazy<string>(async () => await GetWebLocalTimeZoneDescription(), LazyThreadSafetyMode.PublicationOnly);
+            this.timeZone = new AsyncLazy<TimeZoneInfo>(async () => await GetWebTimeZoneAsync(), LazyThreadSafetyMode.PublicationOnly);
+            this.roleDefCache = new AsyncLazy<List<SPRoleCache>>(async () => await GetRoleDefinitionsAsync(), LazyThreadSafetyMode.PublicationOnly);
+            this.webTemplates = new AsyncLazy<List<WebTemplateInfo>>(async () => await GetWebTemplatesAsync(), LazyThreadSafetyMode.PublicationOnly);
+            this.listTemplates = new AsyncLazy<List<ListTemplateInfo>>(async () => await GetListTemplatesAsync(), LazyThreadSafetyMode.PublicationOnly);
         }
 
         public SPWebCache(SPOnlineClaimsContext context, Uri url, XPathDocument document) {
