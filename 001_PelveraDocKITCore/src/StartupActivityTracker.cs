@@ -44,7 +44,7 @@ namespace Pelvera.DocKIT.Core
             {
                 lock (_lockObj)
                 {
-                    if (!OpenFile() || string.IsNullOrWhiteSpace(data))
+                    if ((_logFileStreamWriter == null && !OpenFile()) || string.IsNullOrWhiteSpace(data))
                     {
                         Dispose();
                         return;
