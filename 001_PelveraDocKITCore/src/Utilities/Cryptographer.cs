@@ -203,12 +203,12 @@ namespace Pelvera.DocKIT.Core.Utilities
             Key = string.Empty;
             foreach (var item in content)
             {
-                // ContentKey is tested before Content and both fill Content, so whichever matching
-                // entry comes last wins.
+                // ContentKey is tested before Content and fills Key; a later matching entry
+                // overwrites an earlier one.
                 if (item.Contains(AppConstants.ContentKey))
                 {
                     string[] context = StringSplitSync(item, ':');
-                    Content = context.LastOrDefault();
+                    Key = context.LastOrDefault();
                     continue;
                 }
 
