@@ -424,12 +424,13 @@ namespace Pelvera.DocKIT.Core.Utilities
         {
 
             TaskCompletionSource<SQLiteCommand> releaseTaskCompletion;
-            // The pending check and the enqueue are not atomic, so a batch finishing in between
-            // could leave this waiter until the next batch or release pass.
+            // The pending check and the enqueue are not atomic, so the pending count is checked
+            // again after the enqueue in case a batch finished in between.
             if (Interlocked.Read(ref this.pendingBlocks) > 0L)
             {
                 releaseTaskCompletion = new TaskCompletionSource<SQLiteCommand>(command);
                 this.awaitingCommit.Enqueue(releaseTaskCompletion);
+                this.ReleaseAllTriggersIfRequired();
                 // Forces a partial batch to be emitted now so the caller does not have to wait for
                 // 50 commands to pile up.
                 this.dataFlow.TriggerBatch();
