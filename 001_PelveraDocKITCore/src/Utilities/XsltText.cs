@@ -10,9 +10,9 @@ namespace Pelvera.DocKIT.Core.Utilities
 
         public XsltText(string name)
         {
-            // Both functions take exactly two string arguments; Invoke returns a bool, not the
-            // declared Number.
-            this.New(name, 2, 2, new XPathResultType[] { XPathResultType.String, XPathResultType.String }, XPathResultType.Number);
+            // Both functions take exactly two string arguments; Invoke returns a bool, matching the
+            // declared Boolean.
+            this.New(name, 2, 2, new XPathResultType[] { XPathResultType.String, XPathResultType.String }, XPathResultType.Boolean);
         }
         /// <summary>
         /// Dispatches on the name given to the constructor; any name other than "equals" or
