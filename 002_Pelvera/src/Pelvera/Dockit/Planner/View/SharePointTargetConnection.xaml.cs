@@ -281,7 +281,7 @@ namespace Pelvera.Dockit.Planner.View
                             Result = true;
                         }
                     }
-                    if (SPConnectionOption == SPAuthenticationMode.Windows)
+                    else if (SPConnectionOption == SPAuthenticationMode.Windows)
                     {
                         var credentials = (NetworkCredential)this.UserCredentials;
                         _userName = string.Format("{0}\\{1}", credentials.Domain, credentials.UserName);
