@@ -80,11 +80,10 @@ namespace ListMetadataCollator.View
                 if (result != null)
                 {
                     var navigator = result.CreateNavigator();
-                    // If the publishing node is absent, SelectSingleNode returns null and the next
-                    // line throws; the catch below then logs it without showing the
-                    // invalid-library message or hiding the progress bar.
+                    // If the publishing node is absent, SelectSingleNode returns null and the
+                    // invalid-library message is shown as for a missing ID node.
                     var pubnode = navigator.SelectSingleNode(Constants.PubNodePath,SPClaimsContext.DefaultNamespaces);
-                    if (pubnode.SelectSingleNode(Constants.ListPath, SPClaimsContext.DefaultNamespaces) != null)
+                    if (pubnode != null && pubnode.SelectSingleNode(Constants.ListPath, SPClaimsContext.DefaultNamespaces) != null)
                     {
                         _listId = pubnode.SelectSingleNode(Constants.ListPath, SPClaimsContext.DefaultNamespaces).ToString();
                         if (pubnode.SelectSingleNode(Constants.TitlePath, SPClaimsContext.DefaultNamespaces) != null)
@@ -537,7 +536,7 @@ namespace ListMetadataCollator.View
         /// Runs the export for the chosen server version. The button is disabled at the start and
         /// re-enabled when validation fails, when the modern export finishes, or when the legacy
         /// task's continuation runs. If an exception is thrown after the button was disabled, this
-        /// handler leaves it disabled.
+        /// handler reports it and enables the button again.
         /// </summary>
         private async void btnStartExport_Click(object sender, RoutedEventArgs e)
         {
@@ -762,6 +761,8 @@ namespace ListMetadataCollator.View
             catch (Exception ex)
             {
                 LogService.ActiveLogWriter.WriteError(Guid.Empty, Constants.ModuleExportdatatoexcelmodule, Constants.CategoryExportingMetadata, ex.Message);
+                btnStartExport.IsEnabled = true;
+                System.Windows.Forms.MessageBox.Show(string.Format(Note.UnknownError, ex.Message));
 
             }
             Pelvera.DocKIT.Core.Logging.LogService.ActiveLogWriter.WriteLine(Guid.Empty, Constants.ModuleExportdatatoexcelmodule, Constants.CategoryExportingMetadata, Constants.End_Message);
@@ -791,15 +792,20 @@ namespace ListMetadataCollator.View
 
         /// <summary>
         /// Continuation for the legacy worker task. It marshals to the UI thread with
-        /// Dispatcher.Invoke because it touches controls. The task's outcome is not checked, so a
-        /// faulted export still shows as completed.
+        /// Dispatcher.Invoke because it touches controls. A faulted export is reported as an error
+        /// rather than shown as completed.
         /// </summary>
         void OnLegacyExportCompleted(Task T)
         {
             this.Dispatcher.Invoke(() =>
             {
                 
-                if ((bool)(_spConnectionPage._settings.ExportFile.OpenExcel == true))
+                if (T.IsFaulted)
+                {
+                    LogService.ActiveLogWriter.WriteError(Guid.Empty, Constants.ModuleExportdatatoexcelmodule, Constants.CategoryExportingMetadata, T.Exception.GetBaseException().Message);
+                    System.Windows.Forms.MessageBox.Show(string.Format(Note.UnknownError, T.Exception.GetBaseException().Message));
+                }
+                else if ((bool)(_spConnectionPage._settings.ExportFile.OpenExcel == true))
                 {
                     DirectoryInfo destinationFolderPath = new DirectoryInfo(_spConnectionPage._settings.ExportFile.MetadatafilePath);
                     foreach (FileInfo f in destinationFolderPath.EnumerateFiles())
@@ -815,7 +821,8 @@ namespace ListMetadataCollator.View
                 _spConnectionPage._statusPageView.statusGrid.Visibility = Visibility.Collapsed;
                 _spConnectionPage._statusPageView.LoadingGrid.Visibility = Visibility.Collapsed;
                 _spConnectionPage._statusPageView.btnOkLegacy.Visibility = Visibility.Visible;
-                _spConnectionPage._statusPageView.completedStatus.Visibility = System.Windows.Visibility.Visible;
+                if (!T.IsFaulted)
+                    _spConnectionPage._statusPageView.completedStatus.Visibility = System.Windows.Visibility.Visible;
             });
         }
     }
