@@ -83,10 +83,10 @@ namespace ListMetadataCollator.View
 
                         Cookies = organizer.CookieContainer;
                         _userName = Credential.UserName;
-                        _password = tbPassword.Password;
+                        _password = Credential.Password;
 
                         // For online claims only a non-empty user name is checked. The password is
-                        // taken from the box as typed so that it can be saved with the profile
+                        // taken from the resolved credential so that it can be saved with the profile
                         // later.
                         if (Credential.UserName != "")
                             Result = true;
@@ -113,11 +113,12 @@ namespace ListMetadataCollator.View
                     else if (AuthenticationMode == SPAuthenticationMode.Windows)
                     {
                         NetworkCredential Credential = UserCredentials as NetworkCredential;
-                        _userName = String.Format(@"{0}\{1}", Credential.Domain, Credential.UserName);
+                        // The default credentials get an empty name, so no profile is stored.
+                        _userName = Credential == CredentialCache.DefaultCredentials ? string.Empty : String.Format(@"{0}\{1}", Credential.Domain, Credential.UserName);
                         _password = Credential.Password;
                         Credentials = Credential;
 
-                        if (Credential.UserName != "" && Credential.Password != "")
+                        if (Credential == CredentialCache.DefaultCredentials || (Credential.UserName != "" && Credential.Password != ""))
                             Result = true;
                     }
                     else
@@ -667,7 +668,7 @@ namespace ListMetadataCollator.View
 
                 // The method waits for the background connect to finish, because result is only
                 // filled in inside that task.
-                processDisplayTask.Wait();
+                await processDisplayTask;
             }
             catch (Exception)
             {
