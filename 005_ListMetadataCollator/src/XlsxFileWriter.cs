@@ -169,7 +169,7 @@ namespace ListMetadataCollator
                     // Header cells whose decoded name is empty are skipped, leaving a gap in that
                     // column. Data rows still write a cell in every column.
                     if (str != "")
-                        XlsxMetadataExtractor.AppendTextCell(excelColumnNames[colIndex], str, _writer, 1);
+                        XlsxMetadataExtractor.AppendTextCell(excelColumnNames[colIndex] + _rowIndex, str, _writer, 1);
                 }
                 _writer.WriteEndElement();
                 _rowIndex++;
@@ -212,6 +212,10 @@ namespace ListMetadataCollator
                         // _rowIndex.
                         if (rowData.Value != null)
                         {
+                            if (_rowIndex > rowsPerIndex)
+                            {
+                                WriteIntoAnotherSheet();
+                            }
                             _writer.WriteStartElement(new Row() { RowIndex = _rowIndex });
                             Dictionary<string, string> listData = rowData.Value;
 
@@ -240,7 +244,7 @@ namespace ListMetadataCollator
                                     }
                                     else if (double.TryParse(value, out doubleValue))
                                     {
-                                        value = doubleValue.ToString();
+                                        value = doubleValue.ToString(System.Globalization.CultureInfo.InvariantCulture);
                                         XlsxMetadataExtractor.AppendNumericCell(excelColumnNames[columnIndex] + _rowIndex, value, _writer, 0);
                                     }
                                     else
