@@ -3,6 +3,7 @@ using System.Collections;
 using System.Collections.Concurrent;
 using System.Collections.Generic;
 using System.ComponentModel;
+using System.Globalization;
 using System.IO;
 using System.Linq;
 using System.Xml;
@@ -253,10 +254,9 @@ namespace ListMetadataCollator
                                         // such a value is written as 0.
                                         if (double.TryParse(value, out dblValue) || Int64.TryParse(value, out intValue))
                                         {
-                                            // The number is written with the current culture's
-                                            // ToString, so the decimal separator depends on the
-                                            // machine culture.
-                                            value = dblValue.ToString();
+                                            // The number is written with the invariant culture,
+                                            // so the decimal separator is always a point.
+                                            value = dblValue.ToString(CultureInfo.InvariantCulture);
                                             AppendNumericCell(arr[col] + newRowIdx.ToString(), value, writer, 0);
                                         }
                                         else
@@ -548,10 +548,10 @@ namespace ListMetadataCollator
                     string value = XmlConvert.DecodeName(fields[i]);
                     if (value != "")
                     {
-                        // The reference is only the column letter, with no row number, for example
-                        // "A" rather than "A3". Fields that decode to an empty string are skipped,
+                        // The reference is the column letter followed by the row number, for
+                        // example "A3". Fields that decode to an empty string are skipped,
                         // which leaves a gap in that column.
-                        AppendTextCell(arr[i], value, _writer, 1);
+                        AppendTextCell(arr[i] + rowIndex.ToString(), value, _writer, 1);
                     }
                 }
                 _writer.WriteEndElement();
