@@ -155,6 +155,7 @@ namespace Pelvera.FSMetaX
                             {
                                 TargetedPath = connectionviewModel.ItemsCollection[val].folderpath;
                                 IsIncludeSubFolder = connectionviewModel.ItemsCollection[val].FolderoptionsText;
+                                count = 0;
                                 if (val != 0)
                                 {
                                     await AdavncedProperty();
@@ -337,8 +338,11 @@ namespace Pelvera.FSMetaX
                     }));
                 }
             }
-            catch (Exception)
+            catch (Exception ex)
             {
+                loadingProgrssBar.Visibility = Visibility.Collapsed;
+                cmdGenerate.IsEnabled = true;
+                MessageBox.Show(ex.Message, Global.FSMetaX, MessageBoxButton.OK, MessageBoxImage.Hand);
             }
         }
 
@@ -507,6 +511,7 @@ namespace Pelvera.FSMetaX
                     // this item's path as an argument.
                     string TargetedPath = connectionviewModel.ItemsCollection[val].folderpath;
                     string IsIncludeSubFolder = connectionviewModel.ItemsCollection[val].FolderoptionsText;
+                    count = 0;
 
                     if (MetadataFileFormat.Text == Global.XLSX)
                     {
@@ -768,8 +773,8 @@ namespace Pelvera.FSMetaX
                         metadataFileFormat = MetadataFileFormat.Text;
                         metadatasheetname = metadataSheetName.Text;
                         // The root folder is listed only while count is 0. The field is raised on
-                        // the first call and is not reset anywhere here, so the root folder's own
-                        // row is written once per page instance. Recursive calls do not list it
+                        // the first call and is reset before each folder item, so the root folder's
+                        // own row is written once per item. Recursive calls do not list it
                         // again.
                         if (count == 0)
                         {
@@ -917,7 +922,7 @@ namespace Pelvera.FSMetaX
                                         var a = string.Empty;
 
                                         SpecificfileProperties = _specificProperties[k];
-                                        var o = specialValues.Where(m => m.Key == SpecificfileProperties).Select(n => n.Value).FirstOrDefault();
+                                        var o = specialValues.Where(m => m.Key == tst).Select(n => n.Value).FirstOrDefault();
 
                                         if (o != null)
                                         {
@@ -978,7 +983,7 @@ namespace Pelvera.FSMetaX
                                     {
                                         var a = string.Empty;
                                         SpecificfileProperties = _specificProperties[k];
-                                        var o = specficattributes.Where(m => m.Key == SpecificfileProperties).Select(n => n.Value).FirstOrDefault();
+                                        object o = fsfiles.CustomProperties.GetItem[_specificProperties[k].ToLower()];
                                         if (o != null)
                                         {
                                             value = o.ToString();
@@ -1141,7 +1146,7 @@ namespace Pelvera.FSMetaX
                         // The writer that matches the format receives the row built above.
                         if (MetadataFileFormat == Global.XLSX)
                         {
-                            _xlsxMetadataExtractor.WriteRowsInSheet(connectionviewModel.UserList, Data);
+                            // The XLSX row has already been written in the block above.
                         }
                         else if (MetadataFileFormat == Global.CSV)
                         {
@@ -1406,7 +1411,7 @@ namespace Pelvera.FSMetaX
                         // writer.
                         if (MetadataFileFormat == Global.XLSX)
                         {
-                            _xlsxMetadataExtractor.WriteRowsInSheet(connectionviewModel.UserList, Data);
+                            // The XLSX row has already been written in the block above.
                         }
                         else if (MetadataFileFormat == Global.CSV)
                         {
