@@ -356,19 +356,36 @@ namespace Pelvera.FSMetaX
 
 				if (ComboboxdocxLhs == ComboboxdocxRhs)
 				{
-					// This branch gets the seven-entry image set rather than the document entries
-					// used by the other document-style keys.
+					// Same twenty-five document entries as the related macro and template types.
 					string[] direcArray = {
-						StringTable.StringAt178Len10(),
-						StringTable.StringAt1164Len12(),
-						StringTable.StringAt878Len40(),
-						StringTable.StringAt32Len36(),
-						StringTable.StringAt15508Len22(),
-						StringTable.StringAt15124Len20(),
-						StringTable.StringAt14480Len20()};
+						StringTable.StringAt7988Len10(),
+						StringTable.StringAt9376Len12(),
+						StringTable.StringAt6266Len14(),
+						StringTable.StringAt12698Len16(),
+						StringTable.StringAt12940Len16(),
+						StringTable.StringAt13832Len16(),
+						StringTable.StringAt4036Len24(),
+						StringTable.StringAt10848Len30(),
+						StringTable.StringAt10012Len18(),
+						StringTable.StringAt11172Len24(),
+						StringTable.StringAt9368Len20(),
+						StringTable.StringAt3508Len28(),
+						StringTable.StringAt1326Len18(),
+						StringTable.StringAt960Len28(),
+						StringTable.StringAt7628Len48(),
+						StringTable.StringAt2910Len32(),
+						StringTable.StringAt6344Len16(),
+						StringTable.StringAt6130Len30(),
+						StringTable.StringAt2358Len18(),
+						StringTable.StringAt5226Len14(),
+						StringTable.StringAt13108Len18(),
+						StringTable.StringAt12824Len16(),
+						StringTable.StringAt4112Len14(),
+						StringTable.StringAt12344Len28(),
+						StringTable.StringAt6830Len18()};
 
 					Array.Sort(direcArray);
-					// Seven entries, so the guard becomes 8.
+					// Twenty-five entries, so the guard becomes 26.
 					ComboboxdocxLhs = direcArray.Count() + 1;
 					for (var i = 0; i < direcArray.Length; i++)
 					{
