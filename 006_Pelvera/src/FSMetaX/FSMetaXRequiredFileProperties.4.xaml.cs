@@ -38,11 +38,11 @@ namespace Pelvera.FSMetaX
                 ExportDataPreviewList.UserList.Clear();
                 foreach (var NameandGroupInfo in items)
                 {
-                    // The duplicate test is a substring match, not an equality check. A name is
-                    // skipped when any name already added contains it. For example, with "Anna"
-                    // added first, a later "Ann" is not added, but "Anna" after "Ann" is. Order in
-                    // items therefore decides which names survive.
-                    if (ExportDataPreviewList.UserList.Where(m => m.Contains(NameandGroupInfo.Name)).FirstOrDefault() == null)
+                    // The duplicate test is an equality check. A name is skipped only when the
+                    // same name was already added. For example, "Anna" and "Ann" are both added,
+                    // whichever comes first. Order in items does not decide which distinct names
+                    // survive.
+                    if (ExportDataPreviewList.UserList.Where(m => m == NameandGroupInfo.Name).FirstOrDefault() == null)
                     {
                         ExportDataPreviewList.UserList.Add(NameandGroupInfo.Name);
                     }
