@@ -273,8 +273,8 @@ namespace Pelvera.FSMetaX
         }
 
         /// <summary>
-        /// Adds the typed path on Enter. A trailing backslash is trimmed first, so a path typed
-        /// with and without it counts as the same entry.
+        /// Adds the typed path on Enter. A trailing backslash is trimmed first (a drive root keeps
+        /// one), so a path typed with and without it counts as the same entry.
         /// </summary>
         private void EnterClicked(object sender, System.Windows.Input.KeyEventArgs e)
         {
@@ -287,6 +287,10 @@ namespace Pelvera.FSMetaX
 
 
                     inputpath = FolderNameTextBox.Text.TrimEnd('\\');
+                    if (inputpath.EndsWith(":"))
+                    {
+                        inputpath += "\\";
+                    }
 
                     if (viewmodel.ItemsCollection.Count > 0)
                     {
