@@ -49,6 +49,8 @@ namespace Pelvera.SPArchiver.Core.Export
             {
                 _writer.Close();
                 _writer.Dispose();
+                _writer = null;
+                _stream = null;
             }
         }
         public void Dispose()
@@ -69,9 +71,8 @@ namespace Pelvera.SPArchiver.Core.Export
             {
                 _fields = fields;
 
-                // OpenOrCreate does not truncate, so writing a shorter export over an existing
-                // longer file leaves the old tail bytes after the new content.
-                _stream = new FileStream(path, FileMode.OpenOrCreate, FileAccess.Write, FileShare.Read);
+                // Create truncates an existing file, so no old tail bytes remain after the new content.
+                _stream = new FileStream(path, FileMode.Create, FileAccess.Write, FileShare.Read);
                 _writer = new StreamWriter(_stream);
                 flag = true;
                
@@ -79,9 +80,8 @@ namespace Pelvera.SPArchiver.Core.Export
             catch (Exception ex)
             {
 
-                // Returns false only when opening fails for a path that starts with a double
-                // backslash or with the StringTable value; other failures still return true with
-                // no writer created.
+                // Returns false whenever opening fails, whatever the path.
+                flag = false;
                 if (path.StartsWith("\\\\") || path.StartsWith(StringTable.в()))
 
                 {
@@ -184,7 +184,7 @@ namespace Pelvera.SPArchiver.Core.Export
                
                if(_stream==null||_writer==null)
                 {
-                    _stream = new FileStream(_path, FileMode.Open);
+                    _stream = new FileStream(_path, FileMode.Append, FileAccess.Write);
                     _writer = new StreamWriter(_stream);
                 }
                 Int32 fieldslength = _fields.Count;
@@ -223,7 +223,11 @@ namespace Pelvera.SPArchiver.Core.Export
                                     // Integers are tried before doubles, so "42" stays "42" rather
                                     // than taking a double form. Both parses use the current
                                     // culture, so "1,5" may parse as a number in some locales.
-                                    if (long.TryParse(fieldvalue, out test))
+                                    if (fieldvalue.Length > 1 && fieldvalue[0] == '0' && fieldvalue.All(char.IsDigit))
+                                    {
+                                        CsvMetadataExtractor.AppendTextCell(fieldvalue, _writer);
+                                    }
+                                    else if (long.TryParse(fieldvalue, out test))
                                     {
 
                                         fieldvalue = test.ToString();
@@ -264,6 +268,7 @@ namespace Pelvera.SPArchiver.Core.Export
             }
             catch (Exception ex)
             {
+                throw;
                 
             }
         }
