@@ -194,6 +194,8 @@ namespace Pelvera.SPArchiver.Core.Export
                 // this is never called.
                 _writer.Close();
                 _writer.Dispose();
+                _writer = null;
+                _stream = null;
             }
         }
         /// <summary>
@@ -208,6 +210,7 @@ namespace Pelvera.SPArchiver.Core.Export
                 if (_stream == null || _writer == null)
                 {
                     _stream = new FileStream(_path, FileMode.Open);
+                    _stream.Seek(0, SeekOrigin.End);
                     _writer = new StreamWriter(_stream);
                 }
                  
