@@ -7,6 +7,7 @@ using DocumentFormat.OpenXml.Packaging;
 using DocumentFormat.OpenXml.Spreadsheet;
 using System.IO;
 using System.Xml;
+using System.Globalization;
 
 
 namespace Pelvera.SPArchiver.Core.Export
@@ -105,12 +106,12 @@ namespace Pelvera.SPArchiver.Core.Export
 
                              // The name is made unique from the last sheet whose name contains
                              // this one: "Docs_2" gives "Docs_3", and plain "Docs" gives "Docs_1".
-                             // A non-numeric part after the first underscore throws, and the
-                             // swallowed exception means no sheet is added.
+                             // A non-numeric part after the first underscore is treated like a
+                             // plain name.
                              string[] sheetNameSplits = worksheets.Where(m => m.Name.Value.Contains(_workSheetName)).LastOrDefault().Name.Value.Split('_');
-                             if (sheetNameSplits.Count() > 1)
+                             int s;
+                             if (sheetNameSplits.Count() > 1 && int.TryParse(sheetNameSplits[1], out s))
                              {
-                                 int s = Convert.ToInt32(sheetNameSplits[1]);
                                  s++;
 
 
@@ -134,7 +135,12 @@ namespace Pelvera.SPArchiver.Core.Export
                     }
                     // The Id relationship ties this Sheet entry to the worksheet part just
                     // created; without it the workbook cannot locate the sheet's data.
-                    Sheet sheet = new Sheet() { Id = _metadataExtractor._workBookPart.GetIdOfPart(worksheetPart), SheetId = _metadataExtractor.sheetId, Name = GetValidWorkSheetName(_workSheetName) };
+                    string validSheetName = GetValidWorkSheetName(_workSheetName);
+                    if (validSheetName.Length > 31)
+                    {
+                        validSheetName = validSheetName.Substring(0, 31);
+                    }
+                    Sheet sheet = new Sheet() { Id = _metadataExtractor._workBookPart.GetIdOfPart(worksheetPart), SheetId = _metadataExtractor.sheetId, Name = validSheetName };
                     sheets.Append(sheet);
                     _writer = OpenXmlWriter.Create(worksheetPart);
                     _writer.WriteStartElement(new DocumentFormat.OpenXml.Spreadsheet.Worksheet());
@@ -171,7 +177,7 @@ namespace Pelvera.SPArchiver.Core.Export
        
         /// <summary>
         /// Writes the header row at the current _rowIndex, which starts at 3, so rows 1 and 2 stay
-        /// empty. Header cells use style index 1 and get no row number in their cell reference.
+        /// empty. Header cells use style index 1 and carry the row number in their cell reference.
         /// </summary>
         internal OpenXmlWriter  WriteColumnsInSheet()
         {
@@ -199,7 +205,7 @@ namespace Pelvera.SPArchiver.Core.Export
                     string displayname = XmlConvert.DecodeName(_displayfields[i]);
                     if (displayname != "")
                     {
-                        XlsxMetadataExtractor.AppendTextCell(cellReference[i], displayname, _writer, 1);
+                        XlsxMetadataExtractor.AppendTextCell(cellReference[i] + _rowIndex.ToString(), displayname, _writer, 1);
                     }
 
 
@@ -218,8 +224,8 @@ namespace Pelvera.SPArchiver.Core.Export
         {
             try
             {
-                // Rollover is checked only once per call, before the batch. A large batch can run
-                // past rowsPerIndex (1048576, Excel's row maximum) until the next call.
+                // Rollover is checked before the batch and before each row, so no row runs
+                // past rowsPerIndex (1048576, Excel's row maximum).
                 if (_rowIndex > rowsPerIndex)
                 {
                     WriteIntoAnotherSheet();
@@ -239,6 +245,10 @@ namespace Pelvera.SPArchiver.Core.Export
                     {
                         if (item.Value != null)
                         {
+                            if (_rowIndex > rowsPerIndex)
+                            {
+                                WriteIntoAnotherSheet();
+                            }
                             // Row and cell references share _rowIndex, so row 5 holds cells like
                             // "A5" and "B5".
                             _writer.WriteStartElement(new Row { RowIndex = UInt32Value.FromUInt32(_rowIndex) });
@@ -268,7 +278,7 @@ namespace Pelvera.SPArchiver.Core.Export
                                     }
                                     else if (double.TryParse(fieldvalue, out testdouble))
                                     {
-                                        fieldvalue = testdouble.ToString();
+                                        fieldvalue = testdouble.ToString(CultureInfo.InvariantCulture);
                                         XlsxMetadataExtractor.AppendNumericCell(cellReference[j] + _rowIndex.ToString(), fieldvalue, _writer, 0);
                                     }
                                     else
