@@ -1,6 +1,6 @@
 // Stand-in for the Excel automation interfaces (Excel is not installed here and no COM runs):
 // only the members the FSMetaX sheet-name check calls. No class implements them, so activating
-// Excel by its class id fails and the check takes its own failure path.
+// Excel by its ProgID fails and the check takes its own failure path.
 using System.Collections;
 
 namespace Microsoft.Office.Interop.Excel

@@ -11,6 +11,7 @@ using System.Windows.Forms;
 using System.Runtime.InteropServices;
 using System.Linq.Expressions;
 using System.IO;
+using System.Globalization;
 using System.Security;
 using System.Xml;
 
@@ -94,6 +95,7 @@ namespace Pelvera.SPArchiver.Core.Export
             }
             catch (Exception ex)
             {
+                throw;
             }
         }
 
@@ -250,9 +252,9 @@ namespace Pelvera.SPArchiver.Core.Export
                                 }
 
                                 // The filter range runs from the first column at startIndex to the
-                                // last column at row 3, and it is rebuilt for every item. With 5
-                                // properties and startIndex 4 it is "A4:E3".
-                                autoFilter = new AutoFilter() { Reference = (string.Concat(string.Concat(columnAlphabet.First().ToString() + startIndex, ":"), columnAlphabet.Last().ToString() + 3.ToString())) ?? "" };
+                                // last column at the row this item is written to, and it is rebuilt
+                                // for every item. With 5 properties, startIndex 4 and one item it is "A4:E5".
+                                autoFilter = new AutoFilter() { Reference = (string.Concat(string.Concat(columnAlphabet.First().ToString() + startIndex, ":"), columnAlphabet.Last().ToString() + (columnHeaderInsertFlag ? rowIndex + 1 : rowIndex).ToString())) ?? "" };
 
                                 // Headers are written once per sheet. The flag is set again after
                                 // each rollover.
@@ -292,7 +294,7 @@ namespace Pelvera.SPArchiver.Core.Export
                                         // assigned above.
                                         if (double.TryParse(value, out dbl) || long.TryParse(value, out lng))
                                         {
-                                            value = dbl.ToString();
+                                            value = dbl.ToString(CultureInfo.InvariantCulture);
                                             AppendNumericCell(columnAlphabet[i] + rowIndex.ToString(), value, writer, 0);
                                         }
                                         else
@@ -328,11 +330,13 @@ namespace Pelvera.SPArchiver.Core.Export
                     }
                     catch (Exception ex)
                     {
+                        throw;
                     }
                 }
             }
             catch (Exception ex)
             {
+                throw;
             }
         }
         #endregion
@@ -462,9 +466,9 @@ namespace Pelvera.SPArchiver.Core.Export
                 Microsoft.Office.Interop.Excel.Application excelApp;
                 Type type;
                 var g = typeof(Microsoft.Office.Interop.Excel.Application).GUID;
-                // Creates the Excel Application from its COM class id. Excel must therefore be
+                // Creates the Excel Application from its COM ProgID. Excel must therefore be
                 // installed on the machine.
-                type = System.Type.GetTypeFromCLSID(g);
+                type = System.Type.GetTypeFromProgID("Excel.Application");
                 excelApp = (Microsoft.Office.Interop.Excel.Application)Activator.CreateInstance(type);
                 var workbook = excelApp.Workbooks.Open(Url);
                 foreach (Microsoft.Office.Interop.Excel.Worksheet worksheet in workbook.Worksheets)
@@ -779,7 +783,7 @@ namespace Pelvera.SPArchiver.Core.Export
                                             else
                                             if (double.TryParse(value, out dbl))
                                             {
-                                                value = dbl.ToString();
+                                                value = dbl.ToString(CultureInfo.InvariantCulture);
                                                 AppendNumericCell(columnAlphabet[i] + rowIndex.ToString(), value, _writer, 0);
                                             }
                                             else
