@@ -503,7 +503,7 @@ namespace DMSHome.Pages
               if (taskSettings1.SourceSite.SaveCredential)
                 str1 = string.Format(c.awx.muj(), (object) c.awx.muh(), (object) taskSettings1.SourceSite.UserContextName);
               else
-                str1 = string.Format(c.awx.muj(), (object) c.awx.mui(), (object) taskSettings1.DestinationSite.UserContextName);
+                str1 = string.Format(c.awx.muj(), (object) c.awx.mui(), (object) taskSettings1.SourceSite.UserContextName);
               if (taskSettings1.DestinationSite.SaveCredential)
                 str2 = string.Format(c.awx.muj(), (object) c.awx.muh(), (object) taskSettings1.DestinationSite.UserContextName);
               else
