@@ -78,16 +78,16 @@ namespace DMSHome.Pages
                 ////widthchanging at initial load listview
                 double ListWidth = listview1.ActualWidth;
 
-                // ActualWidth is 0 before layout has happened; the resize is skipped then, so the
-                // columns keep their template widths.
-                if (ListWidth > 0)
+                // ActualWidth is 0 before layout has happened, and a list of 675 or narrower leaves
+                // no width to share; the resize is skipped then, so the columns keep their template widths.
+                if (ListWidth > 675)
                 {
                     for (int Counter1 = 0; Counter1 < (listview1.View as GridView).Columns.Count; Counter1++)
                     {
                         // Only columns from index 5 up to the one before the last are resized; the
                         // first five and the last one keep fixed widths. The leftover width, minus
                         // 675, is split five ways: an 1175 wide list gives (1175 - 675) / 5 = 100
-                        // for each. A list narrower than 675 gives a negative width.
+                        // for each.
                         if (Counter1 > 4 && Counter1 != (listview1.View as GridView).Columns.Count - 1)
                         {
                             (listview1.View as GridView).Columns[Counter1].Width = (ListWidth - 675) / 5;
