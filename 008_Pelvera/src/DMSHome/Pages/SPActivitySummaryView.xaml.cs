@@ -29,7 +29,8 @@ namespace DMSHome.Pages
             elapsedTimer.Interval = new TimeSpan(0, 0, 0, 0, 1);
             stpWatch = new Stopwatch();
             stpWatch.Start();
-            elapsedTimer.Start();
+            Unloaded += (s, args) => elapsedTimer.Stop();
+            Loaded += (s, args) => { if (stpWatch.IsRunning) elapsedTimer.Start(); };
 
         }
 
@@ -103,6 +104,8 @@ namespace DMSHome.Pages
         /// </summary>
         private void BtnExitJob_Click(object sender, RoutedEventArgs e)
         {
+            elapsedTimer.Stop();
+            stpWatch.Stop();
             (((Application.Current.MainWindow as MainWindow).fraMain.Content as Home)).ExitJob(this.jName);
         }
     }
