@@ -69,7 +69,7 @@ namespace DMSHome.Pages
                     }
                     else if (!string.IsNullOrEmpty(childName))
                     {
-                        // A T whose name differs is skipped together with everything below it.
+                        // A T whose name differs is not returned, but everything below it is searched.
                         var frameworkElement = child as FrameworkElement;
                         // If the child's name is set for search
                         if (frameworkElement != null && frameworkElement.Name == childName)
@@ -78,6 +78,10 @@ namespace DMSHome.Pages
                             foundChild = (T)child;
                             break;
                         }
+
+                        foundChild = UIHelper.FindChild<T>(child, childName);
+
+                        if (foundChild != null) break;
                     }
                     else
                     {
