@@ -25,11 +25,12 @@ namespace DMSHome.Pages
             this.jName = jobName;
             elapsedTimer = new DispatcherTimer();
             elapsedTimer.Tick += OnElapsedTime;
+            this.Loaded += (s, args) => elapsedTimer.Start();
+            this.Unloaded += (s, args) => elapsedTimer.Stop();
             // Ticks every millisecond, so the counter refreshes as fast as the dispatcher allows.
             elapsedTimer.Interval = new TimeSpan(0, 0, 0, 0, 1);
             stpWatch = new Stopwatch();
             stpWatch.Start();
-            elapsedTimer.Start();
 
         }
 
@@ -81,6 +82,8 @@ namespace DMSHome.Pages
         /// </summary>
         private void BtnExitJob_Click(object sender, RoutedEventArgs e)
         {
+            elapsedTimer.Stop();
+            stpWatch.Stop();
             (((Application.Current.MainWindow as MainWindow).fraMain.Content as Home)).ExitJob(this.jName);
         }
 
