@@ -423,7 +423,7 @@ namespace DockitControls
                                             mappingname.Focus();
                                             return false;
                                         }
-                                        else if (Validate(CurentIndex, mappingname.Text.Trim()))
+                                        else if (Validate(CurentIndex - 1, mappingname.Text.Trim()))
                                         {
                                             siteListTemplateViewModel.Templatename = mappingname.Text.Trim();
 
@@ -453,7 +453,7 @@ namespace DockitControls
                                             mappingname.Focus();
                                             return false;
                                         }
-                                        else if (Validate(CurentIndex, mappingname.Text.Trim()))
+                                        else if (Validate(CurentIndex - 1, mappingname.Text.Trim()))
                                         {
                                             uniqueColumnValuesViewModel.Templatename = mappingname.Text.Trim();
 
@@ -573,7 +573,7 @@ namespace DockitControls
                                             // name writes nothing.
                                             if (m_CharacterMapping.Delete(templateName))
                                             {
-                                                m_CharacterMapping.Save(MyParent.IsO365TemplateSelected);
+                                                m_CharacterMapping.Save(IsO365TabSelected);
                                             }
                                         }
                                         break;
@@ -633,12 +633,12 @@ namespace DockitControls
                                     break;
 
                                 // Unique column profiles are removed from the store and the whole
-                                // store is saved. Deleting uses the tab's cloud flag, but saving
-                                // uses the parent's.
+                                // store is saved. Deleting and saving both use the tab's cloud
+                                // flag.
                                 case 5:
                                     _uniqueColumnmapping = new Pelvera.XPlica.DefaultReferenceMapping(IsO365TabSelected);
                                     _uniqueColumnmapping.Delete(templateName);
-                                    _uniqueColumnmapping.Save(MyParent.IsO365TemplateSelected);
+                                    _uniqueColumnmapping.Save(IsO365TabSelected);
                                     break;
 
                                 case 4:
