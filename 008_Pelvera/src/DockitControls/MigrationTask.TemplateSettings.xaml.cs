@@ -201,10 +201,14 @@ namespace DockitControls
         {
             try
             {
-                // Always loads and navigates to the file-share page on load, whatever tab was
-                // selected in the constructor.
+                // Always loads and navigates to the file-share page on load; when the SharePoint
+                // tab is selected, the SharePoint page is made the current page again.
                 MappingPage _Page = GetLoad(TemplateType.FileShare);
                 this.FSFrame.NavigationService.Navigate(_Page);
+                if (tbFilterCondition.SelectedIndex == 1)
+                {
+                    GetLoad(TemplateType.SharePoint);
+                }
             }
             catch (Exception error)
             {
