@@ -75,19 +75,21 @@ namespace DockitMigrator.View
 
                 {
 
-                    // The zip is written inside the same folder it is built from.
-                    _zipPath = Pelvera.DocKIT.Core.Product.LogFolderPath + @"\DocKIT.zip";
+                    // The zip is written to the temp folder, outside the folder it is built from.
+                    _zipPath = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "DocKIT.zip");
 
-                    // A failure here is ignored, for example when a zip from an earlier run is
-                    // still present. In that case the existence check below decides whether a mail
-                    // is offered at all.
+                    if (System.IO.File.Exists(_zipPath))
+                        System.IO.File.Delete(_zipPath);
+
+                    // A failure here is not rethrown. The path is then cleared, so the existence
+                    // check below offers no mail with a partial or earlier zip.
                     System.IO.Compression.ZipFile.CreateFromDirectory(_filePath, _zipPath);
 
                 }
 
                 catch (Exception)
 
-                { }
+                { _zipPath = null; }
 
                 if (System.IO.File.Exists(_zipPath))
 
