@@ -223,9 +223,9 @@ namespace DockitMigrator.View.DMSHome
                     y.Add(item.Value);
                 }
 
-                // Y comes first in DataBindXY here; each Y value lines up by index with its date
+                // X comes first in DataBindXY here; each Y value lines up by index with its date
                 // in x.
-                objSeries.Points.DataBindXY(y, x);
+                objSeries.Points.DataBindXY(x, y);
             }
             catch (Exception exp)
             {
