@@ -134,7 +134,7 @@ namespace DockitMigrator.View.DMSHome
 
         private bool regexEmail()
         {
-            if (Regex.IsMatch(e_emailAddress.Text.TrimEnd(), "^[a-z][a-z|0-9|]*([_][a-z|0-9]+)*([.][a-z|0-9]+([_][a-z|0-9]+)*)?@[a-z][a-z|0-9|]*\\.([a-z][a-z|0-9]*(\\.[a-z][a-z|0-9]*)?)$"))
+            if (Regex.IsMatch(e_emailAddress.Text.TrimEnd(), "^[a-z][a-z|0-9|]*([_][a-z|0-9]+)*([.][a-z|0-9]+([_][a-z|0-9]+)*)?@[a-z][a-z|0-9|-]*\\.([a-z][a-z|0-9|-]*(\\.[a-z][a-z|0-9|-]*)?)$", RegexOptions.IgnoreCase))
             {
                 return false;
             }
@@ -621,7 +621,7 @@ namespace DockitMigrator.View.DMSHome
                 // CleanUp frees it through msg.recips.
                 IntPtr intPtr = Marshal.AllocHGlobal(emailRecipients.Count * recipientSize);
 
-                int ptr = (int)intPtr;
+                long ptr = intPtr.ToInt64();
                 foreach (MapiRecipDesc mapiDesc in emailRecipients)
                 {
                     // fDeleteOld is false because the AllocHGlobal memory holds no earlier
@@ -652,7 +652,7 @@ namespace DockitMigrator.View.DMSHome
                 // Position -1 keeps the attachment out of the body text. A single fileDesc is
                 // reused because StructureToPtr copies its fields into the block on each pass.
                 fileDesc.position = -1;
-                int ptr = (int)intPtr;
+                long ptr = intPtr.ToInt64();
                 foreach (string strAttachment in emailAttachments)
                 {
                     // The name is the file name shown in the mail, and the path is the full path
@@ -676,11 +676,11 @@ namespace DockitMigrator.View.DMSHome
             private void CleanUp(ref MapiMessage msg)
             {
                 int size = Marshal.SizeOf(typeof(MapiRecipDesc));
-                int ptr = 0;
+                long ptr = 0;
 
                 if (msg.recips != IntPtr.Zero)
                 {
-                    ptr = (int)msg.recips;
+                    ptr = msg.recips.ToInt64();
                     for (int i = 0; i < msg.recipCount; i++)
                     {
                         Marshal.DestroyStructure((IntPtr)ptr, typeof(MapiRecipDesc));
@@ -694,7 +694,7 @@ namespace DockitMigrator.View.DMSHome
                 {
                     size = Marshal.SizeOf(typeof(MapiFileDesc));
 
-                    ptr = (int)msg.files;
+                    ptr = msg.files.ToInt64();
                     for (int i = 0; i < msg.fileCount; i++)
                     {
                         Marshal.DestroyStructure((IntPtr)ptr, typeof(MapiFileDesc));
