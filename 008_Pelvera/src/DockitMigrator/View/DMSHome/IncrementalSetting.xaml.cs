@@ -29,8 +29,8 @@ namespace DockitMigrator.View.DMSHome
         public int DateChangeType { get; set; }
 
         /// <summary>
-        /// Read from txtNdays only when the combo selection changes to index 8. Typing a number
-        /// after that does not update it, and text that does not parse leaves the old value.
+        /// Read from txtNdays when the combo selection changes to index 8 and again when OK is
+        /// pressed with index 8 chosen; text that does not parse leaves the old value.
         /// </summary>
         public int Ndays { get; set; }
 
@@ -52,6 +52,11 @@ namespace DockitMigrator.View.DMSHome
 
         private void btnOk_Click(object sender, RoutedEventArgs e)
         {
+            int okNdays;
+            if (DateComboCbx.SelectedIndex == 8 && int.TryParse(this.txtNdays.Text, out okNdays))
+            {
+                this.Ndays = okNdays;
+            }
             this.DialogResult = true;
             this.Close();
         }
@@ -143,8 +148,8 @@ namespace DockitMigrator.View.DMSHome
 
 			if (disableValidSamples == false)
 			{
-				// A boxed int, not a double.
-				return 0;
+				// A boxed double, matching the Width type.
+				return 0.0;
 			}
 
 			return value;
