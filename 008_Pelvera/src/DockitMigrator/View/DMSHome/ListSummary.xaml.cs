@@ -117,9 +117,9 @@ namespace DockitMigrator.View.DMSHome
             // The whole filter is rebuilt from every toggle each time one changes, so the log
             // always reflects the full set of checked buttons. IsChecked is a nullable bool, and
             // comparing with true treats null as unchecked. The arguments are positional, so their
-            // order must match ApplyFilter. The third argument is always false because no button
+            // order must match ApplyFilter. The fifth argument is always false because no button
             // here sets it.
-            Actions.ApplyFilter(Items.IsChecked == true, Permission.IsChecked == true, false, Features.IsChecked == true, Alerts.IsChecked == true, WorkFlows.IsChecked == true, Columns.IsChecked == true, ContentTypes.IsChecked == true, Views.IsChecked == true);
+            Actions.ApplyFilter(Items.IsChecked == true, Permission.IsChecked == true, Features.IsChecked == true, Alerts.IsChecked == true, false, WorkFlows.IsChecked == true, Columns.IsChecked == true, ContentTypes.IsChecked == true, Views.IsChecked == true);
         }
         #endregion
     }
