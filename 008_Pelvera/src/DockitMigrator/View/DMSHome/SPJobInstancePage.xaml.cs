@@ -567,7 +567,7 @@ using SPUIManagement.Wizards.Views;
                         {
                             _oldFormat = true;
                             // For supporting logs of the old format
-                            detail.ActionResult = string.Equals(this._previousActivityLogItem.Status, "NotStarted", StringComparison.InvariantCultureIgnoreCase) ? "1" : "-1";
+                            detail.ActionResult = string.Equals(this._previousActivityLogItem.Status, "NotStarted", StringComparison.InvariantCultureIgnoreCase) ? "-1" : "1";
                             // "Web" maps to "1", the site type. Any other entity type maps to "2",
                             // the list type.
                             detail.SourceItemType = entityType == "Web" ? "1" : "2";
