@@ -86,14 +86,14 @@ namespace DockitMigrator.View.DMSHome
 
         /// <summary>
         /// Clicking toggles a tile between selected, drawn Navy at thickness 2, and unselected,
-        /// drawn DarkGray at thickness 1. Any brush other than DarkGray, including the initial one,
+        /// drawn DarkGray at thickness 1. Any brush other than Navy, including the initial one,
         /// counts as unselected, so the first click selects the tile.
         /// </summary>
         private void bdrButton_MouseLeftButtonDown(object sender, MouseButtonEventArgs e)
         {
             if (sender is Grid)
             {
-                if (((sender as Grid).Parent as Border).BorderBrush == Brushes.DarkGray)
+                if (((sender as Grid).Parent as Border).BorderBrush != Brushes.Navy)
                 {
                     ((sender as Grid).Parent as Border).BorderBrush = Brushes.Navy;
                     ((sender as Grid).Parent as Border).BorderThickness = new Thickness(2);
