@@ -72,6 +72,7 @@ namespace DockitMigrator.View.Planner
         private ObservableCollection<string> profiles = new ObservableCollection<string>();
         private MigrationEnvironmentTypes migrateType;
         private string SiteURL = string.Empty;
+        private bool isPlannerAuthentication;
 
         #endregion
 
@@ -117,8 +118,8 @@ namespace DockitMigrator.View.Planner
         public CredentialDialog(bool isFromPlanner)
         {
             InitializeComponent();
-            // The URL is fixed for planner callers; only the credentials are editable.
-            URLTextBox.IsReadOnly = true;
+            // No URL is passed here, so the box stays editable for the user to enter it.
+            URLTextBox.IsReadOnly = false;
         }
 
         /// <summary>
@@ -130,6 +131,7 @@ namespace DockitMigrator.View.Planner
             URLTextBox.IsReadOnly = true;
             SiteURL = url;
             _authenticationPlanner = authentication;
+            isPlannerAuthentication = true;
             _domainUserName = string.Empty;
             // Every branch sets DataMigration. The environment is Source only when the dialog
             // comes from the planner and isSource is true.
@@ -357,9 +359,10 @@ namespace DockitMigrator.View.Planner
                     break;
             }
             // This assignment runs after the switch, so the index chosen there is replaced by
-            // _authenticationPlanner. Only the four-argument constructor sets that field. Every
-            // other constructor leaves it at 0, which selects the first item ("Others").
-            AuthenticationCombo.SelectedIndex = _authenticationPlanner;
+            // _authenticationPlanner. Only the four-argument constructor sets that field, so the
+            // assignment is made only for that constructor.
+            if (isPlannerAuthentication)
+                AuthenticationCombo.SelectedIndex = _authenticationPlanner;
 
             // The password box is prefilled when the profile has a stored credential or is the
             // current Windows user, compared case-insensitively. Otherwise the user must type a
@@ -486,10 +489,9 @@ namespace DockitMigrator.View.Planner
                     this._userName = credential.UserName;
                     this.password = credential.Password;
                     this.Credentials = credential;
-                    // Result becomes true only when both the user name and the password are
-                    // non-empty. A DefaultCredentials result would fail the cast above and end in
-                    // the catch.
-                    if (credential.UserName != "" && credential.Password != "")
+                    // Result becomes true for the default credentials, or when both the user name
+                    // and the password are non-empty.
+                    if (ReferenceEquals(credential, CredentialCache.DefaultCredentials) || (credential.UserName != "" && credential.Password != ""))
                         Result = true;
                 }
                 else if (authenticationMode == SPAuthenticationMode.Windows)
@@ -501,7 +503,7 @@ namespace DockitMigrator.View.Planner
                     this._userName = string.Format(c.bcv.ouo(), credential.Domain, credential.UserName);
                     this.password = credential.Password;
                     this.Credentials = credential;
-                    if (credential.UserName != "" && credential.Password != "")
+                    if (ReferenceEquals(credential, CredentialCache.DefaultCredentials) || (credential.UserName != "" && credential.Password != ""))
                         Result = true;
                 }
                 else
@@ -530,7 +532,7 @@ namespace DockitMigrator.View.Planner
         {
             try
             {
-                // The text box is read only when no URL came from the constructor, so a passed URL
+                // The text box is read only when a URL came from the constructor, so a passed URL
                 // always wins over edits in the box.
                 if (String.IsNullOrEmpty(SiteURL))
                     SiteURL = URLTextBox.Text;
@@ -598,13 +600,13 @@ namespace DockitMigrator.View.Planner
                                 ICredentials credentials = ProfileManagerBase.GetNetworkCredential(ProfileCombo.Text);
 
                                 // This is a reference comparison. A profile that resolves to the
-                                // default credentials gets the typed password with the parsed user
-                                // and domain instead.
+                                // default credentials keeps them, since the box holds only the
+                                // prefill value here.
                                 if (credentials == CredentialCache.DefaultCredentials)
                                 {
                                     if (ProfileManagerBase.GetUserAndDomainName(ProfileCombo.Text.Trim(), ref user, ref domain))
                                     {
-                                        return new NetworkCredential(user, secureString, domain);
+                                        return credentials;
                                     }
                                     else
                                     {
