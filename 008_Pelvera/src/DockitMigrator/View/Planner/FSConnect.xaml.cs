@@ -417,6 +417,7 @@ namespace DockitMigrator.View.Planner
                     frMigrate.Visibility = Visibility.Visible;
                     frMigrate.Content = _inventoryPage;
                     _inventoryPage.StartInventory();
+                    NeedToGetInventory = false;
                 }
                 else
                 {
