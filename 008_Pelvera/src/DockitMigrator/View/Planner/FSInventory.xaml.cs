@@ -268,7 +268,7 @@ namespace DockitMigrator.View.Planner
         }
 
         /// <summary>
-        /// Does not touch freeSize, so the displayed size total keeps its earlier value.
+        /// Does not touch freeSize, which each size refresh takes from _fileSize.
         /// </summary>
         private void ResetCountVariables()
         {
@@ -286,7 +286,20 @@ namespace DockitMigrator.View.Planner
         {
             System.Threading.Tasks.Task.Run(() =>
             {
-                GetInventory();
+                try
+                {
+                    GetInventory();
+                }
+                catch (Exception x)
+                {
+                    Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(c.bcv.qwk(), c.bcv.qwm(), x.Message);
+                    this.Dispatcher.Invoke(new Action(() =>
+                    {
+                        _folderStoryBoard.Stop();
+                        _fileStoryBoard.Stop();
+                        StopAndAbort();
+                    }), DispatcherPriority.Background);
+                }
             });
         }
 
@@ -400,9 +413,8 @@ namespace DockitMigrator.View.Planner
         {
             string fileSizeType = string.Empty;
             floatfileSize = 0;
-            // freeSize keeps its value across calls and is never reset in this class, so each call
-            // adds the current _fileSize to it again.
-            freeSize += _fileSize;
+            // freeSize takes the current running total held in _fileSize on each call.
+            freeSize = _fileSize;
             // Round-trips the long through its string form to get a double. If the parse fails,
             // floatfileSize is 0 and the "bytes" branch is taken.
             double.TryParse((freeSize).ToString(), out floatfileSize);
@@ -475,13 +487,13 @@ namespace DockitMigrator.View.Planner
         /// </summary>
         private void RefreshNotificationList(int errordescription)
         {
+            OleDbConnection oledbConnection = null;
+            OleDbDataReader reader = null;
             try
             {
                 // A new collection is built for each query, and the UI gets the new reference, so
                 // rows from an earlier category are not mixed in.
                 _listOfItemsForRendering = new ObservableCollection<NotificationItem>();
-                OleDbConnection oledbConnection = null;
-                OleDbDataReader reader = null;
                 string _xplicaProviderString = c.bcv.qaq();
                 oledbConnection = new OleDbConnection(new StringBuilder(
                     Pelvera.DMS.FileInfoFetcher.GenerateConnectionString(Pelvera.DMS.TaskManager.CommonUserDataPath + c.bcv.osd(), ref _xplicaProviderString)).ToString());
@@ -517,6 +529,13 @@ namespace DockitMigrator.View.Planner
             catch (Exception x)
             {
                 Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(c.bcv.qwk(), c.bcv.qoy(), x.Message);
+            }
+            finally
+            {
+                if (reader != null)
+                    reader.Close();
+                if (oledbConnection != null)
+                    oledbConnection.Dispose();
             }
 
         }
@@ -614,13 +633,14 @@ namespace DockitMigrator.View.Planner
                 _fileCount += Pelvera.Dockit.Importing.Model.IO.File.GetFiles(dirInfo.FullName, System.IO.SearchOption.AllDirectories, true, ref _fileSize).Count();
                 _directoryCount += Pelvera.Dockit.Importing.Model.IO.Directory.GetFolders(dirInfo.FullName, System.IO.SearchOption.AllDirectories, true).Count();
                 NotifyDirectoryCountChanged();
+            }
 
-                _folderStoryBoard.Stop();
-                _fileStoryBoard.Stop();
                 // Background priority queues this block behind pending UI work, so the latest
                 // counter text should be in place before it is copied into the onGoing labels.
                 this.Dispatcher.Invoke(new Action(() =>
                 {
+                    _folderStoryBoard.Stop();
+                    _fileStoryBoard.Stop();
                     progFolderBar.Value = 100;
                     progFileBar.Value = 100;
                     btnOpenReport.Visibility = Visibility.Visible;
@@ -640,7 +660,6 @@ namespace DockitMigrator.View.Planner
                     // writer under _locker, so writes made after this point go to a closed writer.
                     _resultLogWriter.Close();
                 }), DispatcherPriority.Background);
-            }
         }
 
         /// <summary>
