@@ -388,6 +388,7 @@ namespace DockitMigrator.View.Planner
                 // Nothing is signalled until at least one task is queued. The tick returns at the
                 // first task still running, and mr is set only on a tick where every task in the
                 // list has completed.
+                lock (tasks)
                 if (tasks.Count > 0)
                 {
                     foreach (Task task in tasks)
@@ -430,7 +431,7 @@ namespace DockitMigrator.View.Planner
                         GetFilesInfo(file1);
                     });
                 });
-                tasks.Add(_fileTask);
+                lock (tasks) tasks.Add(_fileTask);
 
                 // The root folder is checked on this thread, before its subfolders are queued. It
                 // is therefore counted in TotalFolderNo along with every folder the task below
@@ -444,7 +445,7 @@ namespace DockitMigrator.View.Planner
                         GetDirectoriesTask(dir1);
                     });
                 });
-                tasks.Add(_folderTask);
+                lock (tasks) tasks.Add(_folderTask);
             }
             catch (UnauthorizedAccessException)
             {
@@ -632,6 +633,15 @@ namespace DockitMigrator.View.Planner
                     // path is a single file, and in GetPathList when the last path processed does
                     // not exist. If none of these happens, the result is never shown.
                     mr.WaitOne();
+                    Task[] queued;
+                    lock (tasks) queued = tasks.ToArray();
+                    try
+                    {
+                        Task.WaitAll(queued);
+                    }
+                    catch (AggregateException)
+                    {
+                    }
                     CheckNetwork();
                     // The site checks are skipped when the last path processed was invalid.
                     if (!_hasInvalidPath)
@@ -641,6 +651,8 @@ namespace DockitMigrator.View.Planner
                     }
                     // The looping bar animations are stopped before the final values are set.
                     // Otherwise they would keep overwriting pb1 to pb8.
+                    this.Dispatcher.Invoke(new Action(() =>
+                    {
                     sb1.Stop();
                     sb5.Stop();
                     sb2.Stop();
@@ -649,6 +661,7 @@ namespace DockitMigrator.View.Planner
                     sb7.Stop();
                     sb4.Stop();
                     sb8.Stop();
+                    }));
                     // ShowResult touches UI elements, so it must run on the dispatcher thread.
                     this.Dispatcher.Invoke(new Action(ShowResult), System.Windows.Threading.DispatcherPriority.Background);
                 });
@@ -840,7 +853,7 @@ namespace DockitMigrator.View.Planner
                     LogReport(5, src, "");
                 }
 
-                if ((subDir.Attributes & FileAttributes.Hidden) == (FileAttributes.System))
+                if ((subDir.Attributes & FileAttributes.System) == (FileAttributes.System))
                 {
                     Interlocked.Increment(ref SystemFolderCount);
                     LogReport(7, subDir.FullName, "");
@@ -897,7 +910,7 @@ namespace DockitMigrator.View.Planner
                     return;
                 // Files add to the same hidden and system counters as folders. The summary shows
                 // these as item counts.
-                if ((fileInfo.Attributes & FileAttributes.Hidden) == (FileAttributes.System))
+                if ((fileInfo.Attributes & FileAttributes.System) == (FileAttributes.System))
                 {
                     Interlocked.Increment(ref SystemFolderCount);
                     LogReport(7, fileInfo.FullName, "");
