@@ -244,6 +244,7 @@ namespace DockitMigrator.View.Planner
             try
             {
                 this._targetUrl = this.siteCombo.Text;
+                this.Cookies = null;
                 // Index 3 is the multi-factor item in spLoginCombo, which signs in through cookies
                 // alone. Every other choice first resolves a stored credential for the typed user
                 // name.
@@ -310,9 +311,9 @@ namespace DockitMigrator.View.Planner
                 if (_initialize == false)
                 {
                     this.userCombo.Text = domainUser;
+                    this.passwordPB.Password = string.Empty;
                 }
                 _initialize = true;
-                this.passwordPB.Password = "Dockit2023";
                 this.connectGrid.Visibility = Visibility.Collapsed;
             }
             catch (Exception ex)
@@ -487,7 +488,7 @@ namespace DockitMigrator.View.Planner
                     this._targetList = await this._context.Web.GetListAsync(selectedTargetItem.DisplayName);
                     if (this._targetList != null)
                     {
-                        _fieldsTask = System.Threading.Tasks.Task.Factory.StartNew(WorkFLEntries);
+                        _fieldsTask = System.Threading.Tasks.Task.Factory.StartNew(WorkFLEntries).Unwrap();
                         _fieldsTask.Wait();
                         this.ListName = this._targetList.Title;
                         CheckSPIsItONline();
