@@ -180,22 +180,19 @@ namespace DockitMigrator.View
         {
             try
             {
-                // With no history, the click does nothing.
-                if (contentFrame.NavigationService.CanGoBack)
+                // When the frame still shows a tool's first page, Back leaves the tool and
+                // restores the list instead of navigating within the frame.
+                if ((contentFrame.Content is Pelvera.FSMetaX.FSMetaXSourceFolderAndExportOptions) || (contentFrame.Content is ListMetadataCollator.View.SPConnectionPageView) || (contentFrame.Content is DockitControls.TemplateSettings) || (contentFrame.Content is DockitMigrator.Tools.CheckWebServiceDialog))
                 {
-                    // When the frame still shows a tool's first page, Back leaves the tool and
-                    // restores the list instead of navigating within the frame.
-                    if ((contentFrame.Content is Pelvera.FSMetaX.FSMetaXSourceFolderAndExportOptions) || (contentFrame.Content is ListMetadataCollator.View.SPConnectionPageView) || (contentFrame.Content is DockitControls.TemplateSettings) || (contentFrame.Content is DockitMigrator.Tools.CheckWebServiceDialog))
-                    {
-                        rowWizardTitle.Height = new GridLength(0);
-                        spMainDesigner.Children.Clear();
-                        spMainDesigner.Children.Add(grdDesigner);
-                        brdBackButton.Visibility = Visibility.Collapsed;
-                    }
-                    else
-                    {
-                        contentFrame.NavigationService.GoBack();
-                    }
+                    rowWizardTitle.Height = new GridLength(0);
+                    spMainDesigner.Children.Clear();
+                    spMainDesigner.Children.Add(grdDesigner);
+                    brdBackButton.Visibility = Visibility.Collapsed;
+                }
+                // Otherwise, with no history, the click does nothing.
+                else if (contentFrame.NavigationService.CanGoBack)
+                {
+                    contentFrame.NavigationService.GoBack();
                 }
             }
             catch (Exception ex)
