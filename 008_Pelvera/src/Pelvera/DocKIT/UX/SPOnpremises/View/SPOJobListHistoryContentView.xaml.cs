@@ -58,10 +58,10 @@ namespace Pelvera.DocKIT.UX.SPOnpremises.View
         private void ContentViewSelectionChanged(object sender, SelectionChangedEventArgs e)
         {
 
-            // SelectedValue is null when nothing is selected, so this line throws before any pane
-            // is switched. itemSelected is not used after this; the branch below depends only on
+            // SelectedValue is null when nothing is selected; Convert.ToString turns that into an
+            // empty string. itemSelected is not used after this; the branch below depends only on
             // SelectedIndex.
-            string itemSelected= this.ContentViewMenu.SelectedValue.ToString().Trim();
+            string itemSelected= Convert.ToString(this.ContentViewMenu.SelectedValue).Trim();
 
             // Index 0 is the "Log" item and any other index is "Details". Reordering the
             // ListBoxItems in the XAML swaps which panes each choice shows.
@@ -461,6 +461,7 @@ namespace Pelvera.DocKIT.UX.SPOnpremises.View
                 {
                     var isBlobDeleted = false;
 
+                    try
                     {
                         string blobFolderName = projectHistoryDetailsViewModel.MainFestFolderPath;
                         // The check tests ManifestFilesRootPath but removes
@@ -474,6 +475,10 @@ namespace Pelvera.DocKIT.UX.SPOnpremises.View
                             // isBlobDeleted stays false.
                             isBlobDeleted = await DeleteBlobContainerQueues.CleanBlobContainerAndQueuesAsync(blobFolderName);
                         }
+                    }
+                    catch (Exception ex)
+                    {
+                        LogService.ActiveLogWriter.WriteError(Guid.Empty, Constants.ActiveMigrationLogCategory, "SPOJobListHistoryContentView btnMoreDetails_Click() throws an exception", ex.Message);
                     }
 
                     await Application.Current.Dispatcher.BeginInvoke((Action)(() =>
