@@ -77,6 +77,8 @@ namespace Pelvera.DocKIT.UX.View
             try
             {
                 SetBinding();
+                tailTextBox.IsEnabled = true;
+                tailTextBox.Visibility = Visibility.Visible;
                 // There is no history at load, so both navigation buttons start disabled.
                 backBtn.IsEnabled = false;
                 forwardBtn.IsEnabled = false;
@@ -1154,12 +1156,12 @@ namespace Pelvera.DocKIT.UX.View
                 var border = sender as Border;
                 if (border != null)
                 {
-                    // The tail is trimmed first, and only then does the clicked entry become
-                    // current and drive the explorer list.
-                    await RemoveTail();
+                    // The clicked entry becomes current first, then the tail is trimmed to it and
+                    // the explorer list follows.
                     var item = border.Tag as SharePointBreadCrumbTreeItemDataModel;
                     if (item != null)
                         NodeButton_Clicked(item);
+                    await RemoveTail();
                     LoadNavigationMainExplorerList();
                 }
             }
