@@ -49,10 +49,9 @@ namespace Pelvera.DocKIT.UX.View
                 {
                     if (ProjectConfigRadioButton.IsChecked.Value)
                     {
-                        // Only the case where both fields are blank is rejected here; one blank
-                        // field with the other filled passes on to the character check and then to
-                        // the command.
-                        if (string.IsNullOrWhiteSpace(txtConfigurationFilePath.Text) && string.IsNullOrWhiteSpace(txtEnvironmentKey.Text))
+                        // Either field being blank is rejected here; both must be filled before the
+                        // character check and the command.
+                        if (string.IsNullOrWhiteSpace(txtConfigurationFilePath.Text) || string.IsNullOrWhiteSpace(txtEnvironmentKey.Text))
                         {
                             SharePointOnlineItemsViewModel.DisplayValidationErrorMsg(StringConstants.EnterFilePathAndKey);
                             return;
