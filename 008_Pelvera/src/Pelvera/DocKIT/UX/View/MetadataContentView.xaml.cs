@@ -20,8 +20,8 @@ namespace Pelvera.DocKIT.UX.View
         }
 
         /// <summary>
-        /// Swaps in a fresh ListView bound to the table's default view; only a new load builds
-        /// columns from dt.Columns.
+        /// Shows a ListView bound to the table's default view; a refresh reuses the shown list,
+        /// and only a new load builds columns from dt.Columns.
         /// </summary>
         public async Task load(DataTable dt, SPListViewMetadataItem selectedItem, bool isNew)
         {
@@ -36,8 +36,7 @@ namespace Pelvera.DocKIT.UX.View
                     lvMetadata.BorderThickness = new Thickness(0);
                     if (isNew)
                     {
-                        // Without isNew the fresh list keeps no GridView, so the rows show with no
-                        // columns.
+                        // Without isNew the list already shown is reused with its GridView.
                         lvMetadata.View = null;
                         lvMetadata.ItemsSource = null;
                         System.Windows.Controls.GridView gridView = new System.Windows.Controls.GridView();
@@ -76,6 +75,11 @@ namespace Pelvera.DocKIT.UX.View
                     }
                     else
                     {
+                        ListView existing = this.lvMetadataGrid.Children.OfType<ListView>().FirstOrDefault();
+                        if (existing != null)
+                        {
+                            lvMetadata = existing;
+                        }
                         lvMetadata.ItemsSource = null;
                         lvMetadata.ItemsSource = dt.DefaultView;
                         loadingControl.Visibility = System.Windows.Visibility.Collapsed;
