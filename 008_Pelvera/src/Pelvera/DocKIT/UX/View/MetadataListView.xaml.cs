@@ -409,10 +409,9 @@ namespace Pelvera.DocKIT.UX.View
 
         private void ButtonColMapping_Click(object sender, RoutedEventArgs e)
         {
-            // Closing the mapping panel hides it and runs the same 250 width animation used to
-            // open it.
+            // Closing the mapping panel hides it and animates its width back to zero.
             MappingColumnsPanel.Visibility = Visibility.Collapsed;
-            Animate(250);
+            Animate(0);
         }
 
         /// <summary>
