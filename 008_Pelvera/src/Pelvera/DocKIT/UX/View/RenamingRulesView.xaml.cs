@@ -28,7 +28,7 @@ namespace Pelvera.DocKIT.UX.View
         {
             if (!SPItemNameValidator.IsValidName(e.Text))
             {
-                e.Handled = false;
+                e.Handled = true;
             }
         }
 
