@@ -40,6 +40,7 @@ namespace Pelvera.DocKIT.UX.View
                     // Validation skips the "already exists" check when this box is ticked, so the
                     // old file is deleted here before the category-specific save writes a new one
                     // under the same name.
+                    string backupPath = null;
                     if ((bool)ReplaceExisting.IsChecked)
                     {
                         string sourcePath;
@@ -48,6 +49,8 @@ namespace Pelvera.DocKIT.UX.View
                         sourcePath = Path.Combine(destPath, string.Format(Properties.Resources.TemplateFileName, templateName));
                         if (File.Exists(sourcePath))
                         {
+                            backupPath = Path.GetTempFileName();
+                            File.Copy(sourcePath, backupPath, true);
                             File.Delete(sourcePath);
                         }
                     }
@@ -72,6 +75,20 @@ namespace Pelvera.DocKIT.UX.View
                     else if (_templateCategory == TemplateCategory.SiteOrListTemplates)
                     {
                         await SaveTemplateSiteOrList();
+                    }
+                    if (backupPath != null)
+                    {
+                        string savedPath = Path.Combine(destPath, string.Format(Properties.Resources.TemplateFileName, templateName));
+                        bool restored = !File.Exists(savedPath);
+                        if (restored)
+                        {
+                            File.Copy(backupPath, savedPath);
+                        }
+                        File.Delete(backupPath);
+                        if (restored)
+                        {
+                            return;
+                        }
                     }
                     // This runs after any save branch finishes, including ones that returned early
                     // on null content or wrote nothing, because the save methods log their own
@@ -255,7 +272,7 @@ namespace Pelvera.DocKIT.UX.View
         /// </summary>
         Task SeveTemplateDomain()
         {
-            return Task.Run(() =>
+            return Task.Run(async () =>
             {
                 if (_content == null)
                     return;
@@ -271,9 +288,8 @@ namespace Pelvera.DocKIT.UX.View
                         settings.DomainItems.Add(val);
                     }
                     var fileName = Path.Combine(destPath, string.Format(Properties.Resources.TemplateFileName, templateName));
-                    // This save is started but not awaited inside the task, so the returned task
-                    // can finish before the file is written.
-                    settings.SaveAsync(fileName);
+                    // Awaited, so the file is written before the returned task finishes.
+                    await settings.SaveAsync(fileName);
                 }
                 catch (Exception ex)
                 {
