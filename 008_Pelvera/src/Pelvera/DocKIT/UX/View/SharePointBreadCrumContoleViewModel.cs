@@ -153,11 +153,14 @@ namespace Pelvera.DocKIT.UX.View
                     {
                         // Finds each item by its SelectedIndex, not by position, because positions
                         // shift as items are removed; an index with no item is skipped.
-                        SharePointBreadCrumbTreeItemDataModel item = SharePointBreadCrumbItems.Where(tItem => tItem.SelectedIndex == i).FirstOrDefault();
-
-                        if (item != null)
+                        lock (_fsLockObject)
                         {
-                            SharePointBreadCrumbItems.Remove(item);
+                            SharePointBreadCrumbTreeItemDataModel item = SharePointBreadCrumbItems.Where(tItem => tItem.SelectedIndex == i).FirstOrDefault();
+
+                            if (item != null)
+                            {
+                                SharePointBreadCrumbItems.Remove(item);
+                            }
                         }
 
                     }
@@ -187,10 +190,13 @@ namespace Pelvera.DocKIT.UX.View
                     // Remove all items from the current index up to, but excluding, the tail
                     for (int i = CurrentItemIndex; i < ActiveTailItemIndex; i++)
                     {
-                        SharePointBreadCrumbTreeItemDataModel item = SharePointBreadCrumbItems.Where(titem => titem.SelectedIndex == i).FirstOrDefault();
-                        if (item != null)
+                        lock (_fsLockObject)
                         {
-                            SharePointBreadCrumbItems.Remove(item);
+                            SharePointBreadCrumbTreeItemDataModel item = SharePointBreadCrumbItems.Where(titem => titem.SelectedIndex == i).FirstOrDefault();
+                            if (item != null)
+                            {
+                                SharePointBreadCrumbItems.Remove(item);
+                            }
                         }
 
                     }
@@ -267,12 +273,18 @@ namespace Pelvera.DocKIT.UX.View
 
                     // Iterates over a snapshot, so changes to the breadcrumb collection during the
                     // loop do not break the enumeration.
-                    foreach (SharePointBreadCrumbTreeItemDataModel item in new List<SharePointBreadCrumbTreeItemDataModel>(SharePointBreadCrumbItems))
+                    lock (_fsLockObject)
                     {
-                        // This retags the shared breadcrumb item objects themselves, not copies,
-                        // so the breadcrumb bar sees the new category too.
-                        item.RootCategory = RootItemCategory.Other;
-                        RootItems.Add(item);
+                        lock (_rootComboLockObject)
+                        {
+                            foreach (SharePointBreadCrumbTreeItemDataModel item in new List<SharePointBreadCrumbTreeItemDataModel>(SharePointBreadCrumbItems))
+                            {
+                                // This retags the shared breadcrumb item objects themselves, not copies,
+                                // so the breadcrumb bar sees the new category too.
+                                item.RootCategory = RootItemCategory.Other;
+                                RootItems.Add(item);
+                            }
+                        }
                     }
 
                     // Awaited so the first item and its children are added after the Other items,
@@ -302,13 +314,20 @@ namespace Pelvera.DocKIT.UX.View
 
                     // The count check above means this is not null unless the collection is
                     // changed by another thread in between.
-                    SharePointBreadCrumbTreeItemDataModel firstItem = SharePointBreadCrumbItems.FirstOrDefault();
-                    RootItems.Add(firstItem);
-                    // The first item appears before its children in the combo, and each child is
-                    // added in ItemChildren order.
-                    foreach (SharePointBreadCrumbTreeItemDataModel childItem in firstItem.ItemChildren)
+                    SharePointBreadCrumbTreeItemDataModel firstItem;
+                    lock (_fsLockObject)
                     {
-                        RootItems.Add(childItem);
+                        firstItem = SharePointBreadCrumbItems.FirstOrDefault();
+                    }
+                    lock (_rootComboLockObject)
+                    {
+                        RootItems.Add(firstItem);
+                        // The first item appears before its children in the combo, and each child is
+                        // added in ItemChildren order.
+                        foreach (SharePointBreadCrumbTreeItemDataModel childItem in firstItem.ItemChildren)
+                        {
+                            RootItems.Add(childItem);
+                        }
                     }
 
                 }
@@ -331,14 +350,17 @@ namespace Pelvera.DocKIT.UX.View
                 {
                     // Taken before the clear, because the same item is added back as the only
                     // breadcrumb after it.
-                    SharePointBreadCrumbTreeItemDataModel firstRootItem = SharePointBreadCrumbItems.FirstOrDefault();
                     lock (_fsLockObject)
                     {
+                        SharePointBreadCrumbTreeItemDataModel firstRootItem = SharePointBreadCrumbItems.FirstOrDefault();
                         SharePointBreadCrumbItems.Clear();
+                        // If the collection was empty, firstRootItem is null and nothing is
+                        // added.
+                        if (firstRootItem != null)
+                        {
+                            SharePointBreadCrumbItems.Add(firstRootItem);
+                        }
                     }
-                    // If the collection was empty, firstRootItem is null and a null entry is
-                    // added.
-                    SharePointBreadCrumbItems.Add(firstRootItem);
                 }
                 catch (Exception ex)
                 {
@@ -425,12 +447,12 @@ namespace Pelvera.DocKIT.UX.View
                         // leaves the breadcrumb empty. A null list throws, and the error is
                         // logged.
                         SharePointBreadCrumbItems.Clear();
-                    }
 
-                    foreach (SharePointBreadCrumbTreeItemDataModel item in navigationItems)
-                    {
-                        SharePointBreadCrumbItems.Add(item);
-                    }                
+                        foreach (SharePointBreadCrumbTreeItemDataModel item in navigationItems)
+                        {
+                            SharePointBreadCrumbItems.Add(item);
+                        }
+                    }
 
                 }
                 catch (Exception ex)
@@ -453,7 +475,11 @@ namespace Pelvera.DocKIT.UX.View
                 {
                     // Snapshot of the current path, taken before any await so that later changes
                     // to the breadcrumb are not stored in history.
-                    List<SharePointBreadCrumbTreeItemDataModel> navigationTreeItems = new List<SharePointBreadCrumbTreeItemDataModel>(SharePointBreadCrumbItems);
+                    List<SharePointBreadCrumbTreeItemDataModel> navigationTreeItems;
+                    lock (_fsLockObject)
+                    {
+                        navigationTreeItems = new List<SharePointBreadCrumbTreeItemDataModel>(SharePointBreadCrumbItems);
+                    }
 
                     // Drops the last history entry if it already ends at the current location, so
                     // the same place is not recorded twice.
@@ -526,7 +552,11 @@ namespace Pelvera.DocKIT.UX.View
                 try
                 {
                     // Remove navigation stack children item when add new current navigation breadcrumb item
-                    List<SharePointBreadCrumbTreeItemDataModel> currentNavigationItems = new List<SharePointBreadCrumbTreeItemDataModel>(SharePointBreadCrumbItems);
+                    List<SharePointBreadCrumbTreeItemDataModel> currentNavigationItems;
+                    lock (_fsLockObject)
+                    {
+                        currentNavigationItems = new List<SharePointBreadCrumbTreeItemDataModel>(SharePointBreadCrumbItems);
+                    }
                     if (NavigationStackContainer.NavigationStackItems.Count > 0)
                     {
                         var lastStackItem = NavigationStackContainer.NavigationStackItems[NavigationStackContainer.NavigationStackItems.Count - 1];
