@@ -313,10 +313,10 @@ namespace Pelvera.DocKIT.UX.View
                         
                         this.Cookies = msolclaims.CookieContainer;
                         _userName = nwCredential.UserName;
-                        // The raw box text is kept rather than nwCredential.Password, so with a
-                        // masked entry the mask string itself is what gets saved through
+                        // nwCredential.Password is kept rather than the raw box text, so with a
+                        // masked entry the saved profile password is what goes through
                         // AddProfile.
-                        _password = txtPass_pwd.Password;
+                        _password = nwCredential.Password;
                         // Success here depends only on a non-empty user name; an empty password
                         // still counts as connected, unlike Forms and NTLM.
                         if (nwCredential.UserName != "")
@@ -348,11 +348,13 @@ namespace Pelvera.DocKIT.UX.View
                             NetworkCredential nwCredential = (NetworkCredential)this.SourceCredential;
                             // NTLM profiles are stored as a domain-qualified name using the
                             // S_Conn_Username format, the same format LoadKnownUsers uses for the
-                            // current account, so saved and default names match.
-                            _userName = String.Format(SR.S_Conn_Username, nwCredential.Domain, nwCredential.UserName);
+                            // current account, so saved and default names match. The default
+                            // credentials get an empty name, so no password-less profile is stored
+                            // and later look-ups keep the default credentials.
+                            _userName = nwCredential == CredentialCache.DefaultCredentials ? string.Empty : String.Format(SR.S_Conn_Username, nwCredential.Domain, nwCredential.UserName);
                             _password = nwCredential.Password;
                             this.Credentials = nwCredential;
-                            if (nwCredential.UserName != "" && nwCredential.Password != "")
+                            if ((nwCredential.UserName != "" && nwCredential.Password != "") || nwCredential == CredentialCache.DefaultCredentials)
                             {
                                 returnValue = true;
                             }
