@@ -249,6 +249,7 @@ namespace Pelvera.DocKIT.UX.View
                         viewModel.TargetErrorMsg = CommonConstants.NO_ADMIN_ACCESS;
                         viewModel._context = null;
                         viewerGrid.Visibility = Visibility.Hidden;
+                        btnConnect.IsEnabled = true;
                         return false;
                     }
                     viewModel._settings.profileManager.TargetAuthenticationMode = (SPAuthenticationMode)cmbAuthenticationMode.SelectedIndex;
@@ -304,6 +305,7 @@ namespace Pelvera.DocKIT.UX.View
                             viewModel.TargetErrorMsg = CommonConstants.NO_TENANT_ACCESS;
                             viewModel._context = null;
                             viewerGrid.Visibility = Visibility.Hidden;
+                            btnConnect.IsEnabled = true;
                             return false;
 
                         }
@@ -317,6 +319,7 @@ namespace Pelvera.DocKIT.UX.View
                                 viewModel.TargetErrorMsg = CommonConstants.NO_ONEDRIVE_ACCESS;
                                 viewModel._context = null;
                                 viewerGrid.Visibility = Visibility.Hidden;
+                                btnConnect.IsEnabled = true;
                                 return false;
                             }
                         }
@@ -327,6 +330,7 @@ namespace Pelvera.DocKIT.UX.View
                                 viewModel.TargetErrorMsg = CommonConstants.NO_TENANT_ADMIN_ACCESS;
                                 viewModel._context = null;
                                 viewerGrid.Visibility = Visibility.Hidden;
+                                btnConnect.IsEnabled = true;
                                 return false;
                             }
                         }
@@ -359,14 +363,16 @@ namespace Pelvera.DocKIT.UX.View
             }
             catch (Exception exc)
             {
-                // This catch leaves btnConnect disabled and the progress indicator showing, unlike
-                // the failure branch above, which restores both.
+                // This catch restores btnConnect and hides the progress indicator, like the
+                // failure branch above.
                 LogService.ActiveLogWriter.WriteError(
                         Guid.Empty,
                         SPConstants.CATEGORY_SPUI_CONNECTION,
                         MessageConstants.ERR_CONNECT_TO_TARGET_SP,
                         new string[] { exc.Message });
 
+                btnConnect.IsEnabled = true;
+                viewerGrid.Visibility = Visibility.Hidden;
                 return false;
 
             }
