@@ -409,8 +409,6 @@ namespace Pelvera.DocKIT.UX.View
 
                 // The returned object is the same instance that was passed in, so reassigning the
                 // captured variable keeps every level writing into one set of totals.
-                webInformation = await GetListsInWeb(web, token, webInformation);
-
                 webInformation = await GetWebsInList(web, token, webInformation);
             }
             // The root web's lists are counted here because TraverseWeb only runs for the webs the
@@ -562,6 +560,7 @@ namespace Pelvera.DocKIT.UX.View
 
                                         return Task.FromResult(true);
                                     };
+                                    dialog.ShowDialog();
                                 }));
                             }
                             else
