@@ -635,10 +635,9 @@ namespace Pelvera.DocKIT.UX.View
                                 cv.Filter = new Predicate<object>(TargetSearchFilter);
                                 cv.Refresh();
 
-                                // LoadContent builds a new copy of the template tree. It is not
-                                // the live control, so visibility set on this copy may not reach
-                                // the drop-down the user sees.
-                                Border contentTemplate = comboBox.Template.LoadContent() as Border;
+                                // The root of the applied template is taken from the live control,
+                                // so visibility set here reaches the drop-down the user sees.
+                                Border contentTemplate = VisualTreeHelper.GetChild(comboBox, 0) as Border;
                                 Grid grid = contentTemplate.Child as Grid;
 
                                 if (grid != null)
