@@ -1432,19 +1432,26 @@ namespace Pelvera.DocKIT.UX.View
         /// Post-migration verification. The job settings are read from the time-stamp folder, a
         /// SharePoint Online claims context is created for the target URL, and the first file
         /// matching the resource pattern is used as the source. If no file matches, sourceFile is
-        /// null. Verification starts only when MountAsync reports success. This handler has no
-        /// try/catch, so any failure escapes this async void method.
+        /// null. Verification starts only when MountAsync reports success. Any failure is caught
+        /// and logged.
         /// </summary>
         private async void btnVerifyMigration_Click(object sender, System.Windows.RoutedEventArgs e)
         {
-            var detailViewModel = this.DataContext as UsersHistoryViewModel;
-            var projSettings = await Core.XmlSerializationManager<ProjectSettings>.DeserializeAsync(System.IO.Path.Combine(detailViewModel.TimeStampLogFolderPath, MultilingualResources.UserHistoryView_projectFileD, MultilingualResources.UserHistoryView_settingFiles));
-            var claimsContext = await SPOnlineClaimsContext.CreateContextAsync(projSettings.Url, true);
-            string sourceFile = System.IO.Directory.GetFiles(detailViewModel.TimeStampLogFolderPath, MultilingualResources.UserHistoryView_VerifyMigration_FilePattern).FirstOrDefault();
-            var verifier = new FileSystemSourcePostMigrationVerifier(claimsContext, projSettings, sourceFile);
-            if (await verifier.MountAsync())
+            try
             {
-                await verifier.CommenceAsync();
+                var detailViewModel = this.DataContext as UsersHistoryViewModel;
+                var projSettings = await Core.XmlSerializationManager<ProjectSettings>.DeserializeAsync(System.IO.Path.Combine(detailViewModel.TimeStampLogFolderPath, MultilingualResources.UserHistoryView_projectFileD, MultilingualResources.UserHistoryView_settingFiles));
+                var claimsContext = await SPOnlineClaimsContext.CreateContextAsync(projSettings.Url, true);
+                string sourceFile = System.IO.Directory.GetFiles(detailViewModel.TimeStampLogFolderPath, MultilingualResources.UserHistoryView_VerifyMigration_FilePattern).FirstOrDefault();
+                var verifier = new FileSystemSourcePostMigrationVerifier(claimsContext, projSettings, sourceFile);
+                if (await verifier.MountAsync())
+                {
+                    await verifier.CommenceAsync();
+                }
+            }
+            catch (Exception ex)
+            {
+                Pelvera.DocKIT.Core.Logging.LogService.ActiveLogWriter.WriteError(Guid.NewGuid(), Document.CurrentClassName, nameof(btnVerifyMigration_Click), ex.Message);
             }
         }
     }
