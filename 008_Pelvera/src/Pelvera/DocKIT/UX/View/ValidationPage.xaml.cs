@@ -78,6 +78,11 @@ namespace Pelvera.DocKIT.UX.View
                 // Cleared after the release so later calls treat the job as existing and do not
                 // release again.
                 mainPage._mainViewModel.IsNewJob = false;
+
+                if (validationViewModel != null)
+                {
+                    mainPage._mainViewModel.DisplayFinalStageView();
+                }
             }
             catch (Exception ex)
             {
