@@ -2,6 +2,7 @@ using DockitMigrator;
 using System;
 using System.Windows;
 using System.Windows.Controls;
+using System.Windows.Media;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.UX.ViewModel;
 
@@ -24,9 +25,13 @@ namespace Pelvera.DocKIT.UX.View
                 MainWindow mw = Application.Current.MainWindow as MainWindow;
                 if (mw != null)
                 {
-                    ToolsView toolsView = new ToolsView();
+                    ToolsView toolsView = FindDescendant<ToolsView>(mw);
+                    if (toolsView == null)
+                    {
+                        return;
+                    }
 
-                    // A new ToolsView is created to supply its view model.
+                    // The ToolsView shown in the main window supplies its view model.
                     ToolsViewModel toolsVM = toolsView.DataContext as ToolsViewModel;
 
                     // Awaited before TimeZoneVisibility is read, so the check sees the loaded
@@ -52,6 +57,20 @@ namespace Pelvera.DocKIT.UX.View
                 LogService.ActiveLogWriter.WriteError(Guid.NewGuid(), nameof(WebTimeZoneMapping), nameof(btnApplyAutomatically_Click), ex.Message);
 
             }
+        }
+
+        private static T FindDescendant<T>(DependencyObject parent) where T : DependencyObject
+        {
+            for (int i = 0; i < VisualTreeHelper.GetChildrenCount(parent); i++)
+            {
+                DependencyObject child = VisualTreeHelper.GetChild(parent, i);
+                T found = child as T ?? FindDescendant<T>(child);
+                if (found != null)
+                {
+                    return found;
+                }
+            }
+            return null;
         }
     }
 }
