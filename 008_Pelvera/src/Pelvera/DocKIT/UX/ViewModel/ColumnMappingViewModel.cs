@@ -457,7 +457,7 @@ using SPUIManagement.Wizards.Views;
                     await AddMappedColumnAsync(metadata.FolderName, isDefaultTemplate, valueType, StringTable.FolderNameColumn(), metadata.AlternateFolderName);
 
                     valueType = GetValueType(metadata.FolderCreatedDateOptions, valueType);
-                    await AddMappedColumnAsync(metadata.FolderCreatedDate, isDefaultTemplate, valueType, StringTable.FolderCreatedDateColumn(), metadata.AlternateFolderName);
+                    await AddMappedColumnAsync(metadata.FolderCreatedDate, isDefaultTemplate, valueType, StringTable.FolderCreatedDateColumn(), metadata.AlternateFolderCreatedDate);
 
                     valueType = GetValueType(metadata.FolderModifiedDateOptions, valueType);
                     await AddMappedColumnAsync(metadata.FolderModifiedDate, isDefaultTemplate, valueType, StringTable.FolderModifiedDateColumn(), metadata.AlternateFolderModifiedDate);
@@ -492,7 +492,7 @@ using SPUIManagement.Wizards.Views;
                             };
                             // Each loaded row gets its own newly built file-property list.
                             column.FilePropertyColumns = await AddDefaultFileProperties();
-                            MappingFileColumns.Add(column);
+                            await InvokeOnDispatcherAsync(() => MappingFileColumns.Add(column));
                         }
                         catch (Exception)
                         {
@@ -504,9 +504,9 @@ using SPUIManagement.Wizards.Views;
                 // CheckAvailabiltyMetadataFileColumns adds one on its own path.
                 if (!isDefaultTemplate)
                 {
-                    // Not awaited, so CheckDuplicates below can run before the blank row is
+                    // Awaited, so CheckDuplicates below runs after the blank row is
                     // replaced.
-                    _ = ResetNewRowAsync();
+                    await ResetNewRowAsync();
                 }
                 CheckDuplicates();
             }
@@ -527,7 +527,7 @@ using SPUIManagement.Wizards.Views;
                 DefaultValue = defaultValue
             };
             column.FilePropertyColumns = await AddDefaultFileProperties();
-            MappingFileColumns.Add(column);
+            await InvokeOnDispatcherAsync(() => MappingFileColumns.Add(column));
         }
 
         /// <summary>
