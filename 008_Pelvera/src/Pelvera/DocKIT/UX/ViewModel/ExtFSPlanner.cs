@@ -107,9 +107,9 @@ public class NotificationItem
         public static IEnumerable<T> SafeWalk<T>(this IEnumerable<T> source)
         {
             var e = source.GetEnumerator();
-            bool? moveNext = null;
-            // A throwing MoveNext leaves moveNext null, so the loop tries again; it ends only when
-            // MoveNext returns false, and never ends if MoveNext keeps throwing.
+            bool? moveNext = false;
+            // A throwing MoveNext leaves moveNext null, so the loop tries again; it ends when
+            // MoveNext returns false or throws twice in a row.
             while (true)
             {
                 try
@@ -118,6 +118,10 @@ public class NotificationItem
                 }
                 catch
                 {
+                    if (moveNext == null)
+                    {
+                        break;
+                    }
                     moveNext = null;
                 }
 
