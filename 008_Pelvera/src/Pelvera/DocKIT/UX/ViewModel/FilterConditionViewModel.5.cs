@@ -192,7 +192,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                             j++;
                         }
                     }
-                    else
+                    else if (ColumnMapping == _fileColumnMappingRow)
                     {
                         int i = 0;
                         foreach (var item in ColumnMapping.FilePropertyColumns)
