@@ -206,8 +206,9 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 CreateTopLevelFolderNo = true;
             }
 
-            // AllFilesAndFolders is the default. The chain below only ever sets a flag to true and
-            // relies on this reset. If content matches none of the five names, AllFilesAndFolders
+            // AllFilesAndFolders is the default. The chain below sets the matched flag to true,
+            // clears AllFilesAndFolders for any other match, and relies on this reset for the
+            // remaining flags. If content matches none of the five names, AllFilesAndFolders
             // stays the only traversal flag set.
             AllFilesAndFolders = true;
             FilesOnly = false;
@@ -234,18 +235,22 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 }
                 else if (string.Equals(content, pdv(), System.StringComparison.InvariantCultureIgnoreCase))
                 {
+                    AllFilesAndFolders = false;
                     FilesOnly = true;
                 }
                 else if (string.Equals(content, pkl(), System.StringComparison.InvariantCultureIgnoreCase))
                 {
+                    AllFilesAndFolders = false;
                     TopLevelFilesOnly = true;
                 }
                 else if (string.Equals(content, pdx(), System.StringComparison.InvariantCultureIgnoreCase))
                 {
+                    AllFilesAndFolders = false;
                     FoldersOnly = true;
                 }
                 else if (string.Equals(content, pdy(), System.StringComparison.InvariantCultureIgnoreCase))
                 {
+                    AllFilesAndFolders = false;
                     None = true;
                 }
             }
