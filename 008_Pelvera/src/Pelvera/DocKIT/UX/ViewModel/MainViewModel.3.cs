@@ -23,7 +23,14 @@ namespace Pelvera.DocKIT.UX.ViewModel
         /// </summary>
         public async void PrepareXMLForFMS()
         {
-            await WriteColumnMappingMetatdaValuesAsync();
+            try
+            {
+                await WriteColumnMappingMetatdaValuesAsync();
+            }
+            catch (Exception ex)
+            {
+                LogService.ActiveLogWriter.WriteError(Guid.Empty, SharePointMigrationResource.General_Message_FormView(), SharePointMigrationResource.Log_Message_WriteColumnMappingData(), ex.Message);
+            }
         }
 
         private async Task WriteColumnMappingMetatdaValuesAsync()
