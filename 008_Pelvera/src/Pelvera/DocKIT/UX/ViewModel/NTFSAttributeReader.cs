@@ -6,6 +6,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
     using System.Net;
     using System.Security.AccessControl;
     using System.Security.Principal;
+    using System.IO;
     using System.DirectoryServices;
     using Pelvera.DocKIT.Utilities.NetworkShare;
     using Pelvera.DocKIT.Core.Utilities;
@@ -46,7 +47,8 @@ namespace Pelvera.DocKIT.UX.ViewModel
             {
                 // Explicit and inherited rules are both included and identities come back as SIDs.
                 // The SID branch of GetAccessRules matches on the SID text.
-                collection = this.fileInfo.GetAccessControl().GetAccessRules(true, true, typeof(SecurityIdentifier));
+                FileSystemSecurity security = Directory.Exists(path) ? (FileSystemSecurity)new DirectoryInfo(path).GetAccessControl() : new FileInfo(path).GetAccessControl();
+                collection = security.GetAccessRules(true, true, typeof(SecurityIdentifier));
             }
             catch (Exception ex)
             {
@@ -192,7 +194,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
             // The search order is user by account name, then display name, then e-mail address,
             // then group by account name, then group display name. The first hit wins, and no
             // match at all throws.
-            PrincipalContext pc = new PrincipalContext(ContextType.ApplicationDirectory);
+            PrincipalContext pc = new PrincipalContext(ContextType.Domain);
             GroupPrincipal gp = null;
             UserPrincipal up = new UserPrincipal(pc);
             up.SamAccountName = referenceValue;
@@ -226,9 +228,12 @@ namespace Pelvera.DocKIT.UX.ViewModel
                     }
                 }
             }
-            // The token is always built from the user principal. When only a group matched, up is
-            // null at this point and this line throws; GetAccessRules catches that and returns
-            // null.
+            // When only a group matched, the group's own SID is returned. Otherwise the token is
+            // built from the user principal.
+            if (up == null)
+            {
+                return new string[] { gp.Sid.Value };
+            }
             WindowsIdentity identity = new WindowsIdentity(up.UserPrincipalName);
             // Slot zero holds the user's own SID and the group SIDs fill the rest, so the array is
             // one longer than the group count.
