@@ -156,7 +156,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 {
                     // Folders are created only inside a list or a folder under one. When the last
                     // trail entry is a site or subsite, nothing happens and the loading message
-                    // stays set.
+                    // is cleared at the end.
                     if (targetItem.ItemCategory != SharePointItemCategory.Site && targetItem.ItemCategory != SharePointItemCategory.SubSite)
                     {
                         #region Processing
@@ -167,7 +167,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                         var webUrl = string.Empty;
                         // The owning list is found by matching ListGuid, case-insensitively,
                         // against List entries in the trail. If none is found, nothing is sent and
-                        // the loading message is not cleared.
+                        // the loading message is cleared at the end.
                         var filteredCollection = breadCrumbVM.SharePointBreadCrumbItems.Where(c => String.Equals(c.ListGuid, targetItem.ListGuid, StringComparison.InvariantCultureIgnoreCase) && c.ItemCategory == SharePointItemCategory.List).LastOrDefault();
                         if (filteredCollection != null)
                         {
@@ -237,6 +237,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 LogService.ActiveLogWriter.WriteError(Guid.NewGuid(), CurrentModuleName, LocalSharePointResourceLoader.GetLocalResource("SPMigratorCriticalFolderCreationFailure"), ex.Message);
                 this._sharePointExplorerViewModel.LoadingMsg = string.Empty;
             }
+            this._sharePointExplorerViewModel.LoadingMsg = string.Empty;
         }
 
         /// <summary>
