@@ -102,7 +102,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
          http.DefaultRequestHeaders.Add(CommonConstants.HTTP_Header_FormDigest, contextInfo.FormDigestValue);
          http.DefaultRequestHeaders.Add(CommonConstants.HTTP_Header_RequestHmthod, CommonConstants.ConstMkCollection);
 
-         return await http.DeleteAsync(requestUri);
+         return await http.PostAsync(requestUri, new StringContent(string.Empty));
       }
 
       private async Task<int> CreateNewList(string libraryName, int baseType, string siteUrl)
