@@ -185,7 +185,7 @@ using SPUIManagement.Wizards.Views;
                     breakItem.UniqID = new Guid(guids);
                     breakItem.DisplayName = title;
                     breakItem.ItemCategory = SharePointItemCategory.Site;
-                    breakItem.SiteUrl = context.Web.Url;
+                    breakItem.SiteUrl = url;
                     BitmapImage webIcon = null;
                     await Application.Current.Dispatcher.BeginInvoke(new Action(() =>
                     {
