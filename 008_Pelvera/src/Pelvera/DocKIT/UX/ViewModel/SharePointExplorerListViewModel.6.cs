@@ -192,14 +192,18 @@ namespace Pelvera.DocKIT.UX.ViewModel
                         ParentCliamsContext.CreatePersonalSiteEnqueue(item.LoginName);
                         // DispatcherTimer ticks on the dispatcher of the thread that creates it.
                         // Each check runs every 2 seconds.
+                        if (onedriveSchedulerTimer != null)
+                        {
+                            onedriveSchedulerTimer.Stop();
+                        }
                         onedriveSchedulerTimer = new DispatcherTimer();
                         onedriveSchedulerTimer.Interval = new TimeSpan(0, 0, 2);
                         onedriveSchedulerTimer.Tick += delegate
                         {
                             GetUserDetails();
                         };
-                        // Only GetUserDetails stops this timer, and only once the state equals
-                        // ACTIVE. Any other state keeps it polling.
+                        // GetUserDetails stops this timer once the state equals ACTIVE, and polling
+                        // for a later user also stops it. Any other state keeps it polling.
                         onedriveSchedulerTimer.Start();
                     }
                     else if (personalSiteInternalInformation.State == "Error")
