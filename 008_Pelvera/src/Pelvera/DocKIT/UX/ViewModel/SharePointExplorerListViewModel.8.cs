@@ -31,6 +31,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
 					context.Dispose();
 					global::System.Net.ICredentials networkCredential = global::Pelvera.DMS.ProfileManagerBase.GetNetworkCredential(this._parentViewModel._settings.profileManager.SourceProfileName.Trim());
 					context = await SPClaimsContext.CreateContextAsync(siteUrl, networkCredential);
+					this._sharePointExplorerViewModel._spContextContainer._spContext = context;
 					// The newest breadcrumb entry takes the reconnected web's ID, so it matches
 					// the site now loaded; this assumes the breadcrumb list is not empty, or the
 					// call throws and is logged below.
