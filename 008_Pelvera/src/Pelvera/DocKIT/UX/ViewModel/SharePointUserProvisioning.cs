@@ -61,12 +61,19 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 {
                     source.CreatePersonalSiteEnqueue(item.LoginName);
 
-                    // Polls every 2000 ms, re-reading the state each time. It exits only once the
-                    // state reads success.
+                    // Polls every 2000 ms, re-reading the state each time, for at most five
+                    // minutes. A site that does not read success by then is left for a later pass
+                    // like a pending site.
+                    int polls = 0;
                     while (response.State != SPOnlineClaimsContext.PERSONAL_SITE_URL_SUCCESS)
                     {
                         await Task.Delay(2000);
                         response = await source.GetPersonalSiteInformation(item.LoginName);
+                        if (response == null || (response.State != SPOnlineClaimsContext.PERSONAL_SITE_URL_SUCCESS && ++polls >= 150))
+                        {
+                            LogService.ActiveLogWriter.WriteWarning(Guid.Empty, Errors.OD_Verb, Errors.OD_UserProvisionIncompleteWarning, Properties.Resources.OD_UserNotProvisionedDescription, item.LoginName, response?.State, response?.Url);
+                            return null;
+                        }
                     }
                 }
                 else if (response.State == SPOnlineClaimsContext.PERSONAL_SITE_URL_PENDING)
@@ -129,7 +136,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                     // Convert.ToInt32 throws on non-numeric text. That lands in the catch below
                     // and cuts the list short.
                     int siteIntegerFlags = Convert.ToInt32(node.SelectSingleNode(SearchQueries.GetAllDocumentLibraryPrimaryQuery_SiteIntegerFlags, SPOnlineClaimsContext.DefaultNamespaces).Value);
-                    _ = node.SelectSingleNode(SearchQueries.GetAllDocumentLibraryPrimaryQuery_ServerRelativeUrl, SPOnlineClaimsContext.DefaultNamespaces).ValueAsDateTime;
+                    _ = node.SelectSingleNode(SearchQueries.GetAllDocumentLibraryPrimaryQuery_ServerRelativeUrl, SPOnlineClaimsContext.DefaultNamespaces).Value;
                     // Keeps only entries whose feature state is not the not-available marker and
                     // whose flag equals exactly 1.
                     if (State != SPOnlineClaimsContext.PRODUCT_FEATURE_ID_NA && siteIntegerFlags == 1)
