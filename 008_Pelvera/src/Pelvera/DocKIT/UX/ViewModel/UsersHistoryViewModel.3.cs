@@ -58,17 +58,17 @@ namespace Pelvera.DocKIT.UX.ViewModel
                     };
 
                     // DateTime.MinValue marks a run that never recorded a start, so StartTime
-                    // stays unset rather than showing year one. The value is converted to local
-                    // time even though the text is labelled UTC.
+                    // stays unset rather than showing year one. The value is converted to UTC
+                    // to match its label.
                     if (listStatistics.StartTime != DateTime.MinValue)
                     {
-                        usersHistoryModel.StartTime = $"{listStatistics.StartTime.ToLocalTime().ToShortDateString()} (UTC) {listStatistics.StartTime.ToLocalTime().ToShortTimeString()}";
+                        usersHistoryModel.StartTime = $"{listStatistics.StartTime.ToUniversalTime().ToShortDateString()} (UTC) {listStatistics.StartTime.ToUniversalTime().ToShortTimeString()}";
                     }
                     // Same rule for the end time: an unfinished or unrecorded run leaves EndTime
                     // unset.
                     if (listStatistics.EndTime != DateTime.MinValue)
                     {
-                        usersHistoryModel.EndTime = $"{listStatistics.EndTime.ToLocalTime().ToShortDateString()} (UTC) {listStatistics.EndTime.ToLocalTime().ToShortTimeString()}";
+                        usersHistoryModel.EndTime = $"{listStatistics.EndTime.ToUniversalTime().ToShortDateString()} (UTC) {listStatistics.EndTime.ToUniversalTime().ToShortTimeString()}";
                     }
                     // Only rows for the selected site reach the visible collection, and never in
                     // the ItemsAndSite view. Every row always goes into _allUserHistoryItems.
@@ -183,9 +183,9 @@ namespace Pelvera.DocKIT.UX.ViewModel
             // then audit details, so each step sees the rows the one before it added.
             await Task.Run(async () =>
             {
-                // The isSelectedSite argument is not used here; true is always passed, so rows go
-                // to UserHistoryItems unless the view category is ItemsAndSite.
-                await GetUserHistoryDetailsFromXMLAsync(siteIfoItem, true);
+                // The isSelectedSite argument is passed on, so rows go to UserHistoryItems only
+                // for the selected site and unless the view category is ItemsAndSite.
+                await GetUserHistoryDetailsFromXMLAsync(siteIfoItem, isSelectedSite);
                 await BindListHistoryValuesAsync(siteIfoItem);
                 await BindReplicationAuditValues(siteIfoItem);
             });
