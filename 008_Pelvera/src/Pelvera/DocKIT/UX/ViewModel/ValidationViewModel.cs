@@ -242,10 +242,11 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 // Results of the previous run are removed first so that the result lookups, which
                 // test whether a log file exists, cannot see stale logs. A failed delete is logged
                 // and the run still goes on.
-                if (this._projectSettings.ProjectValidationFolder != null && Directory.Exists(this._projectSettings.ProjectValidationFolder))
+                string validationRootFolder = Path.Combine(Pelvera.DocKIT.Core.Product.ProjectsFolderPath, this._projectSettings.Name, ProjectSettings.VALIDATION_FOLDER_NAME);
+                if (this._projectSettings.ProjectValidationFolder != null && Directory.Exists(validationRootFolder))
                 {
 
-                    Directory.Delete(this._projectSettings.ProjectValidationFolder, true);
+                    Directory.Delete(validationRootFolder, true);
                 }
             }
             catch (Exception ex)
@@ -323,7 +324,8 @@ namespace Pelvera.DocKIT.UX.ViewModel
                     // ShowDialog is modal, so the call returns only after the dialog has closed,
                     // and the OnSuccess callback may already have set context by then.
                     this.OnLoginCallBack(credentialDialog);
-                    this.ActualValidate(context, obj);
+                    if (credentialDialog.Result)
+                        this.ActualValidate(context, obj);
                 }
                 catch (Exception ex)
                 {
@@ -936,6 +938,8 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 // The command parameter is the check's description string, which is turned back
                 // into its ValidatorType.
                 ValidatorType validatorType = (vm as string).GetValueFromDescription<ValidatorType>();
+                if (this._cancelTokenForValidation.IsCancellationRequested)
+                    this._cancelTokenForValidation = new CancellationTokenSource();
                 var validationService = new ValidatorService(this._projectSettings, validatorType, context, true, (OneDriveUserDetail)null, this._cancelTokenForValidation);
                 validationService.PrepareAsync(new Action(() => { }));
                 await validationService.StartAsync(result => { }, () => { }, (OneDriveUserDetail)null);
