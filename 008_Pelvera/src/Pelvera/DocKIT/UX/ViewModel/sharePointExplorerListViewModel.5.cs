@@ -123,9 +123,9 @@ namespace Pelvera.DocKIT.UX.ViewModel
                     {
                         if (item.FileSystemObjectType == FileSystemObjectType.File)
                         {
-                            // For files, the encoded absolute URL is used as the display name, not
-                            // the file name.
-                            var name = item.FieldValuesAsText[DocumentSetMetadata.EncodedAbsUrl].ToString();
+                            // For files, the file name taken from the server relative URL is used
+                            // as the display name.
+                            var name = Path.GetFileName(item.FieldValuesAsText[DocumentSetMetadata.FileRef].ToString());
                             var serverRelativeUrl = item.FieldValuesAsText[DocumentSetMetadata.FileRef].ToString();
                             var lastItemModifiedDate = item.FieldValuesAsText[DocumentSetMetadata.Modified].ToString();
 
