@@ -13,11 +13,6 @@ namespace Shell32
     [DefaultMember("Title")]
     public interface Folder
     {
-        [MethodImpl(MethodImplOptions.InternalCall)]
-        [return: MarshalAs(UnmanagedType.Interface)]
-        [DispId(1610743812)]
-        FolderItems Items();
-
         [DispId(0)]
         string Title
         {
@@ -25,6 +20,13 @@ namespace Shell32
             [DispId(0), MethodImpl(MethodImplOptions.InternalCall)]
             get;
         }
+
+        void _VtblGap1_3();
+
+        [MethodImpl(MethodImplOptions.InternalCall)]
+        [return: MarshalAs(UnmanagedType.Interface)]
+        [DispId(1610743812)]
+        FolderItems Items();
     }
     #region ShellSpecialFolderConstants
     [TypeIdentifier("50a7e9b0-70ef-11d1-b75a-00a0c90564fe", "Shell32.ShellSpecialFolderConstants")]
