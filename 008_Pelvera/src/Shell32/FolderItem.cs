@@ -12,10 +12,7 @@ namespace Shell32
     [ComImport]
     public interface FolderItem
     {
-        [DispId(1610743812)]
-        string Path { [MethodImpl(MethodImplOptions.InternalCall), DispId(1610743812)]
-[return: MarshalAs(UnmanagedType.BStr)]
-get; }
+        void _VtblGap1_2();
 
         [DispId(0)]
         string Name
@@ -30,5 +27,10 @@ get; }
             [param: MarshalAs(UnmanagedType.BStr)]
             set;
         }
+
+        [DispId(1610743812)]
+        string Path { [MethodImpl(MethodImplOptions.InternalCall), DispId(1610743812)]
+[return: MarshalAs(UnmanagedType.BStr)]
+get; }
     }
 }
