@@ -8,6 +8,7 @@ namespace Shell32
     [Guid("744129E0-CBE5-11CE-8350-444553540000"), ComImport, TypeIdentifier]
     public interface FolderItems : IEnumerable
     {
+        void _VtblGap1_4();
         /// <summary>
         /// DispId -4 is the standard COM new-enum id. The custom marshaler turns the returned
         /// enumerator into a .NET IEnumerator for foreach.
