@@ -330,6 +330,12 @@ namespace FSUIManagement.Dialogs
         public bool Validate(FSUIManagement.Wizard.Pages.FilterType filterType)
         {
             FieldInfo fInfo = (FieldInfo)FieldCombo.SelectedItem;
+            string selectedOperator = GetOperator();
+            if ((filterType == FSUIManagement.Wizard.Pages.FilterType.File || filterType == FSUIManagement.Wizard.Pages.FilterType.Folder) &&
+                (selectedOperator == Constants.IsEmpty || selectedOperator == Constants.IsNotEmpty))
+            {
+                return true;
+            }
             // Created and last-modified dates are checked on the date picker. Every other file
             // field is checked on the text box, where text of only whitespace counts as missing.
             if (filterType == FSUIManagement.Wizard.Pages.FilterType.File)
@@ -390,7 +396,7 @@ namespace FSUIManagement.Dialogs
                     }
                     else if (fInfo.FieldType == Constants.DateTime)
                     {
-                        if (string.IsNullOrWhiteSpace(ValueTextBox.Text))
+                        if (ValuePicker.Text == string.Empty)
                         {
                             return false;
                         }
