@@ -147,8 +147,8 @@ namespace FSUIManagement.Dialogs
                     foreach (var node in nl)
                     {
                         System.Xml.XmlElement el = ((System.Xml.XmlElement)node);
-                        // The name match is exact and case-sensitive, unlike the case-insensitive
-                        // match used when deleting.
+                        // The name match is exact and case-sensitive, as is the match used
+                        // when deleting.
                         if (((System.Xml.XmlElement)node).Attributes[StringResource.Name].Value == ((ColorInfo)item).Name)
                         { 
                             string send = ((System.Xml.XmlElement)node).Attributes[StringResource.Color].Value;
@@ -251,7 +251,7 @@ namespace FSUIManagement.Dialogs
 
         /// <summary>
         /// Removes the selected category from the list and then removes the first XML element whose
-        /// name matches it, ignoring case. The file is saved only when a match is found.
+        /// name matches it exactly. The file is saved only when a match is found.
         /// </summary>
         private void RemoveButton_Click(object sender, System.Windows.RoutedEventArgs e)
         {
@@ -270,9 +270,9 @@ namespace FSUIManagement.Dialogs
                     // Find the category element to be removed.
                     foreach (var element in formulaElements)
                     {
-                        // This match ignores case, so a selected "Foo" also removes an element
-                        // named "foo".
-                        if (string.Equals(((XmlElement)element).Attributes[StringResource.Name].Value, item.Name, StringComparison.InvariantCultureIgnoreCase))
+                        // This match is case-sensitive, so a selected "Foo" does not remove an
+                        // element named "foo".
+                        if (string.Equals(((XmlElement)element).Attributes[StringResource.Name].Value, item.Name, StringComparison.Ordinal))
                         {
                             xd.DocumentElement.RemoveChild((XmlNode)element);
                             xd.Save(categoryFilePath);
