@@ -16,8 +16,8 @@ namespace FSUIManagement.Dialogs
         #region Fields
 
         /// <summary>
-        /// Shadows Window.DialogResult, so setting it true in the OK handler never reaches the
-        /// caller of ShowDialog; only this private field changes.
+        /// Shadows Window.DialogResult; the OK handler sets base.DialogResult so the result
+        /// reaches the caller of ShowDialog.
         /// </summary>
         private bool DialogResult;
         /// <summary>
@@ -172,9 +172,9 @@ namespace FSUIManagement.Dialogs
                 // CategoryName is set only after validation passes; on Cancel or Close it keeps
                 // its previous value.
                 _categoryName = txtbxNewName.Text;
-                // This local shadows the _color field, so NewColor is not updated here.
-                string _color = cbNewColor.SelectedItem.ToString();
-                DialogResult = true;
+                // Stores the selected entry in the _color field, so NewColor returns it.
+                _color = (ColorInfo)cbNewColor.SelectedItem;
+                base.DialogResult = true;
                 this.Close();
             }
         }
