@@ -11,8 +11,8 @@ namespace FSUIManagement.Dialogs
     {
         #region Fields
         /// <summary>
-        /// Shadows Window.DialogResult, so the value set on success is not seen by ShowDialog
-        /// callers.
+        /// Shadows Window.DialogResult; the success path sets base.DialogResult so ShowDialog
+        /// callers see it.
         /// </summary>
         private bool DialogResult;
         private string _userName;
@@ -63,10 +63,10 @@ namespace FSUIManagement.Dialogs
                     if (!ProfileManagerBase.IsProfileExists(_userName))
                     {
                         // A false return from AddProfile is reported with EditProfileMsg; the
-                        // dialog stays open in every branch.
+                        // dialog closes only on success.
                         if (ProfileManagerBase.AddProfile(_userName, _password))
                         {
-                            DialogResult = true;
+                            base.DialogResult = true;
                         }
                         else
                         {
