@@ -279,17 +279,16 @@ namespace FSUIManagement.Dialogs
             {
                 if (ProfileList.SelectedItems.Count > 0)
                 {
-                    // Removing an item from Items while iterating SelectedItems changes that
-                    // collection during enumeration; the outer catch logs such errors.
-                    foreach (string strValue in ProfileList.SelectedItems)
+                    // Iterates a copy of the selection, since removing an item from Items changes
+                    // SelectedItems; the outer catch logs other errors.
+                    string[] selected = new string[ProfileList.SelectedItems.Count];
+                    ProfileList.SelectedItems.CopyTo(selected, 0);
+                    foreach (string strValue in selected)
                     {
                         try
                         {
                             ProfileManagerBase.RemoveProfile(strValue);
                             ProfileList.Items.Remove(strValue);
-                            // A recursive call handles the remaining selection after this item is
-                            // removed.
-                            Remove();
                         }
                         catch (Exception ex)
                         {
