@@ -24,8 +24,8 @@ namespace FSUIManagement.Dialogs
         private System.Windows.Forms.ComboBox.ObjectCollection _objectCollection;
         private bool _p3;
         /// <summary>
-        /// This field hides Window.DialogResult, so assigning it only changes this field and does
-        /// not close the window.
+        /// This field hides Window.DialogResult; the OK handler sets base.DialogResult, so the
+        /// window closes and ShowDialog returns true.
         /// </summary>
         bool DialogResult;
         private string mappingtemplate = string.Empty;
@@ -128,7 +128,7 @@ namespace FSUIManagement.Dialogs
                 {
                     // This runs even when the try block fails, so the dialog still reports
                     // success.
-                    DialogResult = true;
+                    base.DialogResult = true;
                 }
             }
         }
