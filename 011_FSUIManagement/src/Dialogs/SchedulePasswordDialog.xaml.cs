@@ -68,9 +68,9 @@ namespace FSUIManagement.Dialogs
             {
                 if (m_resourceManger != null)
                 {
-                     // Like the month dialog, this swaps the window content for a string. Keys are
+                     // This sets the window title from a string. Keys are
                      // "<window name>_<control name>".
-                     this.Content = m_resourceManger.GetString(this.Name + "_Window");
+                     this.Title = m_resourceManger.GetString(this.Name + "_Window");
 
                      lblPassword.Text = m_resourceManger.GetString(this.Name + "_" + lblPassword.Name);
                      lblConfirmPassword.Text = m_resourceManger.GetString(this.Name + "_" + lblConfirmPassword.Name);
