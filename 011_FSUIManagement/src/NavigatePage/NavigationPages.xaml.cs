@@ -397,7 +397,7 @@ namespace FSUIManagement.NavigatePage
                                 _itemSelectionPage = new ItemsSelectionPage(this, _isEditMode);
                             }
                             FSUIManagementFrame.Navigate(_itemSelectionPage);
-                            Back_Button.IsEnabled = true;
+                            Back_Button.Visibility = Visibility.Visible;
                             CurrentStep = 2;
                             ActiveStep = 1;
                         }
@@ -661,9 +661,8 @@ namespace FSUIManagement.NavigatePage
                     case "TaskSettingsPage":
                         if (_fsMigrationSettingsPage == null)
                         {
-                            // This page is built with "NATIVEImportMode" even when the job is
-                            // FileUpdatingMode.
-                            _fsMigrationSettingsPage = new FSMigrationSettingsPage("NATIVEImportMode", this, _isEditMode);
+                            // This page is built with the mode of the current job.
+                            _fsMigrationSettingsPage = new FSMigrationSettingsPage(_taskType, this, _isEditMode);
                         }
                         FSUIManagementFrame.Navigate(_fsMigrationSettingsPage);
                         CurrentStep = 3;
@@ -761,12 +760,41 @@ namespace FSUIManagement.NavigatePage
 
         private void btnFinishJob_Click(object sender, RoutedEventArgs e)
         {
-            (FSUIManagementFrame.Content as TaskSettingsPage).Save();
+            // Leaving an earlier step through the toolbar validates and saves it first, as Next
+            // does, so its input is not lost. A failed validation keeps the user where they are.
+            if (_dragDrop != null)
+            {
+                if (!_dragDrop.Validate())
+                {
+                    return;
+                }
+                _dragDrop.Save();
+            }
+            if (_fsMigrationSettingsPage != null)
+            {
+                if (!_fsMigrationSettingsPage.ValidateMigrationSettings())
+                {
+                    _fsMigrationSettingsPage.ErrorIndicator.Visibility = Visibility.Visible;
+                    return;
+                }
+                _fsMigrationSettingsPage.ErrorIndicator.Visibility = Visibility.Collapsed;
+                _fsMigrationSettingsPage.SaveMigrationSettings();
+            }
+            if (FSUIManagementFrame.Content is TaskSettingsPage)
+            {
+                (FSUIManagementFrame.Content as TaskSettingsPage).Save();
+            }
+            if (_taskSettingsPage == null)
+            {
+                _taskSettingsPage = new TaskSettingsPage(this);
+            }
+            FSUIManagementFrame.Navigate(_taskSettingsPage);
             btnNext.Visibility = Visibility.Hidden;
             Back_Button.Visibility = Visibility.Visible;
             CurrentStep = 3;
             ActiveStep = 2;
             btnNext.Visibility = Visibility.Collapsed;
+            ButtonsPanel.Visibility = Visibility.Visible;
             finish.IsEnabled = true;
         }
         #endregion
@@ -826,6 +854,12 @@ namespace FSUIManagement.NavigatePage
             if (_taskType == "FileUpdatingMode" || _taskType == "NATIVEImportMode")
             {
 
+                // FileUpdatingMode leaves TaskSettings null until Next on DragDrop; as there, the
+                // following pages then write into the list settings, which are saved.
+                if (TaskSettings == null)
+                {
+                    TaskSettings = (Pelvera.Dockit.Importing.Model.TaskSettings)ListTaskSettings ?? new Pelvera.Dockit.Importing.Model.TaskSettings(_taskName, _taskType);
+                }
                 // Leaving DragDrop through the toolbar validates and saves it first, so its input
                 // is not lost. A failed validation keeps the user on the current page.
                 if (TaskSettings.TaskType == "FileUpdatingMode" || TaskSettings.TaskType == "NATIVEImportMode")
@@ -873,6 +907,16 @@ namespace FSUIManagement.NavigatePage
             // CanMoveToNextStep or edit mode before they can jump to the last step.
             if (CanMoveToNextStep || _isEditMode)
             {
+                if (_fsMigrationSettingsPage != null)
+                {
+                    if (!_fsMigrationSettingsPage.ValidateMigrationSettings())
+                    {
+                        _fsMigrationSettingsPage.ErrorIndicator.Visibility = Visibility.Visible;
+                        return;
+                    }
+                    _fsMigrationSettingsPage.ErrorIndicator.Visibility = Visibility.Collapsed;
+                    _fsMigrationSettingsPage.SaveMigrationSettings();
+                }
                 if (_taskSettingsPage == null)
                 {
                     _taskSettingsPage = new TaskSettingsPage(this);
