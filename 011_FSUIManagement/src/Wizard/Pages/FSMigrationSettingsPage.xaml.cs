@@ -1004,7 +1004,8 @@ namespace FSUIManagement.Wizard.Pages
                     IsValid = performanceTunerPage.Validate();
                     break;
                 case SavePage.PostMigrationValidationPage:
-                // Both of these DF values validate FileVersionStatus.
+                    IsValid = postMigrationSettingsPage.validate();
+                    break;
                 case SavePage.FileVersionStatusPage:
                     IsValid = FileVersionStatus.Validate();
                     break;
