@@ -62,9 +62,8 @@ namespace FSUIManagement.Wizard.Pages
                     TimestampFolderBox.Visibility = Visibility.Collapsed; //hide the indicator when a reference is selected
                 }
                 // When an import has no reference column, only "Create as new item" stays enabled.
-                // A null column counts as present here, because it is compared to string.Empty
-                // rather than checked with IsNullOrEmpty.
-                EnableVersioningOptions(_taskSettings.ActionType != BaseActionType.Import || _taskSettings.Metadata.ReferenceColumn != string.Empty); //if the reference column is empty then disable the versioning option
+                // A null column counts as missing here, the same as an empty one.
+                EnableVersioningOptions(_taskSettings.ActionType != BaseActionType.Import || !string.IsNullOrEmpty(_taskSettings.Metadata.ReferenceColumn)); //if the reference column is empty then disable the versioning option
             }
             catch (Exception ex)
             {
