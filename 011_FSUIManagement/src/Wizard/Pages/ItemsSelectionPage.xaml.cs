@@ -237,7 +237,7 @@ namespace FSUIManagement.Wizard.Pages
             }
             catch (Exception ex)
             {
-
+                MessageBox.Show(ex.Message);
             }
         }
 
@@ -255,14 +255,15 @@ namespace FSUIManagement.Wizard.Pages
         }
 
         /// <summary>
-        /// Appends one ItemsToImport row per selected item and writes the file named by
-        /// TaskSettingsCSVFile. Failures are swallowed, so the caller cannot tell whether anything
-        /// was written.
+        /// Writes one ItemsToImport row per selected item, in place of the rows held before, and
+        /// writes the file named by TaskSettingsCSVFile. Failures are swallowed, so the caller
+        /// cannot tell whether anything was written.
         /// </summary>
         public void Save()
         {
             try
             {
+                _navigationPage.TaskSettings.ItemsToImport.ContentTable.Rows.Clear();
                 foreach (ItemsToImportModel importmodel in ((App.Current.MainWindow as MainWindow).Navigation.Content as Home).MainViewModel.ImportItems)
                 {
                     // The count passed by ref is reset for each item.
