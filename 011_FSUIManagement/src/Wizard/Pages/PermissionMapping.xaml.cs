@@ -135,7 +135,9 @@ namespace FSUIManagement.Wizard.Pages
                     _navigationPages.TaskSettings.PermissionsMappingOptions.BreakInheritanceOptions = Pelvera.Dockit.BreakInheritanceOptions.ApplyToMatchingContentsOnly;
                 }
                 catch (Exception ex)
-                { }
+                {
+                    MessageBox.Show(ex.Message);
+                }
             }
         }
 
