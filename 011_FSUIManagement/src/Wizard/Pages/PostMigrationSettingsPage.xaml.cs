@@ -68,16 +68,10 @@ namespace FSUIManagement.Wizard.Pages
         }
 
         /// <summary>
-        /// This method calls itself with no exit condition, so any call recurses until the stack
-        /// overflows.
+        /// The page has no conditions that block moving on, so it always validates.
         /// </summary>
         public bool validate()
         {
-            if (!validate())
-            {
-                return false;
-            }
-
             return true;
         }
 
@@ -178,11 +172,15 @@ namespace FSUIManagement.Wizard.Pages
         }
 
         /// <summary>
-        /// Also fires when Load sets SelectedIndex, so loading the page rewrites MoveOption even
-        /// while disabled (index 0 gives Move).
+        /// Also fires when Load sets SelectedIndex; MoveOption is only rewritten while moving is
+        /// enabled.
         /// </summary>
         private void CboFileOption_SelectionChanged(object sender, SelectionChangedEventArgs e)
         {
+            if (MoveYes.IsChecked != true)
+            {
+                return;
+            }
             if (CboFileOption.SelectedIndex == 0)
             {
                 m_TaskSettings.SourceMoveItem.MoveOption = Pelvera.Dockit.Importing.Model.SourceMoveItem.MoveOptions.Move;
