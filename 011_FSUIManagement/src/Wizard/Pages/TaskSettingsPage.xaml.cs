@@ -288,9 +288,9 @@ namespace FSUIManagement.Wizard.Pages
                 _taskSettings.TaskName = txtExportTaskName.Text.Trim();
                 _taskSettings.Description = txtDescription.Text.Trim();
                 _taskSettings.TaskName = txtExportTaskName.Text.Trim();
-                // This cast expects the selected item to be a ColorInfo. That holds after
-                // DeserializeCategory has refilled the list.
-                _taskSettings.CategoryName = ((ColorInfo)cbColor.SelectedItem).Name;
+                // With no ColorInfo selected, as when the stored category was deleted from the
+                // category store, the stored name is kept.
+                _taskSettings.CategoryName = cbColor.SelectedItem is ColorInfo ? ((ColorInfo)cbColor.SelectedItem).Name : _taskSettings.CategoryName;
                 if (_taskSettings.TaskType == CommonTypes.FileShareMigration)
                 {
                     ((Pelvera.Dockit.Importing.Model.TaskSettings)(_taskSettings)).FileOptions.Option = ExistingFileSettingsOptions.FileRelativePath;
