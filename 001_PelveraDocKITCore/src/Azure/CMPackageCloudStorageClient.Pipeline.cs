@@ -74,8 +74,7 @@ namespace Pelvera.DocKIT.Core.Azure
             if (string.IsNullOrWhiteSpace(path) || !File.Exists(path))
                 return;
             var file = new MetadataFile(path, _project.MetadataFile.SheetName);
-            // A CSV file's mount answers false even when its rows are read; its rows decide.
-            if (await file.MountAsync().ConfigureAwait(false) || file.Content.Columns.Contains("File Path"))
+            if (await file.MountAsync().ConfigureAwait(false))
                 _metadataFile = file;
         }
 
