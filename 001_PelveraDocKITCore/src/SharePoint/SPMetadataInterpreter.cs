@@ -472,8 +472,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             return;
                         }
 
-                        this.Result.Properties[0].Value = value.ToString(UX.View.ata.lbg());
-                        this.Result.Fields[0].Value = value.ToString(UX.View.ata.lbg());
+                        this.Result.Properties[0].Value = value.ToString(UX.View.ata.lbg(), CultureInfo.InvariantCulture);
+                        this.Result.Fields[0].Value = value.ToString(UX.View.ata.lbg(), CultureInfo.InvariantCulture);
                         this.Result.ErrorCode = SPMetadataErrorCode.NoError;
                         this.Result.Status = SPMetadataStatus.Valid;
                     }
