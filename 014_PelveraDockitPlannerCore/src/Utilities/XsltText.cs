@@ -8,7 +8,7 @@ namespace Pelvera.Dockit.Planner.Core.Utilities
     {
         public XsltText(string name)
         {
-            New(name, 2, 2, new XPathResultType[] { XPathResultType.String, XPathResultType.String }, XPathResultType.Number);
+            New(name, 2, 2, new XPathResultType[] { XPathResultType.String, XPathResultType.String }, XPathResultType.Boolean);
         }
 
         public override object Invoke(XsltContext xsltContext, object[] args, XPathNavigator docContext)
