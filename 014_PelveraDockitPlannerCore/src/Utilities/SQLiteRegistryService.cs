@@ -385,6 +385,7 @@ namespace Pelvera.Dockit.Planner.Core.Utilities
             {
                 tcs = new TaskCompletionSource<SQLiteCommand>(command);
                 this._allTriggers.Enqueue(tcs);
+                this.ReleaseAllTriggersIfRequired();
                 // Flushes a partly filled batch so the waiter is not held until 50 commands build
                 // up.
                 this._commands.TriggerBatch();
