@@ -62,6 +62,21 @@ namespace Pelvera.DocKIT.Core.Tests
             Assert.False(await file.MountAsync());
         }
 
+        // J001-14: a CSV file with the File Path and File Name headers mounts; one without File
+        // Name is refused.
+        [Fact]
+        public async Task CsvMetadataMountsWithItsKeyHeadersAndIsRefusedWithoutThem()
+        {
+            Directory.CreateDirectory(folders.Root);
+            string path = Path.Combine(folders.Root, "Keyed.csv");
+            File.WriteAllText(path, "File Path,File Name,Title\nC:\\Share\\a.docx,a.docx,Report A\n");
+            Assert.True(await new MetadataFile(path).MountAsync());
+
+            string noName = Path.Combine(folders.Root, "NoName.csv");
+            File.WriteAllText(noName, "File Path,Title\nC:\\Share\\a.docx,Report A\n");
+            Assert.False(await new MetadataFile(noName).MountAsync());
+        }
+
         [Fact]
         public async Task CsvMetadataKeepsQuotedValuesAndSkipsBrokenLines()
         {
