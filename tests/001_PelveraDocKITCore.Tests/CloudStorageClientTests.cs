@@ -145,6 +145,34 @@ namespace Pelvera.DocKIT.Core.Tests
             }
         }
 
+        /// <summary>
+        /// A target web, as a run's pipeline opens and mounts it by its address, gives its role
+        /// definitions (the permission levels a replicated site's permissions are mapped to): a
+        /// custom level keeps its name as its title and its description.
+        /// </summary>
+        [Fact]
+        public async Task AMountedTargetWebGivesItsRoleDefinitions()
+        {
+            using (var server = StandInServer.StartOnFreePort(Path.Combine(Product.HistoriesFolderPath, "farm-roles")))
+            {
+                server.Seed("{\"Sites\":[{\"RootWeb\":{\"Title\":\"Target\",\"ServerRelativeUrl\":\"/sites/t\"},\"RoleDefinitions\":["
+                    + "{\"Id\":1073741829,\"Name\":\"Full Control\",\"RoleTypeKind\":5,\"Low\":4294967295,\"High\":4294967295,\"Order\":1},"
+                    + "{\"Id\":1073741900,\"Name\":\"Approve\",\"Description\":\"Can approve items\",\"RoleTypeKind\":0,\"Low\":1,\"High\":0,\"Order\":100}]}]}");
+                var cookies = new CookieContainer();
+                cookies.Add(new Uri(server.BaseUrl), new Cookie("StandInUser", "ann"));
+                using (var context = await SPOnlineClaimsContext.CreateContextAsync(server.BaseUrl + "/sites/t", cookies))
+                {
+                    var web = new SPWebCache(context, new Uri(server.BaseUrl + "/sites/t"));
+                    await web.MountAsync();
+                    var roles = await web.RoleDefinitions;
+                    Assert.Equal(new[] { "Full Control", "Approve" }, roles.Select(r => r.Name));
+                    var custom = roles.Single(r => r.Name == "Approve");
+                    Assert.Equal("Approve", custom.Title);
+                    Assert.Equal("Can approve items", custom.Description);
+                }
+            }
+        }
+
         /// <summary>The data allowance holds for a source site too: with it used up, no file goes and the job ends at the limit.</summary>
         [Fact]
         public async Task ASourceSitesUploadStopsWhenTheDataAllowanceIsUsedUp()
