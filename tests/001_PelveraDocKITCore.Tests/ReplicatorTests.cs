@@ -9,6 +9,7 @@ using Pelvera.DocKIT.Core.SharePoint;
 using Pelvera.DocKIT.Utilities;
 using SharePointStandIn;
 using ClientContext = Microsoft.SharePoint.Client.ClientContext;
+using static Microsoft.SharePoint.Client.ClientObjectQueryableExtension;
 using Xunit;
 
 namespace Pelvera.DocKIT.Core.Tests
@@ -120,6 +121,50 @@ namespace Pelvera.DocKIT.Core.Tests
                     ctx.ExecuteQuery();
                     Assert.Contains(fields, f => f.InternalName == "Budget");
                     Assert.DoesNotContain(fields, f => f.InternalName == "Customer");
+                }
+            }
+        }
+
+        /// <summary>
+        /// A permission level the target web lacks is created there, and the source's holder of
+        /// that level is given it on the target web.
+        /// </summary>
+        [Fact]
+        public async Task APermissionLevelCreatedOnTheTargetIsGivenToItsHolder()
+        {
+            string farm = Path.Combine(Product.HistoriesFolderPath, "farm-levels");
+            using (var server = StandInServer.StartOnFreePort(farm))
+            {
+                server.Seed("{\"Sites\":[{\"RootWeb\":{\"Title\":\"Source\",\"ServerRelativeUrl\":\"/sites/s\",\"RoleAssignments\":[{\"PrincipalId\":10,\"RoleDefinitionIds\":[1073741900]}]},"
+                    + "\"Users\":[{\"Id\":10,\"LoginName\":\"i:0#.w|standin\\\\bob\",\"Title\":\"Bob\"}],\"RoleDefinitions\":[{\"Id\":1073741900,\"Name\":\"Approve\",\"Low\":33,\"Order\":160}]},"
+                    + "{\"RootWeb\":{\"Title\":\"Target\",\"ServerRelativeUrl\":\"/sites/t\"},\"Users\":[{\"Id\":10,\"LoginName\":\"i:0#.w|standin\\\\bob\",\"Title\":\"Bob\"}]}]}");
+                var project = new ProjectSettings { Name = "Levels" };
+                project.SiteElement.Features = false;
+                Product.Project = project;
+                var cookies = new CookieContainer();
+                cookies.Add(new Uri(server.BaseUrl), new Cookie("StandInUser", "ann"));
+                try
+                {
+                    using (var source = await SPClaimsContext.CreateContextAsync(server.BaseUrl + "/sites/s", new NetworkCredential("admin", "secret", "standin")))
+                    using (var target = await SPOnlineClaimsContext.CreateContextAsync(server.BaseUrl + "/sites/t", cookies))
+                    using (var client = new CMPackageCloudStorageClient(target, source, project) { ProgressReporter = new CloudStorageClientTests.SynchronousProgress<CMPackageCloudUploadProgressReport>(r => { }), StatisticsReporter = new CloudStorageClientTests.SynchronousProgress<CMPackageCloudUploadStatisticsReport>(r => { }) })
+                    {
+                        var web = await source.GetWebAsync(server.BaseUrl + "/sites/s");
+                        var result = await new SPOnlineSiteReplicator(client).ReplicateWebToWebApps(web, server.BaseUrl + "/sites/t", new CMPackageCloudImportEntity { SourcePath = web.Url, TargetPath = server.BaseUrl + "/sites/t" });
+                        Assert.True(result.Result);
+                    }
+                }
+                finally
+                {
+                    Product.Project = null;
+                }
+
+                using (var ctx = new ClientContext(server.BaseUrl + "/sites/t"))
+                {
+                    var assignments = ctx.Web.RoleAssignments;
+                    ctx.Load(assignments, a => a.Include(r => r.Member, r => r.RoleDefinitionBindings));
+                    ctx.ExecuteQuery();
+                    Assert.Contains(assignments, a => a.Member.LoginName == "i:0#.w|standin\\bob" && a.RoleDefinitionBindings.Any(d => d.Name == "Approve"));
                 }
             }
         }
