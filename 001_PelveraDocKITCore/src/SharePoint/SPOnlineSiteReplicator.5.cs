@@ -68,9 +68,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 // feature, so features already in progress finish while later ones are skipped.
                 await web.GetActivatedWebFeaturesAsync(async featureId =>
                 {                    
-                    // On cancellation only the overall report is marked cancelled; it is
-                    // overwritten with Completed after enumeration returns, since processed is
-                    // still set then.
+                    // On cancellation only the overall report is marked cancelled; it keeps that
+                    // state after enumeration returns, though processed is still set then.
                     if (!this._storageClient.CanProceed)
                     {
                         progressReport.PercentageCompleted = 0;
@@ -222,9 +221,12 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 // enumerating finished without throwing; any exception leaves the result false,
                 // while the final report is still sent.
                 processed = true;
-                progressReport.PercentageCompleted = 100;
-                progressReport.UploadState = CMPackageCloudUploadState.Completed;
-                progressReport.Status = View.ata.lio();
+                if (progressReport.UploadState != CMPackageCloudUploadState.Cancelled)
+                {
+                    progressReport.PercentageCompleted = 100;
+                    progressReport.UploadState = CMPackageCloudUploadState.Completed;
+                    progressReport.Status = View.ata.lio();
+                }
             }
             catch (Exception ex)
             {
