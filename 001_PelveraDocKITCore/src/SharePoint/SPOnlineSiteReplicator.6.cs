@@ -78,9 +78,12 @@ namespace Pelvera.DocKIT.Core.SharePoint
 				// not added to that snapshot.
 				await web.GetFieldsAsync(field => ReplicateSiteColumn(web, targetPath, field, progressReport, fieldCollection), _storageClient.Token);
 
-				progressReport.PercentageCompleted = 100;
-				progressReport.UploadState = CMPackageCloudUploadState.Completed;
-				progressReport.Status = Resources.Completed;
+				if (progressReport.UploadState != CMPackageCloudUploadState.Cancelled)
+				{
+					progressReport.PercentageCompleted = 100;
+					progressReport.UploadState = CMPackageCloudUploadState.Completed;
+					progressReport.Status = Resources.Completed;
+				}
 			}
 			catch (Exception ex)
 			{
