@@ -139,8 +139,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     {
                         // The callback runs once per role assignment, so cancellation is checked
                         // on every call. It only marks the shared outer report as Cancelled and
-                        // skips this assignment; the outer report is later overwritten with
-                        // Completed once the enumeration returns.
+                        // skips this assignment; the outer report keeps that state once the
+                        // enumeration returns.
                         if (!_storageClient.CanProceed)
                         {
                             progressReport.PercentageCompleted = 0;
@@ -234,10 +234,13 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     }, _storageClient.Token);
 
                 // Completed is set once enumeration returns, even when individual assignments
-                // faulted or cancellation was hit inside the callback.
-                progressReport.PercentageCompleted = 100;
-                progressReport.UploadState = CMPackageCloudUploadState.Completed;
-                progressReport.Status = UX.View.ata.lgt();
+                // faulted, unless cancellation was hit inside the callback.
+                if (progressReport.UploadState != CMPackageCloudUploadState.Cancelled)
+                {
+                    progressReport.PercentageCompleted = 100;
+                    progressReport.UploadState = CMPackageCloudUploadState.Completed;
+                    progressReport.Status = UX.View.ata.lgt();
+                }
             }
             catch (Exception ex)
             {
