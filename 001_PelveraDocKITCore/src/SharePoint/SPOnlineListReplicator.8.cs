@@ -76,9 +76,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         await list.GetListRoleAssignmentsUsingCsomAsync(async (roleAssignment) =>
                         {
                             // On cancellation only the list-level report is marked Cancelled, and
-                            // this assignment is skipped. The outer flow still goes on to commit
-                            // and then sets the report to Completed, which overwrites the
-                            // Cancelled state.
+                            // this assignment is skipped. The outer flow still goes on to commit,
+                            // and the report keeps the Cancelled state.
                             if (!_storageClient.CanProceed)
                             {
                                 progressReport.PercentageCompleted = 0;
@@ -179,6 +178,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                     // they are added to unresolvedUsers and audited as a Warning.
                                     if (targetID != 0)
                                     {
+                                        var allRolesGranted = true;
                                         foreach (var roleDefinition in roleAssignment.RoleDefinitionBindings)
                                         {
 
@@ -217,12 +217,14 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                                             using (var targetResponseMessage = await RestApiHelper.CreateContentRequestAsync(string.Empty, string.Format(Resources_Metadata.SetPermissions, targetPath, _listid, targetID, spTargetRoleCache.Id)).ConfigureAwait(false))
                                                             {
                                                                 // Only a successful response updates the cached form
-                                                                // digest. A failed status is not logged or raised,
-                                                                // so the member is still audited as Success below.
+                                                                // digest. A failed status marks the member as not
+                                                                // fully granted, so it is not audited as Success below.
                                                                 if (targetResponseMessage.IsSuccessStatusCode)
                                                                 {
                                                                     _storageClient.TargetContext.CacheFormDigestIfAvailable(targetResponseMessage);
                                                                 }
+                                                                else
+                                                                    allRolesGranted = false;
                                                             }
                                                         }
                                                         else
@@ -233,6 +235,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                                                 {
                                                                     _storageClient.TargetContext.CacheFormDigestIfAvailable(targetResponseMessage);
                                                                 }
+                                                                else
+                                                                    allRolesGranted = false;
                                                             }
                                                         }
                                                     }
@@ -250,14 +254,23 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                                     {
                                                         _storageClient.TargetContext.CacheFormDigestIfAvailable(targetResponseMessage);
                                                     }
+                                                    else
+                                                        allRolesGranted = false;
                                                 }
                                             }
                                         }
 
 
-                                        // The mapping is recorded and the member is audited as
-                                        // Success once the loop ends, whatever the individual role
-                                        // requests returned.
+                                        // A rejected role request leaves the member Faulted; the
+                                        // mapping is recorded and the member is audited as Success
+                                        // only when every role request succeeded.
+                                        if (!allRolesGranted)
+                                        {
+                                            LogService.ActiveLogWriter.WriteError(Guid.Empty, Resources_Logs.Category_Error, Resources_Logs.ExceptionMessage, new string[] { string.Format(Resources_Migration.Validation_Migration_SetRoleAssignment_Error, roleAssignment.Member.Title, list.Title, targetPath) });
+                                            roleProgressReport.UploadState = CMPackageCloudUploadState.Faulted;
+                                            return;
+                                        }
+
                                         await _storageClient.WriteTargetUsersAsync(new CMPackageCloudStorageClient.MappedUsers() { WebId = this.targetWeb.ID, ListId = new Guid(_listid), SourceId = roleAssignment.Member.Id, SourceName = roleAssignment.Member.LoginName, TargetId = targetID, TargetName = targetUser }).ConfigureAwait(false);
 
                                         await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation() { WebId = this.targetWeb.ID, ListId = new Guid(_listid), SourceUrl = _contextUrl, TargetUrl = targetWeb.Url, Action = Resources_Reports.Migration, Object = roleAssignment.Member.LoginName, Status = Resources_Reports.Success, Remarks = string.Format(Resources_Reports.Target_ListInfo, memberType), Category = Resources_Reports.ListLevelSecurity }).ConfigureAwait(false);
@@ -306,9 +319,12 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         // per list. Nothing is added when every member resolved.
                         _remarks = _remarks + ((unresolvedUsers.Count > 0) ? String.Format(Resources_Migration.MigrateListPermission_UnresolvedUsers, String.Join(Globalization.SPACE, unresolvedUsers)) : "");
 
-                        progressReport.PercentageCompleted = 100;
-                        progressReport.UploadState = CMPackageCloudUploadState.Completed;
-                        progressReport.Status = Globalization.GENERATE_PING_SUCCESS;
+                        if (progressReport.UploadState != CMPackageCloudUploadState.Cancelled)
+                        {
+                            progressReport.PercentageCompleted = 100;
+                            progressReport.UploadState = CMPackageCloudUploadState.Completed;
+                            progressReport.Status = Globalization.GENERATE_PING_SUCCESS;
+                        }
                     }
                 }
                 else
