@@ -111,9 +111,12 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     this._remarks += (unresolvedUsers.Count > 0) ? string.Format(Labels.PCLoMJKheQBEADUhCbAYbHVeaNEJ, string.Join(Labels.PCLoMJbWBgDUV, unresolvedUsers)) : "";
 
                     #region Progress Reporting
-                    progressReport.PercentageCompleted = 100;
-                    progressReport.UploadState = CMPackageCloudUploadState.Completed;
-                    progressReport.Status = Labels.PCLoMJPHrHLgDxgoFNFGinyQDAIyBBqMHpw;
+                    if (progressReport.UploadState != CMPackageCloudUploadState.Cancelled)
+                    {
+                        progressReport.PercentageCompleted = 100;
+                        progressReport.UploadState = CMPackageCloudUploadState.Completed;
+                        progressReport.Status = Labels.PCLoMJPHrHLgDxgoFNFGinyQDAIyBBqMHpw;
+                    }
                     #endregion
                 }
             }
