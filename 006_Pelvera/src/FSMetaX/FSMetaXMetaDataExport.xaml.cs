@@ -478,6 +478,8 @@ namespace Pelvera.FSMetaX
             }
             catch (Exception)
             {
+                // The Generate handler reports the error, as it does for the first item.
+                throw;
             }
         }
 
@@ -945,7 +947,7 @@ namespace Pelvera.FSMetaX
                                     {
                                         var a = string.Empty;
                                         SpecificfileProperties = _specificProperties[k];
-                                        var o = customattributes.Where(m => m.Key == SpecificfileProperties).Select(n => n.Value).FirstOrDefault();
+                                        var o = customattributes.Where(m => m.Key == tst).Select(n => n.Value).FirstOrDefault();
                                         if (o != null)
                                         {
                                             value = o.ToString();
@@ -964,7 +966,7 @@ namespace Pelvera.FSMetaX
                                     {
                                         var a = string.Empty;
                                         SpecificfileProperties = _specificProperties[k];
-                                        var o = specficattributes.Where(m => m.Key == SpecificfileProperties).Select(n => n.Value).FirstOrDefault();
+                                        var o = specficattributes.Where(m => m.Key == tst).Select(n => n.Value).FirstOrDefault();
                                         if (o != null)
                                         {
                                             value = o.ToString();
@@ -1067,7 +1069,7 @@ namespace Pelvera.FSMetaX
                                         var a = string.Empty;
 
                                         SpecificfileProperties = _specificProperties[k];
-                                        var o = specialValues.Where(m => m.Key == SpecificfileProperties).Select(n => n.Value).FirstOrDefault();
+                                        var o = specialValues.Where(m => m.Key == _specificProperties[k].Remove(0, ind + 1)).Select(n => n.Value).FirstOrDefault();
 
                                         if (o != null)
                                         {
@@ -1121,6 +1123,16 @@ namespace Pelvera.FSMetaX
                                         else
                                         {
                                             value = "";
+                                            PropertyValuesDictionary.Add(SpecificfileProperties, value);
+                                        }
+                                    }
+                                    else if (fsfiles.CustomProperties.GetItem.ContainsKey(_specificProperties[k].ToLower()))
+                                    {
+                                        SpecificfileProperties = _specificProperties[k];
+                                        object o = fsfiles.CustomProperties.GetItem[_specificProperties[k].ToLower()];
+                                        value = o != null ? o.ToString() : "";
+                                        if (!PropertyValuesDictionary.ContainsKey(SpecificfileProperties))
+                                        {
                                             PropertyValuesDictionary.Add(SpecificfileProperties, value);
                                         }
                                     }
@@ -1234,7 +1246,7 @@ namespace Pelvera.FSMetaX
                                         var a = string.Empty;
 
                                         SpecificfileProperties = _specificProperties[k];
-                                        var o = specialValues.Where(m => m.Key == SpecificfileProperties).Select(n => n.Value).FirstOrDefault();
+                                        var o = specialValues.Where(m => m.Key == _specificProperties[k].Remove(0, ind + 1).TrimStart()).Select(n => n.Value).FirstOrDefault();
 
                                         if (o != null)
                                         {
@@ -1342,11 +1354,11 @@ namespace Pelvera.FSMetaX
                                     string SpecificfileProperties = "";
                                     var a = string.Empty;
                                     SpecificfileProperties = _specificProperties[k];
-                                    // The lookup uses the name after the backslash, while the
-                                    // value is fetched with the full column entry as the key.
+                                    // Both the lookup and the value use the name after the
+                                    // backslash.
                                     if (specialValues.ContainsKey(_specificProperties[k].Remove(0, ind + 1)))
                                     {
-                                        var o = specialValues.Where(m => m.Key == SpecificfileProperties).Select(n => n.Value).FirstOrDefault();
+                                        var o = specialValues.Where(m => m.Key == _specificProperties[k].Remove(0, ind + 1)).Select(n => n.Value).FirstOrDefault();
 
                                         if (o != null)
                                         {
