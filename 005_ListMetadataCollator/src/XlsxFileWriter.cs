@@ -96,7 +96,7 @@ namespace ListMetadataCollator
                     {
                         Id = _metadataExtractor._workBookPart.GetIdOfPart(newWorksheetPart),
                         SheetId = _metadataExtractor.sheetId,
-                        Name = _workSheetName
+                        Name = _workSheetName.Length > 31 ? _workSheetName.Substring(0, 31) : _workSheetName
                     };
                     sheets.Append(sheet);
                     // From here on the worksheet XML is streamed. Elements must be ended in
@@ -233,8 +233,13 @@ namespace ListMetadataCollator
                                     value = XmlConvert.DecodeName(value);
                                     // Integers are tried before doubles, so "42" is stored as 42
                                     // rather than 42.0. Parsing uses the current culture, so "1,5"
-                                    // can become 1.5 under some locales.
-                                    if (Int64.TryParse(value, out longValue))
+                                    // can become 1.5 under some locales. Digits with leading zeros
+                                    // stay text, so "007" keeps its zeros.
+                                    if (value != null && value.Length > 1 && value[0] == '0' && Int64.TryParse(value, out longValue))
+                                    {
+                                        XlsxMetadataExtractor.AppendTextCell(excelColumnNames[columnIndex] + _rowIndex, value, _writer, 0);
+                                    }
+                                    else if (Int64.TryParse(value, out longValue))
                                     {
                                         value = longValue.ToString();
                                         // The cell reference is the column letter plus the row
