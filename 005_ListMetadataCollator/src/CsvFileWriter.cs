@@ -189,11 +189,15 @@ namespace ListMetadataCollator
                                     {
                                         value = "";
                                     }
-                                    // Integers are tried before doubles so whole numbers keep
-                                    // their exact digits, e.g. "007" becomes "7". Doubles are
+                                    // Digits with leading zeros stay as they are, e.g. "007".
+                                    // Other integers are tried before doubles. Doubles are
                                     // reformatted with the current culture, e.g. "1.50" becomes
                                     // "1.5".
-                                    if (long.TryParse(value, out longValue))
+                                    if (value.Length > 1 && value[0] == '0' && long.TryParse(value, out longValue))
+                                    {
+                                        CsvMetadataExtractor.AppendTextCell(value, _writer);
+                                    }
+                                    else if (long.TryParse(value, out longValue))
                                     {
                                         value = longValue.ToString();
                                         CsvMetadataExtractor.AppendNumericCell(value, _writer);
