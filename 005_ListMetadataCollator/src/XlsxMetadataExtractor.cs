@@ -287,15 +287,17 @@ namespace ListMetadataCollator
                     }
                     catch(Exception ex)
                     {
-                        // Any failure is logged and then swallowed, so the caller cannot tell a
-                        // partial file from a complete one.
+                        // Any failure is logged and passed on, so the caller can tell a partial
+                        // file from a complete one.
                         LogService.ActiveLogWriter.WriteLine(Guid.NewGuid(), "EXPXL295", ex.Message);
+                        throw;
                     }
                 }
             }
             catch(Exception ex)
             {
                 LogService.ActiveLogWriter.WriteLine(Guid.NewGuid(), "EXPXL295", ex.Message);
+                throw;
             }
         }
 
@@ -622,7 +624,7 @@ namespace ListMetadataCollator
                                             }
                                             else if (double.TryParse(value, out dblValue))
                                             {
-                                                value = dblValue.ToString();
+                                                value = dblValue.ToString(CultureInfo.InvariantCulture);
                                                 AppendNumericCell(arr[i] + rowIndex.ToString(), value, _writer, 0);
                                             }
                                             else
@@ -702,7 +704,7 @@ namespace ListMetadataCollator
                                         }
                                         else if (double.TryParse(value, out dblValue))
                                         {
-                                            value = dblValue.ToString();
+                                            value = dblValue.ToString(CultureInfo.InvariantCulture);
                                             AppendNumericCell(arr[i] + rowIndex.ToString(), value, _writer, 0);
                                         }
                                         else
