@@ -775,7 +775,12 @@ namespace Pelvera.SPArchiver.Core.Export
                                             // long is tried before double so that large integers
                                             // keep every digit. For example, "12345678901234567"
                                             // survives as a long but would be rounded as a double.
-                                            if (long.TryParse(value, out lng))
+                                            // Digits with leading zeros stay text, e.g. "007".
+                                            if (value != null && value.Length > 1 && value[0] == '0' && value.All(char.IsDigit))
+                                            {
+                                                AppendTextCell(columnAlphabet[i] + rowIndex.ToString(), value, _writer, 0);
+                                            }
+                                            else if (long.TryParse(value, out lng))
                                             {
                                                 value = lng.ToString();
                                                 AppendNumericCell(columnAlphabet[i] + rowIndex.ToString(), value, _writer, 0);
