@@ -85,11 +85,11 @@ namespace ListMetadataCollator.Tests
             }
         }
 
-        // A field the item lacks gives an empty cell; whole numbers lose leading zeros; encoded
+        // A field the item lacks gives an empty cell; digits keep their leading zeros; encoded
         // names are decoded; text is trimmed before it is quoted.
         [Theory]
         [InlineData(null, "\"\"")]
-        [InlineData("007", "\"7\"")]
+        [InlineData("007", "\"007\"")]
         [InlineData("Q1_x0020_Plan", "\"Q1 Plan\"")]
         [InlineData("  Plan  ", "\"Plan\"")]
         public void CsvCellValueIsNormalisedBeforeItIsQuoted(string title, string cell)
@@ -134,6 +134,30 @@ namespace ListMetadataCollator.Tests
                 var data = doc.WorkbookPart.WorksheetParts.Single().Worksheet.Descendants<Row>().Skip(1).Select(r => r.Elements<Cell>().ElementAt(1)).ToList();
                 Assert.Equal(new[] { "B2", "B3" }, data.Select(c => c.CellReference.Value));
                 Assert.Equal(new[] { "Report", "Plan" }, data.Select(c => c.CellValue.Text));
+            }
+        }
+
+        // A list title longer than Excel's 31 characters gives a sheet name cut to 31, and the
+        // header cells are addressed on their own row like the data cells.
+        [Fact]
+        public void XlsxSheetOfLongListTitleFitsExcelAndHeaderCellsCarryTheirRow()
+        {
+            string path = Path.Combine(_folder, "Docs.XLSX");
+            string title = "Project Documents of the Marketing Department";
+            var extractor = new XlsxMetadataExtractor { _fileName = path };
+            extractor.CreateDocument();
+            var writer = new XlsxFileWriter(title, extractor, _fields, _display);
+            writer.CreateNewWorkSheetPartForLibrary();
+            writer.WriteColumnsInSheet();
+            writer.CloseWriter();
+            extractor.CloseDocument();
+
+            using (var doc = SpreadsheetDocument.Open(path, false))
+            {
+                var sheet = doc.WorkbookPart.Workbook.Sheets.Elements<Sheet>().Single();
+                Assert.Equal(title.Substring(0, 31), sheet.Name.Value);
+                var header = ((WorksheetPart)doc.WorkbookPart.GetPartById(sheet.Id)).Worksheet.Descendants<Row>().Single();
+                Assert.Equal(new[] { "A1", "B1", "C1", "D1" }, header.Elements<Cell>().Select(c => c.CellReference.Value));
             }
         }
 
