@@ -156,7 +156,7 @@ namespace Pelvera.FSMetaX.Tests
             writer.CreateDocument(csv, _columns);
             writer.WriteRowsInSheet(row);
             writer.Closewriter();
-            Assert.Equal("=\"a.txt\",=\"\",=\"5\",", File.ReadAllLines(csv).Single());
+            Assert.Equal("=\"a.txt\",=\"\",=\"005\",", File.ReadAllLines(csv).Single());
 
             string xlsx = Path.Combine(_root, "report.XLSX");
             var extractor = new XlsxMetadataExtractor { _fileName = xlsx };
@@ -170,7 +170,7 @@ namespace Pelvera.FSMetaX.Tests
             {
                 var cells = doc.WorkbookPart.WorksheetParts.Single().Worksheet.Descendants<Row>().Last().Elements<Cell>().ToList();
                 Assert.Equal(new[] { "A2", "C2" }, cells.Select(c => c.CellReference.Value));
-                Assert.Equal("5", cells[1].CellValue.Text);
+                Assert.Equal("005", cells[1].CellValue.Text);
             }
         }
     }
