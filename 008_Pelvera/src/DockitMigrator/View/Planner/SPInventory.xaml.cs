@@ -419,12 +419,15 @@ namespace DockitMigrator.View.Planner
                     }
                     // The storyboards are stopped before the totals are stored and before the UI
                     // swaps the animated bars for the final labels.
+                    Dispatcher.Invoke(() =>
+                    {
                     sb1.Stop();
                     sb2.Stop();
                     sb3.Stop();
                     sb4.Stop();
                     sb5.Stop();
                     sb6.Stop();
+                    });
                     StoreValuesToConnectionPage();
 
                     // Update UI about migration completion.
