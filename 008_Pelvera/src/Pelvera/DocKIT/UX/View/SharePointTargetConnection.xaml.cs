@@ -484,9 +484,9 @@ namespace Pelvera.DocKIT.UX.View
                         Cookies = msOnlineClaimsHelper.CookieContainer;
 
                         _userName = networkCredential.UserName;
-                        // The raw box text is kept here, not the credential's password, so the
-                        // value saved with the profile is what the user typed.
-                        _password = txtPassword.Password;
+                        // The credential's password is kept, not the raw box text, so with a
+                        // masked entry the saved profile password is what goes through AddProfile.
+                        _password = networkCredential.Password;
 
                         if (networkCredential.UserName != "")
                         {
