@@ -729,87 +729,94 @@ namespace Pelvera.DocKIT.UX.View
         /// </summary>
         private async void LoadCredential_Click(object sender, System.Windows.RoutedEventArgs e)
         {
-            ProjectHistoryDetailsViewModel projectHistoryDetailsViewModel = this.DataContext as ProjectHistoryDetailsViewModel;
-            // This is async void with no try block, so any failure here, including a null
-            // DataContext or missing settings file, propagates as an unhandled exception on the
-            // dispatcher.
-            var jobSettings = await XmlSerializationManager<ProjectSettings>.DeserializeAsync(Path.Combine(projectHistoryDetailsViewModel._historyPath, Labelconstants.Credentials, Labelconstants.projectsettingsxml));
-            SPOnlineClaimsContext _targetContext = null;
-            ICredentials targetCredentials = default(ICredentials);
-            CookieContainer targetCookies = default(CookieContainer);
-
-            // It replaces the process-wide Product.Project with this job's settings, which affects
-            // any other code that reads it.
-            Product.Project = jobSettings;
-            if (Product.Project.profileManager.TargetAuthenticationMode == SPAuthenticationMode.SharedCookie)
+            try
             {
-                targetCookies = await SPOnlineClaimsContext.GetCookiesAsync(Product.Project.Url, false);
+                ProjectHistoryDetailsViewModel projectHistoryDetailsViewModel = this.DataContext as ProjectHistoryDetailsViewModel;
+                // Any failure here, including a null DataContext or missing settings file, is caught
+                // and logged.
+                var jobSettings = await XmlSerializationManager<ProjectSettings>.DeserializeAsync(Path.Combine(projectHistoryDetailsViewModel._historyPath, Labelconstants.Credentials, Labelconstants.projectsettingsxml));
+                SPOnlineClaimsContext _targetContext = null;
+                ICredentials targetCredentials = default(ICredentials);
+                CookieContainer targetCookies = default(CookieContainer);
 
-                // An empty container or one holding a single cookie is treated as no sign-in, and
-                // cookies are requested again with the flag set to true.
-                if (targetCookies == null || targetCookies.Count <= 1)
+                // It replaces the process-wide Product.Project with this job's settings, which affects
+                // any other code that reads it.
+                Product.Project = jobSettings;
+                if (Product.Project.profileManager.TargetAuthenticationMode == SPAuthenticationMode.SharedCookie)
                 {
-                    targetCookies = await SPOnlineClaimsContext.GetCookiesAsync(Product.Project.Url, true);
-                }
-            }
-            else if (string.IsNullOrWhiteSpace(Product.Project.profileManager.TargetProfileName) && Product.Project.profileManager.TargetAuthenticationMode != SPAuthenticationMode.SharedCookie)
-            {
-                // The dialog is built and given a callback on the dispatcher, but it is not shown
-                // here. The callback fills the credentials and cookies only when Result is true.
-                await Application.Current.Dispatcher.BeginInvoke(new Action(() =>
-                {
-                    CredentialDialog dialog = new CredentialDialog(Product.Project.Url, Product.Project.MigrationJobType, Product.Project.profileManager.TargetAuthenticationMode, MigrationEnvironmentTypes.Target, Product.Project.profileManager.TargetProfileName, true);
-                    dialog.URLText = Labelconstants.TimeoutError;
-                    dialog.OnSuccess = () =>
+                    targetCookies = await SPOnlineClaimsContext.GetCookiesAsync(Product.Project.Url, false);
+
+                    // An empty container or one holding a single cookie is treated as no sign-in, and
+                    // cookies are requested again with the flag set to true.
+                    if (targetCookies == null || targetCookies.Count <= 1)
                     {
-                        if (dialog.Result)
-                        {
-                            targetCredentials = dialog.Credentials;
-                            targetCookies = dialog.Cookies;
-                        }
-
-                        dialog.Close();
-                        return Task.FromResult(true);
-                    };
-                }));
-            }
-            else
-            {
-                // Browser mode derives cookies from the stored profile's user name and password.
-                // Other modes use the network credential alone, leaving the cookies null.
-                if (Product.Project.profileManager.TargetAuthenticationMode == SPAuthenticationMode.Browser)
+                        targetCookies = await SPOnlineClaimsContext.GetCookiesAsync(Product.Project.Url, true);
+                    }
+                }
+                else if (string.IsNullOrWhiteSpace(Product.Project.profileManager.TargetProfileName) && Product.Project.profileManager.TargetAuthenticationMode != SPAuthenticationMode.SharedCookie)
                 {
-                    targetCredentials = ProfileManagerBase.GetNetworkCredential(Product.Project.profileManager.TargetProfileName.Trim());
-                    var createCred = ((NetworkCredential)targetCredentials);
-                    var msOnlineClaimsHelper = new MsOnlineClaimsHelper(
-                       Product.Project.Url,
-                       createCred.UserName,
-                       createCred.Password);
-                    targetCookies = msOnlineClaimsHelper.CookieContainer;
+                    // The dialog is built, given a callback and shown on the dispatcher. The callback
+                    // fills the credentials and cookies only when Result is true.
+                    await Application.Current.Dispatcher.BeginInvoke(new Action(() =>
+                    {
+                        CredentialDialog dialog = new CredentialDialog(Product.Project.Url, Product.Project.MigrationJobType, Product.Project.profileManager.TargetAuthenticationMode, MigrationEnvironmentTypes.Target, Product.Project.profileManager.TargetProfileName, true);
+                        dialog.URLText = Labelconstants.TimeoutError;
+                        dialog.OnSuccess = () =>
+                        {
+                            if (dialog.Result)
+                            {
+                                targetCredentials = dialog.Credentials;
+                                targetCookies = dialog.Cookies;
+                            }
+
+                            dialog.Close();
+                            return Task.FromResult(true);
+                        };
+                        dialog.ShowDialog();
+                    }));
                 }
                 else
                 {
-                    targetCredentials = ProfileManagerBase.GetNetworkCredential(Product.Project.profileManager.TargetProfileName.Trim());
+                    // Browser mode derives cookies from the stored profile's user name and password.
+                    // Other modes use the network credential alone, leaving the cookies null.
+                    if (Product.Project.profileManager.TargetAuthenticationMode == SPAuthenticationMode.Browser)
+                    {
+                        targetCredentials = ProfileManagerBase.GetNetworkCredential(Product.Project.profileManager.TargetProfileName.Trim());
+                        var createCred = ((NetworkCredential)targetCredentials);
+                        var msOnlineClaimsHelper = new MsOnlineClaimsHelper(
+                           Product.Project.Url,
+                           createCred.UserName,
+                           createCred.Password);
+                        targetCookies = msOnlineClaimsHelper.CookieContainer;
+                    }
+                    else
+                    {
+                        targetCredentials = ProfileManagerBase.GetNetworkCredential(Product.Project.profileManager.TargetProfileName.Trim());
+                    }
                 }
-            }
 
-            // Without cookies the target context stays null and the verifier receives null.
-            if (targetCookies != null)
-            {
-                _targetContext = await SPOnlineClaimsContext.CreateContextAsync(Product.Project.Url, targetCookies);
-            }
-
-            // FirstOrDefault yields null when no file matches the log pattern, and that null is
-            // passed to the verifier.
-            String logFile = Directory.GetFiles(projectHistoryDetailsViewModel._historyPath, Labelconstants.LogFileSearchPattern).FirstOrDefault();
-            // The verifier is disposed even if mounting fails. The verification runs only after a
-            // successful mount.
-            using (var mounter = new FileSystemSourcePostMigrationVerifier(_targetContext, jobSettings, logFile))
-            {
-                if (await mounter.MountAsync())
+                // Without cookies the target context stays null and the verifier receives null.
+                if (targetCookies != null)
                 {
-                    await mounter.CommenceAsync();
+                    _targetContext = await SPOnlineClaimsContext.CreateContextAsync(Product.Project.Url, targetCookies);
                 }
+
+                // FirstOrDefault yields null when no file matches the log pattern, and that null is
+                // passed to the verifier.
+                String logFile = Directory.GetFiles(projectHistoryDetailsViewModel._historyPath, Labelconstants.LogFileSearchPattern).FirstOrDefault();
+                // The verifier is disposed even if mounting fails. The verification runs only after a
+                // successful mount.
+                using (var mounter = new FileSystemSourcePostMigrationVerifier(_targetContext, jobSettings, logFile))
+                {
+                    if (await mounter.MountAsync())
+                    {
+                        await mounter.CommenceAsync();
+                    }
+                }
+            }
+            catch (Exception ex)
+            {
+                Logging.LogService.ActiveLogWriter.WriteError(Guid.NewGuid(), Labelconstants.Dockit, nameof(LoadCredential_Click), new string[] { ex.Message });
             }
         }
     }
