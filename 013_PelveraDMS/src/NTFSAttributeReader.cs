@@ -142,7 +142,7 @@ namespace Pelvera.DMS
         /// </summary>
         string[] GetSecurityIdentifierArray(string userName)
         {
-            PrincipalContext context = new PrincipalContext(ContextType.ApplicationDirectory);
+            PrincipalContext context = new PrincipalContext(ContextType.Domain);
             GroupPrincipal group = null;
             UserPrincipal userPrincipal = new UserPrincipal(context);
             userPrincipal.SamAccountName = userName;
@@ -190,6 +190,12 @@ namespace Pelvera.DMS
                     }
                 }
 
+            }
+
+            // When only a group matched, its own SID is the only entry.
+            if (userPrincipal == null)
+            {
+                return new string[] { group.Sid.Value };
             }
 
             // Builds the identity from the user principal name; element 0 holds the user's SID and
