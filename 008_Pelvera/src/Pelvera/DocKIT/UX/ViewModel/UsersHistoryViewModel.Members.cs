@@ -173,11 +173,11 @@ namespace Pelvera.DocKIT.UX.ViewModel
             }
             if (statistics.StartTime != DateTime.MinValue)
             {
-                item.StartTime = $"{statistics.StartTime.ToLocalTime().ToShortDateString()} (UTC) {statistics.StartTime.ToLocalTime().ToShortTimeString()}";
+                item.StartTime = $"{statistics.StartTime.ToUniversalTime().ToShortDateString()} (UTC) {statistics.StartTime.ToUniversalTime().ToShortTimeString()}";
             }
             if (statistics.EndTime != DateTime.MinValue)
             {
-                item.EndTime = $"{statistics.EndTime.ToLocalTime().ToShortDateString()} (UTC) {statistics.EndTime.ToLocalTime().ToShortTimeString()}";
+                item.EndTime = $"{statistics.EndTime.ToUniversalTime().ToShortDateString()} (UTC) {statistics.EndTime.ToUniversalTime().ToShortTimeString()}";
             }
             return new ProjectHistoryDetailsViewModel
             {
