@@ -220,7 +220,7 @@ using SPUIManagement.Wizards.Views;
                         var item = new SharePointItemModel();
                         item.UniqID = breakItem.UniqID;
                         item.DisplayName = title;
-                        item.SiteUrl = context.Web.Url;
+                        item.SiteUrl = url;
                         item.ItemCategory = SharePointItemCategory.Site;
                         item.Icon = webIcon;
                         _sharePointItems.Add(item);
