@@ -309,7 +309,7 @@ namespace FSUIManagement.Wizard.Pages
                 _listTaskSettings.TaskName = txtExportTaskName.Text.Trim();
                 _listTaskSettings.Description = txtDescription.Text.Trim();
                 _listTaskSettings.TaskName = txtExportTaskName.Text.Trim();
-                _listTaskSettings.CategoryName = ((ColorInfo)cbColor.SelectedItem).Name;
+                _listTaskSettings.CategoryName = cbColor.SelectedItem is ColorInfo ? ((ColorInfo)cbColor.SelectedItem).Name : _listTaskSettings.CategoryName;
                 // The type is forced here so that a list task is always saved as AllListMigration.
                 _listTaskSettings.TaskType = CommonTypes.AllListMigration;
 
