@@ -151,8 +151,7 @@ namespace FSUIManagement.Dialogs
                     chkMonthDec.Content = m_resourceManger.GetString(this.Name + "_" + chkMonthDec.Name);
                     cmdOK.Content = m_resourceManger.GetString(this.Name + "_" + cmdOK.Content);
                     BtnCancel.Content = m_resourceManger.GetString(this.Name + "_" + BtnCancel.Content);
-                    // This replaces the whole window content with a string, not just the title.
-                    this.Content = m_resourceManger.GetString(this.Name + "_Window");
+                    this.Title = m_resourceManger.GetString(this.Name + "_Window");
 
                 }
             }
