@@ -286,6 +286,11 @@ namespace SPUIManagement.SPUIUserControl
         public bool Validate(FilterType filterType)
         {
             FieldInfo Info = (FieldInfo)FieldCombo.SelectedItem;
+            // Blank and NotBlank take no value, so a row with either is complete.
+            if (GetOperator() == CurrentConstants.StrBlankTag || GetOperator() == CurrentConstants.StrNotBlankTag)
+            {
+                return true;
+            }
             if (filterType == FilterType.Web)
             {
                 if (Info != null)
@@ -344,7 +349,7 @@ namespace SPUIManagement.SPUIUserControl
                     }
                     else if (Info.FieldType == "Date")
                     {
-                        if (string.IsNullOrWhiteSpace(ValueTextBox.Text.Trim()))
+                        if (ValuePicker.Text == string.Empty)
                         {
                             return false;
                         }
@@ -409,7 +414,7 @@ namespace SPUIManagement.SPUIUserControl
                     }
                     else if (Info.FieldType == "Date")
                     {
-                        if (string.IsNullOrWhiteSpace(ValueTextBox.Text.Trim()))
+                        if (ValuePicker.Text == string.Empty)
                         {
                             return false;
                         }
@@ -474,7 +479,7 @@ namespace SPUIManagement.SPUIUserControl
                     }
                     else if (Info.FieldType == "Date")
                     {
-                        if (string.IsNullOrWhiteSpace(ValueTextBox.Text.Trim()))
+                        if (ValuePicker.Text == string.Empty)
                         {
                             return false;
                         }
@@ -539,7 +544,7 @@ namespace SPUIManagement.SPUIUserControl
                     }
                     else if (Info.FieldType == "Date")
                     {
-                        if (string.IsNullOrWhiteSpace(ValueTextBox.Text))
+                        if (ValuePicker.Text == string.Empty)
                         {
                             return false;
                         }
