@@ -272,11 +272,10 @@ namespace SPUIManagement.Dialogs
 
                 CategoriesGrid.Items.Remove(categoryInfo);
 
-                // Names are compared here ignoring case, while the add path compares
-                // case-sensitively.
+                // Names are compared exactly, as the add path compares them.
                 foreach (System.Xml.XmlElement element in xmlDocument.GetElementsByTagName(Properties.Resources.Category))
                 {
-                    if (string.Equals(element.Attributes[Properties.Resources.Name].Value, categoryInfo.Name, StringComparison.InvariantCultureIgnoreCase))
+                    if (string.Equals(element.Attributes[Properties.Resources.Name].Value, categoryInfo.Name, StringComparison.Ordinal))
                     {                        
                         xmlDocument.DocumentElement.RemoveChild(element);
                         // Saving and breaking on the first match removes only one element, and it
