@@ -228,8 +228,9 @@ namespace SPUIManagement.Wizards.Views
                 // previous template name.
                 _movingPage.TaskSettings.Lookup.PermissionMappingTemplate = _templateName;
             }
-            catch (Exception)
+            catch (Exception ex)
             {
+                MessageBox.Show(ex.Message);
             }
         }
         #endregion
