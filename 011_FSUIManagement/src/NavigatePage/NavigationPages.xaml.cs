@@ -758,6 +758,26 @@ namespace FSUIManagement.NavigatePage
             btnNext.Visibility = Visibility.Visible;
         }
 
+        /// <summary>
+        /// Validates and saves the migration settings page, when it was ever created, before a
+        /// toolbar jump to the last step. False, with the error indicator shown, keeps the user
+        /// where they are.
+        /// </summary>
+        private bool SaveMigrationSettingsIfOpened()
+        {
+            if (_fsMigrationSettingsPage != null)
+            {
+                if (!_fsMigrationSettingsPage.ValidateMigrationSettings())
+                {
+                    _fsMigrationSettingsPage.ErrorIndicator.Visibility = Visibility.Visible;
+                    return false;
+                }
+                _fsMigrationSettingsPage.ErrorIndicator.Visibility = Visibility.Collapsed;
+                _fsMigrationSettingsPage.SaveMigrationSettings();
+            }
+            return true;
+        }
+
         private void btnFinishJob_Click(object sender, RoutedEventArgs e)
         {
             // Leaving an earlier step through the toolbar validates and saves it first, as Next
@@ -770,15 +790,9 @@ namespace FSUIManagement.NavigatePage
                 }
                 _dragDrop.Save();
             }
-            if (_fsMigrationSettingsPage != null)
+            if (!SaveMigrationSettingsIfOpened())
             {
-                if (!_fsMigrationSettingsPage.ValidateMigrationSettings())
-                {
-                    _fsMigrationSettingsPage.ErrorIndicator.Visibility = Visibility.Visible;
-                    return;
-                }
-                _fsMigrationSettingsPage.ErrorIndicator.Visibility = Visibility.Collapsed;
-                _fsMigrationSettingsPage.SaveMigrationSettings();
+                return;
             }
             if (FSUIManagementFrame.Content is TaskSettingsPage)
             {
@@ -907,15 +921,9 @@ namespace FSUIManagement.NavigatePage
             // CanMoveToNextStep or edit mode before they can jump to the last step.
             if (CanMoveToNextStep || _isEditMode)
             {
-                if (_fsMigrationSettingsPage != null)
+                if (!SaveMigrationSettingsIfOpened())
                 {
-                    if (!_fsMigrationSettingsPage.ValidateMigrationSettings())
-                    {
-                        _fsMigrationSettingsPage.ErrorIndicator.Visibility = Visibility.Visible;
-                        return;
-                    }
-                    _fsMigrationSettingsPage.ErrorIndicator.Visibility = Visibility.Collapsed;
-                    _fsMigrationSettingsPage.SaveMigrationSettings();
+                    return;
                 }
                 if (_taskSettingsPage == null)
                 {
