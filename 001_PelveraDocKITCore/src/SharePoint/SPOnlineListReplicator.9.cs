@@ -147,6 +147,17 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     foreach (var roleBinding in roleBindings.Nodes())
                     {
                         var roleBindingElm = (XElement) roleBinding;
+                        // A refused binding request is logged and leaves the principal not fully granted.
+                        void LogRefusedBinding(HttpResponseMessage refused)
+                        {
+                            allBindingsGranted = false;
+                            LogService.ActiveLogWriter.WriteError(Guid.Empty, ata.hki(), ata.jej(),
+                                string.Format(ata.jek(),
+                                    roleBindingElm.Attribute(ata.г()).Value,
+                                    list.Title,
+                                    targetPath),
+                                refused.StatusCode.ToString());
+                        }
                         // Failures are caught per binding, so one bad role name or request does
                         // not stop the remaining bindings from being granted.
                         try
@@ -197,13 +208,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                             }
                                             else
                                             {
-                                                allBindingsGranted = false;
-                                                LogService.ActiveLogWriter.WriteError(Guid.Empty, ata.hki(), ata.jej(),
-                                                    string.Format(ata.jek(),
-                                                        roleBindingElm.Attribute(ata.г()).Value,
-                                                        list.Title,
-                                                        targetPath),
-                                                    response.StatusCode.ToString());
+                                                LogRefusedBinding(response);
                                             }
                                         }
                                         // Moves on to the next comma-separated part, skipping the
@@ -225,13 +230,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                         }
                                         else
                                         {
-                                            allBindingsGranted = false;
-                                            LogService.ActiveLogWriter.WriteError(Guid.Empty, ata.hki(), ata.jej(),
-                                                string.Format(ata.jek(),
-                                                    roleBindingElm.Attribute(ata.г()).Value,
-                                                    list.Title,
-                                                    targetPath),
-                                                response.StatusCode.ToString());
+                                            LogRefusedBinding(response);
                                         }
                                     }
                                 }
@@ -254,13 +253,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                 }
                                 else
                                 {
-                                    allBindingsGranted = false;
-                                    LogService.ActiveLogWriter.WriteError(Guid.Empty, ata.hki(), ata.jej(),
-                                        string.Format(ata.jek(),
-                                            roleBindingElm.Attribute(ata.г()).Value,
-                                            list.Title,
-                                            targetPath),
-                                        response.StatusCode.ToString());
+                                    LogRefusedBinding(response);
                                 }
                             }
                         }
