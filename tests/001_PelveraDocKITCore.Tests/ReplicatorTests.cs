@@ -77,6 +77,34 @@ namespace Pelvera.DocKIT.Core.Tests
         }
 
         /// <summary>
+        /// Replicates the stand-in's /sites/s web into /sites/t through the site replicator, as a
+        /// web entity of a run does, and gives the replicator back.
+        /// </summary>
+        private static async Task<SPOnlineSiteReplicator> ReplicateSourceWebAsync(StandInServer server, ProjectSettings project)
+        {
+            Product.Project = project;
+            var cookies = new CookieContainer();
+            cookies.Add(new Uri(server.BaseUrl), new Cookie("StandInUser", "ann"));
+            try
+            {
+                using (var source = await SPClaimsContext.CreateContextAsync(server.BaseUrl + "/sites/s", new NetworkCredential("admin", "secret", "standin")))
+                using (var target = await SPOnlineClaimsContext.CreateContextAsync(server.BaseUrl + "/sites/t", cookies))
+                using (var client = new CMPackageCloudStorageClient(target, source, project) { ProgressReporter = new CloudStorageClientTests.SynchronousProgress<CMPackageCloudUploadProgressReport>(r => { }), StatisticsReporter = new CloudStorageClientTests.SynchronousProgress<CMPackageCloudUploadStatisticsReport>(r => { }) })
+                {
+                    var replicator = new SPOnlineSiteReplicator(client);
+                    var web = await source.GetWebAsync(server.BaseUrl + "/sites/s");
+                    var result = await replicator.ReplicateWebToWebApps(web, server.BaseUrl + "/sites/t", new CMPackageCloudImportEntity { SourcePath = web.Url, TargetPath = server.BaseUrl + "/sites/t" });
+                    Assert.True(result.Result);
+                    return replicator;
+                }
+            }
+            finally
+            {
+                Product.Project = null;
+            }
+        }
+
+        /// <summary>
         /// A site column that refers to another list (a lookup) is kept for the lists' lookups and
         /// not created on the target web; a column of a plain kind is created there.
         /// </summary>
@@ -93,26 +121,8 @@ namespace Pelvera.DocKIT.Core.Tests
                 var project = new ProjectSettings { Name = "Columns" };
                 project.SiteElement.Features = false;
                 project.SiteElement.Permission = false;
-                Product.Project = project;
-                var cookies = new CookieContainer();
-                cookies.Add(new Uri(server.BaseUrl), new Cookie("StandInUser", "ann"));
-                try
-                {
-                    using (var source = await SPClaimsContext.CreateContextAsync(server.BaseUrl + "/sites/s", new NetworkCredential("admin", "secret", "standin")))
-                    using (var target = await SPOnlineClaimsContext.CreateContextAsync(server.BaseUrl + "/sites/t", cookies))
-                    using (var client = new CMPackageCloudStorageClient(target, source, project) { ProgressReporter = new CloudStorageClientTests.SynchronousProgress<CMPackageCloudUploadProgressReport>(r => { }), StatisticsReporter = new CloudStorageClientTests.SynchronousProgress<CMPackageCloudUploadStatisticsReport>(r => { }) })
-                    {
-                        var replicator = new SPOnlineSiteReplicator(client);
-                        var web = await source.GetWebAsync(server.BaseUrl + "/sites/s");
-                        var result = await replicator.ReplicateWebToWebApps(web, server.BaseUrl + "/sites/t", new CMPackageCloudImportEntity { SourcePath = web.Url, TargetPath = server.BaseUrl + "/sites/t" });
-                        Assert.True(result.Result);
-                        Assert.Equal(new[] { "Customer" }, replicator.LookupSiteFields.Select(f => f.InternalName));
-                    }
-                }
-                finally
-                {
-                    Product.Project = null;
-                }
+                var replicator = await ReplicateSourceWebAsync(server, project);
+                Assert.Equal(new[] { "Customer" }, replicator.LookupSiteFields.Select(f => f.InternalName));
 
                 using (var ctx = new ClientContext(server.BaseUrl + "/sites/t"))
                 {
@@ -140,24 +150,7 @@ namespace Pelvera.DocKIT.Core.Tests
                     + "{\"RootWeb\":{\"Title\":\"Target\",\"ServerRelativeUrl\":\"/sites/t\"},\"Users\":[{\"Id\":10,\"LoginName\":\"i:0#.w|standin\\\\bob\",\"Title\":\"Bob\"}]}]}");
                 var project = new ProjectSettings { Name = "Levels" };
                 project.SiteElement.Features = false;
-                Product.Project = project;
-                var cookies = new CookieContainer();
-                cookies.Add(new Uri(server.BaseUrl), new Cookie("StandInUser", "ann"));
-                try
-                {
-                    using (var source = await SPClaimsContext.CreateContextAsync(server.BaseUrl + "/sites/s", new NetworkCredential("admin", "secret", "standin")))
-                    using (var target = await SPOnlineClaimsContext.CreateContextAsync(server.BaseUrl + "/sites/t", cookies))
-                    using (var client = new CMPackageCloudStorageClient(target, source, project) { ProgressReporter = new CloudStorageClientTests.SynchronousProgress<CMPackageCloudUploadProgressReport>(r => { }), StatisticsReporter = new CloudStorageClientTests.SynchronousProgress<CMPackageCloudUploadStatisticsReport>(r => { }) })
-                    {
-                        var web = await source.GetWebAsync(server.BaseUrl + "/sites/s");
-                        var result = await new SPOnlineSiteReplicator(client).ReplicateWebToWebApps(web, server.BaseUrl + "/sites/t", new CMPackageCloudImportEntity { SourcePath = web.Url, TargetPath = server.BaseUrl + "/sites/t" });
-                        Assert.True(result.Result);
-                    }
-                }
-                finally
-                {
-                    Product.Project = null;
-                }
+                await ReplicateSourceWebAsync(server, project);
 
                 using (var ctx = new ClientContext(server.BaseUrl + "/sites/t"))
                 {
