@@ -81,17 +81,16 @@ namespace SPUIManagement.Dialogs
             }
             #endregion
 
-            // Setting Content replaces the page's whole visual tree with a plain string, so the
-            // grid, list and buttons built by InitializeComponent stop being shown, although
-            // lbDescription is still assigned below.
+            // The page title names the kind of query, and lbDescription explains how to skip
+            // filtering.
             if (IsFolderQuey)
             {
-                Content = "Folder query condition";
+                Title = "Folder query condition";
                 lbDescription.Text = "You can migrate only Folder(s) matching query condition.To ignore folder filtering, click Clear button";
             }
             else
             {
-                Content = "Document query condition";
+                Title = "Document query condition";
                 lbDescription.Text = "You can migrate only Data File(s) matching query condition.To ignore document filtering, click Clear button";
 
             }
@@ -385,7 +384,7 @@ namespace SPUIManagement.Dialogs
                     // The fallback assumes a ">" is present; if none is found, index is -1 and
                     // Substring throws, which is caught and only logged.
                     int index = operatorRule.IndexOf(">");
-                    operatorName = operatorRule.Substring(0, index);
+                    operatorName = operatorRule.Substring(index, 1);
                     int remain = operatorRule.Length - index;
                     string localOperator = operatorRule.Substring(index, remain).TrimStart(trimChars).TrimEnd(trimChars);
                 }
@@ -401,7 +400,7 @@ namespace SPUIManagement.Dialogs
         }
         /// <summary>
         /// Adjusts which value input is visible and which operators are offered for the current
-        /// row. All of this runs only when sender.Text is exactly "&lt;"; any other text does
+        /// row. All of this runs only when sender.Text is not empty; empty text does
         /// nothing.
         /// </summary>
         private void LoadOperators(ComboBox sender, bool reset)
@@ -410,7 +409,7 @@ namespace SPUIManagement.Dialogs
             try
             {
 
-                if (sender.Text.Equals("<"))
+                if (!string.IsNullOrEmpty(sender.Text))
                 {
                     tbValue.Visibility = System.Windows.Visibility.Hidden;
                     cbBooleanValue.Visibility = System.Windows.Visibility.Hidden;
