@@ -339,13 +339,12 @@ namespace SPUIManagement.Dialogs
                                 int _itemCount = 0;
                                 ServerRemoteFolder obj = (ServerRemoteFolder)objWeb;
                                 obj.CalculateRecursive(null, ref _itemCount);
-                                // Folder, document and item rows assign _totalItems instead of
-                                // adding to it, so they replace the running item total.
-                                _totalItems = Convert.ToDouble(_itemCount);
+                                // Folder, document and item rows add to the running item total.
+                                _totalItems += Convert.ToDouble(_itemCount);
                                 break;
                             case RemoteObjectType.Document:
                             case RemoteObjectType.Item:
-                                _totalItems = 1;
+                                _totalItems += 1;
                                 break;
                             default:
                                 break;
@@ -366,7 +365,7 @@ namespace SPUIManagement.Dialogs
 
         /// <summary>
         /// Shows the metadata or batch file and sheet. The source/destination preview is built only
-        /// when the batch file name is a local file URI, and it reads the first two columns of the
+        /// when the shown file name is a local file URI, and it reads the first two columns of the
         /// sheet.
         /// </summary>
         private void DataFileViewerPage_Loaded(object sender, RoutedEventArgs e)
@@ -382,9 +381,9 @@ namespace SPUIManagement.Dialogs
                 SheetNameLabel.Text = _taskSettings.BatchOptions.BatchSheetName;
             }
 
-            // Throws UriFormatException when the batch file name is empty or relative.
-            Uri uri = new Uri(_taskSettings.BatchOptions.BatchFileName);
-            if (uri.IsFile == true)
+            // Skipped when the shown file name is empty or relative.
+            Uri uri;
+            if (Uri.TryCreate(FileNameLabel.Text, UriKind.Absolute, out uri) && uri.IsFile == true)
             {
                 string excelWorkbookName = string.Empty;
                 string text = System.IO.Path.GetFileName(uri.LocalPath);
@@ -415,6 +414,7 @@ namespace SPUIManagement.Dialogs
             {
                 _rowIndex = 0;
             }
+            Start();
         }
 
         /// <summary>
@@ -433,6 +433,7 @@ namespace SPUIManagement.Dialogs
             {
                 _rowIndex = 0;
             }
+            Start();
         }
 
         /// <summary>
