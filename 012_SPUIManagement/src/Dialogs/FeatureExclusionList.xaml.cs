@@ -145,9 +145,6 @@ namespace SPUIManagement.Dialogs
                     // alone does not mean the user typed anything.
                     if (textRanged.Text.Length > 0)
                     {
-                        // Saving a feature list sets the column export option to Customized, not a
-                        // feature option.
-                        this._settings.Metadata.ExportSharePointColumns = ExportSharePointColumnsOptions.Customized;
                         foreach (string featurelist in textRanged.Text.Split(new char[] { '\r', '\n' }, StringSplitOptions.RemoveEmptyEntries))
                         {
                             try
