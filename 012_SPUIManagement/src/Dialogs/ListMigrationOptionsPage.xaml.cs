@@ -65,7 +65,7 @@ namespace SPUIManagement.Dialogs
 			if (isFolderUrl)
 			{
 				migrationOptionLabel.Text = SPUIPageUIStrings._0Details;
-				Content = SPUIPageUIStrings._0Details;
+				Title = SPUIPageUIStrings._0Details;
 				BannerTxtBlk.Text = SPUIPageUIStrings._0CustomizeImportItemOption;
 				chkApplyAll.Content = SPUIPageUIStrings._0ApplyToallItemsbelow;
 				chkReplace.Content = SPUIPageUIStrings._0ReplaceTheExisting;
@@ -76,7 +76,7 @@ namespace SPUIManagement.Dialogs
 			else
 			{
 				migrationOptionLabel.Text = SPUIPageUIStrings._0Options;
-				Content = SPUIPageUIStrings._0Options;
+				Title = SPUIPageUIStrings._0Options;
 				BannerTxtBlk.Text = SPUIPageUIStrings._0CustomizeItemOption;
 				chkApplyAll.Content = SPUIPageUIStrings._0ApplytoAlltheItems;
 				chkReplace.Content = SPUIPageUIStrings._0ReplacetheExistingItem;
@@ -88,7 +88,7 @@ namespace SPUIManagement.Dialogs
 			if (isLibrary && !isFolderUrl)
 			{
 				migrationOptionLabel.Text = SPUIPageUIStrings._0Options;
-				Content = SPUIPageUIStrings._0Options;
+				Title = SPUIPageUIStrings._0Options;
 				BannerTxtBlk.Text = SPUIPageUIStrings._0CustomizeDocumentOption;
 				chkApplyAll.Content = SPUIPageUIStrings._0ApplytoAlltheDocuments;
 				chkReplace.Content = SPUIPageUIStrings._0ReplacetheExistingDocument;
@@ -100,13 +100,13 @@ namespace SPUIManagement.Dialogs
 			{
 				if (isLibrary)
 				{
-					Content = SPUIPageUIStrings._0DetailsOfExistingDocuments;
+					Title = SPUIPageUIStrings._0DetailsOfExistingDocuments;
 					BannerTxtBlk.Text = SPUIPageUIStrings._0ExistingDocuments;
 					chkApplyAll.Content = SPUIPageUIStrings._0ApplytoAlltheExistingDocuments;
 				}
 				else
 				{
-					Content = SPUIPageUIStrings._0DetailsOfExistingFolders;
+					Title = SPUIPageUIStrings._0DetailsOfExistingFolders;
 					BannerTxtBlk.Text = SPUIPageUIStrings._0ExistingFolders;
 					chkApplyAll.Content = SPUIPageUIStrings._0ApplytoAlltheExistingFolders;
 				}
