@@ -234,7 +234,7 @@ namespace SPUIManagement.Dialogs
             // sheet controls disabled.
             if (!(this.txtFileName.Text.ToLower().EndsWith(".csv", StringComparison.InvariantCultureIgnoreCase) || this.txtFileName.Text.ToLower().EndsWith(".xlsx", StringComparison.InvariantCultureIgnoreCase)))
             {
-                cmbSheetList.Items.Clear();
+                cmbSheetList.ItemsSource = null;
 
                 return;
             }
@@ -274,7 +274,9 @@ namespace SPUIManagement.Dialogs
                     // here are logged, not shown.
                     if (!(cmbSheetList.Items.Contains(input)))
                     {
-                        int itemIndex = cmbSheetList.Items.Add(input);
+                        ((List<string>)cmbSheetList.ItemsSource).Add(input);
+                        cmbSheetList.Items.Refresh();
+                        int itemIndex = cmbSheetList.Items.IndexOf(input);
                         cmbSheetList.SelectedIndex = itemIndex;
                         ExtractMetadataTable();
                     }
