@@ -114,9 +114,8 @@ namespace SPUIManagement.Dialogs
         /// </summary>
         public void Load()
         {
-            // ValidateControls uses Content as its message box caption, so after this line the
-            // caption is the page title.
-            this.Content = _title;
+            // ValidateControls uses the page title as its message box caption.
+            base.Title = _title;
             BannerLabel.Text = _bannerText;
             ImportLabel.Text = _footerText;
             // Fields are loaded before rules so the field list is in place before the rule buttons
@@ -734,12 +733,12 @@ namespace SPUIManagement.Dialogs
                 string selectedIndexText = Fieldcombo.SelectedIndex.ToString();
                 if (Fieldcombo.Text.Trim() == string.Empty)
                 {
-                    MessageBox.Show("Select a Field", this.Content.ToString(), MessageBoxButton.OK, MessageBoxImage.Information);
+                    MessageBox.Show("Select a Field", _title, MessageBoxButton.OK, MessageBoxImage.Information);
                     return;
                 }
                 else if (OperatorCombo.Text.Trim() == string.Empty)
                 {
-                    MessageBox.Show("Select a Operator", this.Content.ToString(), MessageBoxButton.OK, MessageBoxImage.Information);
+                    MessageBox.Show("Select a Operator", _title, MessageBoxButton.OK, MessageBoxImage.Information);
                     return;
                 }
                 else
