@@ -285,7 +285,7 @@ namespace SPUIManagement.Dialogs
                 if (!txtPassword.Focus()) { txtPassword.Focus(); }
                 return false;
             }
-            if (string.Compare(txtPassword.Password, txtConfirmPassword.Password, true, System.Globalization.CultureInfo.InvariantCulture) != 0)
+            if (string.CompareOrdinal(txtPassword.Password, txtConfirmPassword.Password) != 0)
             {
                 txtUserNames.Foreground = Brushes.Red;
                 txtUserNames.Text = Properties.Resources.Profile_HC_VAL_MSG_CONFORM_PASSWORD;
