@@ -106,7 +106,7 @@ namespace SPUIManagement.Dialogs
                 if (!txtPassword.Focus()) { txtPassword.Focus(); }
                 return false;
             }
-            if (string.Compare(txtPassword.Password, txtConfirmPassword.Password, true, System.Globalization.CultureInfo.InvariantCulture) != 0)
+            if (string.CompareOrdinal(txtPassword.Password, txtConfirmPassword.Password) != 0)
             {
                 System.Windows.MessageBox.Show(Properties.Resources.Profile_HC_VAL_MSG_CONFORM_PASSWORD, Properties.Resources.Profile_HC_TITLE, MessageBoxButton.OK, MessageBoxImage.Asterisk);
                 if (!txtPassword.Focus()) { txtPassword.Focus(); }
