@@ -40,9 +40,8 @@ namespace SPUIManagement.Dialogs
             InitializeComponent();
             if (shareCredential)
             {
-                // Replacing Content swaps the whole visual tree for a plain string; the banner
-                // update that follows changes an element no longer on screen.
-                this.Content = "Share Credential";
+                // Only the window title changes, so the banner update below stays on screen.
+                this.Title = "Share Credential";
                 BannerTxtBlk.Text = DockitMigrator.Languages.LanguageResources.DestinationCredentialPage_ShareCredential;
             }
         }
@@ -94,12 +93,12 @@ namespace SPUIManagement.Dialogs
             {
                 if (string.IsNullOrWhiteSpace(value))
                 {
-                    this.Content = "Source Credential";
+                    this.Title = "Source Credential";
                     BannerTxtBlk.Text = DockitMigrator.Languages.LanguageResources.DestinationCredentialPage_ShareCredential;
                 }
                 else
                 {
-                    this.Content = value;
+                    this.Title = value;
                     BannerTxtBlk.Text = DockitMigrator.Languages.LanguageResources.DestinationCredentialPage_DestinationCredentialProfile;
                 }
             }
@@ -322,10 +321,12 @@ namespace SPUIManagement.Dialogs
                     PasswordTextBox.Focus();
                 }
             }
-            // After the checks above, the name is always reset to the current Windows user and the
-            // mode to NTLM.
-            UserName = Environment.UserDomainName + @"\" + Environment.UserName;
-            Authentication = SPAuthenticationMode.NTLM;
+            // After the checks above, a missing name defaults to the current Windows user and a
+            // missing mode to NTLM.
+            if (string.IsNullOrEmpty(UserName))
+                UserName = Environment.UserDomainName + @"\" + Environment.UserName;
+            if (AuthenticationModeCombo.SelectedIndex < 0)
+                Authentication = SPAuthenticationMode.NTLM;
         }
     }
 }
