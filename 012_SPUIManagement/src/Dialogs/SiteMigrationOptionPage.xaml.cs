@@ -76,8 +76,8 @@ namespace SPUIManagement.Dialogs
 			SiteTemplateCombo.SelectedIndex = 0;
 		}
 		/// <summary>
-		/// Writes the dialog choices into the export row for this source and target pair, then
-		/// copies them onto every other non-deleted row with the same SourceURL.
+		/// Writes the dialog choices into the export row for this source and target pair, then,
+		/// when apply-to-all is checked, copies them onto every other non-deleted row with the same SourceURL.
 		/// </summary>
 		public void Save()
 		{
@@ -133,7 +133,10 @@ namespace SPUIManagement.Dialogs
 				Row["SourceTemplate"] = SourceTemplateTxtBlk.Text;
 				Row["TargetTemplate"] = TargetTemplateTxtBlk.Text;
 
+				Row["UserOption"] = chkApplyAll.IsChecked == true;
+
 				// Rows marked Deleted are skipped because reading their columns throws.
+				if (chkApplyAll.IsChecked == true)
 				foreach (DataRow _Row in _page.TaskSettings.ExportItems.ContentTable.Rows)
 				{
 					if (_Row.RowState.ToString() != "Deleted")
