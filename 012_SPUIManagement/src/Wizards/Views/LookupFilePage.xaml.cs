@@ -88,6 +88,7 @@ namespace SPUIManagement.Wizards.Views
                     lblSheetName.IsEnabled = false;
                     cboSheetName.IsEnabled = false;
                     HiddenSheetButton.IsEnabled = false;
+                    cboSheetName.ItemsSource = null;
                     cboSheetName.Items.Clear();
                 }
             }
@@ -182,7 +183,7 @@ namespace SPUIManagement.Wizards.Views
             // The file name is lower-cased before it is stored, as in the extraction call.
             _taskSettings.Lookup.FileName = txtFileName.Text.ToLower();
             _taskSettings.Lookup.SheetName = cboSheetName.Text.ToString();
-            viewDialog.RowCount = _totalRecordCount;
+            viewer.RowCount = _totalRecordCount;
         }
 
         //-- Clear function
@@ -508,7 +509,6 @@ namespace SPUIManagement.Wizards.Views
             // cleared view.
             _taskSettings.Lookup.MetadataFile = txtFileName.Text;
             _taskSettings.Lookup.MetadataSheet = cboSheetName.Text;
-            _taskSettings.BatchOptions.BatchSheetName = cboSheetName.Text;
 
             _taskSettings.Lookup.DateFormat = string.Empty;
             _taskSettings.Lookup.TimeFormat = string.Empty;
