@@ -33,6 +33,18 @@ namespace SPUIManagement.Wizards.Views
         /// </summary>
         static private bool validErrorLabel;
 
+        private string _sourceResult = string.Empty;
+        private string _destinationResult = string.Empty;
+        private bool _sourceFailed;
+        private bool _destinationFailed;
+
+        private void ShowCheckResult()
+        {
+            ErrorText.Text = (_sourceResult + " " + _destinationResult).Trim();
+            ErrorText.Foreground = (_sourceFailed || _destinationFailed) ? Brushes.Red : Brushes.DarkGreen;
+            ErrorText.Visibility = Visibility.Visible;
+        }
+
         public void Load()
         {
             // Any option other than GUI_MIGRATION takes the agent branch. In GUI mode the text
@@ -207,6 +219,8 @@ namespace SPUIManagement.Wizards.Views
             {
                 ErrorText.Visibility = Visibility.Hidden;
                 ErrorTxtBlk.Visibility = Visibility.Hidden;
+                _sourceResult = _destinationResult = string.Empty;
+                _sourceFailed = _destinationFailed = false;
             }
             string serverName = string.Empty;
             string portNumber = string.Empty;
@@ -220,9 +234,8 @@ namespace SPUIManagement.Wizards.Views
 
             targetServerName = TargetServerTextBox.Text.Trim();
             targetPortNumber = TargetPortNumberTextBox.Text.Trim();
-            // The source and destination checks run at the same time. The source result replaces
-            // ErrorText.Text and the destination result appends to it, so the final message
-            // depends on which check finishes last. Whichever finishes first hides the loader.
+            // The source and destination checks run at the same time. Each result is kept apart
+            // and ErrorText shows both, red if either failed. Whichever finishes first hides the loader.
             Task.Run(() =>
             {
                 try
@@ -247,9 +260,8 @@ namespace SPUIManagement.Wizards.Views
                         clientChannel.UpdateUserNameAndPassword(Environment.UserName, "", Environment.UserDomainName);
                         Application.Current.Dispatcher.BeginInvoke(new Action(() =>
                         {
-                            ErrorText.Text = "Connected Source Server " + ServerTextBox.Text.Trim() + " successfully";
-                            ErrorText.Visibility = Visibility.Visible;
-                            ErrorText.Foreground = Brushes.DarkGreen;
+                            _sourceResult = "Connected Source Server " + ServerTextBox.Text.Trim() + " successfully";
+                            ShowCheckResult();
                             loader.Visibility = Visibility.Hidden;
                         }));
                     }
@@ -259,20 +271,20 @@ namespace SPUIManagement.Wizards.Views
                 {
                     Application.Current.Dispatcher.BeginInvoke(new Action(() =>
                     {
-                        ErrorText.Text = "Connection Error Source Server Connection Failed";
+                        _sourceResult = "Connection Error Source Server Connection Failed";
+                        _sourceFailed = true;
                         loader.Visibility = Visibility.Hidden;
-                        ErrorText.Foreground = Brushes.Red;
-                        ErrorText.Visibility = Visibility.Visible;
+                        ShowCheckResult();
                     }));
                 }
                 catch (Exception ex)
                 {
                     Application.Current.Dispatcher.BeginInvoke(new Action(() =>
                     {
-                        ErrorText.Text = "Connection Error " + ex.Message;
+                        _sourceResult = "Connection Error " + ex.Message;
+                        _sourceFailed = true;
                         loader.Visibility = Visibility.Hidden;
-                        ErrorText.Foreground = Brushes.Red;
-                        ErrorText.Visibility = Visibility.Visible;
+                        ShowCheckResult();
 
                     }));
                 }
@@ -298,9 +310,8 @@ namespace SPUIManagement.Wizards.Views
                         Application.Current.Dispatcher.BeginInvoke(new Action(() =>
                         {
                             loader.Visibility = Visibility.Hidden;
-                            ErrorText.Text = ErrorText.Text + " Connected Destination Server " + TargetServerTextBox.Text.Trim() + " successfully";
-                            ErrorText.Visibility = Visibility.Visible;
-                            ErrorText.Foreground = Brushes.DarkGreen;
+                            _destinationResult = "Connected Destination Server " + TargetServerTextBox.Text.Trim() + " successfully";
+                            ShowCheckResult();
 
                         }));
                     }
@@ -310,9 +321,9 @@ namespace SPUIManagement.Wizards.Views
                     Application.Current.Dispatcher.BeginInvoke(new Action(() =>
                     {
                         loader.Visibility = Visibility.Hidden;
-                        ErrorText.Text = ErrorText.Text + " Connection Error Destination Server Connection Failed";
-                        ErrorText.Visibility = Visibility.Visible;
-                        ErrorText.Foreground = Brushes.Red;
+                        _destinationResult = "Connection Error Destination Server Connection Failed";
+                        _destinationFailed = true;
+                        ShowCheckResult();
                     }));
                 }
                 catch (Exception ex)
@@ -320,9 +331,9 @@ namespace SPUIManagement.Wizards.Views
                     Application.Current.Dispatcher.BeginInvoke(new Action(() =>
                     {
                         loader.Visibility = Visibility.Hidden;
-                        ErrorText.Text = ErrorText.Text + " Connection Error " + ex.Message;
-                        ErrorText.Visibility = Visibility.Visible;
-                        ErrorText.Foreground = Brushes.Red;
+                        _destinationResult = "Connection Error " + ex.Message;
+                        _destinationFailed = true;
+                        ShowCheckResult();
                     }));
                 }
             });
