@@ -185,7 +185,7 @@ namespace SPUIManagement.Wizards.Views
                 _movingPage.SPSave = SavePage.SiteListTemplateMapping;
                 // Assumes the main window is DockitMigrator.MainWindow hosting DMSHome.Pages.Home;
                 // if either cast yields null, the next dereference throws and the catch below
-                // leaves the page empty.
+                // shows the error and leaves the page empty.
                 var mainWindow = System.Windows.Application.Current.MainWindow as DockitMigrator.MainWindow;
                 var page = mainWindow.Navigation.Content as DMSHome.Pages.Home;
                 #region Clear the data context
@@ -222,7 +222,7 @@ namespace SPUIManagement.Wizards.Views
             }
             catch (Exception ex)
             {
-
+                MessageBox.Show(ex.Message);
             }
         }
     }
