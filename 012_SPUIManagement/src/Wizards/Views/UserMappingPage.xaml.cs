@@ -214,6 +214,7 @@ namespace SPUIManagement.Wizards.Views
             }
             catch (Exception ex)
             {
+                MessageBox.Show(ex.Message);
 
             }
 
