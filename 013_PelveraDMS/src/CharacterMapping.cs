@@ -45,6 +45,10 @@ namespace Pelvera.DMS
             List<String> mappings = new List<String>();
             foreach (DataRow mapping in m_ProfilesTable.Rows)
             {
+                if (mapping.RowState == DataRowState.Deleted)
+                {
+                    continue;
+                }
                 mappings.Add(mapping["Name"].ToString());
             }
             return mappings.AsReadOnly();
