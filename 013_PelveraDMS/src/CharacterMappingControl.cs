@@ -215,10 +215,10 @@ namespace Pelvera.DMS
                 }
                 
                 double i = 0;
-                if (m_MappingTable.Rows.Count >= 0)
+                if (m_MappingTable.Rows.Count > 0)
                 {
-                    // The new pair gets ID Count + 1. For example, with 3 rows it gets ID 4.
-                    i = m_MappingTable.Rows.Count + 1;
+                    // The new pair gets the highest existing ID + 1. For example, if the highest ID is 3 it gets ID 4.
+                    i = Convert.ToDouble(m_MappingTable.Compute("MAX([" + Constants.ID + "])", "")) + 1;
                 }
                 else
                 {
