@@ -118,9 +118,15 @@ namespace Pelvera.DMS.Controls {
         }
 
         public void RemoveMappingColumn(string Type, string Source) {
-            System.Data.DataRow drDestination = MappingTable.Rows.Find(new object[] {
-                            Type,
-                            Source});
+            System.Data.DataRow drDestination = null;
+            foreach (System.Data.DataRow row in MappingTable.Rows) {
+                if (((row.RowState != System.Data.DataRowState.Deleted) 
+                            && (object.Equals(row["Type"], Type) 
+                            && object.Equals(row["Source"], Source)))) {
+                    drDestination = row;
+                    break;
+                }
+            }
             if ((drDestination != null)) {
                 drDestination.Delete();
             }
@@ -856,9 +862,11 @@ namespace Pelvera.DMS.Controls {
                 ch = str[i];
                 // Excludes BOM
                 if ((ch != '\uFEFF')) {
-                    if ((ch == '"')) {
-                        IsWithInQuotes = !IsWithInQuotes;
+                    if (((ch == '"') 
+                                && !IsWithInQuotes)) {
+                        IsWithInQuotes = true;
                         rtbTexts.Add(new RTBText(ch.ToString(), i, RTBCharacterType.Attribute));
+                        continue;
                     }
                     if (!IsWithInQuotes) {
                         // Name characters are letters, digits, '.', ' ', '[', ']' and '/'. A space
@@ -919,6 +927,7 @@ namespace Pelvera.DMS.Controls {
                             rtbText.Text = new string(chars.ToArray());
                             rtbTexts.Add(rtbText);
                             chars.Clear();
+                            rtbTexts.Add(new RTBText(ch.ToString(), i, RTBCharacterType.Attribute));
                         }
                         else {
                             chars.Add(ch);
