@@ -512,7 +512,7 @@ namespace Pelvera.DMS.Controls
                         else if (oldMS.FileApproverCommentsOption == ApproverCommentOptions.UseSpecifiedValue)
                             configSettings.ColumnMapping.Columns.Add(new MappingColumns("Approver Comments", MappingSettings.GetDefaultValues(approverCommentsOptions, 5), "", oldMS.AlternateFileContentApprovalStatusComment == "*+&DEFAULTTOUSE&+*" ? "" : oldMS.AlternateFileContentApprovalStatusComment));
                         else if (oldMS.FileApproverCommentsOption != ApproverCommentOptions.UseDefault)
-                            configSettings.ColumnMapping.Columns.Add(new MappingColumns("Approver Comments", MappingSettings.GetDefaultValues(oldMS.FileApproverCommentsOption, 5), oldMS.FileContentApprovalStatusComment, oldMS.AlternateFileContentApprovalStatusComment == "*+&DEFAULTTOUSE&+*" ? "" : oldMS.AlternateFileContentApprovalStatusComment));
+                            configSettings.ColumnMapping.Columns.Add(new MappingColumns("Approver Comments", MappingSettings.GetDefaultValues(approverCommentsOptions, 5), oldMS.FileContentApprovalStatusComment, oldMS.AlternateFileContentApprovalStatusComment == "*+&DEFAULTTOUSE&+*" ? "" : oldMS.AlternateFileContentApprovalStatusComment));
                     }
                     catch (Exception ex)
                     {
