@@ -193,7 +193,7 @@ namespace Pelvera.DMS
             // The first call passes no buffer so WinINet writes the size needed into
             // cache_entry_info_bufsize.
             IntPtr hWrapperCache = FindFirstUrlCacheEntry(null, IntPtr.Zero, ref cache_entry_info_bufsize);
-            if (!hWrapperCache.Equals(IntPtr.Zero) & (ERROR_NO_MORE_ITEMS.Equals(Marshal.GetLastWin32Error())))
+            if (hWrapperCache.Equals(IntPtr.Zero) & (ERROR_NO_MORE_ITEMS.Equals(Marshal.GetLastWin32Error())))
             {
                 return urls;
             }
