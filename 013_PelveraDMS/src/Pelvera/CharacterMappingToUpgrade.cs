@@ -44,6 +44,8 @@ namespace Pelvera
                 // such a row throws.
                 foreach (DataRow row in m_ProfilesTable.Rows)
                 {
+                    if (row.RowState == DataRowState.Deleted)
+                        continue;
                     profiles.Add(row["Profile"].ToString());
                 }
                 return profiles.AsReadOnly();
