@@ -119,8 +119,8 @@ namespace Pelvera.DMS
         }
 
         /// <summary>
-        /// Setting this rebuilds the history set and table as new, empty objects, so any rows
-        /// already loaded are dropped. Set it before reading history, not after.
+        /// Setting this rebuilds the history set and table from the file under the new path, so
+        /// any rows not yet saved are dropped. Set it before reading history, not after.
         /// </summary>
         [XmlIgnore]
         public string HistoryPath
@@ -335,8 +335,8 @@ namespace Pelvera.DMS
         [XmlIgnore]
         public DataSet TaskHistorySet
         {
-            // Builds the history set the first time it is used. It is not read from disk here, so
-            // it starts empty.
+            // Builds the history set the first time it is used, with the runs already in the
+            // history file.
             get
             {
                 if (_taskHistorySet == null || _taskHistoryTable == null)
@@ -744,8 +744,8 @@ namespace Pelvera.DMS
         #region Public Methods
 
         /// <summary>
-        /// Creates empty history tables and picks the history file. Without a history path, the
-        /// file goes into the shared history folder.
+        /// Creates the history tables, picks the history file and reads the runs already saved in
+        /// it, so a save keeps them. Without a history path, the file is the shared history file.
         /// </summary>
         void PrepareTaskHistory()
         {
@@ -782,6 +782,10 @@ namespace Pelvera.DMS
             _taskHistoryFilePath = string.IsNullOrEmpty(_historyPath)
                 ? Path.Combine(TaskManager.TaskHistoryFolderPath, Constants.HISTORY_XML)
                 : Path.Combine(_historyPath, Constants.HISTORY_XML);
+            if (File.Exists(_taskHistoryFilePath))
+            {
+                _taskHistorySet.ReadXml(_taskHistoryFilePath);
+            }
         }
 
         /// <summary>
