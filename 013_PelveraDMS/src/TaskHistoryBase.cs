@@ -309,8 +309,8 @@ namespace Pelvera.DMS
 
                 //Preparing the Task History
                 DataSet taskHistorySet = new DataSet(DMSConstants.TASKHISTORY);
-                // This schema lacks the servers and running-server columns; ReadXml adds columns
-                // it finds in the file, so those values are still written back.
+                // This schema matches the main task history schema, so every stored attribute is
+                // read and written back.
                 DataTable taskHistoryTable = new DataTable(DMSConstants.TASKHISTORY);
                 taskHistoryTable.Columns.Add(new DataColumn(DMSConstants.THTASKNAME, typeof(string), "", MappingType.Attribute));
                 taskHistoryTable.Columns.Add(new DataColumn(DMSConstants.THSOURCE, typeof(string), "", MappingType.Attribute));
@@ -321,6 +321,8 @@ namespace Pelvera.DMS
                 taskHistoryTable.Columns.Add(new DataColumn(DMSConstants.THARCHIVED, typeof(bool), "", MappingType.Attribute));
                 taskHistoryTable.Columns.Add(new DataColumn(DMSConstants.THUNREAD, typeof(bool), "", MappingType.Attribute));
                 taskHistoryTable.Columns.Add(new DataColumn(DMSConstants.THEXCEPTION, typeof(string), "", MappingType.Attribute));
+                taskHistoryTable.Columns.Add(new DataColumn(DMSConstants.THSERVERS, typeof(string), "", MappingType.Attribute));
+                taskHistoryTable.Columns.Add(new DataColumn(DMSConstants.THRUNNINGSERVER, typeof(string), "", MappingType.Attribute));
                 taskHistorySet.Tables.Add(taskHistoryTable);
 
                 string taskHistoryFolder = Path.Combine(TaskManager.TaskHistoryFolderPath, _taskName);
