@@ -51,7 +51,7 @@ namespace Pelvera.DocKIT.Core.Logging
             {
                 _logWriter.Dispose();
                 _logWriter = null;
-                _verboseWriter = null;
+                _verboseWriter = new DefaultDiagLogWriter();
             }
         }
 
