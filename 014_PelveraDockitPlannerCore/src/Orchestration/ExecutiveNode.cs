@@ -2,6 +2,7 @@ using Microsoft.AspNet.SignalR;
 using Microsoft.AspNet.SignalR.Hubs;
 using System;
 using System.Collections.Concurrent;
+using System.Collections.Generic;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.Dockit.Planner.Core.SharePoint;
 
@@ -212,9 +213,11 @@ namespace Pelvera.Dockit.Planner.Core.Orchestration
                 var connectionId = context.ConnectionId;
 
                 ExecutiveNode node = null;
-                // Removal goes by name only, so an old connection closing after a re-register
-                // under the same name removes the newer node too.
-                if (_executiveNodes.TryRemove(name, out node))
+                // Removal happens only when the stored node belongs to this connection, so an old
+                // connection closing after a re-register under the same name leaves the newer node.
+                if (_executiveNodes.TryGetValue(name, out node) &&
+                    string.Equals(node.ConnectionId, connectionId, StringComparison.InvariantCultureIgnoreCase) &&
+                    ((ICollection<KeyValuePair<string, ExecutiveNode>>)_executiveNodes).Remove(new KeyValuePair<string, ExecutiveNode>(name, node)))
                 {
                     LogService.ActiveLogWriter.WriteLine(System.Guid.Empty, Constant.RegistrarModule, Constant.UnregisterLabel, connectionId, node.Name, jobId.ToString(Constant.GuidFormat), Constant.UnregisterComplete);
                     if (Monitor.NotifyOnJobExitAction != null) Monitor.NotifyOnJobExitAction(name);
