@@ -243,8 +243,8 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
 
         /// <summary>
         /// The target matches when it equals, ignoring case, any of LoginName, Name, Email or
-        /// Title. Any of these left null, such as Title from the XmlElement constructor, throws
-        /// when it is reached and no earlier field has matched.
+        /// Title. Any of LoginName, Name or Email left null throws when it is reached and no earlier
+        /// field has matched; a null Title, as from the XmlElement constructor, does not match.
         /// </summary>
         internal bool Compare(String targetUser)
         {
@@ -257,7 +257,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
             {
                 return true;
             }
-            if (Title.Equals(targetUser, StringComparison.InvariantCultureIgnoreCase))
+            if (String.Equals(Title, targetUser, StringComparison.InvariantCultureIgnoreCase))
             {
                 return true;
             }
@@ -270,7 +270,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
             {
                 return true;
             }
-            else if (!String.IsNullOrEmpty(roleAssignment.Member.Title) && Title.Equals(roleAssignment.Member.Title, StringComparison.InvariantCultureIgnoreCase))
+            else if (!String.IsNullOrEmpty(roleAssignment.Member.Title) && String.Equals(Title, roleAssignment.Member.Title, StringComparison.InvariantCultureIgnoreCase))
             {
                 return true;
             }
