@@ -131,6 +131,8 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                     _SiteFeatureCollection2016.Add(new Guid(SPFeatureStrings.FeatureId90()), SPFeatureStrings.FeatureName90());
                     _SiteFeatureCollection2016.Add(new Guid(SPFeatureStrings.FeatureId91()), SPFeatureStrings.FeatureName91());
                     _SiteFeatureCollection2016.Add(new Guid(SPFeatureStrings.FeatureId92()), SPFeatureStrings.FeatureName92());
+                    Dictionary<Guid, string> earlierEntries = _SiteFeatureCollection2016;
+                    _SiteFeatureCollection2016 = new Dictionary<Guid, string>();
                     _SiteFeatureCollection2016.Add(new Guid(SPFeatureStrings.FeatureId1()), SPFeatureStrings.FeatureName1());
                     _SiteFeatureCollection2016.Add(new Guid(SPFeatureStrings.FeatureId2()), SPFeatureStrings.FeatureName2());
                     _SiteFeatureCollection2016.Add(new Guid(SPFeatureStrings.FeatureId3()), SPFeatureStrings.FeatureName3());
@@ -284,6 +286,13 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                     _SiteFeatureCollection2016.Add(new Guid(SPFeatureStrings.FeatureId156()), SPFeatureStrings.FeatureName156());
                     _SiteFeatureCollection2016.Add(new Guid(SPFeatureStrings.FeatureId157()), SPFeatureStrings.FeatureName157());
                     _SiteFeatureCollection2016.Add(new Guid(SPFeatureStrings.FeatureId92()), SPFeatureStrings.FeatureName92());
+                    foreach (KeyValuePair<Guid, string> entry in earlierEntries)
+                    {
+                        if (!_SiteFeatureCollection2016.ContainsKey(entry.Key))
+                        {
+                            _SiteFeatureCollection2016.Add(entry.Key, entry.Value);
+                        }
+                    }
                 }
                 // The getter returns the stored instance itself, not a copy. Entries a caller
                 // adds, removes or renames stay for every later reader until the field is replaced
