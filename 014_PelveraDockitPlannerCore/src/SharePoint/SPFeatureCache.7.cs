@@ -130,7 +130,10 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
 
 
                     // This block repeats many key and name calls from the block above, mixed with
-                    // further entries. The dictionary is filled in the order the Add calls appear.
+                    // further entries. It is filled into a fresh dictionary, and entries from the
+                    // block above whose keys it does not hold are added after it.
+                    Dictionary<Guid, string> firstBlock = _SiteFeatureCollection2013;
+                    _SiteFeatureCollection2013 = new Dictionary<Guid, string>();
                     _SiteFeatureCollection2013.Add(new Guid(ku.bwz()), ku.bxa());
                     _SiteFeatureCollection2013.Add(new Guid(ku.bxb()), ku.bxc());
                     _SiteFeatureCollection2013.Add(new Guid(ku.bxd()), ku.bxe());
@@ -271,6 +274,13 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                     _SiteFeatureCollection2013.Add(new Guid(ku.chx()), ku.chy());
                     _SiteFeatureCollection2013.Add(new Guid(ku.chz()), ku.cia());
                     _SiteFeatureCollection2013.Add(new Guid(ku.cdn()), ku.cdo());
+                    foreach (KeyValuePair<Guid, string> entry in firstBlock)
+                    {
+                        if (!_SiteFeatureCollection2013.ContainsKey(entry.Key))
+                        {
+                            _SiteFeatureCollection2013.Add(entry.Key, entry.Value);
+                        }
+                    }
                 }
                 // The field is returned as is, with no copy made. Once it holds any entries, reads
                 // skip the build step entirely.
