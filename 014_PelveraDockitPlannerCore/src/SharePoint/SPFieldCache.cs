@@ -67,8 +67,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
             _navigator = iterator.Clone();
             _unresolvedChoiceLiterals = new ConcurrentDictionary<string, int>();
             // This runs before FieldType is tested below, so the type checks depend on it having
-            // loaded _fieldType. If that load throws and is logged, FieldType stays null and the
-            // following Equals calls throw.
+            // loaded _fieldType. If that load fails, the error is logged and rethrown.
             LoadFieldPropertiesUsingREST();
 
             // This is evaluated once, on the first read of PropertyName. _doesVersionAffect is set
@@ -386,8 +385,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         /// </summary>
         public void LoadFieldPropertiesUsingREST()
         {
-            // Any failure is logged and swallowed. Fields read before the failing step keep their
-            // values, and later ones stay at their defaults.
+            // Any failure is logged and then rethrown to the caller.
             try
             {
                 _internalName = _navigator.SelectSingleNode(SPConstants.REST__XPATH__INTERNALNAME, SPClaimsContext.DefaultNamespaces).EnsureAvailability(SPConstants.REST__PROPERTY__INTERNALNAME).GetNodeValueOrEmpty();
@@ -441,6 +439,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
             catch (Exception ex)
             {
                 LogService.ActiveLogWriter.WriteError(Guid.Empty, SPConstants.LOG_CATEGORY, SPConstants.LOG_ACTION__SOMETHING_ELSE, ex.Message);
+                throw;
             }
         }
 
