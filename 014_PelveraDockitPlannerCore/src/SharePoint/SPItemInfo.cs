@@ -216,7 +216,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
             {
                 // With no Title, the last path segment is used. For example, "/lib/a/b.docx" gives
                 // "b.docx".
-                _title = _itemUrl.Substring(_itemUrl.LastIndexOf('/')).Trim(new char[] { '/' });
+                _title = _itemUrl.Substring(_itemUrl.LastIndexOf('/') + 1).Trim(new char[] { '/' });
             }
 
             // Folder and size are optional
