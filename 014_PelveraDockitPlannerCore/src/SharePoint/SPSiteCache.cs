@@ -36,7 +36,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         /// </summary>
         public async Task<List<SPFieldCache>> GetSiteFieldCache()
         {
-            _siteFieldCache = new List<SPFieldCache>();
+            var siteFieldCache = new List<SPFieldCache>();
             //Get Site Field Collection
             XPathDocument listsDoc = await _context.GetDocumentAsync(string.Format(SPQueryConstants.GetFields, _context.Site.Url), false).ConfigureAwait(false);
             var xpathNavigator = listsDoc.CreateNavigator();
@@ -48,7 +48,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                 try
                 {
                     var field = new SPFieldCache(iteratorField.Current);
-                    _siteFieldCache.Add(field);
+                    siteFieldCache.Add(field);
                     
                     LogService.Trace(() => LogService.ActiveLogWriter.WriteLine(Guid.Empty, LogSource, SPQueryConstants.GetSiteFieldCollection, field.DisplayName, field.InternalName));
                 }
@@ -58,7 +58,8 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                 }
             }
 
-            return _siteFieldCache;
+            _siteFieldCache = siteFieldCache;
+            return siteFieldCache;
         }      
 
         
