@@ -192,19 +192,18 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                                                             (!string.IsNullOrEmpty(p.Title) && p.Title.Equals(value, StringComparison.InvariantCultureIgnoreCase))));
                         break;
                     case SPUserQueryType.LoginName:
-                        // The single-field cases don't check for null. A principal with a null
-                        // field throws here, the catch logs it, and the query goes on to
-                        // ResolvePrincipal.
-                        result = GetResult(principal.Where(p => p.LoginName.Equals(value, StringComparison.InvariantCultureIgnoreCase)));
+                        // The single-field cases use the static string.Equals, so a principal
+                        // with a null field simply does not match.
+                        result = GetResult(principal.Where(p => string.Equals(p.LoginName, value, StringComparison.InvariantCultureIgnoreCase)));
                         break;
                     case SPUserQueryType.TrimmedLoginName:
-                        result = GetResult(principal.Where(p => p.TrimmedLoginName.Equals(value, StringComparison.InvariantCultureIgnoreCase)));
+                        result = GetResult(principal.Where(p => string.Equals(p.TrimmedLoginName, value, StringComparison.InvariantCultureIgnoreCase)));
                         break;
                     case SPUserQueryType.DisplayName:
-                        result = GetResult(principal.Where(p => p.Title.Equals(value, StringComparison.InvariantCultureIgnoreCase)));
+                        result = GetResult(principal.Where(p => string.Equals(p.Title, value, StringComparison.InvariantCultureIgnoreCase)));
                         break;
                     case SPUserQueryType.EmailAddress:
-                        result = GetResult(principal.Where(p => p.Email.Equals(value, StringComparison.InvariantCultureIgnoreCase)));
+                        result = GetResult(principal.Where(p => string.Equals(p.Email, value, StringComparison.InvariantCultureIgnoreCase)));
                         break;
                     default:
                         break;
