@@ -41,8 +41,14 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
             _hidden = listView.SelectSingleNode(Core.Utilities.Constants.DefaultXPath, SPClaimsContext.DefaultNamespaces).GetNodeValueOrEmpty();
             _listViewXml = listView.SelectSingleNode(Core.Utilities.Constants.XmlDefinition, SPClaimsContext.DefaultNamespaces).GetNodeValueOrEmpty();
             XmlDocument xmlDoc = new XmlDocument();
-            xmlDoc.LoadXml(_listViewXml);
-            _viewFields = xmlDoc.DocumentElement;
+            try
+            {
+                xmlDoc.LoadXml(_listViewXml);
+                _viewFields = xmlDoc.DocumentElement;
+            }
+            catch (XmlException)
+            {
+            }
         }
 
         /// <summary>
