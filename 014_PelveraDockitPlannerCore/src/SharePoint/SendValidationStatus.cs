@@ -22,9 +22,16 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
             // The report list replaces the statistics report's result list before the callback
             // sends it.
             sourceHandler._statisticsReport.PreValidationResults = report;
-            // async void: callers cannot await this, and an exception from the callback is not
-            // returned to them.
-            await status(sourceHandler._statisticsReport);
+            // async void: callers cannot await this, so an exception from the callback is
+            // handled here.
+            try
+            {
+                await status(sourceHandler._statisticsReport);
+            }
+            catch (Exception ex)
+            {
+                LogService.ActiveLogWriter.WriteError(Guid.Empty, nameof(SendValidationStatus), nameof(SendValidationAsync), ex.Message);
+            }
         }
         #endregion
 
