@@ -160,10 +160,10 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                 {
                     try
                     {
-                        // This context is opened without passing the target web's credentials,
-                        // unlike the list check.
+                        // This context is opened with the target web's credentials, as in the
+                        // list check.
                         using (var targetcontext =
-                            SPClaimsContext.CurrentContext.CreateClientContext(targetWeb.Url))
+                            targetWeb.Context.CreateClientContext(targetWeb.Url))
                         {
                             var lobName = field.LobEntityName;
                             var nameSpace = field.LobEntityNamespace;
