@@ -300,6 +300,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
             catch (Exception ex)
             {
                 LogService.ActiveLogWriter.WriteError(correlationID, _readerName, DemoStrings.TraverseEntityMethodName, new[] { _tableStore.TableName, ex.Message });
+                throw;
             }
         }
 
