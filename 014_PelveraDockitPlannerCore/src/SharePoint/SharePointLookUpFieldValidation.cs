@@ -59,22 +59,23 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                             // A registry count above zero means the lookup's source list has
                             // already been validated. The lookup then passes without a report.
                             int existingCount = await GeValidatedListAsync(sourceLookupList);
+                            bool covered = false;
 
                             if (existingCount > 0)
                             {
-                                flag = true;
+                                covered = flag = true;
                             }
 
                             // A lookup also passes when its display name matches the Source of any
                             // column mapping, compared case-insensitively.
                             if (this._sourceHandler._jobSettings._columnMappingList.Where(i => string.Equals(field.DisplayName, i.Source, StringComparison.InvariantCultureIgnoreCase)).Select(i => i.Source).Count() > 0)
                             {
-                                flag = true;
+                                covered = flag = true;
                             }
 
                             // A report is produced only when neither the registry nor the column
                             // mappings cover the lookup's list.
-                            if (!flag)
+                            if (!covered)
                             {
                                 ValidationReport _report = new ValidationReport
                                 {
@@ -137,18 +138,19 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                         var sourceLookupList = await sourceWeb.GetListAsync(sourceWeb, field.LookupList);
 
                         int existingCount = await GeValidatedListAsync(sourceLookupList);
+                        bool covered = false;
 
                         if (existingCount > 0)
                         {
-                            flag = true;
+                            covered = flag = true;
                         }
 
                         if (this._sourceHandler._jobSettings._columnMappingList.Where(i => string.Equals(field.DisplayName, i.Source, StringComparison.InvariantCultureIgnoreCase)).Select(i => i.Source).Count() > 0)
                         {
-                            flag = true;
+                            covered = flag = true;
                         }
 
-                        if (!flag)
+                        if (!covered)
                         {
 
                             ValidationReport _report = new ValidationReport
