@@ -77,7 +77,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                         // Cancellation is checked per principal. Entries already registered remain
                         // in the report and audit.
                         if (_sourceHandler._token.IsCancellationRequested) return;
-                        var mappedUser = await MappedPrincipal(user.Value.ID.ToString(), user.Value.Name, user.Value.LoginName, user.Value.Type.ToString(), sourceWeb, targetWeb, scope, targetUsercache);
+                        var mappedUser = await MappedPrincipal(user.Value.ID.ToString(), user.Value.LoginName, user.Value.Name, user.Value.Type.ToString(), sourceWeb, targetWeb, scope, targetUsercache);
                         if (mappedUser.State == MappedPrincipalCacheState.NotFound)
                         {
                             _sourceHandler._statisticsReport._isUserValidationHasFaileditems = true;
