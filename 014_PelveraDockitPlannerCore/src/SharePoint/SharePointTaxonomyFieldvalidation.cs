@@ -43,8 +43,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                             targetTermSet.FirstOrDefault(
                                 i => string.Equals(field.DisplayName, i.TermSetName, StringComparison.InvariantCultureIgnoreCase));
 
-                        if (termSet != null)
-                            result = true;
+                        result = termSet != null;
 
                         // A mapping accepts the column even when the term set check has already
                         // passed.
@@ -121,8 +120,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                             targetTermSet.FirstOrDefault(
                                 i => string.Equals(field.DisplayName, i.TermSetName, StringComparison.InvariantCultureIgnoreCase));
 
-                        if (termSet != null)
-                            result = true;
+                        result = termSet != null;
 
                         // The column is also accepted when its display name matches, ignoring
                         // case, the Source of a mapping.
