@@ -19,6 +19,11 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
             // is already completed.
             service.GetViewCollectionCompleted += (s, e) =>
             {
+                if (e.UserState != tcs)
+                {
+                    return;
+                }
+
                 if (e.Error != null)
                 {
                     tcs.TrySetException(e.Error);
@@ -33,8 +38,8 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                 }
             };
 
-            // tcs is passed as the user state, but the handler does not check e.UserState, so
-            // concurrent calls on one service instance can complete each other's tasks.
+            // tcs is passed as the user state, and the handler ignores completions whose
+            // e.UserState belongs to another call on the same service instance.
             service.GetViewCollectionAsync(listId, tcs);
             return tcs.Task;
         }
