@@ -64,10 +64,8 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                     // re-runs the query each time it is called.
                     if (query != null && query.Count() > 0)
                     {
-                        // This overwrites the count for every matching workflow rather than adding
-                        // to it, so it ends up holding the count for the last workflow that
-                        // matched.
-                        _sourceHandler._statisticsReport.WorkflowsCount = query.Count();
+                        // This adds the count for every matching workflow to the running total.
+                        _sourceHandler._statisticsReport.WorkflowsCount += query.Count();
                         if (_sourceHandler.Token.IsCancellationRequested)
                             return;
                         foreach (KeyValuePair<string, string> keyvalue in query)
@@ -86,42 +84,42 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                                 string workflowName = keyvalue.Key + Core.Utilities.Constants.SubStringRemarks1 + keyvalue.Value + Core.Utilities.Constants.SubStringRemarks2;
                                 // The dependency feature's display name is looked up on the target
                                 // context, not the source.
-                                ShareWorkflowValidationStatus(sourceWeb, targetweb, list, workflowName, _sourceHandler._featureCache.GetFeatureDisplayName(targetweb.Context, Core.Utilities.Constants.WorkflowActionsDependencyFeatureId, true));
+                                await ShareWorkflowValidationStatusCoreAsync(sourceWeb, targetweb, list, workflowName, _sourceHandler._featureCache.GetFeatureDisplayName(targetweb.Context, Core.Utilities.Constants.WorkflowActionsDependencyFeatureId, true));
                             }
                             if (keyvalue.Value == Core.Utilities.Constants.ContentApprovalFeatureId
                                 && !(_sourceHandler._siteCollectionActivatedFeatures.Contains(Core.Utilities.Constants.ContentApprovalDependencyFeatureId))
                                 && !(_sourceHandler._webActivatedFeatures.Contains(Core.Utilities.Constants.ContentApprovalDependencyFeatureId)))
                             {
                                 string workflowName = keyvalue.Key + Core.Utilities.Constants.SubStringRemarks1 + keyvalue.Value + Core.Utilities.Constants.SubStringRemarks2;
-                                ShareWorkflowValidationStatus(sourceWeb, targetweb, list, workflowName, _sourceHandler._featureCache.GetFeatureDisplayName(targetweb.Context, Core.Utilities.Constants.ContentApprovalDependencyFeatureId, true));
+                                await ShareWorkflowValidationStatusCoreAsync(sourceWeb, targetweb, list, workflowName, _sourceHandler._featureCache.GetFeatureDisplayName(targetweb.Context, Core.Utilities.Constants.ContentApprovalDependencyFeatureId, true));
                             }
                             if (keyvalue.Value == Core.Utilities.Constants.CollectSignaturesFeatureId
                                 && !(_sourceHandler._siteCollectionActivatedFeatures.Contains(Core.Utilities.Constants.CollectSignaturesDependencyFeatureId))
                                 && !(_sourceHandler._webActivatedFeatures.Contains(Core.Utilities.Constants.CollectSignaturesDependencyFeatureId)))
                             {
                                 string workflowName = keyvalue.Key + Core.Utilities.Constants.SubStringRemarks1 + keyvalue.Value + Core.Utilities.Constants.SubStringRemarks2;
-                                ShareWorkflowValidationStatus(sourceWeb, targetweb, list, workflowName, _sourceHandler._featureCache.GetFeatureDisplayName(targetweb.Context, Core.Utilities.Constants.CollectSignaturesDependencyFeatureId, true));
+                                await ShareWorkflowValidationStatusCoreAsync(sourceWeb, targetweb, list, workflowName, _sourceHandler._featureCache.GetFeatureDisplayName(targetweb.Context, Core.Utilities.Constants.CollectSignaturesDependencyFeatureId, true));
                             }
                             if (keyvalue.Value == Core.Utilities.Constants.DisposalFeatureId
                                 && !(_sourceHandler._siteCollectionActivatedFeatures.Contains(Core.Utilities.Constants.DisposalDependencyFeatureId))
                                 && !(_sourceHandler._webActivatedFeatures.Contains(Core.Utilities.Constants.DisposalDependencyFeatureId)))
                             {
                                 string workflowName = keyvalue.Key + Core.Utilities.Constants.SubStringRemarks1 + keyvalue.Value + Core.Utilities.Constants.SubStringRemarks2;
-                                ShareWorkflowValidationStatus(sourceWeb, targetweb, list, workflowName, _sourceHandler._featureCache.GetFeatureDisplayName(targetweb.Context, Core.Utilities.Constants.DisposalDependencyFeatureId, true));
+                                await ShareWorkflowValidationStatusCoreAsync(sourceWeb, targetweb, list, workflowName, _sourceHandler._featureCache.GetFeatureDisplayName(targetweb.Context, Core.Utilities.Constants.DisposalDependencyFeatureId, true));
                             }
                             if (keyvalue.Value == Core.Utilities.Constants.TranslationFeatureId
                                 && !(_sourceHandler._siteCollectionActivatedFeatures.Contains(Core.Utilities.Constants.TranslationDependencyFeatureId))
                                 && !(_sourceHandler._webActivatedFeatures.Contains(Core.Utilities.Constants.TranslationDependencyFeatureId)))
                             {
                                 string workflowName = keyvalue.Key + Core.Utilities.Constants.SubStringRemarks1 + keyvalue.Value + Core.Utilities.Constants.SubStringRemarks2;
-                                ShareWorkflowValidationStatus(sourceWeb, targetweb, list, workflowName, _sourceHandler._featureCache.GetFeatureDisplayName(targetweb.Context, Core.Utilities.Constants.TranslationDependencyFeatureId, true));
+                                await ShareWorkflowValidationStatusCoreAsync(sourceWeb, targetweb, list, workflowName, _sourceHandler._featureCache.GetFeatureDisplayName(targetweb.Context, Core.Utilities.Constants.TranslationDependencyFeatureId, true));
                             }
                             if (keyvalue.Value == Core.Utilities.Constants.UpgradeFeatureId
                                 && !(_sourceHandler._siteCollectionActivatedFeatures.Contains(Core.Utilities.Constants.UpgradeDependencyFeatureId))
                                 && !(_sourceHandler._webActivatedFeatures.Contains(Core.Utilities.Constants.UpgradeDependencyFeatureId)))
                             {
                                 string workflowName = keyvalue.Key + Core.Utilities.Constants.SubStringRemarks1 + keyvalue.Value + Core.Utilities.Constants.SubStringRemarks2;
-                                ShareWorkflowValidationStatus(sourceWeb, targetweb, list, workflowName, _sourceHandler._featureCache.GetFeatureDisplayName(targetweb.Context, Core.Utilities.Constants.UpgradeDependencyFeatureId, true));
+                                await ShareWorkflowValidationStatusCoreAsync(sourceWeb, targetweb, list, workflowName, _sourceHandler._featureCache.GetFeatureDisplayName(targetweb.Context, Core.Utilities.Constants.UpgradeDependencyFeatureId, true));
                             }
                         }
                     }
@@ -134,11 +132,23 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         }
 
         /// <summary>
-        /// async void, called without await, so its exceptions are not observed by
-        /// ValidateWorkflowsAsyc. The featureId parameter receives a display name from the callers,
+        /// async void entry point that logs its exceptions; ValidateWorkflowsAsyc awaits the
+        /// Task-returning core instead. The featureId parameter receives a display name from the callers,
         /// not an id.
         /// </summary>
         public async void ShareWorkflowValidationStatus(SPWebCache sourceWeb, SPWebCache targetWeb, SPListCache list, string workflowName, string featureId)
+        {
+            try
+            {
+                await ShareWorkflowValidationStatusCoreAsync(sourceWeb, targetWeb, list, workflowName, featureId);
+            }
+            catch (Exception ex)
+            {
+                LogService.ActiveLogWriter.WriteError(Guid.Empty, Core.Utilities.Constants.AuditSource, Core.Utilities.Constants.WorkflowAuditAction, ex.Message);
+            }
+        }
+
+        private async Task ShareWorkflowValidationStatusCoreAsync(SPWebCache sourceWeb, SPWebCache targetWeb, SPListCache list, string workflowName, string featureId)
         {
             await _sourceHandler._validatorAudit.MountAsync();
             // Incremented atomically because several validations may report failures at the same
