@@ -1132,6 +1132,7 @@ namespace Pelvera.Dockit.Services15
 					                                        dateTimeValue = DateTime.MinValue;
 					                                        if (DateTime.TryParse(fieldValue, System.Globalization.CultureInfo.InvariantCulture, System.Globalization.DateTimeStyles.AdjustToUniversal | System.Globalization.DateTimeStyles.AssumeUniversal, out dateTimeValue))
 					                                        {
+					                                            isMetadataUpdated = true;
 					                                            dateTimeValue = timeZone.UTCToLocalTime(dateTimeValue);
 					                                            currListItem[displayName] = dateTimeValue;
 					                                        }
@@ -2134,7 +2135,7 @@ namespace Pelvera.Dockit.Services15
             List<VersionStack> versionStack = new List<VersionStack>();
             errorMessage = String.Empty;
 
-            using (SPSite site = SPContext.Current.Site)
+            SPSite site = SPContext.Current.Site;
             {
                 using (SPWeb currWeb = site.OpenWeb())
                 {
@@ -2262,8 +2263,10 @@ namespace Pelvera.Dockit.Services15
                 {
                     try
                     {
-                        if ((detail.ListName != String.Empty) || (detail.ListName != null))
+                        if (!String.IsNullOrEmpty(detail.ListName))
                             list = web.Lists[detail.ListName];
+                        else
+                            list = null;
                         SPAlert alert = null;
                         try
                         {
@@ -2277,6 +2280,8 @@ namespace Pelvera.Dockit.Services15
                                     // Get User
                                     if (detail.UserName != null)
                                         user = web.AllUsers[detail.UserName];
+                                    else
+                                        user = null;
                                     if (user != null)
                                     {
                                         IEnumerable<SPAlert> existingAlerts = from alrt in user.Alerts.Cast<SPAlert>()
@@ -2417,6 +2422,8 @@ namespace Pelvera.Dockit.Services15
                     list.EnableVersioning = false;
                     list.Update();
                 }
+                try
+                {
                 if (workspace != null)
                 {
                     SPMeeting meeting = SPMeeting.GetMeetingInformation(workspace);
@@ -2455,10 +2462,14 @@ namespace Pelvera.Dockit.Services15
                         }
                     }
                 }
-                if (sealVersion)
+                }
+                finally
                 {
-                    list.EnableVersioning = true;
-                    list.Update();
+                    if (sealVersion)
+                    {
+                        list.EnableVersioning = true;
+                        list.Update();
+                    }
                 }
             }
             catch (Exception ex)
