@@ -181,7 +181,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                             try
                             {
                                 var scope = MappingScope.EnableUserMapping;
-                                var mappedUser = await MappedPrincipal(user.Value.ID.ToString(), user.Value.Name, user.Value.LoginName, user.Value.Type.ToString(), sourceWeb, targetWeb, scope, targetUserInfoCache);
+                                var mappedUser = await MappedPrincipal(user.Value.ID.ToString(), user.Value.LoginName, user.Value.Name, user.Value.Type.ToString(), sourceWeb, targetWeb, scope, targetUserInfoCache);
                                 if (mappedUser.State == MappedPrincipalCacheState.NotFound)
                                 {
                                     _sourceHandler._statisticsReport._isUserValidationHasFaileditems = true;
