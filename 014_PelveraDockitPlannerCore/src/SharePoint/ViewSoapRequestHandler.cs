@@ -52,6 +52,11 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
             // after the call completes.
             service.GetViewCompleted += (s, e) =>
             {
+                if (e.UserState != tcs)
+                {
+                    return;
+                }
+
                 if (e.Error != null)
                 {
                     tcs.TrySetException(e.Error);
