@@ -191,5 +191,19 @@ namespace Pelvera.Dockit.Planner.Core.Tests
                     values.Add(reader.GetString(0));
             return values;
         }
+
+        // Every built-in workflow of a list is counted, and its finding is in the report by the time the check returns.
+        [Fact]
+        public async Task EachBuiltInWorkflowOfAListIsCountedAndReportedBeforeTheCheckReturns()
+        {
+            _server.Seed(Farm.Replace("\"Signatures\":", "\"Disposal\":\"dd19a800-37c1-43c0-816d-f8eb5f4a4145\",\"Signatures\":"));
+            var handler = new SharePointSourceHandler(_folder, _folder);
+            SPWebCache source = await MountWebAsync("/sites/old");
+            await new WorkflowValidation(handler).ValidateWorkflowsAsyc(source, await MountWebAsync("/sites/new"), await MountListAsync(source));
+
+            Assert.Equal(2, handler.StatisticsReporter.WorkflowsCount);
+            Assert.Equal(new[] { "Docs", "Docs" }, handler.StatisticsReporter.PreValidationResults.Select(r => r.ListTitle));
+            handler.CloseSQLiteConnection();
+        }
     }
 }
