@@ -49,12 +49,13 @@ namespace Pelvera.Dockit.Services15.Tests
     using System.IO;
     using SharePointStandIn;
 
-    /// <summary>A SharePoint stand-in server on a free port with a data folder of its own, seeded with a root site and a team site (a task list, and a library with one document checked out).</summary>
+    /// <summary>A SharePoint stand-in server on a free port with a data folder of its own, seeded with a root site and a team site (a task list, a library with one document checked out, and a meeting workspace).</summary>
     internal sealed class StandIn : IDisposable
     {
         private const String Farm = "{\"Sites\":[{\"RootWeb\":{\"Title\":\"Home\",\"ServerRelativeUrl\":\"/\"}},{\"RootWeb\":{\"Title\":\"Team\",\"ServerRelativeUrl\":\"/sites/team\",\"Lists\":[{\"Title\":\"Tasks\",\"Items\":[{\"Values\":{\"Title\":\"Report\"}}]},"
             + "{\"Title\":\"Docs\",\"BaseTemplate\":101,\"RootFolderUrl\":\"/sites/team/Docs\",\"Items\":[{\"Values\":{\"FileLeafRef\":\"out.txt\",\"FileRef\":\"/sites/team/Docs/out.txt\"},\"CheckedOutBy\":\"standin\\\\ann\"},"
-            + "{\"Values\":{\"FileLeafRef\":\"in.txt\",\"FileRef\":\"/sites/team/Docs/in.txt\"}}]}]}}]}";
+            + "{\"Values\":{\"FileLeafRef\":\"in.txt\",\"FileRef\":\"/sites/team/Docs/in.txt\"}}]}],"
+            + "\"Webs\":[{\"Title\":\"Review\",\"ServerRelativeUrl\":\"/sites/team/review\"}]}}]}";
 
         internal StandIn()
         {

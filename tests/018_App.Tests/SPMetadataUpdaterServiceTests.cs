@@ -114,6 +114,38 @@ namespace Pelvera.Dockit.Services15.Tests
             Assert.Equal((int)SPEventType.Modify, stored.EventType);
         }
 
+        // Each alert takes its list and user from its own detail only: a custom alert names no list,
+        // and a detail that names no user makes no alert.
+        [Fact]
+        public void CreateAlerts_TakesNoListOrUserFromTheDetailBefore()
+        {
+            SPWeb web = OpenWeb(NewWebApplicationUrl());
+            AddTask(web, false, "Report");
+            Func<String, SPAlertType, String, String, SPMetadataUpdaterService.AlertDetail> detail = (title, type, listName, userName) => new SPMetadataUpdaterService.AlertDetail
+            {
+                Title = title, AlertType = (int)type, ListName = listName, UserName = userName, AlertTemplate = "GenericList", MatchID = Guid.NewGuid().ToString(),
+            };
+            var details = new[] { detail("Note changes", SPAlertType.List, "Notes", web.CurrentUser.LoginName), detail("Custom", SPAlertType.Custom, null, web.CurrentUser.LoginName), detail("Nobody's", SPAlertType.List, "Notes", null) };
+
+            var errors = new SPMetadataUpdaterService().CreateAlerts(details.ToList(), out String logMessage, out var status);
+
+            Assert.Empty(errors);
+            Assert.Equal(String.Empty, logMessage);
+            Assert.Equal(new[] { "Note changes", "Custom" }, web.Alerts.Cast<SPAlert>().Select(a => a.Title));
+        }
+
+        // A meeting link leaves the event list's versioning on, as it was, even when the link fails.
+        [Fact]
+        public void LinkWithMeeting_LeavesTheListsVersioningOn()
+        {
+            SPWeb web = OpenWeb(NewWebApplicationUrl());
+            SPListItem item = AddTask(web, true, "Review");
+
+            new SPMetadataUpdaterService().LinkWithMeeting("Review", item.ParentList.ID.ToString(), 1, out String errorMessage);
+
+            Assert.True(web.Lists["Notes"].EnableVersioning);
+        }
+
         [Fact]
         public void CreateSiteCollection_MakesASiteThatGetSiteCollectionDescribes()
         {
