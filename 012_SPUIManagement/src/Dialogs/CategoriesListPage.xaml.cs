@@ -160,7 +160,7 @@ namespace SPUIManagement.Dialogs
                                 // are not rewritten.
                                 if (System.Windows.Media.ColorConverter.ConvertFromString(element.Attributes[Properties.Resources.color].Value).ToString() != color.Color.ToString())
                                 {
-                                    element.Attributes[Properties.Resources.color].Value = color.ToString();
+                                    element.Attributes[Properties.Resources.color].Value = color.Color.ToString();
                                 }
                             }
 
