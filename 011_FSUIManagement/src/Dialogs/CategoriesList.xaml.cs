@@ -160,7 +160,7 @@ namespace FSUIManagement.Dialogs
                                string want = value.ToString();
                                 if (want != ((ColorInfo)item).Color.ToString())
                                 {
-                                    ((System.Xml.XmlElement)node).Attributes[StringResource.Color].Value = item.ToString();
+                                    ((System.Xml.XmlElement)node).Attributes[StringResource.Color].Value = ((ColorInfo)item).Color.ToString();
                                 } 
                             }
                             // Set on any name match, so an item whose name already exists in the
