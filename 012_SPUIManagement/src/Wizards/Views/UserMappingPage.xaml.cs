@@ -305,7 +305,7 @@ namespace SPUIManagement.Wizards.Views
             }
             catch (Exception ex)
             {
-
+                MessageBox.Show(ex.Message);
             }
 
 
