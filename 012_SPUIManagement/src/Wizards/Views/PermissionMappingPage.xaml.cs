@@ -245,8 +245,8 @@ namespace SPUIManagement.Wizards.Views
             {
                 _movingPage.SPSave = SPUIManagement.SPUIPage.SavePage.PermissionMapping;
                 // Assumes the main window is DockitMigrator.MainWindow showing the Home page;
-                // otherwise the casts yield null, the property access throws, and the catch leaves
-                // the page without a mapping editor.
+                // otherwise the casts yield null, the property access throws, and the catch shows
+                // the error and leaves the page without a mapping editor.
                 MainViewModel viewModel = ((Application.Current.MainWindow as DockitMigrator.MainWindow).Navigation.Content as DMSHome.Pages.Home).MainViewModel;
 
 
@@ -281,8 +281,9 @@ namespace SPUIManagement.Wizards.Views
                 _templateName = _movingPage.TaskSettings.Lookup.PermissionMappingTemplate;
                 this.DataContext = viewModel.PermissionMappingVM;
             }
-            catch (Exception)
+            catch (Exception ex)
             {
+                MessageBox.Show(ex.Message);
             }
         }
         private void Load()
