@@ -147,8 +147,8 @@ namespace SPUIManagement.Wizards.Views
 
         /// <summary>
         /// A new view is built on every load, but its view model is shared through the main view
-        /// model, so rows survive leaving and returning to the page. Any exception is swallowed,
-        /// which can leave the frame without the mapping view.
+        /// model, so rows survive leaving and returning to the page. Any exception is shown, and
+        /// can leave the frame without the mapping view.
         /// </summary>
         public void Load()
         {
@@ -156,7 +156,7 @@ namespace SPUIManagement.Wizards.Views
             {
                 _movingPage.SPSave = SavePage.ColumnMapping;
                 // This assumes the main window is a MainWindow whose navigation content is Home.
-                // Otherwise the cast yields null and the catch below ends the load.
+                // Otherwise the cast yields null and the catch below shows the error.
                 var _mainViewModel = ((System.Windows.Application.Current.MainWindow as MainWindow).Navigation.Content as Home).MainViewModel;
                 columnMappingView = new ColumnMappingView();
                 this.columnMappingView.DataContext = null;
@@ -204,8 +204,9 @@ namespace SPUIManagement.Wizards.Views
                 _movingPage.ColumnMapping = columnMappingView;
                 this.DataContext = _mainViewModel.ColumnMappingViewModel;
             }
-            catch (Exception)
+            catch (Exception ex)
             {
+                MessageBox.Show(ex.Message);
             }
         }
 
