@@ -104,9 +104,9 @@ namespace SPUIManagement.SPUIUserControl
             FieldInfo Info = (FieldInfo)FieldCombo.SelectedItem;
             if (Info != null)
             {
-                // Only single-line text fields read the text box; every other field type reads the
-                // date picker.
-                if (Info.FieldType == CurrentConstants.StrSingleLineText)
+                // Single-line text and Note fields read the text box; every other field type reads
+                // the date picker.
+                if (Info.FieldType == CurrentConstants.StrSingleLineText || Info.FieldType == "Note")
                 {
                     return ValueTextBox.Text;
                 }
@@ -155,8 +155,8 @@ namespace SPUIManagement.SPUIUserControl
             }
             else
             {
-                FieldCombo.Items.Add(new FieldInfo("Title", CurrentConstants.StrSPFields, "Title", "Date", FieldComeFrom.SharePointSystemFields));
-                FieldCombo.Items.Add(new FieldInfo("Name", CurrentConstants.StrSPFields, "Name", "Date", FieldComeFrom.SharePointSystemFields));
+                FieldCombo.Items.Add(new FieldInfo("Title", CurrentConstants.StrSPFields, "Title", CurrentConstants.StrSingleLineText, FieldComeFrom.SharePointSystemFields));
+                FieldCombo.Items.Add(new FieldInfo("Name", CurrentConstants.StrSPFields, "Name", CurrentConstants.StrSingleLineText, FieldComeFrom.SharePointSystemFields));
                 FieldCombo.Items.Add(new FieldInfo("File Size", CurrentConstants.StrSPFields, "File Size", CurrentConstants.StrSingleLineText, FieldComeFrom.SharePointSystemFields));
                 FieldCombo.Items.Add(new FieldInfo("File Size Display", CurrentConstants.StrSPFields, "File Size Display", CurrentConstants.StrSingleLineText, FieldComeFrom.SharePointSystemFields));
                 FieldCombo.Items.Add(new FieldInfo("Path", CurrentConstants.StrSPFields, "Path", CurrentConstants.StrSingleLineText, FieldComeFrom.SharePointSystemFields));
