@@ -227,7 +227,7 @@ namespace Pelvera.DMS
                 // children with the "domain" schema class are kept.
                 foreach (DirectoryEntry childEntry in domainRoot.Children)
                 {
-                    if (string.Compare(childEntry.SchemaClassName, @"domain", false) == 0)
+                    if (string.Compare(childEntry.SchemaClassName, @"domain", true) == 0)
                     {
                         domainList.Add(childEntry.Name);
                     }
