@@ -37,6 +37,19 @@ namespace Pelvera.DMS.Tests
             Assert.False(new CharacterMapping(false).Exists("Old"));
         }
 
+        // A deleted profile leaves the list at once, before the next save.
+        [Fact]
+        public void DeletedProfileLeavesTheList()
+        {
+            var mapping = new CharacterMapping(false);
+            mapping.Add("Old");
+            mapping.Add("Kept");
+            mapping.Save(false);
+            mapping.Delete("Old");
+
+            Assert.Equal(new[] { "Kept" }, mapping.Profiles());
+        }
+
         // A second rule for the same characters is ignored; a cleared profile takes new rules.
         [Fact]
         public void RepeatedRuleIsIgnoredAndClearedProfileRefills()

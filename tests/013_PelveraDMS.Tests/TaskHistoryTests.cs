@@ -53,6 +53,22 @@ namespace Pelvera.DMS.Tests
             Assert.True((bool)read.TaskHistoryTable.Rows[0][DMSConstants.THARCHIVED]);
         }
 
+        // Unlocking writes each run back with the servers it ran on.
+        [Fact]
+        public void UnlockKeepsTheRunServers()
+        {
+            string dateFolder = Path.Combine(TaskManager.TaskHistoryFolderPath, "Import C", "20300301");
+            Directory.CreateDirectory(dateFolder);
+            var run = new TaskHistoryBase("Import C", "Import", Path.Combine(dateFolder, DMSConstants.XMLFILENAME));
+            AddRun(run, "Import C", new DateTime(2030, 3, 1), "Completed");
+            run.TaskHistoryTable.Rows[0][DMSConstants.THSERVERS] = "AGENT1";
+            run.SaveHistory();
+
+            new TaskHistoryBase("Import C", "Import").UnlockTaskHistory();
+
+            Assert.Equal("AGENT1", new TaskHistoryBase("Import C", "Import").TaskHistoryTable.Rows[0][DMSConstants.THSERVERS]);
+        }
+
         // A history file that is not there leaves an empty table.
         [Fact]
         public void MissingHistoryFileGivesNoRuns()
