@@ -150,6 +150,8 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                     _WebFeatureCollection2016.Add(new Guid(ku.bqv()), ku.bqw());
                     _WebFeatureCollection2016.Add(new Guid(ku.bqx()), ku.bqy());
                     _WebFeatureCollection2016.Add(new Guid(ku.cjl()), ku.cjm());
+                    Dictionary<Guid, string> earlierEntries = _WebFeatureCollection2016;
+                    _WebFeatureCollection2016 = new Dictionary<Guid, string>();
                     _WebFeatureCollection2016.Add(new Guid(ku.є()), ku.ѕ());
                     _WebFeatureCollection2016.Add(new Guid(ku.і()), ku.ї());
                     _WebFeatureCollection2016.Add(new Guid(ku.ј()), ku.bqz());
@@ -346,6 +348,13 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                     _WebFeatureCollection2016.Add(new Guid(ku.bwv()), ku.bww());
                     _WebFeatureCollection2016.Add(new Guid(ku.bqx()), ku.bqy());
                     _WebFeatureCollection2016.Add(new Guid(ku.bwx()), ku.bwy());
+                    foreach (KeyValuePair<Guid, string> entry in earlierEntries)
+                    {
+                        if (!_WebFeatureCollection2016.ContainsKey(entry.Key))
+                        {
+                            _WebFeatureCollection2016.Add(entry.Key, entry.Value);
+                        }
+                    }
                 }
                 // A successful build always returns a non-empty dictionary. Lookups by callers
                 // should use TryGetValue or ContainsKey, because the indexer throws
