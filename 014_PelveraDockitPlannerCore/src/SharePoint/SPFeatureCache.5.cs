@@ -133,6 +133,8 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                     _SiteFeatureCollection2007.Add(new Guid(SPSiteSRAConstant.PhotoREport1FeatureId), "PhotoREport-1");
                     _SiteFeatureCollection2007.Add(new Guid(SPSiteSRAConstant.CallCenterRawAnalyticsFeatureId), "CallCenter-RawAnalytics");
                     _SiteFeatureCollection2007.Add(new Guid(SPSiteSRAConstant.DepartmentWorkflowFeatureId), "DepartmentWorkflow");
+                    Dictionary<Guid, String> earlierEntries = _SiteFeatureCollection2007;
+                    _SiteFeatureCollection2007 = new Dictionary<Guid, String>();
                     _SiteFeatureCollection2007.Add(new Guid(SPSiteSRAConstant.MachineTranslationFeatureId), "machine-translation");
                     _SiteFeatureCollection2007.Add(new Guid(SPSiteSRAConstant.TaskListFeatureId2007), "tasklist");
                     _SiteFeatureCollection2007.Add(new Guid(SPSiteSRAConstant.CareersWebTemplateFeatureID2007), "careers-web-template");
@@ -276,10 +278,17 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                     _SiteFeatureCollection2007.Add(new Guid(SPSiteSRAConstant.TaxonomyListFeatureId), "TaxonomyList");
                     _SiteFeatureCollection2007.Add(new Guid(SPSiteSRAConstant.CometWebProgramEditorFeatureId), "COMET-WebProgramEditor");
                     _SiteFeatureCollection2007.Add(new Guid(SPSiteSRAConstant.LONGHORNWFX2007LISTFEATURE), "LonghornWfx2007List");
-                    // This is the last entry added. The order of the Add calls has no effect on
-                    // lookups, because a Dictionary keyed by Guid finds entries by hash and not by
-                    // position.
+                    // This is the second block's last entry; the first block's other entries follow.
+                    // The order of the Add calls has no effect on lookups, because a Dictionary keyed
+                    // by Guid finds entries by hash and not by position.
                     _SiteFeatureCollection2007.Add(new Guid(SPSiteSRAConstant.DepartmentWorkflowFeatureId), "DepartmentWorkflow");
+                    foreach (KeyValuePair<Guid, String> entry in earlierEntries)
+                    {
+                        if (!_SiteFeatureCollection2007.ContainsKey(entry.Key))
+                        {
+                            _SiteFeatureCollection2007.Add(entry.Key, entry.Value);
+                        }
+                    }
                 }
                 // When the table was already filled, the cached reference is returned with no
                 // further work. Every caller therefore shares one dictionary per SPFeatureCache
