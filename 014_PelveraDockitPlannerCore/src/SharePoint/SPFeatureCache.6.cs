@@ -138,6 +138,8 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                     _WebFeatureCollection2007.Add(new Guid(ku.bqt()), ku.bqu());
                     _WebFeatureCollection2007.Add(new Guid(ku.bqv()), ku.bqw());
                     _WebFeatureCollection2007.Add(new Guid(ku.bqx()), ku.bqy());
+                    Dictionary<Guid, string> earlierEntries = _WebFeatureCollection2007;
+                    _WebFeatureCollection2007 = new Dictionary<Guid, string>();
                     _WebFeatureCollection2007.Add(new Guid(ku.є()), ku.ѕ());
                     _WebFeatureCollection2007.Add(new Guid(ku.і()), ku.ї());
                     _WebFeatureCollection2007.Add(new Guid(ku.ј()), ku.bqz());
@@ -318,6 +320,13 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                     _WebFeatureCollection2007.Add(new Guid(ku.bwv()), ku.bww());
                     _WebFeatureCollection2007.Add(new Guid(ku.bqx()), ku.bqy());
                     _WebFeatureCollection2007.Add(new Guid(ku.bwx()), ku.bwy());
+                    foreach (KeyValuePair<Guid, string> entry in earlierEntries)
+                    {
+                        if (!_WebFeatureCollection2007.ContainsKey(entry.Key))
+                        {
+                            _WebFeatureCollection2007.Add(entry.Key, entry.Value);
+                        }
+                    }
                 }
                 // This returns the live cached instance, not a copy. Anything a caller adds,
                 // removes or clears changes what every later reader sees. Removing every entry
