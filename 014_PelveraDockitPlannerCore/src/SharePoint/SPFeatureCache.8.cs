@@ -147,11 +147,12 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                     _WebFeatureCollection2013.Add((new Guid(ku.bqt())), ku.bqu());
                     _WebFeatureCollection2013.Add((new Guid(ku.bqv())), ku.bqw());
                     _WebFeatureCollection2013.Add((new Guid(ku.bqx())), ku.bqy());
+                    Dictionary<Guid, string> earlierEntries = _WebFeatureCollection2013;
+                    _WebFeatureCollection2013 = new Dictionary<Guid, string>();
                     _WebFeatureCollection2013.Add((new Guid(ku.є())), ku.ѕ());
                     _WebFeatureCollection2013.Add((new Guid(ku.і())), ku.ї());
                     // The key matches the third entry of the block, but the name comes from a
-                    // different call than on that line. Which name is kept depends only on what
-                    // Add does with a key that is already present.
+                    // different call than on that line. This later name is the one kept.
                     _WebFeatureCollection2013.Add((new Guid(ku.ј())), ku.bqz());
                     _WebFeatureCollection2013.Add((new Guid(ku.њ())), ku.ћ());
                     _WebFeatureCollection2013.Add((new Guid(ku.ќ())), ku.ў());
@@ -333,6 +334,13 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                     _WebFeatureCollection2013.Add((new Guid(ku.bqx())), ku.bqy());
                     _WebFeatureCollection2013.Add((new Guid(ku.bwx())), ku.bwy());
                     #endregion
+                    foreach (KeyValuePair<Guid, string> entry in earlierEntries)
+                    {
+                        if (!_WebFeatureCollection2013.ContainsKey(entry.Key))
+                        {
+                            _WebFeatureCollection2013.Add(entry.Key, entry.Value);
+                        }
+                    }
                 }
                 // This is the live cached instance, not a copy. Whatever a caller adds, removes or
                 // clears here changes what every later read sees. An empty result is not possible
