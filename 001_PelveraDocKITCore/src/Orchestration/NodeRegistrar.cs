@@ -1,6 +1,7 @@
 using Microsoft.AspNet.SignalR.Hubs;
 using System;
 using System.Collections.Concurrent;
+using System.Collections.Generic;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.DocKIT.UX.View;
 
@@ -94,7 +95,11 @@ namespace Pelvera.DocKIT.Core.Orchestration
                 Guid jobId = new Guid(context.Headers[ata.lvp()]);
                 string connectionId = context.ConnectionId;
                 ExecutiveNode executiveNode = null;
-                if (registeredNodes.TryRemove(name, out executiveNode))
+                // Only the node of this connection is removed, so an old connection closing after a
+                // re-register under the same name leaves the newer node.
+                if (registeredNodes.TryGetValue(name, out executiveNode) &&
+                    string.Equals(executiveNode.ConnectionId, connectionId, StringComparison.InvariantCultureIgnoreCase) &&
+                    ((ICollection<KeyValuePair<string, ExecutiveNode>>)registeredNodes).Remove(new KeyValuePair<string, ExecutiveNode>(name, executiveNode)))
                 {
                     LogService.ActiveLogWriter.WriteLine(Guid.Empty, ata.ksr(), ata.µΰ(), new string[] { connectionId, executiveNode.Name, jobId.ToString(ata.ў()), ata.µα() });
 
