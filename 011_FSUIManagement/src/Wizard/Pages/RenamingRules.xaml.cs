@@ -120,7 +120,9 @@ namespace FSUIManagement.Wizard.Pages
                 _navigationPage.RuleModel = mainVM.RenamingRulesViewModel;
             }
             catch (Exception ex)
-            { }
+            {
+                MessageBox.Show(ex.Message);
+            }
         }
     }
 }
