@@ -179,7 +179,9 @@ namespace FSUIManagement.Wizard.Pages
                 DataContext = mainVM.PermissionMappingVM;
             }
             catch (Exception ex)
-            { }
+            {
+                MessageBox.Show(ex.Message);
+            }
         }
     }
 }
