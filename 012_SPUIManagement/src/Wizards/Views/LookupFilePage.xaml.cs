@@ -536,8 +536,17 @@ namespace SPUIManagement.Wizards.Views
                     // extraction.
                     if (!cboSheetName.Items.Contains(sheetName))
                     {             
-                        // Items.Add fails while ItemsSource is set, and the catch logs that case.
-                        int index = cboSheetName.Items.Add(sheetName);
+                        // With a sheet list bound, the name goes into that list.
+                        if (cboSheetName.ItemsSource != null)
+                        {
+                            ((System.Collections.Generic.List<string>)cboSheetName.ItemsSource).Add(sheetName);
+                            cboSheetName.Items.Refresh();
+                        }
+                        else
+                        {
+                            cboSheetName.Items.Add(sheetName);
+                        }
+                        int index = cboSheetName.Items.IndexOf(sheetName);
                         cboSheetName.SelectedIndex = index;
                         ExtractMetadataFile();
                     }
