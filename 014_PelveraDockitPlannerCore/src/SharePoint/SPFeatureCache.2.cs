@@ -286,13 +286,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                     _SiteFeatureCollection2016.Add(new Guid(SPFeatureStrings.FeatureId156()), SPFeatureStrings.FeatureName156());
                     _SiteFeatureCollection2016.Add(new Guid(SPFeatureStrings.FeatureId157()), SPFeatureStrings.FeatureName157());
                     _SiteFeatureCollection2016.Add(new Guid(SPFeatureStrings.FeatureId92()), SPFeatureStrings.FeatureName92());
-                    foreach (KeyValuePair<Guid, string> entry in earlierEntries)
-                    {
-                        if (!_SiteFeatureCollection2016.ContainsKey(entry.Key))
-                        {
-                            _SiteFeatureCollection2016.Add(entry.Key, entry.Value);
-                        }
-                    }
+                    AddMissingEntries(_SiteFeatureCollection2016, earlierEntries);
                 }
                 // The getter returns the stored instance itself, not a copy. Entries a caller
                 // adds, removes or renames stay for every later reader until the field is replaced

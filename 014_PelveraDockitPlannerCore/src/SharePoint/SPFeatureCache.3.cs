@@ -348,13 +348,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                     _WebFeatureCollection2016.Add(new Guid(ku.bwv()), ku.bww());
                     _WebFeatureCollection2016.Add(new Guid(ku.bqx()), ku.bqy());
                     _WebFeatureCollection2016.Add(new Guid(ku.bwx()), ku.bwy());
-                    foreach (KeyValuePair<Guid, string> entry in earlierEntries)
-                    {
-                        if (!_WebFeatureCollection2016.ContainsKey(entry.Key))
-                        {
-                            _WebFeatureCollection2016.Add(entry.Key, entry.Value);
-                        }
-                    }
+                    AddMissingEntries(_WebFeatureCollection2016, earlierEntries);
                 }
                 // A successful build always returns a non-empty dictionary. Lookups by callers
                 // should use TryGetValue or ContainsKey, because the indexer throws

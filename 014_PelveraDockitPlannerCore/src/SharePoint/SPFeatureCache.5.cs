@@ -282,13 +282,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                     // The order of the Add calls has no effect on lookups, because a Dictionary keyed
                     // by Guid finds entries by hash and not by position.
                     _SiteFeatureCollection2007.Add(new Guid(SPSiteSRAConstant.DepartmentWorkflowFeatureId), "DepartmentWorkflow");
-                    foreach (KeyValuePair<Guid, String> entry in earlierEntries)
-                    {
-                        if (!_SiteFeatureCollection2007.ContainsKey(entry.Key))
-                        {
-                            _SiteFeatureCollection2007.Add(entry.Key, entry.Value);
-                        }
-                    }
+                    AddMissingEntries(_SiteFeatureCollection2007, earlierEntries);
                 }
                 // When the table was already filled, the cached reference is returned with no
                 // further work. Every caller therefore shares one dictionary per SPFeatureCache

@@ -320,13 +320,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                     _WebFeatureCollection2007.Add(new Guid(ku.bwv()), ku.bww());
                     _WebFeatureCollection2007.Add(new Guid(ku.bqx()), ku.bqy());
                     _WebFeatureCollection2007.Add(new Guid(ku.bwx()), ku.bwy());
-                    foreach (KeyValuePair<Guid, string> entry in earlierEntries)
-                    {
-                        if (!_WebFeatureCollection2007.ContainsKey(entry.Key))
-                        {
-                            _WebFeatureCollection2007.Add(entry.Key, entry.Value);
-                        }
-                    }
+                    AddMissingEntries(_WebFeatureCollection2007, earlierEntries);
                 }
                 // This returns the live cached instance, not a copy. Anything a caller adds,
                 // removes or clears changes what every later reader sees. Removing every entry

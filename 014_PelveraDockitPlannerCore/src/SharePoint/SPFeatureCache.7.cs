@@ -274,13 +274,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                     _SiteFeatureCollection2013.Add(new Guid(ku.chx()), ku.chy());
                     _SiteFeatureCollection2013.Add(new Guid(ku.chz()), ku.cia());
                     _SiteFeatureCollection2013.Add(new Guid(ku.cdn()), ku.cdo());
-                    foreach (KeyValuePair<Guid, string> entry in firstBlock)
-                    {
-                        if (!_SiteFeatureCollection2013.ContainsKey(entry.Key))
-                        {
-                            _SiteFeatureCollection2013.Add(entry.Key, entry.Value);
-                        }
-                    }
+                    AddMissingEntries(_SiteFeatureCollection2013, firstBlock);
                 }
                 // The field is returned as is, with no copy made. Once it holds any entries, reads
                 // skip the build step entirely.

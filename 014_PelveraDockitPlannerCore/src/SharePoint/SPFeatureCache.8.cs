@@ -334,13 +334,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                     _WebFeatureCollection2013.Add((new Guid(ku.bqx())), ku.bqy());
                     _WebFeatureCollection2013.Add((new Guid(ku.bwx())), ku.bwy());
                     #endregion
-                    foreach (KeyValuePair<Guid, string> entry in earlierEntries)
-                    {
-                        if (!_WebFeatureCollection2013.ContainsKey(entry.Key))
-                        {
-                            _WebFeatureCollection2013.Add(entry.Key, entry.Value);
-                        }
-                    }
+                    AddMissingEntries(_WebFeatureCollection2013, earlierEntries);
                 }
                 // This is the live cached instance, not a copy. Whatever a caller adds, removes or
                 // clears here changes what every later read sees. An empty result is not possible

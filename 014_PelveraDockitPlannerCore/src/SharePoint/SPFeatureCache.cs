@@ -23,6 +23,21 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
 
 
         /// <summary>
+        /// Adds to a version table the entries of its first block whose keys the second block
+        /// does not hold.
+        /// </summary>
+        private static void AddMissingEntries(Dictionary<Guid, string> table, Dictionary<Guid, string> earlierEntries)
+        {
+            foreach (KeyValuePair<Guid, string> entry in earlierEntries)
+            {
+                if (!table.ContainsKey(entry.Key))
+                {
+                    table.Add(entry.Key, entry.Value);
+                }
+            }
+        }
+
+        /// <summary>
         /// Each version table starts as an empty dictionary, so a lookup made before any loading
         /// finds nothing.
         /// </summary>
