@@ -6,7 +6,6 @@ using System.Threading.Tasks;
 using Core.SharePoint;
 using Pelvera.DocKIT.Core.Logging;
 using static Pelvera.Dockit.Planner.Core.Settings.ProjectSettings;
-using SPClaimsContext = Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext;
 using SPWebCache = Pelvera.DocKIT.Core.SharePoint.SPWebCache;
 using SPListCache = Pelvera.DocKIT.Core.SharePoint.SPListCache;
 
