@@ -37,36 +37,23 @@ namespace Pelvera.DMS.Tests
             Assert.Equal("Failed", all.TaskHistoryTable.Rows.Find(new object[] { "Import A", start.AddDays(1) })[DMSConstants.THSTATUS]);
         }
 
-        // Unlocking marks every saved run of the task as archived.
+        // Unlocking marks every saved run of the task as archived, and writes each run back with
+        // the servers it ran on.
         [Fact]
-        public void UnlockArchivesEverySavedRun()
+        public void UnlockArchivesEverySavedRunAndKeepsItsServers()
         {
             string dateFolder = Path.Combine(TaskManager.TaskHistoryFolderPath, "Import B", "20300301");
             Directory.CreateDirectory(dateFolder);
             var run = new TaskHistoryBase("Import B", "Import", Path.Combine(dateFolder, DMSConstants.XMLFILENAME));
             AddRun(run, "Import B", new DateTime(2030, 3, 1), "Completed");
+            run.TaskHistoryTable.Rows[0][DMSConstants.THSERVERS] = "AGENT1";
             run.SaveHistory();
 
             new TaskHistoryBase("Import B", "Import").UnlockTaskHistory();
 
             var read = new TaskHistoryBase("Import B", "Import");
             Assert.True((bool)read.TaskHistoryTable.Rows[0][DMSConstants.THARCHIVED]);
-        }
-
-        // Unlocking writes each run back with the servers it ran on.
-        [Fact]
-        public void UnlockKeepsTheRunServers()
-        {
-            string dateFolder = Path.Combine(TaskManager.TaskHistoryFolderPath, "Import C", "20300301");
-            Directory.CreateDirectory(dateFolder);
-            var run = new TaskHistoryBase("Import C", "Import", Path.Combine(dateFolder, DMSConstants.XMLFILENAME));
-            AddRun(run, "Import C", new DateTime(2030, 3, 1), "Completed");
-            run.TaskHistoryTable.Rows[0][DMSConstants.THSERVERS] = "AGENT1";
-            run.SaveHistory();
-
-            new TaskHistoryBase("Import C", "Import").UnlockTaskHistory();
-
-            Assert.Equal("AGENT1", new TaskHistoryBase("Import C", "Import").TaskHistoryTable.Rows[0][DMSConstants.THSERVERS]);
+            Assert.Equal("AGENT1", read.TaskHistoryTable.Rows[0][DMSConstants.THSERVERS]);
         }
 
         // A history file that is not there leaves an empty table.
