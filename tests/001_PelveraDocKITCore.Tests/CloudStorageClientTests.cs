@@ -76,7 +76,7 @@ namespace Pelvera.DocKIT.Core.Tests
         }
 
         /// <summary>
-        /// J001-2: a file share folder goes to a stand-in site's library. The run's licence check
+        /// A file share folder goes to a stand-in site's library. The run's licence check
         /// refuses, so the test begins behind it, where the job runner signs in (the sign-in's
         /// cookie) and runs the single target client; the items are then read back from the site.
         /// </summary>
@@ -89,7 +89,7 @@ namespace Pelvera.DocKIT.Core.Tests
                 var project = await CreateShareProjectAsync("Migrated", server.BaseUrl + "/sites/t/Shared Documents");
                 // The free storage, as a new project has it: the site provisions the package's containers and key.
                 project.AzureStorage.UseFreeAzureStorage = true;
-                // J001-14: the metadata file's Title column goes to the items' Title, as the column mapping says.
+                // The metadata file's Title column goes to the items' Title, as the column mapping says.
                 string readme = Path.Combine(Product.HistoriesFolderPath, "Migrated-source", "readme.txt");
                 project.MetadataFile.FilePath = Path.Combine(Product.HistoriesFolderPath, "Migrated-metadata.csv");
                 // The value is longer than a text column holds: the metadata interpreter keeps its first 255 characters.
@@ -123,7 +123,7 @@ namespace Pelvera.DocKIT.Core.Tests
         }
 
         /// <summary>
-        /// J001-3: a library of an on-premises source site (read through the source's claims
+        /// A library of an on-premises source site (read through the source's claims
         /// context) goes to a library of the target site; its folder and files are read back there.
         /// </summary>
         [Fact]
@@ -252,7 +252,7 @@ namespace Pelvera.DocKIT.Core.Tests
         }
 
         /// <summary>
-        /// J001-6: a job cancelled (as the executive cancels the process it is associated with)
+        /// A job cancelled (as the executive cancels the process it is associated with)
         /// uploads nothing, submits no migration job and ends Cancelled. The hub that carries the
         /// cancel request is reached only through hidden strings (its address and header keys).
         /// </summary>

@@ -23,7 +23,7 @@ namespace Pelvera.DocKIT.Core.Tests
             this.folders = folders;
         }
 
-        // J001-11: a project that is not there, or whose file does not read, loads as no project
+        // A project that is not there, or whose file does not read, loads as no project
         // instead of failing the caller.
         [Theory]
         [InlineData("Nowhere", null)]
@@ -39,7 +39,7 @@ namespace Pelvera.DocKIT.Core.Tests
             Assert.Null(await ProjectSettings.LoadProjectAsync(name));
         }
 
-        // J001-11: the lock probe clears a lock file that nobody holds, and a Release by another
+        // The lock probe clears a lock file that nobody holds, and a Release by another
         // instance than the holder leaves the holder's lock in place.
         [Fact]
         public async Task ALeftLockIsClearedAndOnlyItsHolderReleasesALock()
@@ -60,7 +60,7 @@ namespace Pelvera.DocKIT.Core.Tests
             Assert.False(File.Exists(holder.ProjectLockFile));
         }
 
-        // J001-8: a verification whose migration log is not there does not mount and lists
+        // A verification whose migration log is not there does not mount and lists
         // nothing.
         [Fact]
         public async Task AVerificationWithoutItsMigrationLogDoesNotMount()
@@ -74,7 +74,7 @@ namespace Pelvera.DocKIT.Core.Tests
             Assert.Empty(Directory.GetFiles(folder));
         }
 
-        // J001-12: data units last while the allowance is above the bytes consumed; an unlimited
+        // Data units last while the allowance is above the bytes consumed; an unlimited
         // licence always proceeds; an allowance that no longer matches the licence is found.
         [Theory]
         [InlineData(false, 1.0, 1073741823L, true)]
@@ -135,7 +135,7 @@ namespace Pelvera.DocKIT.Core.Tests
             return path;
         }
 
-        // J001-14: a gap in the header row still takes a column and a repeated header gets a
+        // A gap in the header row still takes a column and a repeated header gets a
         // suffix, so each value stays under its own header.
         [Fact]
         public async Task SheetValuesStayUnderTheirHeadersAcrossGapsAndRepeats()
@@ -150,7 +150,7 @@ namespace Pelvera.DocKIT.Core.Tests
             Assert.Equal("Second", row["Title_EXTR_1"]);
         }
 
-        // J001-14: a sheet without the "File Path" column is refused; a window of one row reads the
+        // A sheet without the "File Path" column is refused; a window of one row reads the
         // headers alone, as batch mode reads them.
         [Fact]
         public async Task ASheetWithoutFilePathIsRefusedAndAOneRowWindowReadsOnlyHeaders()
@@ -165,7 +165,7 @@ namespace Pelvera.DocKIT.Core.Tests
             Assert.Empty(window.Content.Rows.Cast<System.Data.DataRow>());
         }
 
-        // J001-7: the validation report's sheets (as the validation screen exports them) make a
+        // The validation report's sheets (as the validation screen exports them) make a
         // valid workbook whose filter spans the header row's columns.
         [Fact]
         public void AnExportedReportSheetIsValidAndFiltersItsColumns()

@@ -62,7 +62,7 @@ namespace Pelvera.DocKIT.Core.Tests
             Assert.False(await file.MountAsync());
         }
 
-        // J001-14: a CSV file with the File Path and File Name headers mounts; one without File
+        // A CSV file with the File Path and File Name headers mounts; one without File
         // Name is refused.
         [Fact]
         public async Task CsvMetadataMountsWithItsKeyHeadersAndIsRefusedWithoutThem()

@@ -18,7 +18,7 @@ namespace Pelvera.DocKIT.Core.Tests
     public class ReplicatorTests
     {
         /// <summary>
-        /// J001-3: a web entity of an on-premises source site goes through the site replicator: the
+        /// A web entity of an on-premises source site goes through the site replicator: the
         /// target web is found, and the source web's site columns are created on it from their
         /// schema. A second row's sub-site goes into its own target web, not the first row's.
         /// </summary>

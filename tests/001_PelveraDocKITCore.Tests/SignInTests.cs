@@ -13,7 +13,7 @@ namespace Pelvera.DocKIT.Core.Tests
     public class SignInTests
     {
         /// <summary>
-        /// J001-13: each position of the credential dialog's list (Windows, Claims, Office 365,
+        /// Each position of the credential dialog's list (Windows, Claims, Office 365,
         /// Access Token) reaches the mode it names, and a saved mode selects its own position.
         /// </summary>
         [Fact]
@@ -25,7 +25,7 @@ namespace Pelvera.DocKIT.Core.Tests
         }
 
         /// <summary>
-        /// J001-13 on premises: the Claims entry signs in through the site's authentication service
+        /// On premises: the Claims entry signs in through the site's authentication service
         /// with the user's name and password, and gets the site's cookie.
         /// </summary>
         [Fact]

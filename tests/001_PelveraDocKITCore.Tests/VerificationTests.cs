@@ -23,9 +23,9 @@ namespace Pelvera.DocKIT.Core.Tests
         }
 
         /// <summary>
-        /// J001-8: a run's own records, read from the run's folder as the history screen reads them,
+        /// A run's own records, read from the run's folder as the history screen reads them,
         /// are checked against the site: a file and a folder removed from the site since the run
-        /// go to the list file, the items below the missing folder do not. J001-9: the run's end
+        /// go to the list file, the items below the missing folder do not. The run's end
         /// makes its activity report.
         /// </summary>
         [Fact]

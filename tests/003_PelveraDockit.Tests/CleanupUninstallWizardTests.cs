@@ -7,7 +7,7 @@ namespace Pelvera.Dockit.Tests
 {
     public class CleanupUninstallWizardTests
     {
-        // J003-1: Finish removes the chosen items and leaves the uninstaller to the shutdown.
+        // Finish removes the chosen items and leaves the uninstaller to the shutdown.
         [Fact]
         public void FinishRemovesTheChosenItemsAndAsksForTheUninstaller()
         {

@@ -19,7 +19,7 @@ Public Class ScheduleTaskSettingsTests
             .SelectedWeekDays = "Monday|Friday", .StartDateTime = New Date(2030, 5, 6, 21, 30, 0)}
     End Function
 
-    ' J004-1/2: a saved weekly task is registered and loads back with its trigger and action.
+    ' A saved weekly task is registered and loads back with its trigger and action.
     <Fact>
     Public Sub SavedTaskLoadsBackFromTheScheduler()
         Dim err As String = ""
@@ -57,7 +57,7 @@ Public Class ScheduleTaskSettingsTests
         Assert.Equal("Tuesday | ", monthly.SelectedWeekDays)
     End Sub
 
-    ' J004-3: Start runs the task's action as a process; Stop ends it; Delete removes the task.
+    ' Start runs the task's action as a process; Stop ends it; Delete removes the task.
     <Fact>
     Public Sub StartRunsTheActionAndDeleteRemovesTheTask()
         Dim marker = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
@@ -88,7 +88,7 @@ Public Class ScheduleTaskSettingsTests
         Assert.Null(settings.LoadScheduleSettings("nothing here").ScheduleTaskName)
     End Sub
 
-    ' J004-4: a registered task exported to XML imports into a new settings object.
+    ' A registered task exported to XML imports into a new settings object.
     <Fact>
     Public Sub ExportedSettingsImportBack()
         Dim settings = NewSettings("Import D", "/bin/true", "-q", Weekly())

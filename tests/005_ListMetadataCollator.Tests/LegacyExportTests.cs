@@ -15,7 +15,7 @@ using Xunit;
 namespace ListMetadataCollator.Tests
 {
     /// <summary>
-    /// J005-3: the legacy export of a SharePoint 2010 library against the stand-in server, driven the
+    /// The legacy export of a SharePoint 2010 library against the stand-in server, driven the
     /// way the connect page and the export page drive it: the sign-in, which finds a site without
     /// the REST API, then the organizer connect, the chosen fields, the workbook writer, then
     /// ExportMetadata, and the workbook read back.

@@ -11,7 +11,7 @@ using Xunit;
 namespace ListMetadataCollator.Tests
 {
     /// <summary>
-    /// J005-2: a list of three items, and a library with a file of three versions, exported to CSV
+    /// A list of three items, and a library with a file of three versions, exported to CSV
     /// the way the connect page and the export button drive ListExport: the context, the list
     /// mounted from its page, the button's settings and field lists, then ExportMetadata and
     /// Completion, and the file read back.

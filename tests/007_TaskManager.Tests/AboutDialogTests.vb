@@ -1,7 +1,7 @@
 Public Class AboutDialogTests
     Inherits DialogTest
 
-    ' J007-9: with no licence, as the refusing licence library leaves the product, About says so
+    ' With no licence, as the refusing licence library leaves the product, About says so
     ' and shows the program's data folder.
     <Fact>
     Public Sub AboutShowsNoLicenceAndTheDataFolder()

@@ -3,7 +3,7 @@ Imports Pelvera.DMS
 Public Class CharacterMappingDialogTests
     Inherits DialogTest
 
-    ' J007-7: a new naming rule with one mapping is saved to the profile file and read back.
+    ' A new naming rule with one mapping is saved to the profile file and read back.
     <Fact>
     Public Sub SaveStoresTheNewProfile()
         Using dialog As New Global.TaskManager.Dialogs.CharacterMappingDialog()

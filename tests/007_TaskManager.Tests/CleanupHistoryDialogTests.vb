@@ -25,7 +25,7 @@ Public Class CleanupHistoryDialogTests
         End Using
     End Sub
 
-    ' J007-5: retaining one run per task deletes the older runs' folders and history entries.
+    ' Retaining one run per task deletes the older runs' folders and history entries.
     <Fact>
     Public Sub RetainByRunsKeepsOnlyTheNewestRuns()
         Directory.CreateDirectory(Path.Combine(DmsTaskManager.TasksFolderPath, "Import A"))

@@ -1,7 +1,7 @@
 Public Class CopyTaskDialogTests
     Inherits DialogTest
 
-    ' J007-4: OK copies the task's settings under the new name, and the files of its folder.
+    ' OK copies the task's settings under the new name, and the files of its folder.
     <Fact>
     Public Sub OkCopiesTheTask()
         Dim source As New Pelvera.Dockit.Importing.Model.TaskSettings("Shares A", "Dockit.Import")

@@ -3,7 +3,7 @@ Imports Pelvera.DMS
 Public Class ProfileDialogTests
     Inherits DialogTest
 
-    ' J007-8: a profile added through the profile dialog is listed by the profile manager, whose
+    ' A profile added through the profile dialog is listed by the profile manager, whose
     ' OK hands back the chosen name, and the SharePoint load dialog signs in with its account.
     <Fact>
     Public Sub AddedProfileIsListedAndChosen()

@@ -3,7 +3,7 @@ Imports QuanoVex
 Public Class ScheduleDialogTests
     Inherits DialogTest
 
-    ' J007-3: OK asks for the run-as account's password and registers the weekly schedule with the
+    ' OK asks for the run-as account's password and registers the weekly schedule with the
     ' task scheduler, writing the schedule details file whole.
     <Fact>
     Public Sub OkSavesTheWeeklySchedule()

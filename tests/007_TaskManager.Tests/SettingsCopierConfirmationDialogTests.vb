@@ -3,7 +3,7 @@ Imports TaskManager.Dialogs
 Public Class SettingsCopierConfirmationDialogTests
     Inherits DialogTest
 
-    ' J007-9: the question the home menu asks when the data folder moves opens, and Move answers OK
+    ' The question the home menu asks when the data folder moves opens, and Move answers OK
     ' with the move choice.
     <Fact>
     Public Sub MoveAnswersTheMoveChoice()

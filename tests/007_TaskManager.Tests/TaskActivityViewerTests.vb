@@ -1,7 +1,7 @@
 Public Class TaskActivityViewerTests
     Inherits DialogTest
 
-    ' J007-1: the viewer 008 creates offers its pages, and its statistics page lists each library
+    ' The viewer 008 creates offers its pages, and its statistics page lists each library
     ' of the run's statistics log and their totals.
     <Fact>
     Public Sub StatisticsPageListsTheLibrariesOfTheRun()

@@ -1,7 +1,7 @@
 Public Class TaskSummaryTests
     Inherits DialogTest
 
-    ' J007-2: the summary of a saved import task is written as an HTML page naming its site.
+    ' The summary of a saved import task is written as an HTML page naming its site.
     <Fact>
     Public Sub SummaryOfAnImportTaskIsHtml()
         Dim task As New Pelvera.Dockit.Importing.Model.TaskSettings("Shares A", "Dockit.AllList")

@@ -3,7 +3,7 @@ Imports ImportTask = Pelvera.Dockit.Importing.Model.TaskSettings
 Public Class TaskUsageTests
     Inherits DialogTest
 
-    ' J007-6: the task list holds only the tasks of the listed types, and a naming rule counts as
+    ' The task list holds only the tasks of the listed types, and a naming rule counts as
     ' used when a saved task's folder options name it.
     <Fact>
     Public Sub TaskListAndNamingRuleUsageReadTheSavedTasks()

@@ -5,7 +5,7 @@ using Xunit;
 
 namespace DockitMigrator.Tests
 {
-    // J008-12: the batch file settings show the site, list and folder options saved with the job.
+    // The batch file settings show the site, list and folder options saved with the job.
     public class BatchFileSettingsTests : UserDataFolderTest
     {
         private static async Task<BatchFileSettingsViewModel> LoadSaved(ProjectSettings project)
@@ -53,7 +53,7 @@ namespace DockitMigrator.Tests
             Assert.True(viewModel.YesToCreateOption);
         }
 
-        // J008-8: the folders the batch file settings pick and the item versions the list settings
+        // The folders the batch file settings pick and the item versions the list settings
         // pick are saved with the job and read back; a folder choice sets none of the site flags.
         [Fact]
         public async Task FolderAndVersionChoicesAreReadBackFromTheSavedJob()

@@ -3,7 +3,7 @@ using Xunit;
 
 namespace DockitMigrator.Tests
 {
-    // J008-5 / J008-6: a new job connects only once its name passes the connection panel's
+    // A new job connects only once its name passes the connection panel's
     // check, since the name becomes the job's folder and file names.
     public class ConnectionTests
     {

@@ -10,7 +10,7 @@ using Xunit;
 
 namespace DockitMigrator.Tests
 {
-    // J008-13: the dashboard lists the projects whose settings read; an unreadable settings file
+    // The dashboard lists the projects whose settings read; an unreadable settings file
     // leaves that project out, and a cancelled read stops listing.
     public class DashBoardRuleTests : UserDataFolderTest
     {

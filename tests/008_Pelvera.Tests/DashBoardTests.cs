@@ -11,7 +11,7 @@ using Xunit;
 
 namespace DockitMigrator.Tests
 {
-    // J008-8: a project's settings, saved as the job screens save them, are read back as the
+    // A project's settings, saved as the job screens save them, are read back as the
     // dashboard's rows; a folder without settings is no project.
     public class DashBoardTests : UserDataFolderTest
     {
@@ -30,7 +30,7 @@ namespace DockitMigrator.Tests
             Assert.Equal("second", ProjectSettings.LoadProjectAsync(rows[1].ProjectName).Result.Description);
         }
 
-        // J008-8 to J002-1: a data-validation project's source mode, saved and read back as the
+        // A data-validation project's source mode, saved and read back as the
         // dashboard reads it for the planner window, carries the name the window's source page compares.
         [Fact]
         public void ThePlannerWindowGetsEachSourceModeUnderTheNameItCompares()

@@ -6,7 +6,7 @@ using Xunit;
 
 namespace DockitMigrator.Tests
 {
-    // J008-4: moving the data folder, as the product page does when a new data folder is chosen
+    // Moving the data folder, as the product page does when a new data folder is chosen
     // and the move is confirmed, takes its files and task folders to the new folder and removes
     // the old one.
     [Collection("user data folder")]

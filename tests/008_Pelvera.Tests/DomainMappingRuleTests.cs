@@ -9,7 +9,7 @@ using Xunit;
 
 namespace DockitMigrator.Tests
 {
-    // J008-8: the domain mapping grid's rules: a new row only once every row is complete and no
+    // The domain mapping grid's rules: a new row only once every row is complete and no
     // source domain stands in two rows, and a job template keeps only its complete rows.
     [Collection("user data folder")]
     public class DomainMappingRuleTests : IDisposable

@@ -7,7 +7,7 @@ using Xunit;
 
 namespace DockitMigrator.Tests
 {
-    // J008-8: a domain mapping template edited on the mapping page is saved, without its blank
+    // A domain mapping template edited on the mapping page is saved, without its blank
     // entry row, as the template's file in the user data folder's domain mapping folder.
     public class DomainMappingTests : TaskDataFolderTest
     {

@@ -13,7 +13,7 @@ using Xunit;
 
 namespace DockitMigrator.Tests
 {
-    // J008-7: the explorer browses a file share and a SharePoint site. The windows and the
+    // The explorer browses a file share and a SharePoint site. The windows and the
     // item rows carry WPF images, which Mono cannot load; what runs below them is tested here.
     [Collection("user data folder")]
     public class ExplorerTests : IDisposable

@@ -5,7 +5,7 @@ using Xunit;
 
 namespace DockitMigrator.Tests
 {
-    // J008-8: the file settings of a saved job show which of skip, replace or a renamed copy
+    // The file settings of a saved job show which of skip, replace or a renamed copy
     // happens to a file that already exists at the destination.
     public class FileSettingsTests : UserDataFolderTest
     {

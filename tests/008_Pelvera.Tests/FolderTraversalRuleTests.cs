@@ -6,7 +6,7 @@ using Xunit;
 
 namespace DockitMigrator.Tests
 {
-    // J008-8: the folder options screen shows a project's saved traversal as exactly one chosen
+    // The folder options screen shows a project's saved traversal as exactly one chosen
     // option, and its top-level folder choice as Yes or No.
     public class FolderTraversalRuleTests
     {

@@ -7,7 +7,7 @@ using ImportTask = Pelvera.Dockit.Importing.Model.TaskSettings;
 
 namespace DockitMigrator.Tests
 {
-    // J008-14: a file-share job saved by its wizard is found in the tasks folder the job list
+    // A file-share job saved by its wizard is found in the tasks folder the job list
     // scans, read back with its type and description, and the list's delete removes it.
     public class JobListTests : TaskDataFolderTest
     {

@@ -10,7 +10,7 @@ using Xunit;
 
 namespace DockitMigrator.Tests
 {
-    // J008-10: a saved project run from the program goes to the job runner beside it, which
+    // A saved project run from the program goes to the job runner beside it, which
     // records the run's outcome in the project's history; without a licence the run ends there.
     public class JobRunTests : UserDataFolderTest
     {
@@ -48,7 +48,7 @@ namespace DockitMigrator.Tests
             });
         }
 
-        // J008-11: the schedule screen registers the project as a task (an earlier task of the
+        // The schedule screen registers the project as a task (an earlier task of the
         // name removed first) whose action is the runner beside the program with the project's
         // name; when the Task Scheduler stand-in (its own folder through TASK_SCHEDULER_FOLDER)
         // runs the task, the runner runs the project and records its outcome.

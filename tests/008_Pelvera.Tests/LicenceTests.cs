@@ -47,7 +47,7 @@ namespace DockitMigrator.Tests
             }
         }
 
-        // J008-1: the start's licence check refuses an installation with no licence, and the
+        // The start's licence check refuses an installation with no licence, and the
         // product stays unlicensed and expired.
         [Fact]
         public void StartCheckRefusesWithoutLicence()
@@ -61,7 +61,7 @@ namespace DockitMigrator.Tests
             Assert.True(Product.IsEvalPeriodExpired);
         }
 
-        // J008-3: a key entered on the licence page is not activated: the product stays
+        // A key entered on the licence page is not activated: the product stays
         // unlicensed and no new evaluation period is started or saved.
         [Fact]
         public void ActivateWithAnyKeyLeavesProductUnlicensed()

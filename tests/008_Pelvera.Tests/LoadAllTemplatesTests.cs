@@ -7,7 +7,7 @@ using Xunit;
 
 namespace DockitMigrator.Tests
 {
-    // J008-8: a permission mapping template saved for a file-share job is listed by the template
+    // A permission mapping template saved for a file-share job is listed by the template
     // list of the mapping screen, and choosing it gives its rows back.
     public class LoadAllTemplatesTests : TaskDataFolderTest
     {

@@ -8,7 +8,7 @@ using Xunit;
 
 namespace DockitMigrator.Tests
 {
-    // J008-8: a permission mapping template edited on the mapping page is saved with its complete
+    // A permission mapping template edited on the mapping page is saved with its complete
     // rows only, and opening it again shows those rows and one empty row to add to.
     public class PermissionMappingTests : TaskDataFolderTest
     {

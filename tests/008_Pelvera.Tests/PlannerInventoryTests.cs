@@ -8,7 +8,7 @@ using Xunit;
 
 namespace DockitMigrator.Tests
 {
-    // J008-16: the SharePoint inventory opens the source site, walks its lists and sub-sites and
+    // The SharePoint inventory opens the source site, walks its lists and sub-sites and
     // counts their items and the users of the site's user list; a list that is not there throws,
     // which the page logs and skips.
     public class PlannerInventoryTests

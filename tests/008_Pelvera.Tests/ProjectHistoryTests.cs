@@ -7,7 +7,7 @@ using Xunit;
 
 namespace DockitMigrator.Tests
 {
-    // J008-13: the project history screen lists a project's runs from the time-stamped folders
+    // The project history screen lists a project's runs from the time-stamped folders
     // its runs leave under the histories folder.
     public class ProjectHistoryTests : UserDataFolderTest
     {

@@ -7,7 +7,7 @@ using Xunit;
 
 namespace DockitMigrator.Tests
 {
-    // J008-8: the SharePoint elements screen reads back a saved project's element choices and its
+    // The SharePoint elements screen reads back a saved project's element choices and its
     // inclusion lists, and hands a view an independent copy to edit.
     public class ProjectSettingsScreenTests : UserDataFolderTest
     {

@@ -9,7 +9,7 @@ using Xunit;
 
 namespace DockitMigrator.Tests
 {
-    // J008-15: the job list hosts the running-jobs feed the way Home does (WebApp.Start of the
+    // The job list hosts the running-jobs feed the way Home does (WebApp.Start of the
     // SignalR startup), and a runner's report reaches the hub's RunningJobs with its values. The
     // hub hands the report on to the job list on the WPF dispatcher, which does not run under Mono.
     public class RunningJobsFeedTests

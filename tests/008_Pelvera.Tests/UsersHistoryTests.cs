@@ -11,7 +11,7 @@ using Xunit;
 
 namespace DockitMigrator.Tests
 {
-    // J008-13: a run's history, written to its history database in the run's time-stamped folder,
+    // A run's history, written to its history database in the run's time-stamped folder,
     // is read back by the users history screen's view model.
     public class UsersHistoryTests : UserDataFolderTest
     {

@@ -23,7 +23,7 @@ namespace DockitMigrator.Tests
     [Collection("user data folder")]
     public class UsersListTests
     {
-        // J008-5: a OneDrive connection lists the site's people from its user information list;
+        // A OneDrive connection lists the site's people from its user information list;
         // site admins, SharePoint groups and domain groups stay out.
         [Fact]
         public void OneDriveUserListHoldsThePeopleWhoAreNoAdmins()

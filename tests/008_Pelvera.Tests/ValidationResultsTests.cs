@@ -8,7 +8,7 @@ using Xunit;
 
 namespace DockitMigrator.Tests
 {
-    // J008-9: the results of a validation check are read back from the check's log, its columns
+    // The results of a validation check are read back from the check's log, its columns
     // by the names its first line gives them; a check that left no log found nothing.
     public class ValidationResultsTests : UserDataFolderTest
     {

@@ -14,7 +14,7 @@ namespace DockitMigrator.Tests
     public class ValidationTests : UserDataFolderTest
     {
         /// <summary>
-        /// J008-9: the validation screen's run checks the project's batch file once for each chosen
+        /// The validation screen's run checks the project's batch file once for each chosen
         /// check: the names check fails on a file name SharePoint refuses, the URL check passes;
         /// after a reload the screen reads the refused file back from the names check's report.
         /// </summary>

@@ -14,7 +14,7 @@ Public Class ServerAgentTests
         Return port
     End Function
 
-    ' J009-2: the window started with a port hosts the agent, and a client reaches it at /SPHost
+    ' The window started with a port hosts the agent, and a client reaches it at /SPHost
     ' the way the performance tuner pages call it.
     <Fact>
     Public Sub StartedWindowAnswersUpdateUserNameAndPassword()

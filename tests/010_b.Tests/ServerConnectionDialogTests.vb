@@ -1,6 +1,6 @@
 Public Class ServerConnectionDialogTests
 
-    ' J010-1: a stored profile picked in the server connection dialog gives its stored account.
+    ' A stored profile picked in the server connection dialog gives its stored account.
     <Fact>
     Public Sub PickedProfileGivesItsStoredCredential()
         ProfileManagerBase.ProfilesFilePath = Path.Combine(Path.GetTempPath(), "profiles-" & Guid.NewGuid().ToString("N") & ".xml")
@@ -18,7 +18,7 @@ Public Class ServerConnectionDialogTests
         End Using
     End Sub
 
-    ' J010-1: each position of the dialog's sign-in list gives the mode it names, and a given mode
+    ' Each position of the dialog's sign-in list gives the mode it names, and a given mode
     ' selects its own entry.
     <Fact>
     Public Sub EachAuthenticationChoiceGivesTheModeItNames()

@@ -6,7 +6,7 @@ Imports System.Windows.Forms
 
 Public Class SharePointLoginDialogTests
 
-    ' J010-2: OK with a user name, password and sign-in mode stores the profile and closes with OK.
+    ' OK with a user name, password and sign-in mode stores the profile and closes with OK.
     <Fact>
     Public Sub OkStoresTheTypedAccount()
         ProfileManagerBase.ProfilesFilePath = Path.Combine(Path.GetTempPath(), "profiles-" & Guid.NewGuid().ToString("N") & ".xml")

@@ -8,7 +8,7 @@ namespace FSUIManagement.Tests
 {
     public class AgentTests
     {
-        // J011-7: the performance tuner's test call reaches the server agent at the address the
+        // The performance tuner's test call reaches the server agent at the address the
         // agent listens on (http://server:port/SPHost) and hands it the account.
         [Fact]
         public void TunerCallReachesTheServerAgent()

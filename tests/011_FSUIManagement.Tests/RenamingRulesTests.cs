@@ -9,7 +9,7 @@ namespace FSUIManagement.Tests
 {
     public class RenamingRulesTests : DataFolderTest
     {
-        // J011-2: the task page saves the renaming rules tile as the job's character mapping
+        // The task page saves the renaming rules tile as the job's character mapping
         // profile, named after the job, and points the job's file and folder options at it with the
         // name limits; opening the job again shows the saved rules and one empty row to add to.
         [Fact]

@@ -5,7 +5,7 @@ namespace FSUIManagement.Tests
 {
     public class SettingsHubTests
     {
-        // J011-2: the settings hub shows the tile set of the wizard's mode. Item batching has no
+        // The settings hub shows the tile set of the wizard's mode. Item batching has no
         // batch-file step, so it gets the set with the Batch File tile; the modes whose batch file
         // is a step of its own get sets without one, list updating the one on the list options.
         [Fact]

@@ -9,7 +9,7 @@ namespace FSUIManagement.Tests
     {
         const string ImportType = "Import";
 
-        // J011-1/J011-3: the task page saves a file-share job under its name; the job list opens it
+        // The task page saves a file-share job under its name; the job list opens it
         // by folder name and reads back its type, description, category and options.
         [Fact]
         public void SavedImportJobIsReadBackByName()
@@ -36,7 +36,7 @@ namespace FSUIManagement.Tests
             Assert.Equal("Users1", read.PermissionsMappingOptions.UserTemplateName);
         }
 
-        // J011-1 with J008-14: a new job the wizard saves under its mode (the one the job list's
+        // A new job the wizard saves under its mode (the one the job list's
         // "Dockit.Import" opens) is found by the job list's scan of the tasks folder and read back
         // under the job list's type; opened in the wizard again it has its mode.
         [Fact]
@@ -57,7 +57,7 @@ namespace FSUIManagement.Tests
             Assert.Equal("NATIVEImportMode", new TaskSettings(name, "NATIVEImportMode").TaskType);
         }
 
-        // J011-3: a job saved with its schedule registers it with the task scheduler; opening
+        // A job saved with its schedule registers it with the task scheduler; opening
         // the job again reads the schedule back.
         [Fact]
         public void ScheduledJobIsRegisteredAndReadBack()
@@ -101,7 +101,7 @@ namespace FSUIManagement.Tests
             Assert.Equal(SourceMoveItem.MoveOptions.None, other.SourceMoveItem.MoveOption);
         }
 
-        // J011-1 (list jobs): a list-update job keeps its lookup and metadata options as well as
+        // A list-update job keeps its lookup and metadata options as well as
         // the import options it shares.
         [Fact]
         public void ListJobKeepsLookupAndMetadataOptions()
@@ -121,7 +121,7 @@ namespace FSUIManagement.Tests
             Assert.True(read.FileOptions.DoNotImportWithErrors);
         }
 
-        // J011-1 step 2: the items chosen are written to the task's content file, which the
+        // The items chosen on the items page are written to the task's content file, which the
         // viewers then read a page at a time; quoted commas stay in one field.
         [Fact]
         public void ItemsToImportAreWrittenAndReadAsPages()
@@ -144,7 +144,7 @@ namespace FSUIManagement.Tests
             Assert.Equal(@"C:\data\a,b", job.ContentTable.Rows[0]["SourcePath"]);
         }
 
-        // J011-1 edit: the items saved on the items page come back when the job is opened again,
+        // The items saved on the items page come back when the job is opened again,
         // under the names the page reads them by, with their counts at nought.
         [Fact]
         public void SavedItemsAreReadBackForEditing()

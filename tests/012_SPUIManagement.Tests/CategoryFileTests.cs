@@ -10,7 +10,7 @@ namespace SPUIManagement.Tests
 {
     public class CategoryFileTests : DataFolderTest
     {
-        // J012-8/J011-4: both wizards' category pages write the category file under their element
+        // Both wizards' category pages write the category file under their element
         // and attribute names; the task pages and the job list read each category back by name
         // with the colour it was saved with.
         [Fact]

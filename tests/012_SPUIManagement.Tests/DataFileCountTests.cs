@@ -8,7 +8,7 @@ namespace SPUIManagement.Tests
 {
     public class DataFileCountTests : DataFolderTest
     {
-        // J012-6: the data file viewer counts what each address of the batch file holds: a site's
+        // The data file viewer counts what each address of the batch file holds: a site's
         // address counts the site, its sub-sites, their visible lists and items; a list's address
         // inside a site counts that list's items.
         [Fact]

@@ -5,7 +5,7 @@ namespace SPUIManagement.Tests
 {
     public class DefaultColumnTemplateTests : DataFolderTest
     {
-        // J012-6: the mapping page writes its default column template with its own option names
+        // The mapping page writes its default column template with its own option names
         // (dates and users from a named field, modified-by as the current user); reopening the
         // template by name reads them back as the mapping settings' options.
         [Fact]

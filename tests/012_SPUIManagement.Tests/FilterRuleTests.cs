@@ -6,7 +6,7 @@ namespace SPUIManagement.Tests
 {
     public class FilterRuleTests : DataFolderTest
     {
-        // J012-5: a condition built on the conditions page is saved with the job as a rule with
+        // A condition built on the conditions page is saved with the job as a rule with
         // its sub-rule; the filter page shows it again from the saved job with the same condition.
         [Fact]
         public void ConditionIsSavedAndShownAgain()

@@ -6,7 +6,7 @@ namespace SPUIManagement.Tests
 {
     public class LookupFileTests : DataFolderTest
     {
-        // J012-6: the data file viewer pages through the job's lookup file; a page starts after
+        // The data file viewer pages through the job's lookup file; a page starts after
         // the rows before it and a quoted comma stays in its field.
         [Fact]
         public void LookupFileIsReadAPageAtATime()

@@ -9,7 +9,7 @@ namespace SPUIManagement.Tests
 {
     public class MappingTemplateTests : DataFolderTest
     {
-        // J012-3: the hub's user mapping tile saves its rows as a user template and the job keeps
+        // The hub's user mapping tile saves its rows as a user template and the job keeps
         // the template's name; the reopened job's tile reads the rows back by that name.
         [Fact]
         public void UserMappingTemplateIsReadBackThroughTheJob()
@@ -29,7 +29,7 @@ namespace SPUIManagement.Tests
             Assert.Empty(UserMappingSettings.CreateInstance(name, false, false, true, false).PermissionsMapping.UsersList);
         }
 
-        // J012-6: a column template saved through the mapping pages' settings class is listed by
+        // A column template saved through the mapping pages' settings class is listed by
         // the pages' column template list (the file names of the column mapping folder) and
         // reopens by that name.
         [Fact]

@@ -9,7 +9,7 @@ namespace SPUIManagement.Tests
     {
         const string CopyType = "SharePointOnline";
 
-        // J012-1/J012-8: Finish saves the SharePoint job with its mapping templates, options and
+        // Finish saves the SharePoint job with its mapping templates, options and
         // category; opening the job by name reads them back.
         [Fact]
         public void SavedCopyJobIsReadBackByName()
@@ -58,7 +58,7 @@ namespace SPUIManagement.Tests
             Assert.Equal("Share", read.Description);
         }
 
-        // J012-4: the traversal dialogs keep one row per source and target; updating it again
+        // The traversal dialogs keep one row per source and target; updating it again
         // changes that row, and the rows are saved with the job.
         [Fact]
         public void ExportItemOptionsAreKeptPerSourceAndTarget()

@@ -5,7 +5,7 @@ namespace Pelvera.DMS.Tests
 {
     public class CharacterMappingTests : DataFolderTest
     {
-        // J013-3: a naming rule profile is saved in the configuration folder and loads back.
+        // A naming rule profile is saved in the configuration folder and loads back.
         [Fact]
         public void SavedProfileLoadsBack()
         {

@@ -6,7 +6,7 @@ namespace Pelvera.DMS.Tests
 {
     public class MappingSettingsTests : DataFolderTest
     {
-        // J013-4: a column mapping template is saved in the mappings folder, loads back and can be deleted.
+        // A column mapping template is saved in the mappings folder, loads back and can be deleted.
         [Fact]
         public void SavedTemplateLoadsBackAndIsDeleted()
         {

@@ -9,7 +9,7 @@ namespace Pelvera.DMS.Tests
 {
     public class MetadataFileTests : DataFolderTest
     {
-        // J013-2: a metadata CSV is read a page at a time, its first line naming the columns.
+        // A metadata CSV is read a page at a time, its first line naming the columns.
         [Fact]
         public void CsvIsReadPageByPage()
         {

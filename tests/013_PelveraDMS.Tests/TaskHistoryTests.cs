@@ -18,7 +18,7 @@ namespace Pelvera.DMS.Tests
             history.TaskHistoryTable.Rows.Add(row);
         }
 
-        // J013-1: each run's history is saved in a date folder of the task and read back from all of them.
+        // Each run's history is saved in a date folder of the task and read back from all of them.
         [Fact]
         public void RunsSavedInDateFoldersAreReadBackTogether()
         {

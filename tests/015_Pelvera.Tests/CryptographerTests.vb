@@ -2,7 +2,7 @@ Imports Pelvera.DocKIT.Utilities.Text
 
 Public Class CryptographerTests
 
-    ' J015-9: a password stored by the program is encrypted and read back with the same settings.
+    ' A password stored by the program is encrypted and read back with the same settings.
     <Fact>
     Public Sub AesRoundTripGivesTheTextBack()
         Dim cipher = Cryptographer.AesEncrypt("P@ss wörd", "phrase", "salt-value", 2, "0123456789abcdef", 256)

@@ -35,7 +35,7 @@ Public Class SharePointReadTests
         Return SPClaimsContext.CreateContextAsync(_server.BaseUrl & "/sites/team", New NetworkCredential("admin", "secret", "standin")).Result
     End Function
 
-    ' J015-1: the context signs in, learns the server's version and mounts the site's web.
+    ' The context signs in, learns the server's version and mounts the site's web.
     <Fact>
     Public Sub ContextConnectsToTheSite()
         Using context = Connect()
@@ -44,7 +44,7 @@ Public Class SharePointReadTests
         End Using
     End Sub
 
-    ' J015-2: the web's subwebs and columns come back through the web services.
+    ' The web's subwebs and columns come back through the web services.
     <Fact>
     Public Sub WebReadsItsSubwebsAndColumns()
         Using context = Connect()
@@ -64,7 +64,7 @@ Public Class SharePointReadTests
         End Using
     End Sub
 
-    ' J015-2: a subweb's own features and its site collection's come back apart, with their scope.
+    ' A subweb's own features and its site collection's come back apart, with their scope.
     <Fact>
     Public Sub WebReadsItsOwnAndItsSiteFeatures()
         Using context = SPClaimsContext.CreateContextAsync(_server.BaseUrl & "/sites/team/projects", New NetworkCredential("admin", "secret", "standin")).Result
@@ -83,7 +83,7 @@ Public Class SharePointReadTests
         End Using
     End Sub
 
-    ' J015-11: the list templates the site offers.
+    ' The list templates the site offers.
     <Fact>
     Public Sub WebListsItsListTemplates()
         Using context = Connect()
@@ -94,7 +94,7 @@ Public Class SharePointReadTests
         End Using
     End Sub
 
-    ' J015-4: the web's role assignments, each with its member, come back through the client object model.
+    ' The web's role assignments, each with its member, come back through the client object model.
     <Fact>
     Public Sub WebReadsItsRoleAssignments()
         Using context = Connect()
@@ -107,7 +107,7 @@ Public Class SharePointReadTests
         End Using
     End Sub
 
-    ' J015-1 with the federated sign-in: the site's cookies open the context, and its REST reads use them.
+    ' With the federated sign-in: the site's cookies open the context, and its REST reads use them.
     <Fact>
     Public Sub CookiesFromTheSignInOpenTheContext()
         Dim cookies = SPClaimsContext.GetCookiesAsync(_server.BaseUrl & "/sites/team", False).Result
@@ -118,7 +118,7 @@ Public Class SharePointReadTests
         End Using
     End Sub
 
-    ' J015-1 with the forms sign-in: the login gives the site's authentication cookie, which opens the context.
+    ' With the forms sign-in: the login gives the site's authentication cookie, which opens the context.
     <Fact>
     Public Sub FormsSignInGivesTheCookie()
         Dim cookie = SPClaimsContext.GetCookie(_server.BaseUrl & "/sites/team", RequestManagement.SPAuthenticationMode.Forms, New NetworkCredential("ann", "secret"))
@@ -130,7 +130,7 @@ Public Class SharePointReadTests
         End Using
     End Sub
 
-    ' J015-1 online: the sign-in with a user name gives the site's cookie, and the context works as that user.
+    ' Online: the sign-in with a user name gives the site's cookie, and the context works as that user.
     <Fact>
     Public Sub OnlineSignInActsAsTheGivenUser()
         Dim helper As New RequestManagement.MsOnlineClaimsHelper(_server.BaseUrl & "/sites/team", "ann@contoso.com", "secret")

@@ -29,7 +29,7 @@ Public Class SynchronousModelTests
         Directory.Delete(_folder, True)
     End Sub
 
-    ' J015-6: the RPC request manager downloads a library's document (FrontPage RPC "get document").
+    ' The RPC request manager downloads a library's document (FrontPage RPC "get document").
     <Fact>
     Public Sub RpcDownloadsADocument()
         Using context = SPClaimsContext.CreateContextAsync(_server.BaseUrl & "/sites/team", New NetworkCredential("admin", "secret", "standin")).Result

@@ -3,7 +3,7 @@
 
 Public Class LicenseManagerTests
 
-    ' J016-1: with no licence on the machine the manager reports none; no start, path or
+    ' With no licence on the machine the manager reports none; no start, path or
     ' setting passes the check.
     <Fact>
     Public Sub NoLicenceFileLeavesTheProductUnlicensed()
@@ -48,7 +48,7 @@ Public Class LicenseManagerTests
         Directory.Delete(folder, True)
     End Sub
 
-    ' J016-2: the registration form opens from the manager and refuses a key typed into it: the
+    ' The registration form opens from the manager and refuses a key typed into it: the
     ' key is read with the licence cipher, whose keys are hidden, so no key passes the check.
     <Fact>
     Public Sub RegistrationFormRefusesAKey()

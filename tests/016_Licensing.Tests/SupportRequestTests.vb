@@ -21,7 +21,7 @@ Public Class SupportRequestTests
         Throw New InvalidOperationException("The loopback SMTP server did not start.")
     End Function
 
-    ' J016-3: when the shell cannot take the request, the mail window sends it through the SMTP
+    ' When the shell cannot take the request, the mail window sends it through the SMTP
     ' server the user types.
     <Fact>
     Public Sub MailWindowSendsTheRequestThroughTheTypedServer()
