@@ -34,7 +34,7 @@ namespace FSUIManagement.NavigatePage
 
         private int _activeStep;
         private int _currentStep = 1;
-        private SavePage _df;
+        private SavePage _currentSettingsPage;
         private bool _canMoveToNextStep;
         private Pelvera.Dockit.AllList.Updating.Model.TaskSettings _listTaskSettings;
         private Pelvera.DocKIT.UX.ViewModel.RenamingRulesViewModel _ruleModel;
@@ -86,13 +86,13 @@ namespace FSUIManagement.NavigatePage
             }
         }
 
-        public SavePage DF
+        public SavePage CurrentSettingsPage
         {
-            get { return _df; }
-            set { _df = value; OpenedPages.Add(value); }
+            get { return _currentSettingsPage; }
+            set { _currentSettingsPage = value; OpenedPages.Add(value); }
         }
 
-        /// <summary>Every settings page shown so far, as each set DF on opening; the hub saves them all.</summary>
+        /// <summary>Every settings page shown so far, as each set CurrentSettingsPage on opening; the hub saves them all.</summary>
         public System.Collections.Generic.HashSet<SavePage> OpenedPages { get; } = new System.Collections.Generic.HashSet<SavePage>();
 
         public bool CanMoveToNextStep

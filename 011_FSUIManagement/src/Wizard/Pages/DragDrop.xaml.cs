@@ -35,7 +35,7 @@ namespace FSUIManagement.Wizard.Pages
 
         private void DragDrop_Loaded(object sender, RoutedEventArgs e)
         {
-            _navigationPages.DF = SavePage.BatchFilePage;
+            _navigationPages.CurrentSettingsPage = SavePage.BatchFilePage;
         }
 
         private void DropBorder_Drop(object sender, DragEventArgs e)

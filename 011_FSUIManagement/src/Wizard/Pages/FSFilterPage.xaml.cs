@@ -29,7 +29,7 @@ namespace FSUIManagement.Wizard.Pages
 
         private void FSFilterPage_Loaded(object sender, RoutedEventArgs e)
         {
-            _navigationPages.DF = SavePage.FilterPage;
+            _navigationPages.CurrentSettingsPage = SavePage.FilterPage;
         }
 
         private void btnAddFilter_Click(object sender, RoutedEventArgs e)

@@ -166,7 +166,7 @@ namespace FSUIManagement.Wizard.Pages
             // Clear any error indicator from an earlier attempt. It is shown again below only if
             // validation fails.
             ErrorIndicator.Visibility = Visibility.Collapsed;
-            // Validate the sub-page recorded in _navigationPage.DF before leaving it. If
+            // Validate the sub-page recorded in _navigationPage.CurrentSettingsPage before leaving it. If
             // validation fails, the selection is pushed back and no navigation happens.
             if (ValidateMigrationSettings())
             {
@@ -959,12 +959,12 @@ namespace FSUIManagement.Wizard.Pages
         #endregion
         #region Validate the settings
         /// <summary>
-        /// Validates the sub-page recorded in DF. Until a page opens DF holds its first value,
+        /// Validates the sub-page recorded in CurrentSettingsPage. Until a page opens CurrentSettingsPage holds its first value,
         /// BatchFilePage, which names no page shown, so there is nothing to check yet.
         /// </summary>
         public bool ValidateMigrationSettings()
         {
-            return !_navigationPage.OpenedPages.Contains(_navigationPage.DF) || ValidateMigrationSettings(_navigationPage.DF);
+            return !_navigationPage.OpenedPages.Contains(_navigationPage.CurrentSettingsPage) || ValidateMigrationSettings(_navigationPage.CurrentSettingsPage);
         }
 
         /// <summary>

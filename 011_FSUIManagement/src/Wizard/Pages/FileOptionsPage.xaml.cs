@@ -332,7 +332,7 @@ namespace FSUIManagement.Wizard.Pages
         /// </summary>
         private void FileOptionsPage_Loaded(object sender, RoutedEventArgs e)
         {
-            this._navigationPage.DF = FSUIManagement.NavigatePage.SavePage.FileOptionsPage;
+            this._navigationPage.CurrentSettingsPage = FSUIManagement.NavigatePage.SavePage.FileOptionsPage;
             ErrorFolderTxtBlk.Visibility = Visibility.Hidden;
             ErrorFileTxtBlk.Visibility = Visibility.Hidden;
             Load();

@@ -105,7 +105,7 @@ namespace FSUIManagement.Wizard.Pages {
         {
             // Marks this page as current before loading. WPF can raise Loaded again when the page
             // returns, so the buttons are re-read from the settings each time.
-            _navigationPages.DF = NavigatePage.SavePage.ItemVersionStatusPage;
+            _navigationPages.CurrentSettingsPage = NavigatePage.SavePage.ItemVersionStatusPage;
             Load();
         }
 

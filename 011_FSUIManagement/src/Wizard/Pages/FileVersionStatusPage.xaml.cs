@@ -240,7 +240,7 @@ namespace FSUIManagement.Wizard.Pages
         /// </summary>
         private void FileVersionStatusPage_Loaded(object sender, RoutedEventArgs e)
         {
-            this._navigationPages.DF = NavigatePage.SavePage.FileVersionStatusPage;
+            this._navigationPages.CurrentSettingsPage = NavigatePage.SavePage.FileVersionStatusPage;
             Load();
         }
         #endregion

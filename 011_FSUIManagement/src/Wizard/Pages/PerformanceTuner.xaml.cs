@@ -151,7 +151,7 @@ namespace FSUIManagement.Wizard.Pages
         {
             // Records this page as the current one for the navigation pages before the controls
             // are filled.
-            _page.DF = NavigatePage.SavePage.PerformanceTuner;
+            _page.CurrentSettingsPage = NavigatePage.SavePage.PerformanceTuner;
             Load();
         }
 

@@ -145,7 +145,7 @@ namespace FSUIManagement.Wizard.Pages
         {
             try
             {
-                _navigationPages.DF = FSUIManagement.NavigatePage.SavePage.PermissionMapping;
+                _navigationPages.CurrentSettingsPage = FSUIManagement.NavigatePage.SavePage.PermissionMapping;
                 Pelvera.DocKIT.UX.ViewModel.MainViewModel mainVM = ((System.Windows.Application.Current.MainWindow as DockitMigrator.MainWindow).Navigation.Content as DMSHome.Pages.Home).MainViewModel;
                 mainVM.NavigationPage = _navigationPages;
                 // Cleared before reassigning so bindings re-evaluate even when the same view model

@@ -201,7 +201,7 @@ namespace FSUIManagement.Wizard.Pages
         /// </summary>
         private void PostMigrationSettingsPage_Loaded(object sender, RoutedEventArgs e)
         {
-            _navigationPage.DF = FSUIManagement.NavigatePage.SavePage.PostMigrationValidationPage;
+            _navigationPage.CurrentSettingsPage = FSUIManagement.NavigatePage.SavePage.PostMigrationValidationPage;
             Load();
         }
     }

@@ -98,7 +98,7 @@ namespace FSUIManagement.Wizard.Pages
         {
             try
             {
-                _navigationPage.DF = FSUIManagement.NavigatePage.SavePage.RenamingRulesPage;
+                _navigationPage.CurrentSettingsPage = FSUIManagement.NavigatePage.SavePage.RenamingRulesPage;
 
                 Pelvera.DocKIT.UX.ViewModel.MainViewModel mainVM = ((System.Windows.Application.Current.MainWindow as DockitMigrator.MainWindow).Navigation.Content as DMSHome.Pages.Home).MainViewModel;
                 // A new view is built on every load, but the view model is reused from

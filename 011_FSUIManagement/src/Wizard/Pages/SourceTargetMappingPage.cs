@@ -42,7 +42,7 @@ namespace FSUIManagement.Wizard.Pages
             panel.Children.Add(_errorText);
             panel.Children.Add(grid);
             Content = panel;
-            Loaded += (sender, e) => _navigationPages.DF = savePage;
+            Loaded += (sender, e) => _navigationPages.CurrentSettingsPage = savePage;
         }
 
         /// <summary>The templates of this kind that exist.</summary>
