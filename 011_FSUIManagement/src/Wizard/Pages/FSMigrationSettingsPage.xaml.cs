@@ -878,7 +878,7 @@ namespace FSUIManagement.Wizard.Pages
         /// </summary>
         /// <param name="sender"></param>
         /// <param name="e"></param>
-        private void Button_Click_1(object sender, RoutedEventArgs e)
+        private void RefreshButton_Click(object sender, RoutedEventArgs e)
         {
             if (SettingsListViewFrame.Content is ColumnMapping)
             {
