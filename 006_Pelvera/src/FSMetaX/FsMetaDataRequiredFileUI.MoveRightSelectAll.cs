@@ -155,9 +155,9 @@ namespace Pelvera.FSMetaX
 																																																				// list already cleared. Changing Items during the
 																																																				// loop also throws, because the enumerator is
 																																																				// invalidated.
-																																																				foreach (string current in this.ExportListView.Items)
+																																																				foreach (string propertyName in this.ExportListView.Items)
 																																																				{
-																																																					this.ExportListViewfolder.Add(current);
+																																																					this.ExportListViewfolder.Add(propertyName);
 																																																				}
 																																																			}
 																																																		}
@@ -168,9 +168,9 @@ namespace Pelvera.FSMetaX
 																																																			// order. Only the target fields differ.
 																																																			this.ComboboxvssRhs = this.ExportListView.Items.Count;
 																																																			this.ExportListViewvss.Clear();
-																																																			foreach (string current2 in this.ExportListView.Items)
+																																																			foreach (string propertyName in this.ExportListView.Items)
 																																																			{
-																																																				this.ExportListViewvss.Add(current2);
+																																																				this.ExportListViewvss.Add(propertyName);
 																																																			}
 																																																		}
 																																																	}
@@ -181,9 +181,9 @@ namespace Pelvera.FSMetaX
 																																																		// the count larger than the saved list.
 																																																		this.ComboboxvsdRhs = this.ExportListView.Items.Count;
 																																																		this.ExportListViewvsd.Clear();
-																																																		foreach (string current3 in this.ExportListView.Items)
+																																																		foreach (string propertyName in this.ExportListView.Items)
 																																																		{
-																																																			this.ExportListViewvsd.Add(current3);
+																																																			this.ExportListViewvsd.Add(propertyName);
 																																																		}
 																																																	}
 																																																}
@@ -194,9 +194,9 @@ namespace Pelvera.FSMetaX
 																																																	// as enumerated.
 																																																	this.ComboboxottRhs = this.ExportListView.Items.Count;
 																																																	this.ExportListViewott.Clear();
-																																																	foreach (string current4 in this.ExportListView.Items)
+																																																	foreach (string propertyName in this.ExportListView.Items)
 																																																	{
-																																																		this.ExportListViewott.Add(current4);
+																																																		this.ExportListViewott.Add(propertyName);
 																																																	}
 																																																}
 																																															}
@@ -209,9 +209,9 @@ namespace Pelvera.FSMetaX
 																																																// list.
 																																																this.ComboboxodsRhs = this.ExportListView.Items.Count;
 																																																this.ExportListViewods.Clear();
-																																																foreach (string current5 in this.ExportListView.Items)
+																																																foreach (string propertyName in this.ExportListView.Items)
 																																																{
-																																																	this.ExportListViewods.Add(current5);
+																																																	this.ExportListViewods.Add(propertyName);
 																																																}
 																																															}
 																																														}
@@ -219,9 +219,9 @@ namespace Pelvera.FSMetaX
 																																														{
 																																															this.ComboboxodpRhs = this.ExportListView.Items.Count;
 																																															this.ExportListViewodp.Clear();
-																																															foreach (string current6 in this.ExportListView.Items)
+																																															foreach (string propertyName in this.ExportListView.Items)
 																																															{
-																																																this.ExportListViewodp.Add(current6);
+																																																this.ExportListViewodp.Add(propertyName);
 																																															}
 																																														}
 																																													}
@@ -229,9 +229,9 @@ namespace Pelvera.FSMetaX
 																																													{
 																																														this.ComboboxodtRhs = this.ExportListView.Items.Count;
 																																														this.ExportListViewodt.Clear();
-																																														foreach (string current7 in this.ExportListView.Items)
+																																														foreach (string propertyName in this.ExportListView.Items)
 																																														{
-																																															this.ExportListViewodt.Add(current7);
+																																															this.ExportListViewodt.Add(propertyName);
 																																														}
 																																													}
 																																												}
@@ -239,9 +239,9 @@ namespace Pelvera.FSMetaX
 																																												{
 																																													this.ComboboxodgRhs = this.ExportListView.Items.Count;
 																																													this.ExportListViewodg.Clear();
-																																													foreach (string current8 in this.ExportListView.Items)
+																																													foreach (string propertyName in this.ExportListView.Items)
 																																													{
-																																														this.ExportListViewodg.Add(current8);
+																																														this.ExportListViewodg.Add(propertyName);
 																																													}
 																																												}
 																																											}
@@ -249,9 +249,9 @@ namespace Pelvera.FSMetaX
 																																											{
 																																												this.ComboboxxpsRhs = this.ExportListView.Items.Count;
 																																												this.ExportListViewxps.Clear();
-																																												foreach (string current9 in this.ExportListView.Items)
+																																												foreach (string propertyName in this.ExportListView.Items)
 																																												{
-																																													this.ExportListViewxps.Add(current9);
+																																													this.ExportListViewxps.Add(propertyName);
 																																												}
 																																											}
 																																										}
@@ -259,9 +259,9 @@ namespace Pelvera.FSMetaX
 																																										{
 																																											this.ComboboxzipRhs = this.ExportListView.Items.Count;
 																																											this.ExportListViewzip.Clear();
-																																											foreach (string current10 in this.ExportListView.Items)
+																																											foreach (string propertyName in this.ExportListView.Items)
 																																											{
-																																												this.ExportListViewzip.Add(current10);
+																																												this.ExportListViewzip.Add(propertyName);
 																																											}
 																																										}
 																																									}
@@ -269,9 +269,9 @@ namespace Pelvera.FSMetaX
 																																									{
 																																										this.ComboboxmhtRhs = this.ExportListView.Items.Count;
 																																										this.ExportListViewmht.Clear();
-																																										foreach (string current11 in this.ExportListView.Items)
+																																										foreach (string propertyName in this.ExportListView.Items)
 																																										{
-																																											this.ExportListViewmht.Add(current11);
+																																											this.ExportListViewmht.Add(propertyName);
 																																										}
 																																									}
 																																								}
@@ -279,9 +279,9 @@ namespace Pelvera.FSMetaX
 																																								{
 																																									this.ComboboxurlRhs = this.ExportListView.Items.Count;
 																																									this.ExportListViewurl.Clear();
-																																									foreach (string current12 in this.ExportListView.Items)
+																																									foreach (string propertyName in this.ExportListView.Items)
 																																									{
-																																										this.ExportListViewurl.Add(current12);
+																																										this.ExportListViewurl.Add(propertyName);
 																																									}
 																																								}
 																																							}
@@ -289,9 +289,9 @@ namespace Pelvera.FSMetaX
 																																							{
 																																								this.ComboboxxltmRhs = this.ExportListView.Items.Count;
 																																								this.ExportListViewxltm.Clear();
-																																								foreach (string current13 in this.ExportListView.Items)
+																																								foreach (string propertyName in this.ExportListView.Items)
 																																								{
-																																									this.ExportListViewxltm.Add(current13);
+																																									this.ExportListViewxltm.Add(propertyName);
 																																								}
 																																							}
 																																						}
@@ -299,9 +299,9 @@ namespace Pelvera.FSMetaX
 																																						{
 																																							this.ComboboxxlsbRhs = this.ExportListView.Items.Count;
 																																							this.ExportListViewxlsb.Clear();
-																																							foreach (string current14 in this.ExportListView.Items)
+																																							foreach (string propertyName in this.ExportListView.Items)
 																																							{
-																																								this.ExportListViewxlsb.Add(current14);
+																																								this.ExportListViewxlsb.Add(propertyName);
 																																							}
 																																						}
 																																					}
@@ -309,9 +309,9 @@ namespace Pelvera.FSMetaX
 																																					{
 																																						this.ComboboxxlsmRhs = this.ExportListView.Items.Count;
 																																						this.ExportListViewxlsm.Clear();
-																																						foreach (string current15 in this.ExportListView.Items)
+																																						foreach (string propertyName in this.ExportListView.Items)
 																																						{
-																																							this.ExportListViewxlsm.Add(current15);
+																																							this.ExportListViewxlsm.Add(propertyName);
 																																						}
 																																					}
 																																				}
@@ -319,9 +319,9 @@ namespace Pelvera.FSMetaX
 																																				{
 																																					this.ComboboxdocmRhs = this.ExportListView.Items.Count;
 																																					this.ExportListViewdocm.Clear();
-																																					foreach (string current16 in this.ExportListView.Items)
+																																					foreach (string propertyName in this.ExportListView.Items)
 																																					{
-																																						this.ExportListViewdocm.Add(current16);
+																																						this.ExportListViewdocm.Add(propertyName);
 																																					}
 																																				}
 																																			}
@@ -329,9 +329,9 @@ namespace Pelvera.FSMetaX
 																																			{
 																																				this.ComboboxdotmRhs = this.ExportListView.Items.Count;
 																																				this.ExportListViewdotm.Clear();
-																																				foreach (string current17 in this.ExportListView.Items)
+																																				foreach (string propertyName in this.ExportListView.Items)
 																																				{
-																																					this.ExportListViewdotm.Add(current17);
+																																					this.ExportListViewdotm.Add(propertyName);
 																																				}
 																																			}
 																																		}
@@ -343,9 +343,9 @@ namespace Pelvera.FSMetaX
 																																			// tested.
 																																			this.ComboboxdotRhs = this.ExportListView.Items.Count;
 																																			this.ExportListViewdot.Clear();
-																																			foreach (string current18 in this.ExportListView.Items)
+																																			foreach (string propertyName in this.ExportListView.Items)
 																																			{
-																																				this.ExportListViewdot.Add(current18);
+																																				this.ExportListViewdot.Add(propertyName);
 																																			}
 																																		}
 																																	}
@@ -353,9 +353,9 @@ namespace Pelvera.FSMetaX
 																																	{
 																																		this.ComboboxpotRhs = this.ExportListView.Items.Count;
 																																		this.ExportListViewpot.Clear();
-																																		foreach (string current19 in this.ExportListView.Items)
+																																		foreach (string propertyName in this.ExportListView.Items)
 																																		{
-																																			this.ExportListViewpot.Add(current19);
+																																			this.ExportListViewpot.Add(propertyName);
 																																		}
 																																	}
 																																}
@@ -363,9 +363,9 @@ namespace Pelvera.FSMetaX
 																																{
 																																	this.ComboboxxltxRhs = this.ExportListView.Items.Count;
 																																	this.ExportListViewxltx.Clear();
-																																	foreach (string current20 in this.ExportListView.Items)
+																																	foreach (string propertyName in this.ExportListView.Items)
 																																	{
-																																		this.ExportListViewxltx.Add(current20);
+																																		this.ExportListViewxltx.Add(propertyName);
 																																	}
 																																}
 																															}
@@ -373,9 +373,9 @@ namespace Pelvera.FSMetaX
 																															{
 																																this.ComboboxppsxRhs = this.ExportListView.Items.Count;
 																																this.ExportListViewppsx.Clear();
-																																foreach (string current21 in this.ExportListView.Items)
+																																foreach (string propertyName in this.ExportListView.Items)
 																																{
-																																	this.ExportListViewppsx.Add(current21);
+																																	this.ExportListViewppsx.Add(propertyName);
 																																}
 																															}
 																														}
@@ -383,9 +383,9 @@ namespace Pelvera.FSMetaX
 																														{
 																															this.ComboboxdotxRhs = this.ExportListView.Items.Count;
 																															this.ExportListViewdotx.Clear();
-																															foreach (string current22 in this.ExportListView.Items)
+																															foreach (string propertyName in this.ExportListView.Items)
 																															{
-																																this.ExportListViewdotx.Add(current22);
+																																this.ExportListViewdotx.Add(propertyName);
 																															}
 																														}
 																													}
@@ -393,9 +393,9 @@ namespace Pelvera.FSMetaX
 																													{
 																														this.ComboboxpotxRhs = this.ExportListView.Items.Count;
 																														this.ExportListViewpotx.Clear();
-																														foreach (string current23 in this.ExportListView.Items)
+																														foreach (string propertyName in this.ExportListView.Items)
 																														{
-																															this.ExportListViewpotx.Add(current23);
+																															this.ExportListViewpotx.Add(propertyName);
 																														}
 																													}
 																												}
@@ -403,9 +403,9 @@ namespace Pelvera.FSMetaX
 																												{
 																													this.ComboboxaiRhs = this.ExportListView.Items.Count;
 																													this.ExportListViewai.Clear();
-																													foreach (string current24 in this.ExportListView.Items)
+																													foreach (string propertyName in this.ExportListView.Items)
 																													{
-																														this.ExportListViewai.Add(current24);
+																														this.ExportListViewai.Add(propertyName);
 																													}
 																												}
 																											}
@@ -413,9 +413,9 @@ namespace Pelvera.FSMetaX
 																											{
 																												this.ComboboxpsdRhs = this.ExportListView.Items.Count;
 																												this.ExportListViewpsd.Clear();
-																												foreach (string current25 in this.ExportListView.Items)
+																												foreach (string propertyName in this.ExportListView.Items)
 																												{
-																													this.ExportListViewpsd.Add(current25);
+																													this.ExportListViewpsd.Add(propertyName);
 																												}
 																											}
 																										}
@@ -423,9 +423,9 @@ namespace Pelvera.FSMetaX
 																										{
 																											this.ComboboxoftRhs = this.ExportListView.Items.Count;
 																											this.ExportListViewoft.Clear();
-																											foreach (string current26 in this.ExportListView.Items)
+																											foreach (string propertyName in this.ExportListView.Items)
 																											{
-																												this.ExportListViewoft.Add(current26);
+																												this.ExportListViewoft.Add(propertyName);
 																											}
 																										}
 																									}
@@ -433,9 +433,9 @@ namespace Pelvera.FSMetaX
 																									{
 																										this.ComboboxppsRhs = this.ExportListView.Items.Count;
 																										this.ExportListViewpps.Clear();
-																										foreach (string current27 in this.ExportListView.Items)
+																										foreach (string propertyName in this.ExportListView.Items)
 																										{
-																											this.ExportListViewpps.Add(current27);
+																											this.ExportListViewpps.Add(propertyName);
 																										}
 																									}
 																								}
@@ -443,9 +443,9 @@ namespace Pelvera.FSMetaX
 																								{
 																									this.ComboboxmsgRhs = this.ExportListView.Items.Count;
 																									this.ExportListViewmsg.Clear();
-																									foreach (string current28 in this.ExportListView.Items)
+																									foreach (string propertyName in this.ExportListView.Items)
 																									{
-																										this.ExportListViewmsg.Add(current28);
+																										this.ExportListViewmsg.Add(propertyName);
 																									}
 																								}
 																							}
@@ -453,9 +453,9 @@ namespace Pelvera.FSMetaX
 																							{
 																								this.ComboboxemlRhs = this.ExportListView.Items.Count;
 																								this.ExportListVieweml.Clear();
-																								foreach (string current29 in this.ExportListView.Items)
+																								foreach (string propertyName in this.ExportListView.Items)
 																								{
-																									this.ExportListVieweml.Add(current29);
+																									this.ExportListVieweml.Add(propertyName);
 																								}
 																							}
 																						}
@@ -463,9 +463,9 @@ namespace Pelvera.FSMetaX
 																						{
 																							this.ComboboxbmpRhs = this.ExportListView.Items.Count;
 																							this.ExportListViewbmp.Clear();
-																							foreach (string current30 in this.ExportListView.Items)
+																							foreach (string propertyName in this.ExportListView.Items)
 																							{
-																								this.ExportListViewbmp.Add(current30);
+																								this.ExportListViewbmp.Add(propertyName);
 																							}
 																						}
 																					}
@@ -473,9 +473,9 @@ namespace Pelvera.FSMetaX
 																					{
 																						this.ComboboxgifRhs = this.ExportListView.Items.Count;
 																						this.ExportListViewgif.Clear();
-																						foreach (string current31 in this.ExportListView.Items)
+																						foreach (string propertyName in this.ExportListView.Items)
 																						{
-																							this.ExportListViewgif.Add(current31);
+																							this.ExportListViewgif.Add(propertyName);
 																						}
 																					}
 																				}
@@ -483,9 +483,9 @@ namespace Pelvera.FSMetaX
 																				{
 																					this.ComboboxpngRhs = this.ExportListView.Items.Count;
 																					this.ExportListViewpng.Clear();
-																					foreach (string current32 in this.ExportListView.Items)
+																					foreach (string propertyName in this.ExportListView.Items)
 																					{
-																						this.ExportListViewpng.Add(current32);
+																						this.ExportListViewpng.Add(propertyName);
 																					}
 																				}
 																			}
@@ -493,9 +493,9 @@ namespace Pelvera.FSMetaX
 																			{
 																				this.ComboboxtifRhs = this.ExportListView.Items.Count;
 																				this.ExportListViewtif.Clear();
-																				foreach (string current33 in this.ExportListView.Items)
+																				foreach (string propertyName in this.ExportListView.Items)
 																				{
-																					this.ExportListViewtif.Add(current33);
+																					this.ExportListViewtif.Add(propertyName);
 																				}
 																			}
 																		}
@@ -503,9 +503,9 @@ namespace Pelvera.FSMetaX
 																		{
 																			this.ComboboxjpgRhs = this.ExportListView.Items.Count;
 																			this.ExportListViewjpg.Clear();
-																			foreach (string current34 in this.ExportListView.Items)
+																			foreach (string propertyName in this.ExportListView.Items)
 																			{
-																				this.ExportListViewjpg.Add(current34);
+																				this.ExportListViewjpg.Add(propertyName);
 																			}
 																		}
 																	}
@@ -513,9 +513,9 @@ namespace Pelvera.FSMetaX
 																	{
 																		this.ComboboxpdfRhs = this.ExportListView.Items.Count;
 																		this.ExportListViewpdf.Clear();
-																		foreach (string current35 in this.ExportListView.Items)
+																		foreach (string propertyName in this.ExportListView.Items)
 																		{
-																			this.ExportListViewpdf.Add(current35);
+																			this.ExportListViewpdf.Add(propertyName);
 																		}
 																	}
 																}
@@ -523,9 +523,9 @@ namespace Pelvera.FSMetaX
 																{
 																	this.Comboboxmp3Rhs = this.ExportListView.Items.Count;
 																	this.ExportListViewmp3.Clear();
-																	foreach (string current36 in this.ExportListView.Items)
+																	foreach (string propertyName in this.ExportListView.Items)
 																	{
-																		this.ExportListViewmp3.Add(current36);
+																		this.ExportListViewmp3.Add(propertyName);
 																	}
 																}
 															}
@@ -533,9 +533,9 @@ namespace Pelvera.FSMetaX
 															{
 																this.ComboboxwmvRhs = this.ExportListView.Items.Count;
 																this.ExportListViewwmv.Clear();
-																foreach (string current37 in this.ExportListView.Items)
+																foreach (string propertyName in this.ExportListView.Items)
 																{
-																	this.ExportListViewwmv.Add(current37);
+																	this.ExportListViewwmv.Add(propertyName);
 																}
 															}
 														}
@@ -543,9 +543,9 @@ namespace Pelvera.FSMetaX
 														{
 															this.ComboboxwmaRhs = this.ExportListView.Items.Count;
 															this.ExportListViewwma.Clear();
-															foreach (string current38 in this.ExportListView.Items)
+															foreach (string propertyName in this.ExportListView.Items)
 															{
-																this.ExportListViewwma.Add(current38);
+																this.ExportListViewwma.Add(propertyName);
 															}
 														}
 													}
@@ -553,9 +553,9 @@ namespace Pelvera.FSMetaX
 													{
 														this.ComboboxicoRhs = this.ExportListView.Items.Count;
 														this.ExportListViewico.Clear();
-														foreach (string current39 in this.ExportListView.Items)
+														foreach (string propertyName in this.ExportListView.Items)
 														{
-															this.ExportListViewico.Add(current39);
+															this.ExportListViewico.Add(propertyName);
 														}
 													}
 												}
@@ -563,9 +563,9 @@ namespace Pelvera.FSMetaX
 												{
 													this.ComboboxwmfRhs = this.ExportListView.Items.Count;
 													this.ExportListViewwmf.Clear();
-													foreach (string current40 in this.ExportListView.Items)
+													foreach (string propertyName in this.ExportListView.Items)
 													{
-														this.ExportListViewwmf.Add(current40);
+														this.ExportListViewwmf.Add(propertyName);
 													}
 												}
 											}
@@ -573,9 +573,9 @@ namespace Pelvera.FSMetaX
 											{
 												this.ComboboxemfRhs = this.ExportListView.Items.Count;
 												this.ExportListViewemf.Clear();
-												foreach (string current41 in this.ExportListView.Items)
+												foreach (string propertyName in this.ExportListView.Items)
 												{
-													this.ExportListViewemf.Add(current41);
+													this.ExportListViewemf.Add(propertyName);
 												}
 											}
 										}
@@ -583,9 +583,9 @@ namespace Pelvera.FSMetaX
 										{
 											this.ComboboxpptxRhs = this.ExportListView.Items.Count;
 											this.ExportListViewpptx.Clear();
-											foreach (string current42 in this.ExportListView.Items)
+											foreach (string propertyName in this.ExportListView.Items)
 											{
-												this.ExportListViewpptx.Add(current42);
+												this.ExportListViewpptx.Add(propertyName);
 											}
 										}
 									}
@@ -593,9 +593,9 @@ namespace Pelvera.FSMetaX
 									{
 										this.ComboboxpptRhs = this.ExportListView.Items.Count;
 										this.ExportListViewppt.Clear();
-										foreach (string current43 in this.ExportListView.Items)
+										foreach (string propertyName in this.ExportListView.Items)
 										{
-											this.ExportListViewppt.Add(current43);
+											this.ExportListViewppt.Add(propertyName);
 										}
 									}
 								}
@@ -603,9 +603,9 @@ namespace Pelvera.FSMetaX
 								{
 									this.ComboboxxlsxRhs = this.ExportListView.Items.Count;
 									this.ExportListViewxlsx.Clear();
-									foreach (string current44 in this.ExportListView.Items)
+									foreach (string propertyName in this.ExportListView.Items)
 									{
-										this.ExportListViewxlsx.Add(current44);
+										this.ExportListViewxlsx.Add(propertyName);
 									}
 								}
 							}
@@ -613,9 +613,9 @@ namespace Pelvera.FSMetaX
 							{
 								this.ComboboxdocxRhs = this.ExportListView.Items.Count;
 								this.ExportListViewdocx.Clear();
-								foreach (string current45 in this.ExportListView.Items)
+								foreach (string propertyName in this.ExportListView.Items)
 								{
-									this.ExportListViewdocx.Add(current45);
+									this.ExportListViewdocx.Add(propertyName);
 								}
 							}
 						}
@@ -626,9 +626,9 @@ namespace Pelvera.FSMetaX
 							// matching names, so rename with care.
 							this.ComboboxXlsRhs = this.ExportListView.Items.Count;
 							this.ExportListViewxls.Clear();
-							foreach (string current46 in this.ExportListView.Items)
+							foreach (string propertyName in this.ExportListView.Items)
 							{
-								this.ExportListViewxls.Add(current46);
+								this.ExportListViewxls.Add(propertyName);
 							}
 						}
 					}
@@ -638,9 +638,9 @@ namespace Pelvera.FSMetaX
 						// the saved list wholesale with the current export entries.
 						this.ComboboxDocRhs = this.ExportListView.Items.Count;
 						this.ExportListViewdoc.Clear();
-						foreach (string current47 in this.ExportListView.Items)
+						foreach (string propertyName in this.ExportListView.Items)
 						{
-							this.ExportListViewdoc.Add(current47);
+							this.ExportListViewdoc.Add(propertyName);
 						}
 					}
 				}
@@ -650,9 +650,9 @@ namespace Pelvera.FSMetaX
 					// written, and no other type's data is touched.
 					this.ComboboxGeneralRhs = this.ExportListView.Items.Count;
 					this.ExportListViewGeneral.Clear();
-					foreach (string current48 in this.ExportListView.Items)
+					foreach (string propertyName in this.ExportListView.Items)
 					{
-						this.ExportListViewGeneral.Add(current48);
+						this.ExportListViewGeneral.Add(propertyName);
 					}
 				}
 			}
