@@ -31,19 +31,19 @@ namespace Pelvera.FSMetaX
                 count1 = DetailsListView.SelectedItems.Count;
                 for (ff = 0; ff < count1; ff++)
                 {
-                    object ss1;
+                    object selectedEntry;
                     // The first selected item is always taken rather than the item at position ff.
                     // Removing an item from items also drops it from the selection, so the next
                     // pending item moves to the front. For example, with three items selected,
                     // each pass handles the item that is then first and removes it, until none
                     // remain.
-                    ss1 = DetailsListView.SelectedItems[0];
+                    selectedEntry = DetailsListView.SelectedItems[0];
                     int intx;
                     intx = DetailsListView.SelectedIndex;
 
                     // The cast assumes every row in DetailsListView is a User. Any other row type
                     // throws here, and the outer catch logs it and abandons the remaining items.
-                    if (((User)ss1).Group == StringTable.StringAt554Len28())
+                    if (((User)selectedEntry).Group == StringTable.StringAt554Len28())
                     {
                         // A custom property has no available list to return to, so it is only
                         // removed from the export items.
@@ -65,13 +65,13 @@ namespace Pelvera.FSMetaX
                         // them, so the loop can go on to the next selected item.
                         try
                         {
-                            User aaa1 = DetailsListView.SelectedItem as User;
+                            User selectedUser = DetailsListView.SelectedItem as User;
 
                             string name, group;
                             // The name is read before the item is removed, because it is the value
                             // that goes back into the available list.
-                            name = aaa1.Name;
-                            group = aaa1.Group;
+                            name = selectedUser.Name;
+                            group = selectedUser.Group;
 
                             int index;
                             index = DetailsListView.SelectedIndex;
@@ -88,9 +88,9 @@ namespace Pelvera.FSMetaX
                                 // MoveLefttButtonGeneral, sorted there with its default ordering,
                                 // and copied back in that order.
                                 ExportListViewGeneral.Add(name);
-                                foreach (string ssg1 in ExportListViewGeneral)
+                                foreach (string propertyName in ExportListViewGeneral)
                                 {
-                                    MoveLefttButtonGeneral.Add(ssg1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 // The target list is emptied before the sorted copy is written
                                 // back. Without this, every entry would appear twice.
@@ -114,9 +114,9 @@ namespace Pelvera.FSMetaX
                                 // group's own available list. Every branch below follows this
                                 // pattern with the shared scratch list.
                                 ExportListViewdoc.Add(name);
-                                foreach (string ssd1 in ExportListViewdoc)
+                                foreach (string propertyName in ExportListViewdoc)
                                 {
-                                    MoveLefttButtonGeneral.Add(ssd1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewdoc.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -130,9 +130,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.Ү())
                             {
                                 ExportListViewxls.Add(name);
-                                foreach (string ssx1 in ExportListViewxls)
+                                foreach (string propertyName in ExportListViewxls)
                                 {
-                                    MoveLefttButtonGeneral.Add(ssx1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewxls.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -146,9 +146,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.ү())
                             {
                                 ExportListViewxlsx.Add(name);
-                                foreach (string ssxxx1 in ExportListViewxlsx)
+                                foreach (string propertyName in ExportListViewxlsx)
                                 {
-                                    MoveLefttButtonGeneral.Add(ssxxx1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewxlsx.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -162,9 +162,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.Ұ())
                             {
                                 ExportListViewppt.Add(name);
-                                foreach (string ssz1 in ExportListViewppt)
+                                foreach (string propertyName in ExportListViewppt)
                                 {
-                                    MoveLefttButtonGeneral.Add(ssz1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewppt.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -178,9 +178,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.ұ())
                             {
                                 ExportListViewpptx.Add(name);
-                                foreach (string ssp1 in ExportListViewpptx)
+                                foreach (string propertyName in ExportListViewpptx)
                                 {
-                                    MoveLefttButtonGeneral.Add(ssp1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewpptx.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -194,9 +194,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.Ҳ())
                             {
                                 ExportListViewemf.Add(name);
-                                foreach (string ssf1 in ExportListViewemf)
+                                foreach (string propertyName in ExportListViewemf)
                                 {
-                                    MoveLefttButtonGeneral.Add(ssf1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewemf.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -210,9 +210,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.ҳ())
                             {
                                 ExportListViewwmf.Add(name);
-                                foreach (string ssfcd1 in ExportListViewwmf)
+                                foreach (string propertyName in ExportListViewwmf)
                                 {
-                                    MoveLefttButtonGeneral.Add(ssfcd1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewwmf.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -226,9 +226,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.Ҹ())
                             {
                                 ExportListViewico.Add(name);
-                                foreach (string ssjj1 in ExportListViewico)
+                                foreach (string propertyName in ExportListViewico)
                                 {
-                                    MoveLefttButtonGeneral.Add(ssjj1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewico.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -242,9 +242,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.ҹ())
                             {
                                 ExportListViewwma.Add(name);
-                                foreach (string ssvv1 in ExportListViewwma)
+                                foreach (string propertyName in ExportListViewwma)
                                 {
-                                    MoveLefttButtonGeneral.Add(ssvv1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewwma.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -258,9 +258,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.Һ())
                             {
                                 ExportListViewwmv.Add(name);
-                                foreach (string ssbb1 in ExportListViewwmv)
+                                foreach (string propertyName in ExportListViewwmv)
                                 {
-                                    MoveLefttButtonGeneral.Add(ssbb1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewwmv.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -274,9 +274,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.һ())
                             {
                                 ExportListViewdocx.Add(name);
-                                foreach (string ssvv1 in ExportListViewdocx)
+                                foreach (string propertyName in ExportListViewdocx)
                                 {
-                                    MoveLefttButtonGeneral.Add(ssvv1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewdocx.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -290,9 +290,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.Ә())
                             {
                                 ExportListViewmp3.Add(name);
-                                foreach (string ssmm1 in ExportListViewmp3)
+                                foreach (string propertyName in ExportListViewmp3)
                                 {
-                                    MoveLefttButtonGeneral.Add(ssmm1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewmp3.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -306,9 +306,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.ә())
                             {
                                 ExportListViewpdf.Add(name);
-                                foreach (string ssnn1 in ExportListViewpdf)
+                                foreach (string propertyName in ExportListViewpdf)
                                 {
-                                    MoveLefttButtonGeneral.Add(ssnn1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewpdf.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -322,9 +322,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.Ө())
                             {
                                 ExportListViewjpg.Add(name);
-                                foreach (string sscc1 in ExportListViewjpg)
+                                foreach (string propertyName in ExportListViewjpg)
                                 {
-                                    MoveLefttButtonGeneral.Add(sscc1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewjpg.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -338,9 +338,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.ө())
                             {
                                 ExportListViewtif.Add(name);
-                                foreach (string sss1 in ExportListViewtif)
+                                foreach (string propertyName in ExportListViewtif)
                                 {
-                                    MoveLefttButtonGeneral.Add(sss1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewtif.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -354,9 +354,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.StringAt1488Len8())
                             {
                                 ExportListViewpng.Add(name);
-                                foreach (string sssss1 in ExportListViewpng)
+                                foreach (string propertyName in ExportListViewpng)
                                 {
-                                    MoveLefttButtonGeneral.Add(sssss1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewpng.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -370,9 +370,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.StringAt1316Len8())
                             {
                                 ExportListViewgif.Add(name);
-                                foreach (string ssqq1 in ExportListViewgif)
+                                foreach (string propertyName in ExportListViewgif)
                                 {
-                                    MoveLefttButtonGeneral.Add(ssqq1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewgif.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -386,9 +386,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.StringAt1156Len8())
                             {
                                 ExportListViewbmp.Add(name);
-                                foreach (string sswq1 in ExportListViewbmp)
+                                foreach (string propertyName in ExportListViewbmp)
                                 {
-                                    MoveLefttButtonGeneral.Add(sswq1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewbmp.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -402,9 +402,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.StringAt204Len8())
                             {
                                 ExportListVieweml.Add(name);
-                                foreach (string ssee1 in ExportListVieweml)
+                                foreach (string propertyName in ExportListVieweml)
                                 {
-                                    MoveLefttButtonGeneral.Add(ssee1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListVieweml.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -418,9 +418,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.StringAt118Len8())
                             {
                                 ExportListViewmsg.Add(name);
-                                foreach (string ssrr1 in ExportListViewmsg)
+                                foreach (string propertyName in ExportListViewmsg)
                                 {
-                                    MoveLefttButtonGeneral.Add(ssrr1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewmsg.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -434,9 +434,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.StringAt5670Len8())
                             {
                                 ExportListViewpps.Add(name);
-                                foreach (string ssty1 in ExportListViewpps)
+                                foreach (string propertyName in ExportListViewpps)
                                 {
-                                    MoveLefttButtonGeneral.Add(ssty1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewpps.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -450,9 +450,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.StringAt15998Len8())
                             {
                                 ExportListViewoft.Add(name);
-                                foreach (string ssuu1 in ExportListViewoft)
+                                foreach (string propertyName in ExportListViewoft)
                                 {
-                                    MoveLefttButtonGeneral.Add(ssuu1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewoft.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -466,9 +466,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.StringAt2012Len8())
                             {
                                 ExportListViewpsd.Add(name);
-                                foreach (string ssii1 in ExportListViewpsd)
+                                foreach (string propertyName in ExportListViewpsd)
                                 {
-                                    MoveLefttButtonGeneral.Add(ssii1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewpsd.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -482,9 +482,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.StringAt1934Len6())
                             {
                                 ExportListViewai.Add(name);
-                                foreach (string ssoo1 in ExportListViewai)
+                                foreach (string propertyName in ExportListViewai)
                                 {
-                                    MoveLefttButtonGeneral.Add(ssoo1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewai.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -498,9 +498,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.StringAt5050Len10())
                             {
                                 ExportListViewpotx.Add(name);
-                                foreach (string sspp1 in ExportListViewpotx)
+                                foreach (string propertyName in ExportListViewpotx)
                                 {
-                                    MoveLefttButtonGeneral.Add(sspp1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewpotx.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -514,9 +514,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.StringAt13098Len10())
                             {
                                 ExportListViewdotx.Add(name);
-                                foreach (string ssaa1 in ExportListViewdotx)
+                                foreach (string propertyName in ExportListViewdotx)
                                 {
-                                    MoveLefttButtonGeneral.Add(ssaa1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewdotx.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -530,9 +530,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.StringAt5670Len10())
                             {
                                 ExportListViewppsx.Add(name);
-                                foreach (string ssdd1 in ExportListViewppsx)
+                                foreach (string propertyName in ExportListViewppsx)
                                 {
-                                    MoveLefttButtonGeneral.Add(ssdd1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewppsx.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -546,9 +546,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.StringAt4738Len10())
                             {
                                 ExportListViewxltx.Add(name);
-                                foreach (string ssff1 in ExportListViewxltx)
+                                foreach (string propertyName in ExportListViewxltx)
                                 {
-                                    MoveLefttButtonGeneral.Add(ssff1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewxltx.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -562,9 +562,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.StringAt126Len8())
                             {
                                 ExportListViewpot.Add(name);
-                                foreach (string ssgg1 in ExportListViewpot)
+                                foreach (string propertyName in ExportListViewpot)
                                 {
-                                    MoveLefttButtonGeneral.Add(ssgg1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewpot.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -578,9 +578,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.StringAt3874Len8())
                             {
                                 ExportListViewdot.Add(name);
-                                foreach (string ssh1 in ExportListViewdot)
+                                foreach (string propertyName in ExportListViewdot)
                                 {
-                                    MoveLefttButtonGeneral.Add(ssh1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewdot.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -594,9 +594,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.StringAt3874Len10())
                             {
                                 ExportListViewdotm.Add(name);
-                                foreach (string ssj1 in ExportListViewdotm)
+                                foreach (string propertyName in ExportListViewdotm)
                                 {
-                                    MoveLefttButtonGeneral.Add(ssj1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewdotm.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -610,9 +610,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.StringAt4060Len10())
                             {
                                 ExportListViewdocm.Add(name);
-                                foreach (string ssk1 in ExportListViewdocm)
+                                foreach (string propertyName in ExportListViewdocm)
                                 {
-                                    MoveLefttButtonGeneral.Add(ssk1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewdocm.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -626,9 +626,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.StringAt14470Len10())
                             {
                                 ExportListViewxlsm.Add(name);
-                                foreach (string ssl1 in ExportListViewxlsm)
+                                foreach (string propertyName in ExportListViewxlsm)
                                 {
-                                    MoveLefttButtonGeneral.Add(ssl1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewxlsm.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -642,9 +642,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.StringAt3594Len10())
                             {
                                 ExportListViewxlsb.Add(name);
-                                foreach (string ssz1 in ExportListViewxlsb)
+                                foreach (string propertyName in ExportListViewxlsb)
                                 {
-                                    MoveLefttButtonGeneral.Add(ssz1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewxlsb.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -658,9 +658,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.StringAt4552Len10())
                             {
                                 ExportListViewxltm.Add(name);
-                                foreach (string ssqw1 in ExportListViewxltm)
+                                foreach (string propertyName in ExportListViewxltm)
                                 {
-                                    MoveLefttButtonGeneral.Add(ssqw1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewxltm.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -674,9 +674,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.StringAt15874Len8())
                             {
                                 ExportListViewurl.Add(name);
-                                foreach (string ssfd1 in ExportListViewurl)
+                                foreach (string propertyName in ExportListViewurl)
                                 {
-                                    MoveLefttButtonGeneral.Add(ssfd1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewurl.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -690,9 +690,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.StringAt15778Len8())
                             {
                                 ExportListViewmht.Add(name);
-                                foreach (string sssa1 in ExportListViewmht)
+                                foreach (string propertyName in ExportListViewmht)
                                 {
-                                    MoveLefttButtonGeneral.Add(sssa1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewmht.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -706,9 +706,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.StringAt15458Len8())
                             {
                                 ExportListViewzip.Add(name);
-                                foreach (string sse1cx in ExportListViewzip)
+                                foreach (string propertyName in ExportListViewzip)
                                 {
-                                    MoveLefttButtonGeneral.Add(sse1cx);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewzip.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -722,9 +722,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.StringAt15552Len8())
                             {
                                 ExportListViewxps.Add(name);
-                                foreach (string sse1c1 in ExportListViewxps)
+                                foreach (string propertyName in ExportListViewxps)
                                 {
-                                    MoveLefttButtonGeneral.Add(sse1c1);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewxps.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -738,9 +738,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.StringAt12408Len8())
                             {
                                 ExportListViewodg.Add(name);
-                                foreach (string sse1c2 in ExportListViewodg)
+                                foreach (string propertyName in ExportListViewodg)
                                 {
-                                    MoveLefttButtonGeneral.Add(sse1c2);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewodg.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -754,9 +754,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.StringAt3108Len8())
                             {
                                 ExportListViewodt.Add(name);
-                                foreach (string sse1c3 in ExportListViewodt)
+                                foreach (string propertyName in ExportListViewodt)
                                 {
-                                    MoveLefttButtonGeneral.Add(sse1c3);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewodt.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -770,9 +770,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.StringAt12238Len8())
                             {
                                 ExportListViewodp.Add(name);
-                                foreach (string sse1c4 in ExportListViewodp)
+                                foreach (string propertyName in ExportListViewodp)
                                 {
-                                    MoveLefttButtonGeneral.Add(sse1c4);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewodp.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -786,9 +786,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.StringAt2874Len8())
                             {
                                 ExportListViewods.Add(name);
-                                foreach (string sse1c5 in ExportListViewods)
+                                foreach (string propertyName in ExportListViewods)
                                 {
-                                    MoveLefttButtonGeneral.Add(sse1c5);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewods.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -802,9 +802,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.StringAt5296Len8())
                             {
                                 ExportListViewott.Add(name);
-                                foreach (string sse1c6 in ExportListViewott)
+                                foreach (string propertyName in ExportListViewott)
                                 {
-                                    MoveLefttButtonGeneral.Add(sse1c6);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewott.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -818,9 +818,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.StringAt2592Len8())
                             {
                                 ExportListViewvsd.Add(name);
-                                foreach (string sse1c7 in ExportListViewvsd)
+                                foreach (string propertyName in ExportListViewvsd)
                                 {
-                                    MoveLefttButtonGeneral.Add(sse1c7);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewvsd.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -834,9 +834,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.StringAt11196Len8())
                             {
                                 ExportListViewvss.Add(name);
-                                foreach (string sse1c8 in ExportListViewvss)
+                                foreach (string propertyName in ExportListViewvss)
                                 {
-                                    MoveLefttButtonGeneral.Add(sse1c8);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewvss.Clear();
                                 MoveLefttButtonGeneral.Sort();
@@ -850,9 +850,9 @@ namespace Pelvera.FSMetaX
                             else if (group == StringTable.StringAt1024Len12())
                             {
                                 ExportListViewfolder.Add(name);
-                                foreach (string sse1c9 in ExportListViewfolder)
+                                foreach (string propertyName in ExportListViewfolder)
                                 {
-                                    MoveLefttButtonGeneral.Add(sse1c9);
+                                    MoveLefttButtonGeneral.Add(propertyName);
                                 }
                                 ExportListViewfolder.Clear();
                                 MoveLefttButtonGeneral.Sort();
