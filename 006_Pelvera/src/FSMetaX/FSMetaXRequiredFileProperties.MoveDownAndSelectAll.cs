@@ -64,12 +64,11 @@ namespace Pelvera.FSMetaX
                 // Every moved item takes the group currently chosen in combobox.
                 var Combox = combobox.SelectedValue.ToString();
                 var Combox1 = ExportListView.Items[0].ToString();
-                int a = 0;
                 items.Add(new User { Group = Combox, Name = Combox1 });
                 DetailsListView.ItemsSource = items;
                 // Always takes row 0, because each pass removes the row it just copied; the count
                 // was read before the loop, so the loop ends once the list is empty.
-                ExportListView.Items.RemoveAt(a);
+                ExportListView.Items.RemoveAt(0);
                 MoveRightSelectAll();
 
             }
