@@ -62,9 +62,9 @@ namespace Pelvera.FSMetaX
             for (int i = 0; i < count; i++)
             {
                 // Every moved item takes the group currently chosen in combobox.
-                var Combox = combobox.SelectedValue.ToString();
-                var Combox1 = ExportListView.Items[0].ToString();
-                items.Add(new User { Group = Combox, Name = Combox1 });
+                var group = combobox.SelectedValue.ToString();
+                var propertyName = ExportListView.Items[0].ToString();
+                items.Add(new User { Group = group, Name = propertyName });
                 DetailsListView.ItemsSource = items;
                 // Always takes row 0, because each pass removes the row it just copied; the count
                 // was read before the loop, so the loop ends once the list is empty.
