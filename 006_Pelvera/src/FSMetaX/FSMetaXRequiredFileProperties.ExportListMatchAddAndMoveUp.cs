@@ -749,17 +749,17 @@ namespace Pelvera.FSMetaX
                 // SelectedIndex is -1 when nothing is selected. That value passes the check below,
                 // the indexer then throws, and the catch shows the failure message instead of
                 // moving anything.
-                int count = DetailsListView.SelectedIndex;
-                if (count != 0)
+                int selectedIndex = DetailsListView.SelectedIndex;
+                if (selectedIndex != 0)
                 {
                     // The row directly above the selection in the view's order. Row 0 is excluded
                     // by the check above, so this index is at least 0 for any real selection.
-                    int firstitem = DetailsListView.SelectedIndex - 1;
+                    int previousIndex = DetailsListView.SelectedIndex - 1;
                     // Both rows come from the view's Items, not from the items collection. With
                     // grouping on, the view's order is the order the user sees, and that order
                     // drives the move.
-                    var moveto = DetailsListView.Items[count];
-                    var movedown = DetailsListView.Items[firstitem];
+                    var moveto = DetailsListView.Items[selectedIndex];
+                    var movedown = DetailsListView.Items[previousIndex];
                     // Only the Name values are swapped, and each row keeps its Group. Rows from
                     // different groups are therefore never swapped, so a property cannot cross a
                     // group boundary. When the groups differ the click does nothing and shows no
