@@ -678,7 +678,7 @@ namespace FSUIManagement.NavigatePage
         {
             // Finish and Save both validate the task settings page first. They differ only in the
             // flag passed to LoadHome: true for Finish and false for Save, which the XAML labels
-            // "Save" on btnCancel. This handler assumes the frame shows TaskSettingsPage;
+            // "Save" on btnSave. This handler assumes the frame shows TaskSettingsPage;
             // otherwise the "as" cast is null and the call throws.
             if ((FSUIManagementFrame.Content as TaskSettingsPage).Validate())
             {
@@ -698,8 +698,8 @@ namespace FSUIManagement.NavigatePage
             }
         }
 
-        //Cancel button event trigger for FIleBatching mode & FIle Explorer mode & FIle Updating mode & FIle Import mode
-        private void btnCancel_Click(object sender, RoutedEventArgs e)
+        //Save button event trigger for FIleBatching mode & FIle Explorer mode & FIle Updating mode & FIle Import mode
+        private void btnSave_Click(object sender, RoutedEventArgs e)
         {
 
             if ((FSUIManagementFrame.Content as TaskSettingsPage).Validate())
