@@ -64,7 +64,7 @@ namespace FSUIManagement.Wizard.Pages
                 CboFileOption.SelectedIndex = 0;
             }
             txtTargetLocation.Text = _targetLocation;
-            DeleteTheFileAlreadyExistsCheckbox.IsChecked = _isTimeStampFolderCreation;
+            TimeStampFolderCheckbox.IsChecked = _isTimeStampFolderCreation;
         }
 
         /// <summary>
@@ -97,7 +97,7 @@ namespace FSUIManagement.Wizard.Pages
                     _moveOption = Pelvera.Dockit.Importing.Model.SourceMoveItem.MoveOptions.Delete;
                 }
                 _targetLocation = txtTargetLocation.Text;
-                _isTimeStampFolderCreation = DeleteTheFileAlreadyExistsCheckbox.IsChecked.Value;
+                _isTimeStampFolderCreation = TimeStampFolderCheckbox.IsChecked.Value;
             }
             else
             {
@@ -134,7 +134,7 @@ namespace FSUIManagement.Wizard.Pages
         {
         }
 
-        private void DeleteTheFileAlreadyExistsCheckbox_CheckedChanged(object sender, System.EventArgs e)
+        private void TimeStampFolderCheckbox_CheckedChanged(object sender, System.EventArgs e)
         {
         }
 
