@@ -217,13 +217,13 @@ namespace FSUIManagement.Dialogs
             if (NewUsr.Visibility == System.Windows.Visibility.Visible)
             {
                 NewUsr.Visibility = System.Windows.Visibility.Collapsed;
-                cnctclick.ToolTip = Pelvera.Dockit.DockitResources.SaveTips;
-                cnctclick.Content = "+";
+                AddProfileButton.ToolTip = Pelvera.Dockit.DockitResources.SaveTips;
+                AddProfileButton.Content = "+";
             }
             else
             {
                     NewUsr.Visibility = System.Windows.Visibility.Visible;
-                    cnctclick.IsEnabled = false;
+                    AddProfileButton.IsEnabled = false;
             }
             txtUserNames.Text = "";
             txtUsersNames.Text = "";
@@ -375,7 +375,7 @@ namespace FSUIManagement.Dialogs
              // Cancel closes the panel, re-enables the add button disabled on open, and wipes all
              // inputs and messages.
              NewUsr.Visibility = System.Windows.Visibility.Collapsed;
-             cnctclick.IsEnabled = true;
+             AddProfileButton.IsEnabled = true;
              txtUserNames.Text = "";
              txtUsersNames.Text = "";
              txtPassword.Clear();

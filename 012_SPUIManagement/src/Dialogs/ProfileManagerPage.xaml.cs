@@ -114,7 +114,7 @@ namespace SPUIManagement.Dialogs
             // clears both status lines and all inputs, so nothing is left when the panel is
             // reopened.
             NewUsr.Visibility = Visibility.Collapsed;
-            cnctclick.IsEnabled = true;
+            AddProfileButton.IsEnabled = true;
             txtUserNames.Text = "";
             txtUsersNames.Text = "";
             txtPassword.Clear();
@@ -365,17 +365,17 @@ namespace SPUIManagement.Dialogs
         /// <param name="e"></param>
         private void AddButton_Click(object sender, RoutedEventArgs e)
         {
-            // Opening the panel disables cnctclick, so it is cmdClose_Click that re-enables it.
+            // Opening the panel disables AddProfileButton, so it is cmdClose_Click that re-enables it.
             if (NewUsr.Visibility == Visibility.Visible)
             {
                 NewUsr.Visibility = Visibility.Collapsed;
-                cnctclick.ToolTip = Properties.Resources.Profile_TT_ADD_USER;
-                cnctclick.Content = Properties.Resources.Profile_BTN_ADD_USER;
+                AddProfileButton.ToolTip = Properties.Resources.Profile_TT_ADD_USER;
+                AddProfileButton.Content = Properties.Resources.Profile_BTN_ADD_USER;
             }
             else
             {
                 NewUsr.Visibility = Visibility.Visible;
-                cnctclick.IsEnabled = false;
+                AddProfileButton.IsEnabled = false;
             }
 
             // Both status lines are cleared whether the panel opens or closes.
