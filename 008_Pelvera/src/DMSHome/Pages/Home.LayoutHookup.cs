@@ -268,7 +268,7 @@ namespace DMSHome.Pages
             jobCountText.Visibility = Visibility.Visible;
             // The count is the size of the whole collection, so it does not drop when a view
             // filter hides items.
-            jobCountText.Text = string.Concat(c.awx.mva(), JobListItemCollection.Count.ToString(), c.awx.mdn());
+            jobCountText.Text = string.Concat(HiddenStrings.awx.mva(), JobListItemCollection.Count.ToString(), HiddenStrings.awx.mdn());
 
             JobListItem selectedJob = null;
             // Only when no job was requested does the recently created job get looked up; a
@@ -297,25 +297,25 @@ namespace DMSHome.Pages
                 switch (jobGroupingComboBox.SelectedIndex)
                 {
                     case 0:
-                        GroupJobListView(c.awx.mnp(), new RelativeNameConverter(), ListSortDirection.Ascending);
+                        GroupJobListView(HiddenStrings.awx.mnp(), new RelativeNameConverter(), ListSortDirection.Ascending);
                         break;
                     case 1:
                         // Passing no sort direction keeps the date groups in the order the
                         // collection already holds.
-                        GroupJobListView(c.awx.л(), new RelativeDateValueConverter(), null);
+                        GroupJobListView(HiddenStrings.awx.л(), new RelativeDateValueConverter(), null);
                         break;
                     case 2:
-                        GroupJobListView(c.awx.met(), new RelativeCategoryConverter(), ListSortDirection.Ascending);
+                        GroupJobListView(HiddenStrings.awx.met(), new RelativeCategoryConverter(), ListSortDirection.Ascending);
                         break;
                     case 3:
                         // With no converter, the raw property value becomes the group name, so
                         // every distinct value forms its own group.
-                        GroupJobListView(c.awx.mns(), null, ListSortDirection.Ascending);
+                        GroupJobListView(HiddenStrings.awx.mns(), null, ListSortDirection.Ascending);
                         break;
                     case 4:
                         // This is the only grouping sorted descending, so its largest values come
                         // first.
-                        GroupJobListView(c.awx.mmv(), null, ListSortDirection.Descending);
+                        GroupJobListView(HiddenStrings.awx.mmv(), null, ListSortDirection.Descending);
                         break;
                 }
             }

@@ -52,26 +52,26 @@ namespace DMSHome.Pages
         string taskHistoryFolderPath = TaskManager.TaskHistoryFolderPath;
         // Rows arrive ordered by the sort expression, so the list keeps that order as items are
         // added one at a time.
-        foreach (DataRow selectRow in new TaskManager().TaskHistoryTable.Select(string.Empty, c.awx.mux()))
+        foreach (DataRow selectRow in new TaskManager().TaskHistoryTable.Select(string.Empty, HiddenStrings.awx.mux()))
         {
-          DateTime startTime = (DateTime) selectRow[c.awx.mmj()];
-          DateTime endTime = (DateTime) selectRow[c.awx.mpv()];
+          DateTime startTime = (DateTime) selectRow[HiddenStrings.awx.mmj()];
+          DateTime endTime = (DateTime) selectRow[HiddenStrings.awx.mpv()];
           // Duration is end minus start. For example, a start of 10:00:00 and an end of 11:30:15
           // the next day gives 1 day, 1 h, 30 min, 15 s.
           TimeSpan duration = endTime.Subtract(startTime);
           // When the boolean column is false, a fixed text replaces the stored value.
-          string str1 = (bool) selectRow[c.awx.mpw()] ? selectRow[c.awx.mpy()].ToString() : c.awx.mpx();
-          string jobType = selectRow[c.awx.mpz()].ToString();
-          string fileName = selectRow[c.awx.mqb()].ToString();
+          string str1 = (bool) selectRow[HiddenStrings.awx.mpw()] ? selectRow[HiddenStrings.awx.mpy()].ToString() : HiddenStrings.awx.mpx();
+          string jobType = selectRow[HiddenStrings.awx.mpz()].ToString();
+          string fileName = selectRow[HiddenStrings.awx.mqb()].ToString();
           // The format with a days field is used only when the run lasted a full day or more. A 2
           // h 5 min 9 s run uses the shorter hours/minutes/seconds format.
-          string str2 = duration.Days == 0 ? string.Format(c.awx.mqd(), (object) duration.Hours, (object) duration.Minutes, (object) duration.Seconds) : string.Format(c.awx.mqc(), (object) duration.Days, (object) duration.Hours, (object) duration.Minutes, (object) duration.Seconds);
-          JobInstanceListItem instanceItem = new JobInstanceListItem(selectRow[c.awx.mqa()].ToString(), string.Empty, selectRow[c.awx.mmj()].ToString(), selectRow[c.awx.mpv()].ToString(), str2, string.Empty, string.Empty, string.Empty, string.Empty, str1);
+          string str2 = duration.Days == 0 ? string.Format(HiddenStrings.awx.mqd(), (object) duration.Hours, (object) duration.Minutes, (object) duration.Seconds) : string.Format(HiddenStrings.awx.mqc(), (object) duration.Days, (object) duration.Hours, (object) duration.Minutes, (object) duration.Seconds);
+          JobInstanceListItem instanceItem = new JobInstanceListItem(selectRow[HiddenStrings.awx.mqa()].ToString(), string.Empty, selectRow[HiddenStrings.awx.mmj()].ToString(), selectRow[HiddenStrings.awx.mpv()].ToString(), str2, string.Empty, string.Empty, string.Empty, string.Empty, str1);
           instanceItem.ActivityLogPath = Path.Combine(TaskManager.TaskHistoryFolderPath, fileName);
           instanceItem.LogPath = TaskManager.TaskHistoryFolderPath;
           // Both of these job families share one statistics parser. It returns eight values in the
           // order count, completed, ignored, errors, then the four sizes.
-          if (jobType.StartsWith(c.awx.mqe()) || jobType.StartsWith(c.awx.mqf()))
+          if (jobType.StartsWith(HiddenStrings.awx.mqe()) || jobType.StartsWith(HiddenStrings.awx.mqf()))
           {
             // A failure here leaves the item with only its basic columns. It is still added to the
             // list below.
@@ -80,16 +80,16 @@ namespace DMSHome.Pages
               StatisticsInformation statisticsInformation = new StatisticsInformation();
               // Only exact type matches get an icon. Other types under these prefixes keep the
               // default image.
-              if (jobType == c.awx.mlv())
-                instanceItem.Image = c.awx.mqg();
-              else if (jobType == c.awx.mlu())
-                instanceItem.Image = c.awx.mqh();
-              else if (jobType == c.awx.mlq())
-                instanceItem.Image = c.awx.mqi();
-              else if (jobType == c.awx.mlo())
-                instanceItem.Image = c.awx.mqj();
-              else if (jobType == c.awx.mlr())
-                instanceItem.Image = c.awx.mqk();
+              if (jobType == HiddenStrings.awx.mlv())
+                instanceItem.Image = HiddenStrings.awx.mqg();
+              else if (jobType == HiddenStrings.awx.mlu())
+                instanceItem.Image = HiddenStrings.awx.mqh();
+              else if (jobType == HiddenStrings.awx.mlq())
+                instanceItem.Image = HiddenStrings.awx.mqi();
+              else if (jobType == HiddenStrings.awx.mlo())
+                instanceItem.Image = HiddenStrings.awx.mqj();
+              else if (jobType == HiddenStrings.awx.mlr())
+                instanceItem.Image = HiddenStrings.awx.mqk();
               instanceItem.Margin = new Thickness(4.0d, 8.0d, 4.0d, 4.0d);
               string[] strArray = this.LoadDocKITMigratorStatitics(fileName, ref statisticsInformation);
               instanceItem.StatsInfo = statisticsInformation;
@@ -107,14 +107,14 @@ namespace DMSHome.Pages
             {
             }
           }
-          else if (jobType.StartsWith(c.awx.mog()))
+          else if (jobType.StartsWith(HiddenStrings.awx.mog()))
           {
             try
             {
-              if (jobType == c.awx.mls())
-                instanceItem.Image = c.awx.mqh();
+              if (jobType == HiddenStrings.awx.mls())
+                instanceItem.Image = HiddenStrings.awx.mqh();
               else
-                instanceItem.Image = c.awx.mql();
+                instanceItem.Image = HiddenStrings.awx.mql();
               instanceItem.Margin = new Thickness(4.0d, 4.0d, 4.0d, 4.0d);
               SPStatisticsInformation spStatisticsInformation = new SPStatisticsInformation();
               string[] strArray = this.LoadDockITBackupStatitics(fileName, ref spStatisticsInformation);
@@ -144,7 +144,7 @@ namespace DMSHome.Pages
         this.Dispatcher.Invoke(new Action(() =>
         {
           this.ayu.Visibility = Visibility.Visible;
-          this.ayu.Text = this.JobInstanceItemCollection.Count.ToString() + c.awx.mno();
+          this.ayu.Text = this.JobInstanceItemCollection.Count.ToString() + HiddenStrings.awx.mno();
           this.aoq0lZ.Visibility = Visibility.Collapsed;
           this.CLalPZ.Visibility = Visibility.Visible;
         }));
@@ -159,24 +159,24 @@ namespace DMSHome.Pages
           {
             CollectionView collectionView = (CollectionView) CollectionViewSource.GetDefaultView((object) this.azb.ItemsSource);
             collectionView.GroupDescriptions.Clear();
-            collectionView.GroupDescriptions.Add((GroupDescription) new PropertyGroupDescription(c.awx.mnp(), (IValueConverter) new RelativeJobNameConverter()));
+            collectionView.GroupDescriptions.Add((GroupDescription) new PropertyGroupDescription(HiddenStrings.awx.mnp(), (IValueConverter) new RelativeJobNameConverter()));
             collectionView.SortDescriptions.Clear();
-            collectionView.SortDescriptions.Add(new SortDescription(c.awx.mnp(), ListSortDirection.Ascending));
+            collectionView.SortDescriptions.Add(new SortDescription(HiddenStrings.awx.mnp(), ListSortDirection.Ascending));
             return;
           }
           if (this.ayv.SelectedIndex == 0)
           {
             CollectionView collectionView = (CollectionView) CollectionViewSource.GetDefaultView((object) this.azb.ItemsSource);
             collectionView.GroupDescriptions.Clear();
-            collectionView.GroupDescriptions.Add((GroupDescription) new PropertyGroupDescription(c.awx.mmj(), (IValueConverter) new RelativeDateValueConverter()));
+            collectionView.GroupDescriptions.Add((GroupDescription) new PropertyGroupDescription(HiddenStrings.awx.mmj(), (IValueConverter) new RelativeDateValueConverter()));
             collectionView.SortDescriptions.Clear();
-            collectionView.SortDescriptions.Add(new SortDescription(c.awx.mnp(), ListSortDirection.Ascending));
+            collectionView.SortDescriptions.Add(new SortDescription(HiddenStrings.awx.mnp(), ListSortDirection.Ascending));
           }
         }), DispatcherPriority.Background);
       }
       catch (Exception ex)
       {
-        ErrorLog.ActiveErrorLogWriter.WriteToLog(c.awx.mmy(), c.awx.muy(), ex.Message);
+        ErrorLog.ActiveErrorLogWriter.WriteToLog(HiddenStrings.awx.mmy(), HiddenStrings.awx.muy(), ex.Message);
       }
       this.firstInstance = true;
     }
@@ -246,7 +246,7 @@ namespace DMSHome.Pages
       }
       catch (Exception ex)
       {
-        ErrorLog.ActiveErrorLogWriter.WriteToLog(c.awx.mmy(), c.awx.muw(), ex.Message);
+        ErrorLog.ActiveErrorLogWriter.WriteToLog(HiddenStrings.awx.mmy(), HiddenStrings.awx.muw(), ex.Message);
       }
     }
 
@@ -260,7 +260,7 @@ namespace DMSHome.Pages
       }
       catch (Exception ex)
       {
-        ErrorLog.ActiveErrorLogWriter.WriteToLog(c.awx.mmy(), c.awx.muv(), ex.Message);
+        ErrorLog.ActiveErrorLogWriter.WriteToLog(HiddenStrings.awx.mmy(), HiddenStrings.awx.muv(), ex.Message);
       }
     }
 
@@ -272,14 +272,14 @@ namespace DMSHome.Pages
     {
       // The header text depends on whether a list of runs came with the detail.
       if (jobInstances == null)
-        this.CcgTz.Text = c.awx.mus();
+        this.CcgTz.Text = HiddenStrings.awx.mus();
       else
-        this.CcgTz.Text = c.awx.mnu();
+        this.CcgTz.Text = HiddenStrings.awx.mnu();
       try
       {
         this.axs.Visibility = Visibility.Visible;
         this.xJtR7Z.Visibility = Visibility.Visible;
-        this.F50mT.Text = c.awx.mut() + detail.StartTime.ToString() + c.awx.mdg();
+        this.F50mT.Text = HiddenStrings.awx.mut() + detail.StartTime.ToString() + HiddenStrings.awx.mdg();
         // The run list is kept on rXikx so the run details can be reached again from there.
         this.rXikx.Tag = (object) jobInstances;
         this.wSjHWZ.Children.Clear();
@@ -289,7 +289,7 @@ namespace DMSHome.Pages
         object page;
         // Only the mqe job family uses the file-system page. Every other type opens the other
         // page.
-        if (detail.JobType.StartsWith(c.awx.mqe()))
+        if (detail.JobType.StartsWith(HiddenStrings.awx.mqe()))
           page = new FSJobInstancePage(detail);
         else
           page = new SPJobInstancePage(detail);
@@ -298,7 +298,7 @@ namespace DMSHome.Pages
       }
       catch (Exception ex)
       {
-        ErrorLog.ActiveErrorLogWriter.WriteToLog(c.awx.mmy(), c.awx.muu(), ex.Message);
+        ErrorLog.ActiveErrorLogWriter.WriteToLog(HiddenStrings.awx.mmy(), HiddenStrings.awx.muu(), ex.Message);
       }
     }
 
@@ -330,12 +330,12 @@ namespace DMSHome.Pages
         this.dupmgr = (ITemplateManager) this;
         // The job type decides which of the three wizard families edits the job. Types matching
         // none of them fall through and return without doing anything.
-        if (jobListItem1.JobType.StartsWith(c.awx.mog()) || jobListItem1.JobType.StartsWith(c.awx.moh()))
+        if (jobListItem1.JobType.StartsWith(HiddenStrings.awx.mog()) || jobListItem1.JobType.StartsWith(HiddenStrings.awx.moh()))
         {
           Pelvera.XPlica.IWizardManager taskWizardManager = (Pelvera.XPlica.IWizardManager) new Pelvera.XPlica.UIManagement.Wizards.TaskWizardManager();
           // The settings are loaded and saved again with the reimport flag cleared, so the wizard
           // sees a normal edit.
-          Pelvera.XPlica.Exporting.Model.TaskSettings taskSettings = Pelvera.XPlica.Exporting.Model.TaskSettings.CreateInstance(jobListItem1.JobName, c.awx.mqn());
+          Pelvera.XPlica.Exporting.Model.TaskSettings taskSettings = Pelvera.XPlica.Exporting.Model.TaskSettings.CreateInstance(jobListItem1.JobName, HiddenStrings.awx.mqn());
           taskSettings.CreatedThroughReimportFeature = false;
           ((Pelvera.DMS.TaskBase) taskSettings).Save(false);
           taskWizardManager.TaskName = jobListItem1.JobName;
@@ -350,10 +350,10 @@ namespace DMSHome.Pages
           this.GetTaskListProperties(jobListItem1.JobName, jobListItem1.JobType);
           this.DoAction(false, false, (JobListItem) null);
         }
-        else if (jobListItem1.JobType.StartsWith(c.awx.mqe()))
+        else if (jobListItem1.JobType.StartsWith(HiddenStrings.awx.mqe()))
         {
           IWizard wizard = (IWizard) new WizardBase();
-          Pelvera.Dockit.Importing.Model.TaskSettings taskSettings1 = new Pelvera.Dockit.Importing.Model.TaskSettings(jobListItem1.JobName, c.awx.mqn());
+          Pelvera.Dockit.Importing.Model.TaskSettings taskSettings1 = new Pelvera.Dockit.Importing.Model.TaskSettings(jobListItem1.JobName, HiddenStrings.awx.mqn());
           // The settings are opened under the job's real type, and these are the ones re-saved
           // before the wizard runs.
           Pelvera.Dockit.Importing.Model.TaskSettings taskSettings2 = new Pelvera.Dockit.Importing.Model.TaskSettings(jobListItem1.JobName, jobListItem1.JobType);
@@ -372,7 +372,7 @@ namespace DMSHome.Pages
         else
         {
           // Types outside all three prefixes are ignored.
-          if (!jobListItem1.JobType.StartsWith(c.awx.mqf()))
+          if (!jobListItem1.JobType.StartsWith(HiddenStrings.awx.mqf()))
             return;
           Pelvera.Dockit.AllList.IWizardManager wizardManager = (Pelvera.Dockit.AllList.IWizardManager) new Pelvera.Dockit.AllList.UIManagement.Wizards.TaskWizardManager();
           wizardManager.IsNewTask = false;
@@ -388,7 +388,7 @@ namespace DMSHome.Pages
       }
       catch (Exception ex)
       {
-        ErrorLog.ActiveErrorLogWriter.WriteToLog(c.awx.mmy(), c.awx.mur(), ex.Message);
+        ErrorLog.ActiveErrorLogWriter.WriteToLog(HiddenStrings.awx.mmy(), HiddenStrings.awx.mur(), ex.Message);
       }
     }
 
@@ -404,16 +404,16 @@ namespace DMSHome.Pages
         JobListItem jobListItem1 = jobListItem;
         Pelvera.Dockit.Importing.Model.TaskSettings taskSettings = new Pelvera.Dockit.Importing.Model.TaskSettings(jobListItem1.JobName, jobListItem1.JobType);
         System.Windows.Forms.DialogResult dialogResult = System.Windows.Forms.DialogResult.None;
-        string str = c.awx.mtq();
+        string str = HiddenStrings.awx.mtq();
         // The text appended to the licence messages depends on whether the licence type matches
         // mtr.
-        if (!string.Equals(Product.LicenseType, c.awx.mtr(), StringComparison.InvariantCultureIgnoreCase))
-          str = c.awx.mts();
+        if (!string.Equals(Product.LicenseType, HiddenStrings.awx.mtr(), StringComparison.InvariantCultureIgnoreCase))
+          str = HiddenStrings.awx.mts();
         // The file-count limit is checked before the evaluation period. Only when both pass does
         // dialogResult become Yes and the job may start.
         if (!EvalRestrictor.CanAllowFileImport)
         {
-          int num = (int) System.Windows.Forms.MessageBox.Show(c.awx.mnx() + EvalRestrictor.MaximumAllowedFilesCount.ToString() + c.awx.mny() + Product.EvalTotalPeriod.ToString() + c.awx.mnz() + str + c.awx.moa(), c.awx.mob(), System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Hand);
+          int num = (int) System.Windows.Forms.MessageBox.Show(HiddenStrings.awx.mnx() + EvalRestrictor.MaximumAllowedFilesCount.ToString() + HiddenStrings.awx.mny() + Product.EvalTotalPeriod.ToString() + HiddenStrings.awx.mnz() + str + HiddenStrings.awx.moa(), HiddenStrings.awx.mob(), System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Hand);
           dialogResult = System.Windows.Forms.DialogResult.No;
         }
         else if (Product.IsEvalPeriodExpired)
@@ -421,10 +421,10 @@ namespace DMSHome.Pages
           // The count includes the start day. An evaluation that started on the 1st and is checked
           // on the 10th reports 10 days.
           int num2 = DateTime.Today.Date.Subtract(DateTime.Parse(ProductStatisticsManager.EvalStartedDate, (IFormatProvider) CultureInfo.InvariantCulture)).Days + 1;
-          int num3 = (int) System.Windows.Forms.MessageBox.Show(c.awx.mtt() + num2.ToString() + c.awx.mtu() + Product.EvalTotalPeriod.ToString() + c.awx.mnz() + str + c.awx.moa(), c.awx.mob(), System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Hand);
-          LogService.ActiveLogWriter.WriteError(new Guid(), c.awx.mow(), c.awx.mtv(), new string[1]
+          int num3 = (int) System.Windows.Forms.MessageBox.Show(HiddenStrings.awx.mtt() + num2.ToString() + HiddenStrings.awx.mtu() + Product.EvalTotalPeriod.ToString() + HiddenStrings.awx.mnz() + str + HiddenStrings.awx.moa(), HiddenStrings.awx.mob(), System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Hand);
+          LogService.ActiveLogWriter.WriteError(new Guid(), HiddenStrings.awx.mow(), HiddenStrings.awx.mtv(), new string[1]
           {
-            c.awx.mtw()
+            HiddenStrings.awx.mtw()
           });
           dialogResult = System.Windows.Forms.DialogResult.No;
         }
@@ -438,7 +438,7 @@ namespace DMSHome.Pages
           {
             if (IsScheduledTaskRunning(jobListItem1.JobName))
             {
-              int num = (int) System.Windows.Forms.MessageBox.Show(c.awx.mtx() + jobListItem1.JobName + c.awx.mty(), c.awx.mtz(), System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Asterisk);
+              int num = (int) System.Windows.Forms.MessageBox.Show(HiddenStrings.awx.mtx() + jobListItem1.JobName + HiddenStrings.awx.mty(), HiddenStrings.awx.mtz(), System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Asterisk);
             }
             else
             {
@@ -446,19 +446,19 @@ namespace DMSHome.Pages
               {
                 // The scheduler object is created and called by late binding from its ProgID. Any
                 // failure is logged and does not reach the user.
-                server = Activator.CreateInstance(Type.GetTypeFromProgID(c.awx.mua()));
-                NewLateBinding.LateSet(server, (Type) null, c.awx.mub(), new object[1]
+                server = Activator.CreateInstance(Type.GetTypeFromProgID(HiddenStrings.awx.mua()));
+                NewLateBinding.LateSet(server, (Type) null, HiddenStrings.awx.mub(), new object[1]
                 {
-                  (object) c.awx.muc()
+                  (object) HiddenStrings.awx.muc()
                 }, (string[]) null, (Type[]) null);
-                NewLateBinding.LateCall(server, (Type) null, c.awx.mud(), new object[1]
+                NewLateBinding.LateCall(server, (Type) null, HiddenStrings.awx.mud(), new object[1]
                 {
                   (object) jobListItem1.JobName
                 }, (string[]) null, (Type[]) null, (bool[]) null, true);
               }
               catch (Exception ex)
               {
-                LogService.ActiveLogWriter.WriteError(new Guid(), c.awx.mow(), c.awx.mue(), new string[1]
+                LogService.ActiveLogWriter.WriteError(new Guid(), HiddenStrings.awx.mow(), HiddenStrings.awx.mue(), new string[1]
                 {
                   ex.Message
                 });
@@ -472,18 +472,18 @@ namespace DMSHome.Pages
           }
           else if (this.arrayList.Contains((object) jobListItem1.JobName))
           {
-            int num = (int) System.Windows.Forms.MessageBox.Show(c.awx.muf() + jobListItem1.JobName + c.awx.mug(), c.awx.mtz(), System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation);
+            int num = (int) System.Windows.Forms.MessageBox.Show(HiddenStrings.awx.muf() + jobListItem1.JobName + HiddenStrings.awx.mug(), HiddenStrings.awx.mtz(), System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation);
           }
           else
           {
             doesValidated = true;
             // Both account texts default to the current Windows domain and user. The blocks below
             // replace them per job family.
-            string str1 = Environment.UserDomainName + c.awx.mda() + Environment.UserName;
-            string str2 = Environment.UserDomainName + c.awx.mda() + Environment.UserName;
-            if (jobListItem1.JobType.StartsWith(c.awx.mqe()) || jobListItem1.JobName.StartsWith(c.awx.mqu()))
+            string str1 = Environment.UserDomainName + HiddenStrings.awx.mda() + Environment.UserName;
+            string str2 = Environment.UserDomainName + HiddenStrings.awx.mda() + Environment.UserName;
+            if (jobListItem1.JobType.StartsWith(HiddenStrings.awx.mqe()) || jobListItem1.JobName.StartsWith(HiddenStrings.awx.mqu()))
             {
-              Pelvera.Dockit.Importing.Model.TaskSettings importTaskSettings = new Pelvera.Dockit.Importing.Model.TaskSettings(jobListItem1.JobName, c.awx.mqn());
+              Pelvera.Dockit.Importing.Model.TaskSettings importTaskSettings = new Pelvera.Dockit.Importing.Model.TaskSettings(jobListItem1.JobName, HiddenStrings.awx.mqn());
               // The Run button passes runRequires as true, which forces a launch. Other callers
               // launch only if the job's saved settings ask for a run.
               if (!runRequires)
@@ -491,30 +491,30 @@ namespace DMSHome.Pages
               // The account text records whether the credentials are saved with the site, and
               // which domain user is used.
               if (importTaskSettings.Site.SaveCredentials)
-                str2 = c.awx.muh() + importTaskSettings.Site.DomainUserName;
+                str2 = HiddenStrings.awx.muh() + importTaskSettings.Site.DomainUserName;
               else
-                str2 = c.awx.mui() + importTaskSettings.Site.DomainUserName;
+                str2 = HiddenStrings.awx.mui() + importTaskSettings.Site.DomainUserName;
             }
-            else if (jobListItem1.JobType.StartsWith(c.awx.mog()) || jobListItem1.JobName.StartsWith(c.awx.moh()))
+            else if (jobListItem1.JobType.StartsWith(HiddenStrings.awx.mog()) || jobListItem1.JobName.StartsWith(HiddenStrings.awx.moh()))
             {
-              Pelvera.XPlica.Exporting.Model.TaskSettings taskSettings1 = Pelvera.XPlica.Exporting.Model.TaskSettings.CreateInstance(jobListItem1.JobName, c.awx.mqn());
+              Pelvera.XPlica.Exporting.Model.TaskSettings taskSettings1 = Pelvera.XPlica.Exporting.Model.TaskSettings.CreateInstance(jobListItem1.JobName, HiddenStrings.awx.mqn());
               if (!runRequires)
                 flag1 = taskSettings1.IsRunRequires;
               if (taskSettings1.SourceSite.SaveCredential)
-                str1 = string.Format(c.awx.muj(), (object) c.awx.muh(), (object) taskSettings1.SourceSite.UserContextName);
+                str1 = string.Format(HiddenStrings.awx.muj(), (object) HiddenStrings.awx.muh(), (object) taskSettings1.SourceSite.UserContextName);
               else
-                str1 = string.Format(c.awx.muj(), (object) c.awx.mui(), (object) taskSettings1.SourceSite.UserContextName);
+                str1 = string.Format(HiddenStrings.awx.muj(), (object) HiddenStrings.awx.mui(), (object) taskSettings1.SourceSite.UserContextName);
               if (taskSettings1.DestinationSite.SaveCredential)
-                str2 = string.Format(c.awx.muj(), (object) c.awx.muh(), (object) taskSettings1.DestinationSite.UserContextName);
+                str2 = string.Format(HiddenStrings.awx.muj(), (object) HiddenStrings.awx.muh(), (object) taskSettings1.DestinationSite.UserContextName);
               else
-                str2 = string.Format(c.awx.muj(), (object) c.awx.mui(), (object) taskSettings1.DestinationSite.UserContextName);
+                str2 = string.Format(HiddenStrings.awx.muj(), (object) HiddenStrings.awx.mui(), (object) taskSettings1.DestinationSite.UserContextName);
             }
-            else if (jobListItem1.JobType.StartsWith(c.awx.mqf()) || jobListItem1.JobName.StartsWith(c.awx.mrc()))
+            else if (jobListItem1.JobType.StartsWith(HiddenStrings.awx.mqf()) || jobListItem1.JobName.StartsWith(HiddenStrings.awx.mrc()))
             {
               Pelvera.Dockit.AllList.Updating.Model.TaskSettings taskSettings1 = Pelvera.Dockit.AllList.Updating.Model.TaskSettings.CreateInstance(jobListItem1.JobName, jobListItem1.JobType);
               if (!runRequires)
                 flag1 = taskSettings1.IsRunRequires;
-              str2 = string.Format(c.awx.muk(), (object) c.awx.mui(), (object) taskSettings1.DestinationSite.UserContextName);
+              str2 = string.Format(HiddenStrings.awx.muk(), (object) HiddenStrings.awx.mui(), (object) taskSettings1.DestinationSite.UserContextName);
             }
             // When the settings do not require a run, nothing is started and arrayList is left
             // unchanged.
@@ -525,14 +525,14 @@ namespace DMSHome.Pages
               Process process = new Process();
               process.Exited += new EventHandler(this.JobProcess_Exited);
               process.EnableRaisingEvents = true;
-              process.StartInfo.FileName = System.Windows.Forms.Application.StartupPath + c.awx.mul();
+              process.StartInfo.FileName = System.Windows.Forms.Application.StartupPath + HiddenStrings.awx.mul();
               // The mog/moh family passes both source and destination accounts. The other families
               // pass only one account text.
-              if (jobListItem1.JobType.StartsWith(c.awx.mog()) || jobListItem1.JobName.StartsWith(c.awx.moh()))
-                process.StartInfo.Arguments = string.Format(c.awx.mum(), (object) jobListItem1.JobName, (object) jobListItem1.JobType, (object) c.awx.mun(), (object) str1, (object) c.awx.muo(), (object) str2);
+              if (jobListItem1.JobType.StartsWith(HiddenStrings.awx.mog()) || jobListItem1.JobName.StartsWith(HiddenStrings.awx.moh()))
+                process.StartInfo.Arguments = string.Format(HiddenStrings.awx.mum(), (object) jobListItem1.JobName, (object) jobListItem1.JobType, (object) HiddenStrings.awx.mun(), (object) str1, (object) HiddenStrings.awx.muo(), (object) str2);
               else
-                process.StartInfo.Arguments = string.Format(c.awx.mup(), (object) jobListItem1.JobName, (object) jobListItem1.JobType, (object) str2);
-              process.StartInfo.Verb = c.awx.muq();
+                process.StartInfo.Arguments = string.Format(HiddenStrings.awx.mup(), (object) jobListItem1.JobName, (object) jobListItem1.JobType, (object) str2);
+              process.StartInfo.Verb = HiddenStrings.awx.muq();
               process.Start();
               // The process is recorded against the job name so its exit can be tracked.
               this.AddTaskToRunningList(jobListItem1.JobName, process);
@@ -542,7 +542,7 @@ namespace DMSHome.Pages
       }
       catch (Exception ex)
       {
-        ErrorLog.ActiveErrorLogWriter.WriteToLog(c.awx.mmy(), c.awx.mtv(), ex.Message);
+        ErrorLog.ActiveErrorLogWriter.WriteToLog(HiddenStrings.awx.mmy(), HiddenStrings.awx.mtv(), ex.Message);
       }
     }
 
@@ -558,7 +558,7 @@ namespace DMSHome.Pages
       string str3 = string.Empty;
       string str4 = string.Empty;
       Pelvera.XPlica.Exporting.Model.TaskSettings taskSettings1 = null;
-      if (taskType.StartsWith(c.awx.mog()) || taskType.StartsWith(c.awx.moh()))
+      if (taskType.StartsWith(HiddenStrings.awx.mog()) || taskType.StartsWith(HiddenStrings.awx.moh()))
       {
         Pelvera.XPlica.Exporting.Model.TaskSettings taskSettings2 = Pelvera.XPlica.Exporting.Model.TaskSettings.CreateInstance(taskName, taskType);
         if (taskSettings2 != null)
@@ -566,25 +566,25 @@ namespace DMSHome.Pages
           if (!string.IsNullOrEmpty(taskSettings2.Category))
             str1 = taskSettings2.Category;
           else
-            str1 = c.awx.mnh();
+            str1 = HiddenStrings.awx.mnh();
           string sourceTaskName = ((Pelvera.DMS.TaskBase) taskSettings2).SourceTaskName.Trim();
           string str5 = taskSettings2.Description;
           string totalItemsProcessed = ((Pelvera.DMS.TaskBase) taskSettings2).TotalItemsProcessed;
-          string str6 = ((Pelvera.DMS.TaskBase) taskSettings2).TotalFilesProcessed + c.awx.mto() + ((Pelvera.DMS.TaskBase) taskSettings2).TotalFoldersProcessed + c.awx.mtp();
+          string str6 = ((Pelvera.DMS.TaskBase) taskSettings2).TotalFilesProcessed + HiddenStrings.awx.mto() + ((Pelvera.DMS.TaskBase) taskSettings2).TotalFoldersProcessed + HiddenStrings.awx.mtp();
           // The files/folders text joins both counts with fixed separators. For example, 12 files
           // and 3 folders give "12", the mto text, "3", then the mtp text.
           taskListProperties1 = new TaskListProperties(((Pelvera.DMS.TaskBase) taskSettings2).TaskName, ((Pelvera.DMS.TaskBase) taskSettings2).TaskType, str5, str4, ((Pelvera.DMS.TaskBase) taskSettings2).CreatedOn, ((Pelvera.DMS.TaskBase) taskSettings2).LastModified, str6, ((Pelvera.DMS.TaskBase) taskSettings2).TotalDataTransferred, ((Pelvera.DMS.TaskBase) taskSettings2).TotalFilesProcessed, ((Pelvera.DMS.TaskBase) taskSettings2).TotalFoldersProcessed, str1, false, taskSettings2.IsRunRequires, taskSettings2.IsScheduleTask, false);
           return taskListProperties1;
         }
       }
-      else if (taskType.StartsWith(c.awx.mqe()) || taskType.StartsWith(c.awx.mqu()))
+      else if (taskType.StartsWith(HiddenStrings.awx.mqe()) || taskType.StartsWith(HiddenStrings.awx.mqu()))
       {
         Pelvera.Dockit.Importing.Model.TaskSettings taskSettings2 = new Pelvera.Dockit.Importing.Model.TaskSettings(taskName, taskType);
         if (taskSettings2 != null)
         {
           string description = ((Pelvera.DMS.TaskBase) taskSettings2).Description;
           string str5 = ((Pelvera.DMS.TaskBase) taskSettings2).TotalItemsProcessed;
-          string str6 = ((Pelvera.DMS.TaskBase) taskSettings2).TotalFilesProcessed + c.awx.mto() + ((Pelvera.DMS.TaskBase) taskSettings2).TotalFoldersProcessed + c.awx.mtp();
+          string str6 = ((Pelvera.DMS.TaskBase) taskSettings2).TotalFilesProcessed + HiddenStrings.awx.mto() + ((Pelvera.DMS.TaskBase) taskSettings2).TotalFoldersProcessed + HiddenStrings.awx.mtp();
           taskListProperties1 = new TaskListProperties(((Pelvera.DMS.TaskBase) taskSettings2).TaskName, ((Pelvera.DMS.TaskBase) taskSettings2).TaskType, description, str4, ((Pelvera.DMS.TaskBase) taskSettings2).CreatedOn, ((Pelvera.DMS.TaskBase) taskSettings2).LastModified, str6, ((Pelvera.DMS.TaskBase) taskSettings2).TotalDataTransferred, ((Pelvera.DMS.TaskBase) taskSettings2).TotalFilesProcessed, ((Pelvera.DMS.TaskBase) taskSettings2).TotalFoldersProcessed, str1, false, ((Pelvera.DMS.TaskBase) taskSettings2).IsRunRequires, ((Pelvera.DMS.TaskBase) taskSettings2).IsScheduleTask, false);
           return taskListProperties1;
         }
@@ -604,9 +604,9 @@ namespace DMSHome.Pages
         QuanoVex.ScheduleTaskSettings settings = scheduleTaskSettings.LoadScheduleSettings(TaskName);
         if (settings != null)
         {
-          propertyInfoList.Add(new PropertyInfo(c.awx.mtl(), settings.NextRunTime));
-          propertyInfoList.Add(new PropertyInfo(c.awx.mtm(), settings.LastRunTime));
-          propertyInfoList.Add(new PropertyInfo(c.awx.mtn(), settings.ScheduleTaskDescription));
+          propertyInfoList.Add(new PropertyInfo(HiddenStrings.awx.mtl(), settings.NextRunTime));
+          propertyInfoList.Add(new PropertyInfo(HiddenStrings.awx.mtm(), settings.LastRunTime));
+          propertyInfoList.Add(new PropertyInfo(HiddenStrings.awx.mtn(), settings.ScheduleTaskDescription));
         }
       }
       return propertyInfoList;
@@ -646,7 +646,7 @@ namespace DMSHome.Pages
           Task.Factory.StartNew((Action) (() => this.LoadJobInstances())).ContinueWith((Action<Task>) (T => this.Dispatcher.Invoke(new Action(() =>
           {
             this.ayu.Visibility = Visibility.Visible;
-            this.ayu.Text = this.JobInstanceItemCollection.Count.ToString() + c.awx.mno();
+            this.ayu.Text = this.JobInstanceItemCollection.Count.ToString() + HiddenStrings.awx.mno();
             this.aoq0lZ.Visibility = Visibility.Collapsed;
             this.CLalPZ.Visibility = Visibility.Visible;
           }))));
@@ -661,7 +661,7 @@ namespace DMSHome.Pages
       }
       catch (Exception ex)
       {
-        ErrorLog.ActiveErrorLogWriter.WriteToLog(c.awx.mmy(), c.awx.mtk(), ex.Message);
+        ErrorLog.ActiveErrorLogWriter.WriteToLog(HiddenStrings.awx.mmy(), HiddenStrings.awx.mtk(), ex.Message);
       }
     }
 
@@ -678,18 +678,18 @@ namespace DMSHome.Pages
         foreach (string path in Directory.GetDirectories(TaskManager.TasksFolderPath))
         {
           // The folder name after the last separator is used as the task name.
-          empty1 = path.Substring(path.LastIndexOf(c.awx.mda()) + 1);
+          empty1 = path.Substring(path.LastIndexOf(HiddenStrings.awx.mda()) + 1);
           // Only folders that contain a settings file are passed on. Other folders are skipped.
           if (File.Exists(Pelvera.DMS.TaskBase.GetTaskSettingsFile(empty1)))
           {
-            empty2 = c.awx.mqn();
+            empty2 = HiddenStrings.awx.mqn();
             this.SubscribeTaskHistoryEvent(empty1, empty2);
           }
         }
       }
       catch (Exception ex)
       {
-        ErrorLog.ActiveErrorLogWriter.WriteToLog(c.awx.mmy(), c.awx.mtj(), ex.Message);
+        ErrorLog.ActiveErrorLogWriter.WriteToLog(HiddenStrings.awx.mmy(), HiddenStrings.awx.mtj(), ex.Message);
       }
     }
   }

@@ -4,7 +4,7 @@ using System;
 using System.Collections.Concurrent;
 using System.Linq;
 using Pelvera.DocKIT.Core.Logging;
-using c;
+using HiddenStrings;
 namespace DMSHome.Pages
 {
     /// <summary>

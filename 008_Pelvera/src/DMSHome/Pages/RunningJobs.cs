@@ -1,5 +1,5 @@
 using System.Runtime.CompilerServices;
-using c;
+using HiddenStrings;
 using System.Windows;
 
 namespace DMSHome.Pages

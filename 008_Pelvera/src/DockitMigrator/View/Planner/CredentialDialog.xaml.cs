@@ -286,7 +286,7 @@ namespace DockitMigrator.View.Planner
             URLTextBox.Text = SiteURL;
             // This is the current Windows account name. It is used as the default profile and in
             // the prefill check below.
-            string username = Environment.UserDomainName + c.bcv.ш() + Environment.UserName;
+            string username = Environment.UserDomainName + HiddenStrings.bcv.ш() + Environment.UserName;
             if (string.IsNullOrWhiteSpace(_domainUserName))
             {
                 ProfileCombo.Text = username;
@@ -305,24 +305,24 @@ namespace DockitMigrator.View.Planner
                     OfficeSubContractor.Visibility = Visibility.Collapsed;
                     oauthAuth.Visibility = Visibility.Collapsed;
                     AuthenticationCombo.SelectedIndex = 3;
-                    MessageZone.Text = c.bcv.qwq();
+                    MessageZone.Text = HiddenStrings.bcv.qwq();
                     break;
                 case JobType.Statistics:
                     OfficeSubContractor.Visibility = Visibility.Collapsed;
                     oauthAuth.Visibility = Visibility.Collapsed;
                     AuthenticationCombo.SelectedIndex = 3;
-                    MessageZone.Text = c.bcv.qwr();
+                    MessageZone.Text = HiddenStrings.bcv.qwr();
                     break;
                 case JobType.DataMigration:
                     if (migrateType == MigrationEnvironmentTypes.Source)
-                        MessageZone.Text = c.bcv.qws();
+                        MessageZone.Text = HiddenStrings.bcv.qws();
                     else
-                        MessageZone.Text = c.bcv.qwt();
+                        MessageZone.Text = HiddenStrings.bcv.qwt();
                     break;
                 case JobType.OnBoarding:
                     if (migrateType == MigrationEnvironmentTypes.Source)
                     {
-                        MessageZone.Text = c.bcv.qwu();
+                        MessageZone.Text = HiddenStrings.bcv.qwu();
                         // On this path the index is assigned twice and ends at 3 (Current User),
                         // the last assignment.
                         AuthenticationCombo.SelectedIndex = (int)_authenticationMode;
@@ -332,7 +332,7 @@ namespace DockitMigrator.View.Planner
                     }
                     else
                     {
-                        MessageZone.Text = c.bcv.qwv();
+                        MessageZone.Text = HiddenStrings.bcv.qwv();
                         AuthenticationCombo.SelectedIndex = (int)_authenticationMode;
                         OfficeSubContractor.Visibility = Visibility.Collapsed;
                         oauthAuth.Visibility = Visibility.Collapsed;
@@ -342,12 +342,12 @@ namespace DockitMigrator.View.Planner
                 case JobType.DataExport:
                     if (migrateType == MigrationEnvironmentTypes.Source)
                     {
-                        MessageZone.Text = c.bcv.qws();
+                        MessageZone.Text = HiddenStrings.bcv.qws();
                         AuthenticationCombo.SelectedIndex = (int)_authenticationMode;
                     }
                     else
                     {
-                        MessageZone.Text = c.bcv.qwv();
+                        MessageZone.Text = HiddenStrings.bcv.qwv();
                         AuthenticationCombo.SelectedIndex = (int)_authenticationMode;
                         OfficeSubContractor.Visibility = Visibility.Collapsed;
                         oauthAuth.Visibility = Visibility.Collapsed;
@@ -372,8 +372,8 @@ namespace DockitMigrator.View.Planner
                 // The Password must be set before the Tag. Setting Password raises
                 // PasswordChanged, which clears the Tag. CurrentCredentials treats this Password
                 // and Tag pair as "use the stored profile credential".
-                PasswordBoxAuthentication.Password = c.bcv.ooe();
-                PasswordBoxAuthentication.Tag = c.bcv.oof();
+                PasswordBoxAuthentication.Password = HiddenStrings.bcv.ooe();
+                PasswordBoxAuthentication.Tag = HiddenStrings.bcv.oof();
             }
             else
             {
@@ -437,7 +437,7 @@ namespace DockitMigrator.View.Planner
 
                 ProfileManagerBase.GetProfiles(false).ToList().ForEach(profile => profiles.Add(profile));
 
-                var currentUser = string.Format(c.bcv.ouo(), Environment.UserDomainName, Environment.UserName);
+                var currentUser = string.Format(HiddenStrings.bcv.ouo(), Environment.UserDomainName, Environment.UserName);
 
                 // The current Windows account is added at the top of the list only if no stored
                 // profile matches it case-insensitively, so it never appears twice.
@@ -454,7 +454,7 @@ namespace DockitMigrator.View.Planner
             {
                 // A failure while loading profiles is logged and the dialog continues with
                 // whatever was added so far.
-                LogService.ActiveLogWriter.WriteError(Guid.Empty, c.bcv.oup(), c.bcv.pzn(), ex.Message);
+                LogService.ActiveLogWriter.WriteError(Guid.Empty, HiddenStrings.bcv.oup(), HiddenStrings.bcv.pzn(), ex.Message);
             }
 
         }
@@ -468,7 +468,7 @@ namespace DockitMigrator.View.Planner
                 if (!ValidateConnection())
                 {
                     if (Environment.UserInteractive)
-                        LogService.ActiveLogWriter.WriteError(Guid.Empty, c.bcv.oup(), c.bcv.ouq(), c.bcv.our());
+                        LogService.ActiveLogWriter.WriteError(Guid.Empty, HiddenStrings.bcv.oup(), HiddenStrings.bcv.ouq(), HiddenStrings.bcv.our());
                     return;
                 }
 
@@ -500,7 +500,7 @@ namespace DockitMigrator.View.Planner
 
                     // _userName is rebuilt from the credential's domain and user with the same
                     // format that ImportProfiles uses for the current user.
-                    this._userName = string.Format(c.bcv.ouo(), credential.Domain, credential.UserName);
+                    this._userName = string.Format(HiddenStrings.bcv.ouo(), credential.Domain, credential.UserName);
                     this.password = credential.Password;
                     this.Credentials = credential;
                     if (ReferenceEquals(credential, CredentialCache.DefaultCredentials) || (credential.UserName != "" && credential.Password != ""))
@@ -518,7 +518,7 @@ namespace DockitMigrator.View.Planner
             }
             catch (Exception Ex)
             {
-                LogService.ActiveLogWriter.WriteError(Guid.Empty, c.bcv.oup(), c.bcv.ouq(), Ex.Message);
+                LogService.ActiveLogWriter.WriteError(Guid.Empty, HiddenStrings.bcv.oup(), HiddenStrings.bcv.ouq(), Ex.Message);
                 Result = false;
             }
         }
@@ -555,7 +555,7 @@ namespace DockitMigrator.View.Planner
             }
             catch (Exception Ex)
             {
-                LogService.ActiveLogWriter.WriteError(Guid.Empty, c.bcv.oup(), c.bcv.qdd(), Ex.Message);
+                LogService.ActiveLogWriter.WriteError(Guid.Empty, HiddenStrings.bcv.oup(), HiddenStrings.bcv.qdd(), Ex.Message);
                 return false;
             }
         }
@@ -587,11 +587,11 @@ namespace DockitMigrator.View.Planner
                             // When the current Windows user is selected and the password box still
                             // holds the prefill value, the process's own default credentials are
                             // returned.
-                            if (string.Equals(Environment.UserDomainName + global::c.bcv.ш() + Environment.UserName, ProfileCombo.Text, StringComparison.InvariantCultureIgnoreCase) && string.Compare(global::c.bcv.ooe(), PasswordBoxAuthentication.Password, StringComparison.InvariantCultureIgnoreCase) == 0)
+                            if (string.Equals(Environment.UserDomainName + global::HiddenStrings.bcv.ш() + Environment.UserName, ProfileCombo.Text, StringComparison.InvariantCultureIgnoreCase) && string.Compare(global::HiddenStrings.bcv.ooe(), PasswordBoxAuthentication.Password, StringComparison.InvariantCultureIgnoreCase) == 0)
                             {
                                 return CredentialCache.DefaultCredentials;
                             }
-                            else if (string.Compare(PasswordBoxAuthentication.Tag.ToString(), global::c.bcv.oof(), StringComparison.InvariantCultureIgnoreCase) == 0 && string.Compare(global::c.bcv.ooe(), PasswordBoxAuthentication.Password, StringComparison.InvariantCultureIgnoreCase) == 0)
+                            else if (string.Compare(PasswordBoxAuthentication.Tag.ToString(), global::HiddenStrings.bcv.oof(), StringComparison.InvariantCultureIgnoreCase) == 0 && string.Compare(global::HiddenStrings.bcv.ooe(), PasswordBoxAuthentication.Password, StringComparison.InvariantCultureIgnoreCase) == 0)
                             {
 
                                 // Only the unchanged prefilled password with its Tag intact
@@ -613,7 +613,7 @@ namespace DockitMigrator.View.Planner
                                         // If the profile text cannot be split into user and
                                         // domain, this logs a warning and falls back to the
                                         // process's default credentials.
-                                        LogService.ActiveLogWriter.WriteWarning(Guid.Empty, global::c.bcv.oup(), global::c.bcv.qwo(), global::c.bcv.qwp());
+                                        LogService.ActiveLogWriter.WriteWarning(Guid.Empty, global::HiddenStrings.bcv.oup(), global::HiddenStrings.bcv.qwo(), global::HiddenStrings.bcv.qwp());
                                         return CredentialCache.DefaultCredentials;
                                     }
                                 }
@@ -631,7 +631,7 @@ namespace DockitMigrator.View.Planner
                                 }
                                 else
                                 {
-                                    LogService.ActiveLogWriter.WriteWarning(Guid.Empty, global::c.bcv.oup(), global::c.bcv.qwo(), global::c.bcv.qwp());
+                                    LogService.ActiveLogWriter.WriteWarning(Guid.Empty, global::HiddenStrings.bcv.oup(), global::HiddenStrings.bcv.qwo(), global::HiddenStrings.bcv.qwp());
                                     return CredentialCache.DefaultCredentials;
                                 }
                             }

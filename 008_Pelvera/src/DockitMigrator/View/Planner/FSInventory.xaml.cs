@@ -48,7 +48,7 @@ namespace DockitMigrator.View.Planner
         ManualResetEvent _resetEvent = new ManualResetEvent(false);
         ObservableCollection<NotificationItem> _listOfItemsForRendering = new ObservableCollection<NotificationItem>();
         public List<string> SourceList = new List<string>();
-        string tlt = c.bcv.pwz();
+        string tlt = HiddenStrings.bcv.pwz();
         object _locker = new object();
 
         long _directoryCount;
@@ -100,7 +100,7 @@ namespace DockitMigrator.View.Planner
                     // ts.Minutes covers only 0 to 59, so the hours part of the elapsed time is
                     // dropped from the label. Milliseconds / 10 gives hundredths, for example 437
                     // ms shows as 43.
-                    string elapsedTime = String.Format(c.bcv.oou(), ts.Minutes, ts.Seconds, ts.Milliseconds / 10);
+                    string elapsedTime = String.Format(HiddenStrings.bcv.oou(), ts.Minutes, ts.Seconds, ts.Milliseconds / 10);
                     lblTimer.Text = elapsedTime;
                 }
 
@@ -211,7 +211,7 @@ namespace DockitMigrator.View.Planner
                 {
                     // Makes sure the working folder exists before the log file is created under
                     // the common user data path.
-                    string tempPath = Pelvera.DMS.TaskManager.CommonUserDataPath + c.bcv.qpk();
+                    string tempPath = Pelvera.DMS.TaskManager.CommonUserDataPath + HiddenStrings.bcv.qpk();
                     if (!System.IO.Directory.Exists(tempPath))
                     {
                         System.IO.Directory.CreateDirectory(tempPath);
@@ -219,13 +219,13 @@ namespace DockitMigrator.View.Planner
 
                     // The false argument overwrites any previous log. Encoding.Unicode writes
                     // UTF-16 with a byte-order mark.
-                    _resultLogWriter = new StreamWriter(Pelvera.DMS.TaskManager.CommonUserDataPath + c.bcv.osd(), false, Encoding.Unicode);
-                    _resultLogWriter.WriteLine(StringFormat.DoubleQuotes(c.bcv.pgo()) + tlt + StringFormat.DoubleQuotes(c.bcv.oqv()) + tlt + StringFormat.DoubleQuotes(c.bcv.qdm()));
+                    _resultLogWriter = new StreamWriter(Pelvera.DMS.TaskManager.CommonUserDataPath + HiddenStrings.bcv.osd(), false, Encoding.Unicode);
+                    _resultLogWriter.WriteLine(StringFormat.DoubleQuotes(HiddenStrings.bcv.pgo()) + tlt + StringFormat.DoubleQuotes(HiddenStrings.bcv.oqv()) + tlt + StringFormat.DoubleQuotes(HiddenStrings.bcv.qdm()));
                     _resultLogWriter.Flush();
                 }
                 catch (Exception fileLogException)
                 {
-                    Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(c.bcv.qwk(), c.bcv.qwl(), c.bcv.qvt(), fileLogException.Message);
+                    Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(HiddenStrings.bcv.qwk(), HiddenStrings.bcv.qwl(), HiddenStrings.bcv.qvt(), fileLogException.Message);
                 }
 
                 // The target and property must be set before Begin, or the storyboard has nothing
@@ -258,12 +258,12 @@ namespace DockitMigrator.View.Planner
                 }
                 catch (Exception x)
                 {
-                    Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(c.bcv.qwk(), c.bcv.qwm(), x.Message);
+                    Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(HiddenStrings.bcv.qwk(), HiddenStrings.bcv.qwm(), x.Message);
                 }
             }
             catch (Exception startException)
             {
-                Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(c.bcv.qwk(), c.bcv.qwl(), startException.Message);
+                Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(HiddenStrings.bcv.qwk(), HiddenStrings.bcv.qwl(), startException.Message);
             }
         }
 
@@ -292,7 +292,7 @@ namespace DockitMigrator.View.Planner
                 }
                 catch (Exception x)
                 {
-                    Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(c.bcv.qwk(), c.bcv.qwm(), x.Message);
+                    Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(HiddenStrings.bcv.qwk(), HiddenStrings.bcv.qwm(), x.Message);
                     this.Dispatcher.Invoke(new Action(() =>
                     {
                         _folderStoryBoard.Stop();
@@ -349,7 +349,7 @@ namespace DockitMigrator.View.Planner
             }
             catch (Exception x)
             {
-                Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(c.bcv.qwk(), c.bcv.qph(), x.Message);
+                Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(HiddenStrings.bcv.qwk(), HiddenStrings.bcv.qph(), x.Message);
 
             }
         }
@@ -390,7 +390,7 @@ namespace DockitMigrator.View.Planner
             }
             catch (Exception detailFetchException)
             {
-                Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(c.bcv.qwk(), c.bcv.qpg(), detailFetchException.Message);
+                Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(HiddenStrings.bcv.qwk(), HiddenStrings.bcv.qpg(), detailFetchException.Message);
             }
 
             return ControlIsSame;
@@ -400,7 +400,7 @@ namespace DockitMigrator.View.Planner
         {
             this.Dispatcher.Invoke(new Action(() =>
             {
-                txtScanningFolders.Text = string.Format(c.bcv.qob(), _directoryCount.ToString(c.bcv.ugv()), _fileCount.ToString(c.bcv.ugv()));
+                txtScanningFolders.Text = string.Format(HiddenStrings.bcv.qob(), _directoryCount.ToString(HiddenStrings.bcv.ugv()), _fileCount.ToString(HiddenStrings.bcv.ugv()));
                 txtScanningFiles.Text = ReadUpdateFreeSize().ToString();
             }), DispatcherPriority.Background);
         }
@@ -427,36 +427,36 @@ namespace DockitMigrator.View.Planner
                 if (floatfileSize >= 1.099511627776e12)
                 {
                     floatfileSize /= 1.099511627776e12;
-                    fileSizeType = c.bcv.qkj();
+                    fileSizeType = HiddenStrings.bcv.qkj();
                 }
                 else if ((floatfileSize >= gb))
                 {
                     floatfileSize /= gb;
-                    fileSizeType = c.bcv.qcw();
+                    fileSizeType = HiddenStrings.bcv.qcw();
                 }
                 else if (floatfileSize >= mb)
                 {
                     floatfileSize /= mb;
-                    fileSizeType = c.bcv.qcx();
+                    fileSizeType = HiddenStrings.bcv.qcx();
                 }
                 else if (floatfileSize >= k_db)
                 {
                     floatfileSize /= k_db;
-                    fileSizeType = c.bcv.qkk();
+                    fileSizeType = HiddenStrings.bcv.qkk();
                 }
                 else
                 {
-                    fileSizeType = c.bcv.qkl();
+                    fileSizeType = HiddenStrings.bcv.qkl();
                 }
                 // On success the result is the scaled number, a separator and the unit text. If an
                 // exception is thrown, the caller receives whatever fileSizeType held at that
                 // point.
-                fileSizeType = floatfileSize.ToString(c.bcv.qpf()) + c.bcv.Є() + fileSizeType;
+                fileSizeType = floatfileSize.ToString(HiddenStrings.bcv.qpf()) + HiddenStrings.bcv.Є() + fileSizeType;
 
             }
             catch (Exception S)
             {
-                Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(c.bcv.qwk(), c.bcv.qkm(), S.Message);
+                Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(HiddenStrings.bcv.qwk(), HiddenStrings.bcv.qkm(), S.Message);
             }
 
             return fileSizeType;
@@ -475,7 +475,7 @@ namespace DockitMigrator.View.Planner
         {
             lock (_locker)
             {
-                _resultLogWriter.WriteLine(c.bcv.qoz(), tlt, StringFormat.DoubleQuotes(path), StringFormat.DoubleQuotes(errorMessage), Pelvera.DocKIT.Utilities.Text.StringFormat.DoubleQuotes(errorDescription));
+                _resultLogWriter.WriteLine(HiddenStrings.bcv.qoz(), tlt, StringFormat.DoubleQuotes(path), StringFormat.DoubleQuotes(errorMessage), Pelvera.DocKIT.Utilities.Text.StringFormat.DoubleQuotes(errorDescription));
                 _resultLogWriter.Flush();
             }
         }
@@ -494,11 +494,11 @@ namespace DockitMigrator.View.Planner
                 // A new collection is built for each query, and the UI gets the new reference, so
                 // rows from an earlier category are not mixed in.
                 _listOfItemsForRendering = new ObservableCollection<NotificationItem>();
-                string _xplicaProviderString = c.bcv.qaq();
+                string _xplicaProviderString = HiddenStrings.bcv.qaq();
                 oledbConnection = new OleDbConnection(new StringBuilder(
-                    Pelvera.DMS.FileInfoFetcher.GenerateConnectionString(Pelvera.DMS.TaskManager.CommonUserDataPath + c.bcv.osd(), ref _xplicaProviderString)).ToString());
+                    Pelvera.DMS.FileInfoFetcher.GenerateConnectionString(Pelvera.DMS.TaskManager.CommonUserDataPath + HiddenStrings.bcv.osd(), ref _xplicaProviderString)).ToString());
                 oledbConnection.Open();
-                OleDbCommand getRecord = new OleDbCommand(string.Format(c.bcv.ose(), errordescription), oledbConnection);
+                OleDbCommand getRecord = new OleDbCommand(string.Format(HiddenStrings.bcv.ose(), errordescription), oledbConnection);
                 reader = getRecord.ExecuteReader();
                 try
                 {
@@ -513,7 +513,7 @@ namespace DockitMigrator.View.Planner
                 }
                 catch (Exception s)
                 {
-                    Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(c.bcv.qwk(), c.bcv.qox(), s.Message);
+                    Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(HiddenStrings.bcv.qwk(), HiddenStrings.bcv.qox(), s.Message);
                 }
 
                 // The query runs on a worker thread, so both the binding and the count label must
@@ -521,14 +521,14 @@ namespace DockitMigrator.View.Planner
                 this.Dispatcher.Invoke(new Action(() =>
                 {
                     inventoryResults.ItemsSource = _listOfItemsForRendering;
-                    txtRC.Text = _listOfItemsForRendering.Count.ToString(c.bcv.ugv());
+                    txtRC.Text = _listOfItemsForRendering.Count.ToString(HiddenStrings.bcv.ugv());
                 }), DispatcherPriority.Background);
                 if (reader != null)
                     reader.Close();
             }
             catch (Exception x)
             {
-                Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(c.bcv.qwk(), c.bcv.qoy(), x.Message);
+                Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(HiddenStrings.bcv.qwk(), HiddenStrings.bcv.qoy(), x.Message);
             }
             finally
             {
@@ -563,35 +563,35 @@ namespace DockitMigrator.View.Planner
             switch (errordescription)
             {
                 case 0:
-                    lblHeader.Text = c.bcv.qoi();
+                    lblHeader.Text = HiddenStrings.bcv.qoi();
                     lblHeader.Foreground = Brushes.Orange;
                     break;
                 case 1:
-                    lblHeader.Text = c.bcv.qoj();
+                    lblHeader.Text = HiddenStrings.bcv.qoj();
                     lblHeader.Foreground = Brushes.Orange;
                     break;
                 case 2:
-                    lblHeader.Text = c.bcv.qok();
+                    lblHeader.Text = HiddenStrings.bcv.qok();
                     lblHeader.Foreground = Brushes.Red;
                     break;
                 case 3:
-                    lblHeader.Text = c.bcv.qol();
+                    lblHeader.Text = HiddenStrings.bcv.qol();
                     lblHeader.Foreground = Brushes.Red;
                     break;
                 case 4:
-                    lblHeader.Text = c.bcv.qom();
+                    lblHeader.Text = HiddenStrings.bcv.qom();
                     break;
                 case 5:
-                    lblHeader.Text = c.bcv.qon();
+                    lblHeader.Text = HiddenStrings.bcv.qon();
                     break;
                 case 6:
-                    lblHeader.Text = c.bcv.qoo();
+                    lblHeader.Text = HiddenStrings.bcv.qoo();
                     break;
                 case 7:
-                    lblHeader.Text = c.bcv.qop();
+                    lblHeader.Text = HiddenStrings.bcv.qop();
                     break;
                 case 8:
-                    lblHeader.Text = c.bcv.qoq();
+                    lblHeader.Text = HiddenStrings.bcv.qoq();
                     break;
 
                 default:

@@ -33,6 +33,6 @@ namespace Pelvera.SPArchiver.View
         /// The default text property
         /// </summary>
         public static readonly DependencyProperty DefaultTextProperty =
-            DependencyProperty.Register(c.bcv.ssz(), typeof(string), typeof(WindowLoadingStyle), new PropertyMetadata(c.bcv.toy()));
+            DependencyProperty.Register(HiddenStrings.bcv.ssz(), typeof(string), typeof(WindowLoadingStyle), new PropertyMetadata(HiddenStrings.bcv.toy()));
     }
 }

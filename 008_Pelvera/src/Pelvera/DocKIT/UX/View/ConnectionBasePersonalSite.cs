@@ -3,7 +3,7 @@ using System.Windows;
 using System.Windows.Controls;
 using Pelvera.SPArchiver.View;
 using Pelvera.DocKIT.UX.ViewModel;
-using c;
+using HiddenStrings;
 namespace Pelvera.DocKIT.UX.View
 {
     public partial class ConnectionBasePersonalSite : Page, IConnectionResults

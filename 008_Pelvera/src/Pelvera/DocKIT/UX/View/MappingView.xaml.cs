@@ -60,7 +60,7 @@ namespace Pelvera.DocKIT.UX.View
             }
             catch (Exception ex)
             {
-                Core.Logging.LogService.ActiveLogWriter.WriteError(Guid.Empty, c.awx.nzj(), c.awx.qpw(), ex.Message);
+                Core.Logging.LogService.ActiveLogWriter.WriteError(Guid.Empty, HiddenStrings.awx.nzj(), HiddenStrings.awx.qpw(), ex.Message);
             }
         }
 
@@ -106,7 +106,7 @@ namespace Pelvera.DocKIT.UX.View
             }
             catch (Exception exception)
             {
-                Core.Logging.LogService.ActiveLogWriter.WriteError(Guid.Empty, c.awx.nzj(), c.awx.mml(), exception.Message);
+                Core.Logging.LogService.ActiveLogWriter.WriteError(Guid.Empty, HiddenStrings.awx.nzj(), HiddenStrings.awx.mml(), exception.Message);
             }
         }
 
@@ -156,7 +156,7 @@ namespace Pelvera.DocKIT.UX.View
             }
             catch (Exception ex)
             {
-                Core.Logging.LogService.ActiveLogWriter.WriteError(Guid.Empty, c.awx.nzj(), c.awx.mke(), ex.Message);
+                Core.Logging.LogService.ActiveLogWriter.WriteError(Guid.Empty, HiddenStrings.awx.nzj(), HiddenStrings.awx.mke(), ex.Message);
             }
         }
 

@@ -18,21 +18,21 @@ namespace Pelvera.DocKIT.UX.View
 			{
 				// The help file is looked up beside the running executable, not in the current
 				// working directory, so launching from another folder still finds it.
-				string text = Path.Combine(Path.GetDirectoryName(Process.GetCurrentProcess().MainModule.FileName), c.awx.qig());
+				string text = Path.Combine(Path.GetDirectoryName(Process.GetCurrentProcess().MainModule.FileName), HiddenStrings.awx.qig());
 				if (File.Exists(text))
 				{
 					System.Windows.Forms.Help.ShowHelp(null, text);
 				}
 				else
 				{
-					MessageBox.Show(c.awx.qih(), c.awx.qii(), MessageBoxButton.OK, MessageBoxImage.Exclamation);
+					MessageBox.Show(HiddenStrings.awx.qih(), HiddenStrings.awx.qii(), MessageBoxButton.OK, MessageBoxImage.Exclamation);
 				}
 			}
 			catch
 			{
 				// Any failure while locating or opening help lands here and is shown to the user
 				// instead of escaping the click handler.
-				MessageBox.Show(c.awx.qij(), c.awx.qii(), MessageBoxButton.OK, MessageBoxImage.Exclamation);
+				MessageBox.Show(HiddenStrings.awx.qij(), HiddenStrings.awx.qii(), MessageBoxButton.OK, MessageBoxImage.Exclamation);
 			}
 		}
 

@@ -22,7 +22,7 @@ namespace Pelvera.DocKIT.UX.View
 				// A missing or non-matching DataContext leaves this null; the first assignment
 				// below then throws and the catch only logs.
 				UsageStatisticsViewModel usageStatisticsViewModel = base.DataContext as UsageStatisticsViewModel;
-				string text = Path.Combine(Product.CommonApplicationDataFolderPath, c.awx.ost());
+				string text = Path.Combine(Product.CommonApplicationDataFolderPath, HiddenStrings.awx.ost());
 				ProductStatistics productStatistics = null;
 				// With no statistics file yet, an empty ProductStatistics is shown instead, so all
 				// counts start from their defaults.
@@ -45,33 +45,33 @@ namespace Pelvera.DocKIT.UX.View
 				}
 				if (text2 != "")
 				{
-					usageStatisticsViewModel.UsageStatisticsMessage = fileSizeFromBytes + c.awx.ªЄ() + text2;
+					usageStatisticsViewModel.UsageStatisticsMessage = fileSizeFromBytes + HiddenStrings.awx.ªЄ() + text2;
 				}
 				else
 				{
 					usageStatisticsViewModel.UsageStatisticsMessage = fileSizeFromBytes;
 				}
-				usageStatisticsViewModel.EvalPeriodMessage = c.awx.qhy() + Product.EvalNthDay + c.awx.ªЄ() + Product.EvalTotalPeriod;
+				usageStatisticsViewModel.EvalPeriodMessage = HiddenStrings.awx.qhy() + Product.EvalNthDay + HiddenStrings.awx.ªЄ() + Product.EvalTotalPeriod;
 				usageStatisticsViewModel.LicenseType = Product.LicenseType;
 				// Evaluation editions are flagged once consumption exceeds the allowance; other
 				// non-trial editions are flagged only without unlimited units.
 				if (Product.EvalType == EvalTypes.Eval && productStatistics.TotalBytesConsumed > productStatistics.TotalBytesAllowed)
 				{
-					usageStatisticsViewModel.LicenseStatus = c.awx.ona();
+					usageStatisticsViewModel.LicenseStatus = HiddenStrings.awx.ona();
 				}
 				else if (Product.EvalType != EvalTypes.Eval && Product.EvalType != EvalTypes.Eval && productStatistics.TotalBytesConsumed > productStatistics.TotalBytesAllowed && !Product.UnlimitedUnitsPurchased)
 				{
-					usageStatisticsViewModel.LicenseStatus = c.awx.qhz();
+					usageStatisticsViewModel.LicenseStatus = HiddenStrings.awx.qhz();
 				}
 				else
 				{
-					usageStatisticsViewModel.LicenseStatus = c.awx.onb();
+					usageStatisticsViewModel.LicenseStatus = HiddenStrings.awx.onb();
 				}
 				usageStatisticsViewModel.TotalDataConsumed = fileSizeFromBytes;
 				usageStatisticsViewModel.TotalDataTransfered = fileSizeFromBytes2;
 				usageStatisticsViewModel.ElapsedDays = Product.EvalNthDay.ToString();
 				usageStatisticsViewModel.InstalledDate = productStatistics.InstalledDate.ToShortDateString();
-				usageStatisticsViewModel.TotalFilesandFolders = productStatistics.TotalFiles + c.awx.qia() + productStatistics.TotalFolders + c.awx.qib();
+				usageStatisticsViewModel.TotalFilesandFolders = productStatistics.TotalFiles + HiddenStrings.awx.qia() + productStatistics.TotalFolders + HiddenStrings.awx.qib();
 				// Rows are collapsed to zero pixels rather than removed, so row indexes 2 and 3
 				// stay valid for the bindings.
 				if (productStatistics.TotalBytesAllowed <= 0L || Product.EvalTotalPeriod <= 0)
@@ -106,9 +106,9 @@ namespace Pelvera.DocKIT.UX.View
 			{
 				// Errors are only logged; the dialog still opens with whatever was filled in
 				// before the failure.
-				LogService.ActiveLogWriter.WriteError(Guid.Empty, c.awx.qic(), c.awx.ofu(), new string[]
+				LogService.ActiveLogWriter.WriteError(Guid.Empty, HiddenStrings.awx.qic(), HiddenStrings.awx.ofu(), new string[]
 				{
-					c.awx.nfi(),
+					HiddenStrings.awx.nfi(),
 					ex.Message
 				});
 			}

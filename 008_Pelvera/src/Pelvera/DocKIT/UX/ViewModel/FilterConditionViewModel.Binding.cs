@@ -4,7 +4,7 @@ using System.Windows;
 using Pelvera.DocKIT.UX.Model;
 using Pelvera.DocKIT.UX.ViewModel;
 using SPUIManagement.Wizards.Views;
-using static c.awx;
+using static HiddenStrings.awx;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {

@@ -25,7 +25,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         /// </summary>
         private async void ProjectSetting(object panel)
         {
-            if ((panel as string).Trim().Equals(c.awx.nsy())) await Task.Run(() => GetMappedFilesSharePoint());
+            if ((panel as string).Trim().Equals(HiddenStrings.awx.nsy())) await Task.Run(() => GetMappedFilesSharePoint());
             else await Task.Run(() => GetMappedFilesLocal());
         }
 
@@ -50,7 +50,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                         // When the value is of the metadata type, only metadata columns keep a
                         // selection and all file property selections are cleared. The else branch
                         // does the reverse.
-                        if (ColumnMapping.TypeOfValue.Equals(c.awx.mdr()))
+                        if (ColumnMapping.TypeOfValue.Equals(HiddenStrings.awx.mdr()))
                         {
                             int j = 0;
                             foreach (var item in mappingRow.MetadataColumns)
@@ -60,7 +60,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                                     // Awaiting each dispatched update makes the lambda run before
                                     // j is incremented. Without the await, the queued lambdas
                                     // could read a later j and write to the wrong row.
-                                    await Application.Current.Dispatcher.BeginInvoke(new Action(() => { this.MappingFileColumns[index].MetadataColumns[j].SelectedItemValue = c.awx.mds(); }));
+                                    await Application.Current.Dispatcher.BeginInvoke(new Action(() => { this.MappingFileColumns[index].MetadataColumns[j].SelectedItemValue = HiddenStrings.awx.mds(); }));
                                 }
                                 else
                                 {
@@ -85,7 +85,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
 
                                 if (ColumnMapping.SharePointColumn == item.SharePointColumn)
                                 {
-                                    await Application.Current.Dispatcher.BeginInvoke(new Action(() => { this.MappingFileColumns[index].FilePropertyColumns[i].SelectedItemValue = c.awx.mds(); }));
+                                    await Application.Current.Dispatcher.BeginInvoke(new Action(() => { this.MappingFileColumns[index].FilePropertyColumns[i].SelectedItemValue = HiddenStrings.awx.mds(); }));
                                 }
                                 else
                                 {
@@ -170,7 +170,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 int index = 0;
                 foreach (FilterConditionModel ColumnMapping in MappingFileColumns)
                 {
-                    if (ColumnMapping == _fileColumnMappingRow && (fileColumnMapping as FilterConditionModel).TypeOfValue.Equals(c.awx.mdr()))
+                    if (ColumnMapping == _fileColumnMappingRow && (fileColumnMapping as FilterConditionModel).TypeOfValue.Equals(HiddenStrings.awx.mdr()))
                     {
                         foreach (var item in ColumnMapping.MetadataColumns)
                         {
@@ -188,7 +188,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                         int j = 0;
                         foreach (var item in ColumnMapping.FilePropertyColumns)
                         {
-                            await Application.Current.Dispatcher.BeginInvoke(new Action(() => { this.MappingFileColumns[index].FilePropertyColumns[ColumnMapping.FilePropertyColumns.IndexOf(item)].SelectedItemValue = c.awx.mds(); }));
+                            await Application.Current.Dispatcher.BeginInvoke(new Action(() => { this.MappingFileColumns[index].FilePropertyColumns[ColumnMapping.FilePropertyColumns.IndexOf(item)].SelectedItemValue = HiddenStrings.awx.mds(); }));
                             j++;
                         }
                     }
@@ -201,7 +201,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                             {
                                 await Application.Current.Dispatcher.BeginInvoke(new Action(() =>
                                 {
-                                    this.MappingFileColumns[index].FilePropertyColumns[ColumnMapping.FilePropertyColumns.IndexOf(item)].SelectedItemValue = c.awx.mds();
+                                    this.MappingFileColumns[index].FilePropertyColumns[ColumnMapping.FilePropertyColumns.IndexOf(item)].SelectedItemValue = HiddenStrings.awx.mds();
                                 }));
                             }
                             else
@@ -271,13 +271,13 @@ namespace Pelvera.DocKIT.UX.ViewModel
             foreach (FilterConditionModel item in MappingFileColumns)
             {
                 // These updates are queued on the dispatcher without waiting for them to finish.
-                Application.Current.Dispatcher.BeginInvoke(new Action(() => item.IsFileProperty = c.awx.Β()));
+                Application.Current.Dispatcher.BeginInvoke(new Action(() => item.IsFileProperty = HiddenStrings.awx.Β()));
             }
             foreach (FilterConditionModel item in MappingFileColumns)
             {
-                Application.Current.Dispatcher.BeginInvoke(new Action(() => item.IsMetadataFile = c.awx.Β()));
+                Application.Current.Dispatcher.BeginInvoke(new Action(() => item.IsMetadataFile = HiddenStrings.awx.Β()));
             }
-            if ((panel as string).Trim().Equals(c.awx.nsy())) await Task.Run(() => CheckMetadataSharePoint());
+            if ((panel as string).Trim().Equals(HiddenStrings.awx.nsy())) await Task.Run(() => CheckMetadataSharePoint());
             else await Task.Run(() => CheckMetadataLocal());
         }
         #region Delete
@@ -289,7 +289,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         void DeleteItem(object obj)
         {
             FilterConditionModel item = obj as FilterConditionModel;
-            LogService.ActiveLogWriter.WriteInfo(Guid.Empty, CLASS_NAME, nameof(DeleteItem), string.Format(Constants.DeleteItem, string.Join(c.awx.vau(), item.SourceColumn, item.OperatorValue, item.TargetColumn)));
+            LogService.ActiveLogWriter.WriteInfo(Guid.Empty, CLASS_NAME, nameof(DeleteItem), string.Format(Constants.DeleteItem, string.Join(HiddenStrings.awx.vau(), item.SourceColumn, item.OperatorValue, item.TargetColumn)));
             mainWindoW.InfoMessageTextBlock.Visibility = Visibility.Collapsed;
 
             string information = string.Empty;

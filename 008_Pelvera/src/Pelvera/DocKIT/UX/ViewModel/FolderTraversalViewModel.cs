@@ -2,7 +2,7 @@ using System.Threading.Tasks;
 using Pelvera.DocKIT.Core.Settings;
 using Pelvera.DocKIT.UX.Model;
 using SPUIManagement.Wizards.Views;
-using static c.awx;
+using static HiddenStrings.awx;
 
 namespace Pelvera.DocKIT.UX.ViewModel
 {

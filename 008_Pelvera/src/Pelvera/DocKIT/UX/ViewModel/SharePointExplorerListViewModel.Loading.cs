@@ -379,7 +379,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         {
             SourceIconCache cache = _sourceIconCaches.FirstOrDefault(c => c._icon == sender);
             if (cache == null) return;
-            SaveIcon(cache._icon, Pelvera.DocKIT.Core.Product.SourceIconFolderPath, cache._baseTemplate + c.awx.nif());
+            SaveIcon(cache._icon, Pelvera.DocKIT.Core.Product.SourceIconFolderPath, cache._baseTemplate + HiddenStrings.awx.nif());
             _sourceIconCaches.Remove(cache);
         }
 

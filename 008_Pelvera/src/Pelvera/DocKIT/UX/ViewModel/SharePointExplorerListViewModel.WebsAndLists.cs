@@ -71,7 +71,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
 			}
 			catch (Exception ex)
 			{
-				LogService.ActiveLogWriter.WriteError(Guid.Empty, c.awx.mye(), c.awx.myj(), new string[]
+				LogService.ActiveLogWriter.WriteError(Guid.Empty, HiddenStrings.awx.mye(), HiddenStrings.awx.myj(), new string[]
 				{
 					ex.Message
 				});
@@ -88,14 +88,14 @@ namespace Pelvera.DocKIT.UX.ViewModel
 		{
 			try
 			{
-				this._sharePointExplorerViewModel.LoadingMsg = c.awx.Џ();
+				this._sharePointExplorerViewModel.LoadingMsg = HiddenStrings.awx.Џ();
 				// Each list the traversor yields is added through AddListAsync; the shared cancel
 				// token lets a new navigation stop an old traversal.
 				await webInfo.GetListTraversorAsync(new Func<ISPListInfo, Task>((ISPListInfo list) => this.AddListAsync(list, url, isRoot)), this.CancelToken.Token);
 			}
 			catch (Exception ex)
 			{
-				LogService.ActiveLogWriter.WriteError(Guid.Empty, c.awx.mye(), c.awx.myh(), new string[]
+				LogService.ActiveLogWriter.WriteError(Guid.Empty, HiddenStrings.awx.mye(), HiddenStrings.awx.myh(), new string[]
 				{
 					ex.Message
 				});
@@ -126,7 +126,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
 				// reused for both the breadcrumb and the site item.
 				await global::System.Windows.Application.Current.Dispatcher.BeginInvoke(new Action(delegate()
 				{
-					webIcon = new global::System.Windows.Media.Imaging.BitmapImage(new Uri(c.awx.nol()));
+					webIcon = new global::System.Windows.Media.Imaging.BitmapImage(new Uri(HiddenStrings.awx.nol()));
 					breadCrumbItem.Icon = webIcon;
 				}), new object[0]);
 				// The first entry gets index 0; later entries take the last entry's index plus
@@ -161,7 +161,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
 			}
 			catch (Exception ex)
 			{
-				LogService.ActiveLogWriter.WriteError(Guid.Empty, c.awx.mye(), c.awx.myg(), new string[]
+				LogService.ActiveLogWriter.WriteError(Guid.Empty, HiddenStrings.awx.mye(), HiddenStrings.awx.myg(), new string[]
 				{
 					ex.Message
 				});
@@ -182,7 +182,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
 						'/'
 					})), list.ImageUrl).OriginalString;
 					this._listIcon = new global::System.Windows.Media.Imaging.BitmapImage(new Uri(iconUrl));
-					string value = Path.Combine(Product.SourceIconFolderPath, list.BaseTemplate.ToString() + c.awx.nif());
+					string value = Path.Combine(Product.SourceIconFolderPath, list.BaseTemplate.ToString() + HiddenStrings.awx.nif());
 					// An icon still downloading and not yet on disk is cached once per distinct
 					// entry, and its completion handler saves it later; already stored icons need
 					// no tracking.
@@ -214,7 +214,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
 				sharePointItem.ListGuid = list.Id.ToString();
 				sharePointItem.SiteUrl = url;
 				sharePointItem.Description = list.Description;
-				sharePointItem.ItemCount = list.ItemCount + c.awx.myi();
+				sharePointItem.ItemCount = list.ItemCount + HiddenStrings.awx.myi();
 				sharePointItem.BaseTemplate = list.BaseTemplate.ToString();
 				sharePointItem.ItemCategory = SharePointItemCategory.List;
 				this.SharePointItems.Add(sharePointItem);

@@ -1,5 +1,5 @@
 // Hidden string accessors the filter screen calls; the table they read is not in the program, so each returns an empty string.
-namespace c
+namespace HiddenStrings
 {
     internal sealed partial class awx
     {

@@ -1,4 +1,4 @@
-namespace c
+namespace HiddenStrings
 {
 /// <summary>
 /// Accessors of a hidden string table whose class is not among the sources: each accessor the

@@ -1,4 +1,4 @@
-namespace c
+namespace HiddenStrings
 {
 /// <summary>
 /// The rest of the hidden string table: its data (h) and encoding (e) are not among the sources,

@@ -1,4 +1,4 @@
-namespace c
+namespace HiddenStrings
 {
 internal sealed partial class awx {
   internal static string µи() {
