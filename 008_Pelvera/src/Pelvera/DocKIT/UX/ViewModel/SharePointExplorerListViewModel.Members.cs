@@ -24,7 +24,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
 
         /// <summary>The main view model of the page the explorer is on.</summary>
         public MainViewModel MainViewModel { get; set; }
-        private MainViewModel evf => MainViewModel;
+        private MainViewModel _mainViewModel => MainViewModel;
         private MainViewModel _parentViewModel => MainViewModel;
         private MainViewModel _migrationViewModel => MainViewModel;
         private MainViewModel _explorerViewModel => MainViewModel;

@@ -168,7 +168,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         {
             try
             {
-                var importItems = this.evf.ImportItems;
+                var importItems = this._mainViewModel.ImportItems;
 
                 string targetUrl = string.Empty;
 

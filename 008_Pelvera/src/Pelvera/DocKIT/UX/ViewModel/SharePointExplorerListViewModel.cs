@@ -235,7 +235,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         /// </summary>
         private void DisplayImportCount()
         {
-            ObservableCollection<ItemsToImportModel> items = evf.ImportItems;
+            ObservableCollection<ItemsToImportModel> items = _mainViewModel.ImportItems;
 
 
             // Every entry is reset first, so items with nothing queued show a blank count and no
