@@ -261,8 +261,8 @@ namespace Pelvera.DocKIT.UX.ViewModel
             {
                 var listImageQuery = string.Format("{0}/_api/Web/Lists(guid'{1}')/ImageUrl/Properties/ows_ImagePath", siteUrl, itemID.ToString());
                 var listImageTask = context.GetDocumentAsync(listImageQuery, true);
-                XPathDocument aca = await listImageTask;
-                foreach (System.Xml.XPath.XPathNavigator a in aca.CreateNavigator().Select("//xml/row", Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.DefaultNamespaces))
+                XPathDocument listImageDocument = await listImageTask;
+                foreach (System.Xml.XPath.XPathNavigator a in listImageDocument.CreateNavigator().Select("//xml/row", Pelvera.DocKIT.Core.SharePoint.SPOnlineClaimsContext.DefaultNamespaces))
                 {
                     // If the attribute is missing, SelectSingleNode returns null and .Value
                     // throws, which ends up as the logged empty result.
