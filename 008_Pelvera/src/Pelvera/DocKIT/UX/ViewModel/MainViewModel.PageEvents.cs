@@ -35,7 +35,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         #endregion
         private async void OnLoaded(object param)
         {
-            await get();
+            await WaitBeforeSortingAsync();
             // Sorted after the delay so the list is ordered by SPUniqueValue before the menus are
             // shown.
             this.SPListcollection = new ObservableCollection<SPListModel>(this.SPListcollection.OrderBy(i => i.SPUniqueValue));
@@ -53,7 +53,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
         }
 
 
-        private async Task get()
+        private async Task WaitBeforeSortingAsync()
         {
             await Task.Delay(9000);
         }
