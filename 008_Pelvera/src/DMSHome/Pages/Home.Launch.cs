@@ -17,7 +17,7 @@ namespace DMSHome.Pages
         private readonly string cMSGThreadName = "DMSHome";
         private readonly string cActivityName = "LaunchNewTask";
         private readonly string cActivityTypeName = "Home";
-        private static readonly string df = "0.##";
+        private static readonly string CountFormat = "0.##";
 
         /// <summary>The migration state the wizard pages opened from this list read and replace.</summary>
         public MainViewModel MainViewModel { get; set; }

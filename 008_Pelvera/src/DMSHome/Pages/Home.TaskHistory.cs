@@ -295,10 +295,10 @@ namespace DMSHome.Pages
 				objspStats.SourceItems = num3;
 				return new string[]
 				{
-					num.ToString(Home.df) + "Webs [" + num2.ToString(Home.df) + "Lists] [" + num3.ToString(Home.df) + "Items]",
-					num4.ToString(Home.df) + "Webs [" + num5.ToString(Home.df) + "Lists] [" + num6.ToString(Home.df) + "Items]",
-					num7.ToString(Home.df) + "Webs [" + num8.ToString(Home.df) + "Lists] [" + num9.ToString(Home.df) + "Items]",
-					num10.ToString(Home.df) + "Webs [" + num11.ToString(Home.df) + "Lists] [" + num12.ToString(Home.df) + "Items]"
+					num.ToString(Home.CountFormat) + "Webs [" + num2.ToString(Home.CountFormat) + "Lists] [" + num3.ToString(Home.CountFormat) + "Items]",
+					num4.ToString(Home.CountFormat) + "Webs [" + num5.ToString(Home.CountFormat) + "Lists] [" + num6.ToString(Home.CountFormat) + "Items]",
+					num7.ToString(Home.CountFormat) + "Webs [" + num8.ToString(Home.CountFormat) + "Lists] [" + num9.ToString(Home.CountFormat) + "Items]",
+					num10.ToString(Home.CountFormat) + "Webs [" + num11.ToString(Home.CountFormat) + "Lists] [" + num12.ToString(Home.CountFormat) + "Items]"
 				};
 			}
 			return new string[]
@@ -437,20 +437,20 @@ namespace DMSHome.Pages
 							objStats = new StatisticsInformation(num5, num6, num7, num8, num9, num10, true, num11, num12, num13, num3, num2, num);
 							return new string[]
 							{
-								num2.ToString(Home.df) + "Webs [" + num.ToString(Home.df) + "Items]",
-								num5.ToString(Home.df) + "Webs [" + num6.ToString(Home.df) + "Items]",
-								num7.ToString(Home.df) + "Webs [" + num8.ToString(Home.df) + "Items]",
-								num9.ToString(Home.df) + "Webs [" + num10.ToString(Home.df) + "Items]",
+								num2.ToString(Home.CountFormat) + "Webs [" + num.ToString(Home.CountFormat) + "Items]",
+								num5.ToString(Home.CountFormat) + "Webs [" + num6.ToString(Home.CountFormat) + "Items]",
+								num7.ToString(Home.CountFormat) + "Webs [" + num8.ToString(Home.CountFormat) + "Items]",
+								num9.ToString(Home.CountFormat) + "Webs [" + num10.ToString(Home.CountFormat) + "Items]",
 								num11 + "Webs [" + num12 + "Sites] [N/A Lists] [N/A Items]"
 							};
 						}
 						objStats = new StatisticsInformation(num5, num6, num7, num8, num9, num10, false, num11, num12, num13, num3, num2, num);
 						return new string[]
 						{
-							num2.ToString(Home.df) + "Webs [" + num.ToString(Home.df) + "Items]",
-							num5.ToString(Home.df) + "Webs [" + num6.ToString(Home.df) + "Items]",
-							num7.ToString(Home.df) + "Webs [" + num8.ToString(Home.df) + "Items]",
-							num9.ToString(Home.df) + "Webs [" + num10.ToString(Home.df) + "Items]",
+							num2.ToString(Home.CountFormat) + "Webs [" + num.ToString(Home.CountFormat) + "Items]",
+							num5.ToString(Home.CountFormat) + "Webs [" + num6.ToString(Home.CountFormat) + "Items]",
+							num7.ToString(Home.CountFormat) + "Webs [" + num8.ToString(Home.CountFormat) + "Items]",
+							num9.ToString(Home.CountFormat) + "Webs [" + num10.ToString(Home.CountFormat) + "Items]",
 							text,
 							text2,
 							text4,
