@@ -258,18 +258,18 @@ namespace DMSHome.Pages
 		private string[] LoadDockITBackupStatitics(string subFolderName, ref SPStatisticsInformation objspStats)
 		{
 			string path = Pelvera.DMS.TaskManager.TaskHistoryFolderPath + "\\" + subFolderName + "\\" + ExportItem.StatisticsFileName;
-			double num = 0.0;
-			double num2 = 0.0;
-			double num3 = 0.0;
-			double num4 = 0.0;
-			double num5 = 0.0;
-			double num6 = 0.0;
-			double num7 = 0.0;
-			double num8 = 0.0;
-			double num9 = 0.0;
-			double num10 = 0.0;
-			double num11 = 0.0;
-			double num12 = 0.0;
+			double websCPSCalls = 0.0;
+			double websCSOMCalls = 0.0;
+			double websChannelCalls = 0.0;
+			double listsCPSCalls = 0.0;
+			double listsCSOMCalls = 0.0;
+			double listsChannelCalls = 0.0;
+			double itemsCPSCalls = 0.0;
+			double itemsCSOMCalls = 0.0;
+			double itemsChannelCalls = 0.0;
+			double websSize = 0.0;
+			double listsSize = 0.0;
+			double attachmentsSize = 0.0;
 			if (File.Exists(path))
 			{
 				foreach (XElement xelement in (from xElem in XElement.Load(path).Elements()
@@ -277,28 +277,28 @@ namespace DMSHome.Pages
 				{
 					// An empty attribute counts as 0. A missing attribute makes Attribute() return
 					// null, and reading .Value then throws. This method does not catch that.
-					num += (string.IsNullOrEmpty(xelement.Attribute("WebsCPSCallsCount").Value) ? 0.0 : double.Parse(xelement.Attribute("WebsCPSCallsCount").Value));
-					num2 += (string.IsNullOrEmpty(xelement.Attribute("WebsCSOMCallsCount").Value) ? 0.0 : double.Parse(xelement.Attribute("WebsCSOMCallsCount").Value));
-					num3 += (string.IsNullOrEmpty(xelement.Attribute("WebsChanelCallCount").Value) ? 0.0 : double.Parse(xelement.Attribute("WebsChanelCallCount").Value));
-					num4 += (string.IsNullOrEmpty(xelement.Attribute("ListsCPSCallsCount").Value) ? 0.0 : double.Parse(xelement.Attribute("ListsCPSCallsCount").Value));
-					num5 += (string.IsNullOrEmpty(xelement.Attribute("ListsCSOMCallsCount").Value) ? 0.0 : double.Parse(xelement.Attribute("ListsCSOMCallsCount").Value));
-					num6 += (string.IsNullOrEmpty(xelement.Attribute("ListsChanelCallCount").Value) ? 0.0 : double.Parse(xelement.Attribute("ListsChanelCallCount").Value));
-					num7 += (string.IsNullOrEmpty(xelement.Attribute("ItemsCPSCallsCount").Value) ? 0.0 : double.Parse(xelement.Attribute("ItemsCPSCallsCount").Value));
-					num8 += (string.IsNullOrEmpty(xelement.Attribute("ItemsCSOMCallsCount").Value) ? 0.0 : double.Parse(xelement.Attribute("ItemsCSOMCallsCount").Value));
-					num9 += (string.IsNullOrEmpty(xelement.Attribute("ItemsChanelCallCount").Value) ? 0.0 : double.Parse(xelement.Attribute("ItemsChanelCallCount").Value));
-					num10 += (string.IsNullOrEmpty(xelement.Attribute("WebsSize").Value) ? 0.0 : double.Parse(xelement.Attribute("WebsSize").Value));
-					num11 += (string.IsNullOrEmpty(xelement.Attribute("ListsSize").Value) ? 0.0 : double.Parse(xelement.Attribute("ListsSize").Value));
-					num12 += (string.IsNullOrEmpty(xelement.Attribute("AttachmentsSize").Value) ? 0.0 : double.Parse(xelement.Attribute("AttachmentsSize").Value));
+					websCPSCalls += (string.IsNullOrEmpty(xelement.Attribute("WebsCPSCallsCount").Value) ? 0.0 : double.Parse(xelement.Attribute("WebsCPSCallsCount").Value));
+					websCSOMCalls += (string.IsNullOrEmpty(xelement.Attribute("WebsCSOMCallsCount").Value) ? 0.0 : double.Parse(xelement.Attribute("WebsCSOMCallsCount").Value));
+					websChannelCalls += (string.IsNullOrEmpty(xelement.Attribute("WebsChanelCallCount").Value) ? 0.0 : double.Parse(xelement.Attribute("WebsChanelCallCount").Value));
+					listsCPSCalls += (string.IsNullOrEmpty(xelement.Attribute("ListsCPSCallsCount").Value) ? 0.0 : double.Parse(xelement.Attribute("ListsCPSCallsCount").Value));
+					listsCSOMCalls += (string.IsNullOrEmpty(xelement.Attribute("ListsCSOMCallsCount").Value) ? 0.0 : double.Parse(xelement.Attribute("ListsCSOMCallsCount").Value));
+					listsChannelCalls += (string.IsNullOrEmpty(xelement.Attribute("ListsChanelCallCount").Value) ? 0.0 : double.Parse(xelement.Attribute("ListsChanelCallCount").Value));
+					itemsCPSCalls += (string.IsNullOrEmpty(xelement.Attribute("ItemsCPSCallsCount").Value) ? 0.0 : double.Parse(xelement.Attribute("ItemsCPSCallsCount").Value));
+					itemsCSOMCalls += (string.IsNullOrEmpty(xelement.Attribute("ItemsCSOMCallsCount").Value) ? 0.0 : double.Parse(xelement.Attribute("ItemsCSOMCallsCount").Value));
+					itemsChannelCalls += (string.IsNullOrEmpty(xelement.Attribute("ItemsChanelCallCount").Value) ? 0.0 : double.Parse(xelement.Attribute("ItemsChanelCallCount").Value));
+					websSize += (string.IsNullOrEmpty(xelement.Attribute("WebsSize").Value) ? 0.0 : double.Parse(xelement.Attribute("WebsSize").Value));
+					listsSize += (string.IsNullOrEmpty(xelement.Attribute("ListsSize").Value) ? 0.0 : double.Parse(xelement.Attribute("ListsSize").Value));
+					attachmentsSize += (string.IsNullOrEmpty(xelement.Attribute("AttachmentsSize").Value) ? 0.0 : double.Parse(xelement.Attribute("AttachmentsSize").Value));
 				}
-				objspStats.SourceWebs = num;
-				objspStats.SourceLists = num2;
-				objspStats.SourceItems = num3;
+				objspStats.SourceWebs = websCPSCalls;
+				objspStats.SourceLists = websCSOMCalls;
+				objspStats.SourceItems = websChannelCalls;
 				return new string[]
 				{
-					num.ToString(Home.CountFormat) + "Webs [" + num2.ToString(Home.CountFormat) + "Lists] [" + num3.ToString(Home.CountFormat) + "Items]",
-					num4.ToString(Home.CountFormat) + "Webs [" + num5.ToString(Home.CountFormat) + "Lists] [" + num6.ToString(Home.CountFormat) + "Items]",
-					num7.ToString(Home.CountFormat) + "Webs [" + num8.ToString(Home.CountFormat) + "Lists] [" + num9.ToString(Home.CountFormat) + "Items]",
-					num10.ToString(Home.CountFormat) + "Webs [" + num11.ToString(Home.CountFormat) + "Lists] [" + num12.ToString(Home.CountFormat) + "Items]"
+					websCPSCalls.ToString(Home.CountFormat) + "Webs [" + websCSOMCalls.ToString(Home.CountFormat) + "Lists] [" + websChannelCalls.ToString(Home.CountFormat) + "Items]",
+					listsCPSCalls.ToString(Home.CountFormat) + "Webs [" + listsCSOMCalls.ToString(Home.CountFormat) + "Lists] [" + listsChannelCalls.ToString(Home.CountFormat) + "Items]",
+					itemsCPSCalls.ToString(Home.CountFormat) + "Webs [" + itemsCSOMCalls.ToString(Home.CountFormat) + "Lists] [" + itemsChannelCalls.ToString(Home.CountFormat) + "Items]",
+					websSize.ToString(Home.CountFormat) + "Webs [" + listsSize.ToString(Home.CountFormat) + "Lists] [" + attachmentsSize.ToString(Home.CountFormat) + "Items]"
 				};
 			}
 			return new string[]
