@@ -327,20 +327,20 @@ namespace DMSHome.Pages
 					IEnumerable<XElement> enumerable = from xElem in XElement.Load(path).Elements()
 					where !string.IsNullOrEmpty(xElem.Attribute("Type").Value) && xElem.Attribute("Type").Value != ExportFieldType.Attachment.ToString()
 					select xElem;
-					int num = 0;
-					int num2 = 0;
-					double num3 = 0.0;
-					int num5 = 0;
-					int num6 = 0;
-					int num7 = 0;
-					int num8 = 0;
-					int num9 = 0;
-					int num10 = 0;
-					int num11 = 0;
-					int num12 = 0;
-					double num13 = 0.0;
-					double num14 = 0.0;
-					double num15 = 0.0;
+					int totalCPSCount = 0;
+					int totalWMCount = 0;
+					double totalUploadSize = 0.0;
+					int totalPSCPSCount = 0;
+					int totalPSWMCount = 0;
+					int totalLVWMCount = 0;
+					int totalPSCSOMCount = 0;
+					int totalLVCPSCount = 0;
+					int totalCSOMCount = 0;
+					int totalLVName = 0;
+					int totalLVCSOMCount = 0;
+					double totalSizeAttachments = 0.0;
+					double totalVersionAttachments = 0.0;
+					double totalSizeWithVersions = 0.0;
 					string text = string.Empty;
 					string text2 = string.Empty;
 					string text3 = string.Empty;
@@ -351,72 +351,72 @@ namespace DMSHome.Pages
 					{
 						foreach (XElement xelement in enumerable.ToList<XElement>())
 						{
-							int num16 = 0;
-							int num17 = 0;
-							double num18 = 0.0;
-							int num19 = 0;
-							int num20 = 0;
-							int num21 = 0;
-							int num22 = 0;
-							int num23 = 0;
-							int num24 = 0;
-							int num25 = 0;
-							int num26 = 0;
-							double num27 = 0.0;
-							double num28 = 0.0;
-							double num29 = 0.0;
+							int cpsCount = 0;
+							int wmCount = 0;
+							double uploadSize = 0.0;
+							int psCPSCount = 0;
+							int psWMCount = 0;
+							int lvCPSCount = 0;
+							int csomCount = 0;
+							int lvWMCount = 0;
+							int psCSOMCount = 0;
+							int lvName = 0;
+							int lvCSOMCount = 0;
+							double sizeAttachments = 0.0;
+							double versionAttachments = 0.0;
+							double sizeWithVersions = 0.0;
 							// Each row is parsed in full before any of it is added to the totals.
 							// A row that fails to parse is logged and adds nothing, and the other
 							// rows still count.
 							try
 							{
 								string value = xelement.Attribute(ExportFieldType.Name.ToString()).Value;
-								num16 = int.Parse(xelement.Attribute("CPSCount").Value);
-								num17 = int.Parse(xelement.Attribute("WMCount").Value);
-								num18 = double.Parse(xelement.Attribute("UploadSize").Value);
-								if (!num18.Equals(0.0))
+								cpsCount = int.Parse(xelement.Attribute("CPSCount").Value);
+								wmCount = int.Parse(xelement.Attribute("WMCount").Value);
+								uploadSize = double.Parse(xelement.Attribute("UploadSize").Value);
+								if (!uploadSize.Equals(0.0))
 								{
-									ProductStatisticsManager.ConvertSize((num18 * 1024.0).ToString());
+									ProductStatisticsManager.ConvertSize((uploadSize * 1024.0).ToString());
 								}
-								num19 = (string.IsNullOrEmpty(xelement.Attribute("PSCPSCount").Value) ? 0 : Convert.ToInt32(xelement.Attribute("PSCPSCount").Value));
-								num20 = (string.IsNullOrEmpty(xelement.Attribute("PSWMCount").Value) ? 0 : Convert.ToInt32(xelement.Attribute("PSWMCount").Value));
-								num21 = int.Parse(xelement.Attribute("LVCPSCount").Value);
-								num23 = int.Parse(xelement.Attribute("LVWMCount").Value);
-								num27 = double.Parse(xelement.Attribute("SizeAttachments").Value);
-								num28 = double.Parse(xelement.Attribute("VersionAttachments").Value);
-								num29 = double.Parse(xelement.Attribute("SizeWithVersions").Value);
-								num22 = int.Parse(xelement.Attribute("CSOMCount").Value);
-								num24 = int.Parse(xelement.Attribute("PSCSOMCount").Value);
-								num25 = int.Parse(xelement.Attribute("LVName").Value);
-								num26 = int.Parse(xelement.Attribute("LVCSOMCount").Value);
-								if (!num27.Equals(0.0))
+								psCPSCount = (string.IsNullOrEmpty(xelement.Attribute("PSCPSCount").Value) ? 0 : Convert.ToInt32(xelement.Attribute("PSCPSCount").Value));
+								psWMCount = (string.IsNullOrEmpty(xelement.Attribute("PSWMCount").Value) ? 0 : Convert.ToInt32(xelement.Attribute("PSWMCount").Value));
+								lvCPSCount = int.Parse(xelement.Attribute("LVCPSCount").Value);
+								lvWMCount = int.Parse(xelement.Attribute("LVWMCount").Value);
+								sizeAttachments = double.Parse(xelement.Attribute("SizeAttachments").Value);
+								versionAttachments = double.Parse(xelement.Attribute("VersionAttachments").Value);
+								sizeWithVersions = double.Parse(xelement.Attribute("SizeWithVersions").Value);
+								csomCount = int.Parse(xelement.Attribute("CSOMCount").Value);
+								psCSOMCount = int.Parse(xelement.Attribute("PSCSOMCount").Value);
+								lvName = int.Parse(xelement.Attribute("LVName").Value);
+								lvCSOMCount = int.Parse(xelement.Attribute("LVCSOMCount").Value);
+								if (!sizeAttachments.Equals(0.0))
 								{
-									ProductStatisticsManager.ConvertSize((num27 * 1024.0).ToString());
+									ProductStatisticsManager.ConvertSize((sizeAttachments * 1024.0).ToString());
 								}
-								if (!num28.Equals(0.0))
+								if (!versionAttachments.Equals(0.0))
 								{
-									ProductStatisticsManager.ConvertSize((num28 * 1024.0).ToString());
+									ProductStatisticsManager.ConvertSize((versionAttachments * 1024.0).ToString());
 								}
-								if (!num29.Equals(0.0))
+								if (!sizeWithVersions.Equals(0.0))
 								{
-									ProductStatisticsManager.ConvertSize((num29 * 1024.0).ToString());
+									ProductStatisticsManager.ConvertSize((sizeWithVersions * 1024.0).ToString());
 								}
 								// The row values go into the totals only after every parse in the
 								// row has succeeded.
-								num += num16;
-								num2 += num17;
-								num3 += num18;
-								num5 += num19;
-								num6 += num20;
-								num7 += num23;
-								num8 += num24;
-								num9 += num21;
-								num10 += num22;
-								num13 += num27;
-								num14 += num28;
-								num15 += num29;
-								num11 += num25;
-								num12 += num26;
+								totalCPSCount += cpsCount;
+								totalWMCount += wmCount;
+								totalUploadSize += uploadSize;
+								totalPSCPSCount += psCPSCount;
+								totalPSWMCount += psWMCount;
+								totalLVWMCount += lvWMCount;
+								totalPSCSOMCount += psCSOMCount;
+								totalLVCPSCount += lvCPSCount;
+								totalCSOMCount += csomCount;
+								totalSizeAttachments += sizeAttachments;
+								totalVersionAttachments += versionAttachments;
+								totalSizeWithVersions += sizeWithVersions;
+								totalLVName += lvName;
+								totalLVCSOMCount += lvCSOMCount;
 							}
 							catch (Exception ex)
 							{
@@ -425,32 +425,32 @@ namespace DMSHome.Pages
 						}
 						// Sizes are multiplied by 1024 before ConvertSize, for example 2.5 becomes
 						// "2560". A total of exactly 0 is shown as "N/A".
-						text = (num3.Equals(0.0) ? "N/A" : ProductStatisticsManager.ConvertSize((num3 * 1024.0).ToString()));
-						text2 = (num13.Equals(0.0) ? "N/A" : ProductStatisticsManager.ConvertSize((num13 * 1024.0).ToString()));
-						text4 = (num14.Equals(0.0) ? "N/A" : ProductStatisticsManager.ConvertSize((num14 * 1024.0).ToString()));
-						text3 = (num15.Equals(0.0) ? "N/A" : ProductStatisticsManager.ConvertSize((num15 * 1024.0).ToString()));
-						// When num11 or num12 is non-zero, five strings come back with the flag
+						text = (totalUploadSize.Equals(0.0) ? "N/A" : ProductStatisticsManager.ConvertSize((totalUploadSize * 1024.0).ToString()));
+						text2 = (totalSizeAttachments.Equals(0.0) ? "N/A" : ProductStatisticsManager.ConvertSize((totalSizeAttachments * 1024.0).ToString()));
+						text4 = (totalVersionAttachments.Equals(0.0) ? "N/A" : ProductStatisticsManager.ConvertSize((totalVersionAttachments * 1024.0).ToString()));
+						text3 = (totalSizeWithVersions.Equals(0.0) ? "N/A" : ProductStatisticsManager.ConvertSize((totalSizeWithVersions * 1024.0).ToString()));
+						// When totalLVName or totalLVCSOMCount is non-zero, five strings come back with the flag
 						// set to true. Otherwise eight strings come back, the last four being
 						// sizes.
-						if (num11 > 0 || num12 > 0)
+						if (totalLVName > 0 || totalLVCSOMCount > 0)
 						{
-							objStats = new StatisticsInformation(num5, num6, num7, num8, num9, num10, true, num11, num12, num13, num3, num2, num);
+							objStats = new StatisticsInformation(totalPSCPSCount, totalPSWMCount, totalLVWMCount, totalPSCSOMCount, totalLVCPSCount, totalCSOMCount, true, totalLVName, totalLVCSOMCount, totalSizeAttachments, totalUploadSize, totalWMCount, totalCPSCount);
 							return new string[]
 							{
-								num2.ToString(Home.CountFormat) + "Webs [" + num.ToString(Home.CountFormat) + "Items]",
-								num5.ToString(Home.CountFormat) + "Webs [" + num6.ToString(Home.CountFormat) + "Items]",
-								num7.ToString(Home.CountFormat) + "Webs [" + num8.ToString(Home.CountFormat) + "Items]",
-								num9.ToString(Home.CountFormat) + "Webs [" + num10.ToString(Home.CountFormat) + "Items]",
-								num11 + "Webs [" + num12 + "Sites] [N/A Lists] [N/A Items]"
+								totalWMCount.ToString(Home.CountFormat) + "Webs [" + totalCPSCount.ToString(Home.CountFormat) + "Items]",
+								totalPSCPSCount.ToString(Home.CountFormat) + "Webs [" + totalPSWMCount.ToString(Home.CountFormat) + "Items]",
+								totalLVWMCount.ToString(Home.CountFormat) + "Webs [" + totalPSCSOMCount.ToString(Home.CountFormat) + "Items]",
+								totalLVCPSCount.ToString(Home.CountFormat) + "Webs [" + totalCSOMCount.ToString(Home.CountFormat) + "Items]",
+								totalLVName + "Webs [" + totalLVCSOMCount + "Sites] [N/A Lists] [N/A Items]"
 							};
 						}
-						objStats = new StatisticsInformation(num5, num6, num7, num8, num9, num10, false, num11, num12, num13, num3, num2, num);
+						objStats = new StatisticsInformation(totalPSCPSCount, totalPSWMCount, totalLVWMCount, totalPSCSOMCount, totalLVCPSCount, totalCSOMCount, false, totalLVName, totalLVCSOMCount, totalSizeAttachments, totalUploadSize, totalWMCount, totalCPSCount);
 						return new string[]
 						{
-							num2.ToString(Home.CountFormat) + "Webs [" + num.ToString(Home.CountFormat) + "Items]",
-							num5.ToString(Home.CountFormat) + "Webs [" + num6.ToString(Home.CountFormat) + "Items]",
-							num7.ToString(Home.CountFormat) + "Webs [" + num8.ToString(Home.CountFormat) + "Items]",
-							num9.ToString(Home.CountFormat) + "Webs [" + num10.ToString(Home.CountFormat) + "Items]",
+							totalWMCount.ToString(Home.CountFormat) + "Webs [" + totalCPSCount.ToString(Home.CountFormat) + "Items]",
+							totalPSCPSCount.ToString(Home.CountFormat) + "Webs [" + totalPSWMCount.ToString(Home.CountFormat) + "Items]",
+							totalLVWMCount.ToString(Home.CountFormat) + "Webs [" + totalPSCSOMCount.ToString(Home.CountFormat) + "Items]",
+							totalLVCPSCount.ToString(Home.CountFormat) + "Webs [" + totalCSOMCount.ToString(Home.CountFormat) + "Items]",
 							text,
 							text2,
 							text4,
