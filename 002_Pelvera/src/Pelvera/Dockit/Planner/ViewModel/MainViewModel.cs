@@ -39,7 +39,7 @@ namespace Pelvera.Dockit.Planner.ViewModel
 
         private bool _isLoggingInitialized = false;
 
-        internal object _stocksLock = new object();
+        internal object _connectionViewModelLock = new object();
 
         private RelayCommand _closeClick;
         private RelayCommand _cancelClick;
@@ -56,8 +56,8 @@ namespace Pelvera.Dockit.Planner.ViewModel
         {
             this._connectionViewModel = new ObservableCollection<SharePointConnectionViewModel>();
             // The collection is shared across threads, so bindings read and write it under
-            // _stocksLock.
-            BindingOperations.EnableCollectionSynchronization(this._connectionViewModel, this._stocksLock);
+            // _connectionViewModelLock.
+            BindingOperations.EnableCollectionSynchronization(this._connectionViewModel, this._connectionViewModelLock);
         }
 
         public ICommand CloseClick
