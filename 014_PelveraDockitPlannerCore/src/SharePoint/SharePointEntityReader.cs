@@ -21,7 +21,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         private readonly ActionBlock<TEntity> _processEntitiesAction;
 
         protected string _readerName;
-        protected readonly SharePointSourceHandler ls;
+        protected readonly SharePointSourceHandler _sourceHandler;
         protected IConsumableTableStore _tableStore;
 
         private SharePointTableEntityReaderState _state;
@@ -35,7 +35,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
 
         internal SharePointEntityReader(SharePointSourceHandler sourceHandler, int maxDegreeOfParallelism)
         {
-            ls = sourceHandler;
+            _sourceHandler = sourceHandler;
             _readerName = DemoStrings.ReaderName;
 
             // The buffer holds at most twice the parallelism, so SendAsync waits while processing
@@ -68,11 +68,11 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                     if (Interlocked.Increment(ref _propagationProcessState) == 1)
                     {
                         _propagationTask = Task.Run(() => CommencePropagationAsync());
-                        LogService.Trace(() => LogService.ActiveLogWriter.WriteLine(ls.CorrelationID, _readerName, DemoStrings.PostBatchCommittedMethodName, new[] { _tableStore.TableName, string.Format(DemoStrings.ReaderStateFormat, recordIndex, recordCount), DemoStrings.PropagationStarted }));
+                        LogService.Trace(() => LogService.ActiveLogWriter.WriteLine(_sourceHandler.CorrelationID, _readerName, DemoStrings.PostBatchCommittedMethodName, new[] { _tableStore.TableName, string.Format(DemoStrings.ReaderStateFormat, recordIndex, recordCount), DemoStrings.PropagationStarted }));
                     }
                     else
                     {
-                        LogService.ActiveLogWriter.WriteWarning(ls.CorrelationID, _readerName, DemoStrings.PostBatchCommittedMethodName, new[] { DemoStrings.PropagationTaskIsRunningAlready });
+                        LogService.ActiveLogWriter.WriteWarning(_sourceHandler.CorrelationID, _readerName, DemoStrings.PostBatchCommittedMethodName, new[] { DemoStrings.PropagationTaskIsRunningAlready });
                         Interlocked.Decrement(ref _propagationProcessState);
                     }
                 }
@@ -83,7 +83,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                     {
                         propagationState = CanCommencePropagation ? DemoStrings.PropagationTaskCanBeCommenced : string.Format(DemoStrings.PropagationTaskIsInState, _propagationTask.Status);
                     }
-                    LogService.ActiveLogWriter.WriteWarning(ls.CorrelationID, _readerName, DemoStrings.PostBatchCommittedMethodName, new[] { _tableStore.TableName, string.Format(DemoStrings.ReaderStateFormat, recordIndex, recordCount), string.Format(DemoStrings.ReaderTableState, _state), propagationState });
+                    LogService.ActiveLogWriter.WriteWarning(_sourceHandler.CorrelationID, _readerName, DemoStrings.PostBatchCommittedMethodName, new[] { _tableStore.TableName, string.Format(DemoStrings.ReaderStateFormat, recordIndex, recordCount), string.Format(DemoStrings.ReaderTableState, _state), propagationState });
                 }
             }
         }
@@ -109,11 +109,11 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                             if (Interlocked.Increment(ref _propagationProcessState) == 1)
                             {
                                 _propagationTask = Task.Run(() => CommencePropagationAsync());
-                                LogService.Trace(() => LogService.ActiveLogWriter.WriteLine(ls.CorrelationID, _readerName, DemoStrings.CommencePropagationMethodName, new[] { _tableStore.TableName, string.Format(DemoStrings.ReaderStateFormat, RecordIndex, RecordCount), DemoStrings.PropagationStarted }));
+                                LogService.Trace(() => LogService.ActiveLogWriter.WriteLine(_sourceHandler.CorrelationID, _readerName, DemoStrings.CommencePropagationMethodName, new[] { _tableStore.TableName, string.Format(DemoStrings.ReaderStateFormat, RecordIndex, RecordCount), DemoStrings.PropagationStarted }));
                             }
                             else
                             {
-                                LogService.ActiveLogWriter.WriteWarning(ls.CorrelationID, _readerName, DemoStrings.CommencePropagationMethodName, new[] { DemoStrings.PropagationTaskIsRunningAlready });
+                                LogService.ActiveLogWriter.WriteWarning(_sourceHandler.CorrelationID, _readerName, DemoStrings.CommencePropagationMethodName, new[] { DemoStrings.PropagationTaskIsRunningAlready });
                                 Interlocked.Decrement(ref _propagationProcessState);
                             }
                         }
@@ -124,18 +124,18 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                             {
                                 propagationState = CanCommencePropagation ? DemoStrings.PropagationTaskCanBeCommenced : string.Format(DemoStrings.PropagationTaskIsInState, _propagationTask.Status);
                             }
-                            LogService.ActiveLogWriter.WriteWarning(ls.CorrelationID, _readerName, DemoStrings.CommencePropagationMethodName, new[] { _tableStore.TableName, string.Format(DemoStrings.ReaderStateFormat, RecordIndex, RecordCount), string.Format(DemoStrings.ReaderTableState, _state), propagationState });
+                            LogService.ActiveLogWriter.WriteWarning(_sourceHandler.CorrelationID, _readerName, DemoStrings.CommencePropagationMethodName, new[] { _tableStore.TableName, string.Format(DemoStrings.ReaderStateFormat, RecordIndex, RecordCount), string.Format(DemoStrings.ReaderTableState, _state), propagationState });
                         }
                     }
                 }
                 else
                 {
-                    LogService.ActiveLogWriter.WriteWarning(ls.CorrelationID, _readerName, DemoStrings.CommencePropagationMethodName, new[] { _tableStore.TableName, string.Format(DemoStrings.ReaderStateFormat, RecordIndex, RecordCount), DemoStrings.EntityReaderStateCompleted });
+                    LogService.ActiveLogWriter.WriteWarning(_sourceHandler.CorrelationID, _readerName, DemoStrings.CommencePropagationMethodName, new[] { _tableStore.TableName, string.Format(DemoStrings.ReaderStateFormat, RecordIndex, RecordCount), DemoStrings.EntityReaderStateCompleted });
                 }
             }
             catch (Exception ex)
             {
-                LogService.ActiveLogWriter.WriteError(ls.CorrelationID, _readerName, DemoStrings.CommencePropagationMethodName, new[] { ex.Message });
+                LogService.ActiveLogWriter.WriteError(_sourceHandler.CorrelationID, _readerName, DemoStrings.CommencePropagationMethodName, new[] { ex.Message });
             }
         }
 
@@ -146,7 +146,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         private void PopulationCompleted(object sender, EventArgs e)
         {
             Interlocked.Increment(ref _safeToUseSegmentedReading);
-            LogService.ActiveLogWriter.WriteLine(ls.CorrelationID, _readerName, DemoStrings.PopulationCompletedMethodName, new[] { DemoStrings.PopulationCompleted, _tableStore.TableName, _tableStore.TotalEntityCount.ToString() });
+            LogService.ActiveLogWriter.WriteLine(_sourceHandler.CorrelationID, _readerName, DemoStrings.PopulationCompletedMethodName, new[] { DemoStrings.PopulationCompleted, _tableStore.TableName, _tableStore.TotalEntityCount.ToString() });
         }
 
         /// <summary>
@@ -178,11 +178,11 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
             var tableName = _tableStore.TableName;
             try
             {
-                result = await ls._registry.CheckIfTableExistsAsync(tableName);
+                result = await _sourceHandler._registry.CheckIfTableExistsAsync(tableName);
             }
             catch (Exception ex)
             {
-                LogService.ActiveLogWriter.WriteError(ls.CorrelationID, _readerName, DemoStrings.LinkToAsyncMethodName, new[] { tableName, ex.Message });
+                LogService.ActiveLogWriter.WriteError(_sourceHandler.CorrelationID, _readerName, DemoStrings.LinkToAsyncMethodName, new[] { tableName, ex.Message });
             }
 
             if (result)
@@ -205,7 +205,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
             {
                 return _propagationTask;
             }
-            LogService.ActiveLogWriter.WriteWarning(ls.CorrelationID, _readerName, DemoStrings.CompleteAsyncMethodName, new[] { DemoStrings.PropagationTaskConstructedAfterCommence });
+            LogService.ActiveLogWriter.WriteWarning(_sourceHandler.CorrelationID, _readerName, DemoStrings.CompleteAsyncMethodName, new[] { DemoStrings.PropagationTaskConstructedAfterCommence });
             return Task.Delay(1);
         }
 
@@ -226,7 +226,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                     {
                         // Stops reading when the source handler refuses to continue. Errors in a
                         // single query are logged and the loop retries from the current index.
-                        if (!ls.CanProceed) break;
+                        if (!_sourceHandler.CanProceed) break;
                         await TraverseEntityAsync(correlationID, query);
                     }
                     catch (Exception ex)
@@ -242,7 +242,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
 
                     // The state can become Paused while traversing. In that case the pipeline is
                     // left open, so a later pass can resume from RecordIndex.
-                    if (_state == SharePointTableEntityReaderState.Ready || !ls.CanProceed)
+                    if (_state == SharePointTableEntityReaderState.Ready || !_sourceHandler.CanProceed)
                     {
                         _entities.Complete();
                         await Task.WhenAll(_entities.Completion, _processEntitiesAction.Completion).ConfigureAwait(false);
@@ -270,7 +270,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
             try
             {
                 LogService.Trace(() => LogService.ActiveLogWriter.WriteLine(correlationID, _readerName, DemoStrings.TraverseEntityMethodName, new[] { DemoStrings.PopulatingReaderQueueWith, query }));
-                await ls._registry.ExecuteReaderAsync<TEntity>(new SQLiteCommand(query), async entity =>
+                await _sourceHandler._registry.ExecuteReaderAsync<TEntity>(new SQLiteCommand(query), async entity =>
                 {
                     try
                     {
@@ -294,7 +294,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                     }
                     // Returning false stops the reader callback. A logged exception still lets
                     // reading continue while the handler can proceed.
-                    return ls.CanProceed;
+                    return _sourceHandler.CanProceed;
                 });
             }
             catch (Exception ex)
