@@ -237,14 +237,14 @@ namespace ListMetadataCollator
                 }
             }
             var serverRelativeUrl = listitemInfo.serverRelativeURL.Replace(listitemInfo.ListServerRelativeUrl, "").Trim('/');
-            string str2 = "";
+            string parentFolder = "";
             var metaDataFilePath = string.Empty;
             // The item's parent folder, relative to the list, is appended to the export path.
             // Items in the list root use the export path as it is.
             if ((serverRelativeUrl != "") && serverRelativeUrl.Contains("/"))
             {
-                str2 = serverRelativeUrl.Substring(0, serverRelativeUrl.LastIndexOf("/"));
-                metaDataFilePath = listitemInfo.path + @"\" + str2;
+                parentFolder = serverRelativeUrl.Substring(0, serverRelativeUrl.LastIndexOf("/"));
+                metaDataFilePath = listitemInfo.path + @"\" + parentFolder;
             }
 
             else
@@ -1466,14 +1466,14 @@ namespace ListMetadataCollator
             info.TimeCreated = fileinfo.TimeCreated;
             info.TimeLastModified = fileinfo.TimeLastModified;
 
-            // For list URL "/s/Docs" and file "/s/Docs/A/B/f.txt" this gives "A/B/f.txt", and str2
+            // For list URL "/s/Docs" and file "/s/Docs/A/B/f.txt" this gives "A/B/f.txt", and parentFolder
             // becomes "A/B".
             var serverRelativeUrl = fileinfo.serverRelativeURL.Replace(fileinfo.ListServerRelativeUrl, "").Trim('/');
             
-            string str2 = "";
+            string parentFolder = "";
 
             if ((serverRelativeUrl != "") && serverRelativeUrl.Contains("/"))
-                str2 = serverRelativeUrl.Substring(0, serverRelativeUrl.LastIndexOf("/"));
+                parentFolder = serverRelativeUrl.Substring(0, serverRelativeUrl.LastIndexOf("/"));
 
 
             info.versionCount = itemversionCount;
@@ -1484,13 +1484,13 @@ namespace ListMetadataCollator
 
                 string newFilePath;
 
-                if (str2 != "")
+                if (parentFolder != "")
                 {
                     // The latest version goes under
                     // <path>\<folder>\_VersionControl\<version>\<name>, while the metadata path
                     // stays at <path>\<folder>\<name>.
-                    destinationpath = fileinfo.path + @"\" + str2 + @"\_VersionControl\" + info.Version;
-                    newFilePath = fileinfo.path + @"\" + str2;
+                    destinationpath = fileinfo.path + @"\" + parentFolder + @"\_VersionControl\" + info.Version;
+                    newFilePath = fileinfo.path + @"\" + parentFolder;
 
                     // Directories are created here only when long-path support is on.
                     if (_settings.SupportLongPath)
@@ -1603,17 +1603,17 @@ namespace ListMetadataCollator
             {
                 var serverRelativeUrl = fileinfo.serverRelativeURL.Replace(fileinfo.ListServerRelativeUrl, "").Trim('/');
 
-                string str2 = "";
+                string parentFolder = "";
 
                 if ((serverRelativeUrl != "") && serverRelativeUrl.Contains("/"))
-                    str2 = serverRelativeUrl.Substring(0, serverRelativeUrl.LastIndexOf("/"));
+                    parentFolder = serverRelativeUrl.Substring(0, serverRelativeUrl.LastIndexOf("/"));
 
                 string destinationFile = "";
                 string destinationpath = "";
-                if (str2 != "")
+                if (parentFolder != "")
                 {
                     // Older versions go under _VersionControl\<label> inside the item's folder.
-                    destinationpath = fileinfo.path + @"\" + str2 + @"\_VersionControl\" + fileinfo.VersionLabel;                  
+                    destinationpath = fileinfo.path + @"\" + parentFolder + @"\_VersionControl\" + fileinfo.VersionLabel;                  
                 }
                 else
                 {
