@@ -98,7 +98,7 @@ namespace Pelvera.Dockit.My
 
         private bool InitializeProductErrorLogWriter()
         {
-            bool flag3 = false;
+            bool initialized = false;
             try
             {
                 this.errorLogWriter = Pelvera.Windows.Application.Logging.ErrorLog.CreateErrorLogWriter(Pelvera.Windows.Application.Logging.LogFileType.DailyBasis);
@@ -108,28 +108,28 @@ namespace Pelvera.Dockit.My
                 this.errorLogWriter.GatewaySignalName = StringTable.ErrorSignalName();
                 this.errorLogWriter.EnableSignaling = true;
                 this.errorLogWriter.ErrorLogPath = Pelvera.DMS.TaskManager.LogFolderPath;
-                flag3 = true;
+                initialized = true;
             }
             catch (System.Exception exc)
             {
                 Microsoft.VisualBasic.CompilerServices.ProjectData.SetProjectError(exc);
                 System.Exception exception2 = exc;
-                flag3 = false;
+                initialized = false;
                 Microsoft.VisualBasic.CompilerServices.ProjectData.ClearProjectError();
             }
-            return flag3;
+            return initialized;
         }
 
         public bool EnsureApplicationInstanceRunning()
         {
-            bool flag3 = false;
+            bool isRunning = false;
             System.Diagnostics.Process[] processesByName = null;
             try
             {
                 processesByName = System.Diagnostics.Process.GetProcessesByName(StringTable.ProductProcessName());
                 if ((processesByName != null) && (processesByName.Length > 0))
                 {
-                    flag3 = true;
+                    isRunning = true;
                 }
                 else
                 {
@@ -137,7 +137,7 @@ namespace Pelvera.Dockit.My
                     processesByName = System.Diagnostics.Process.GetProcessesByName(StringTable.SecondaryProcessName());
                     if ((processesByName != null) && (processesByName.Length > 0))
                     {
-                        flag3 = true;
+                        isRunning = true;
                     }
                 }
             }
@@ -145,7 +145,7 @@ namespace Pelvera.Dockit.My
             {
                 Microsoft.VisualBasic.CompilerServices.ProjectData.SetProjectError(invalidOperation);
                 System.InvalidOperationException processCheckerError = invalidOperation;
-                flag3 = true;
+                isRunning = true;
                 Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(StringTable.LogSource(), StringTable.InstanceCheckContext(), processCheckerError.Message);
                 Microsoft.VisualBasic.CompilerServices.ProjectData.ClearProjectError();
             }
@@ -153,11 +153,11 @@ namespace Pelvera.Dockit.My
             {
                 Microsoft.VisualBasic.CompilerServices.ProjectData.SetProjectError(exc);
                 System.Exception exception3 = exc;
-                flag3 = true;
+                isRunning = true;
                 Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(StringTable.LogSource(), StringTable.InstanceCheckContext(), exception3.Message);
                 Microsoft.VisualBasic.CompilerServices.ProjectData.ClearProjectError();
             }
-            return flag3;
+            return isRunning;
         }
 
         private void OnThreadException(object sender, System.Threading.ThreadExceptionEventArgs t)
