@@ -82,7 +82,6 @@ namespace Pelvera.Dockit.My
             catch (System.Exception exc)
             {
                 Microsoft.VisualBasic.CompilerServices.ProjectData.SetProjectError(exc);
-                System.Exception exception2 = exc;
                 info = null;
                 Microsoft.VisualBasic.CompilerServices.ProjectData.ClearProjectError();
             }
@@ -113,7 +112,6 @@ namespace Pelvera.Dockit.My
             catch (System.Exception exc)
             {
                 Microsoft.VisualBasic.CompilerServices.ProjectData.SetProjectError(exc);
-                System.Exception exception2 = exc;
                 initialized = false;
                 Microsoft.VisualBasic.CompilerServices.ProjectData.ClearProjectError();
             }
@@ -174,7 +172,6 @@ namespace Pelvera.Dockit.My
             catch (System.Exception exc)
             {
                 Microsoft.VisualBasic.CompilerServices.ProjectData.SetProjectError(exc);
-                System.Exception exception3 = exc;
                 Microsoft.VisualBasic.CompilerServices.ProjectData.ClearProjectError();
             }
         }
@@ -193,7 +190,6 @@ namespace Pelvera.Dockit.My
             catch (System.Exception exc)
             {
                 Microsoft.VisualBasic.CompilerServices.ProjectData.SetProjectError(exc);
-                System.Exception exception3 = exc;
                 Microsoft.VisualBasic.CompilerServices.ProjectData.ClearProjectError();
             }
         }
