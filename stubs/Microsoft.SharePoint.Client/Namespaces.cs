@@ -194,10 +194,8 @@ namespace Microsoft.SharePoint.Client.WorkflowServices { public class WorkflowSe
 namespace Microsoft.SharePoint.Client.Publishing { internal static class NamespaceMarker { } }
 namespace Microsoft.SharePoint.Client.Publishing.Navigation { internal static class NamespaceMarker { } }
 namespace Microsoft.SharePoint.Client.WebParts { internal static class NamespaceMarker { } }
-namespace Microsoft.SharePoint.Client.Runtime { internal static class NamespaceMarker { } }
 namespace Microsoft.SharePoint.Client.StrategyInsights { internal static class NamespaceMarker { } }
 namespace Microsoft.SharePoint.Client.Programmability.BusinessData { internal static class NamespaceMarker { } }
-namespace Microsoft.SharePoint.ClientCustom { internal static class NamespaceMarker { } }
 
 namespace Microsoft.Office.Server.ReputationModel
 {
