@@ -38,7 +38,7 @@ namespace ListMetadataCollator
         internal uint startIndex = 3;
         internal const Int64 rowsPerIndex = 1048576;
         internal string _fileName = "";
-        public object test = new object();
+        public object sheetRolloverLock = new object();
         #endregion
         private object _syncObject = new object();
         private string rowColor = string.Empty;
@@ -482,10 +482,10 @@ namespace ListMetadataCollator
 
         public void WriteIntoAnotherSheet(string worksheetName, List<string> fields,ref uint rowIndex, ref OpenXmlWriter _writer)
         {
-            // Locks on the public field test, unlike the row writers, which lock _syncObject. Both
+            // Locks on the public field sheetRolloverLock, unlike the row writers, which lock _syncObject. Both
             // the rowIndex and the writer are passed by ref, so the caller sees the reset row 3
             // and the new writer.
-            lock (test)
+            lock (sheetRolloverLock)
             {
                 // Rolls over once rowIndex passes 1048576. The new sheet is named from
                 // worksheetName plus the new sheet id.
