@@ -21,12 +21,12 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         /// Returns the readable name of a feature id for the context's server version, or the id
         /// itself when no name is found or the lookup throws.
         /// </summary>
-        public String GetFeatureDisplayName(SPClaimsContext context, String featureIds, Boolean IsSite)
+        public String GetFeatureDisplayName(SPClaimsContext context, String featureId, Boolean IsSite)
         {
             Guid key = new Guid();
             // Parsing happens before the try, so a null or malformed id throws to the caller
             // instead of being logged.
-            key = new Guid(featureIds);
+            key = new Guid(featureId);
             String name = "";
 
             try

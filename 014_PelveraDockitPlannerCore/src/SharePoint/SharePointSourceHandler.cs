@@ -599,13 +599,13 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         }
 
         /// <summary>
-        /// Returns the direct dependencies of featureIds that are inactive on the target, are not
+        /// Returns the direct dependencies of featureInfo that are inactive on the target, are not
         /// hidden, and have no unresolved dependencies of their own.
         /// </summary>
-        private async Task<List<string>> ResolveFeatureActivation(FeatureInfo featureIds, string targetPath, SPFeatureReader reader)
+        private async Task<List<string>> ResolveFeatureActivation(FeatureInfo featureInfo, string targetPath, SPFeatureReader reader)
         {
             List<string> result = new List<string>();
-            foreach (var featureId in featureIds.Dependencies)
+            foreach (var featureId in featureInfo.Dependencies)
             {
                 if (!activatedFeatures.Contains(featureId, StringComparer.InvariantCultureIgnoreCase))
                 {
