@@ -4,7 +4,7 @@ Imports Pelvera.Windows.Application.Logging
 Imports Pelvera.DMS
 
 Namespace b
-Public Class bvRbTZ
+Public Class ServerConnectionDialog
 
     Public Property Password As Boolean
         Get
@@ -62,7 +62,7 @@ Public Class bvRbTZ
                     If (ProfileManagerBase.GetUserAndDomainName(ProfileList.Text, userName, domainName) = True) Then
                         Return New NetworkCredential(userName, passwordText, domainName)
                     Else
-                        ErrorLog.ActiveErrorLogWriter.WriteToLog("bvRbTZ", My.Resources.vd_problemdecryptingpassword, My.Resources.vd_pleaseReEnterPass)
+                        ErrorLog.ActiveErrorLogWriter.WriteToLog("ServerConnectionDialog", My.Resources.vd_problemdecryptingpassword, My.Resources.vd_pleaseReEnterPass)
                         Return CredentialCache.DefaultCredentials
                     End If
                 End If

@@ -1,6 +1,6 @@
 Namespace b
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
-Partial Class bvRbTZ
+Partial Class ServerConnectionDialog
     Inherits System.Windows.Forms.Form
 
     'Form overrides dispose to clean up the component list.
@@ -20,7 +20,7 @@ Partial Class bvRbTZ
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(bvRbTZ))
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(ServerConnectionDialog))
         Me.Sep1 = New System.Windows.Forms.GroupBox()
         Me.Seperator1 = New System.Windows.Forms.GroupBox()
         Me.cmdCancel = New System.Windows.Forms.Button()
@@ -201,7 +201,7 @@ Partial Class bvRbTZ
         Me.UserNameLabel.TabIndex = 4
         Me.UserNameLabel.Text = "Profile:"
         '
-        'bvRbTZ
+        'ServerConnectionDialog
         '
         Me.AcceptButton = Me.cmdOK
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Inherit
@@ -215,7 +215,7 @@ Partial Class bvRbTZ
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
         Me.MaximizeBox = False
         Me.MinimizeBox = False
-        Me.Name = "bvRbTZ"
+        Me.Name = "ServerConnectionDialog"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "Dockit: Server connection details"
         Me.BannerPanel.ResumeLayout(False)
