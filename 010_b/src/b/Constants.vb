@@ -5,11 +5,11 @@ Namespace b
     ''' </summary>
     Friend NotInheritable Class Constants
         ''' <summary>Separates domain and user in a profile name (DOMAIN\user).</summary>
-        Friend Const Log As String = "\"
+        Friend Const Backslash As String = "\"
         ''' <summary>Tag of the password box while it shows a stored profile's placeholder.</summary>
-        Friend Const nLog As String = "StoredProfilePassword"
+        Friend Const StoredPasswordTag As String = "StoredProfilePassword"
         ''' <summary>Separates user and domain in a profile name (user@domain).</summary>
-        Friend Const nProcessed As String = "@"
+        Friend Const At As String = "@"
     End Class
 
 End Namespace

@@ -10,12 +10,12 @@ Public Class ServerConnectionDialog
         Get
             Dim currUserNameandDomain As String
 
-            currUserNameandDomain = Environment.UserDomainName & Constants.Log & Environment.UserName
+            currUserNameandDomain = Environment.UserDomainName & Constants.Backslash & Environment.UserName
 
-            ' True only when the profile is the signed-in Windows account (domain, Constants.Log,
+            ' True only when the profile is the signed-in Windows account (domain, Constants.Backslash,
             ' user name) and the password box still holds the untouched placeholder.
             If String.Compare(currUserNameandDomain, ProfileName, StringComparison.InvariantCultureIgnoreCase) = 0 Then
-                If String.Compare(txtPassword.Tag, Constants.nLog, StringComparison.InvariantCultureIgnoreCase) = 0 Then
+                If String.Compare(txtPassword.Tag, Constants.StoredPasswordTag, StringComparison.InvariantCultureIgnoreCase) = 0 Then
                     Return True
                 Else
                     Return False
@@ -29,7 +29,7 @@ Public Class ServerConnectionDialog
                 txtPassword.Text = My.Resources.vd_msgPT
                 ' Set the tag only after the text: assigning Text fires txtPassword_TextChanged,
                 ' which blanks Tag, and the order here keeps the marker.
-                txtPassword.Tag = Constants.nLog
+                txtPassword.Tag = Constants.StoredPasswordTag
             Else
                 txtPassword.Text = String.Empty
             End If
@@ -56,7 +56,7 @@ Public Class ServerConnectionDialog
                 Dim passwordText = txtPassword.Text
                 ' The marker means the box shows the placeholder rather than a real password, so
                 ' the credential comes from the saved profile.
-                If (String.Compare(txtPassword.Tag, Constants.nLog, StringComparison.InvariantCultureIgnoreCase) = 0) Then
+                If (String.Compare(txtPassword.Tag, Constants.StoredPasswordTag, StringComparison.InvariantCultureIgnoreCase) = 0) Then
                     Return ProfileManagerBase.GetNetworkCredential(ProfileList.Text)
                 Else
                     If (ProfileManagerBase.GetUserAndDomainName(ProfileList.Text, userName, domainName) = True) Then
@@ -130,7 +130,7 @@ Public Class ServerConnectionDialog
             preLoaded = True
 
             Dim currUserNameandDomain As String
-            currUserNameandDomain = Environment.UserDomainName & Constants.Log & Environment.UserName
+            currUserNameandDomain = Environment.UserDomainName & Constants.Backslash & Environment.UserName
 
             ' An empty profile is treated like the current Windows user and gets Windows
             ' credentials.
@@ -142,7 +142,7 @@ Public Class ServerConnectionDialog
                 If (ProfileManagerBase.IsProfileExists(ProfileList.Text)) Then
                     SelectProfile(ProfileList, ProfileName)
                     txtPassword.Text = My.Resources.vd_msgPT
-                    txtPassword.Tag = Constants.nLog
+                    txtPassword.Tag = Constants.StoredPasswordTag
                 Else
                     ProfileList.Text = ProfileName
                     txtPassword.Focus()
@@ -158,7 +158,7 @@ Public Class ServerConnectionDialog
         Dim validatingProfile = ProfileList.Text.Trim()
         If String.IsNullOrEmpty(validatingProfile) Then
             MessageBox.Show(My.Resources.vd_pleaseSelectSrvr, "Dockit: Server connection details", MessageBoxButtons.OK, MessageBoxIcon.Information)
-        ElseIf (validatingProfile.StartsWith(Constants.Log) Or validatingProfile.EndsWith(Constants.Log) Or validatingProfile.StartsWith(Constants.nProcessed) Or validatingProfile.EndsWith(Constants.nProcessed)) Then
+        ElseIf (validatingProfile.StartsWith(Constants.Backslash) Or validatingProfile.EndsWith(Constants.Backslash) Or validatingProfile.StartsWith(Constants.At) Or validatingProfile.EndsWith(Constants.At)) Then
             MessageBox.Show(My.Resources.vd_msgPW, My.Resources.vd_msgPX, MessageBoxButtons.OK, MessageBoxIcon.Information)
         Else
             valid = True
@@ -194,7 +194,7 @@ Public Class ServerConnectionDialog
         ' A chosen saved profile shows the placeholder and marker, so its stored credential is
         ' used.
         txtPassword.Text = My.Resources.vd_msgPT
-        txtPassword.Tag = Constants.nLog
+        txtPassword.Tag = Constants.StoredPasswordTag
     End Sub
 
     Private Sub ProfileList_SelectionChangeCommitted(ByVal sender As Object, ByVal e As System.EventArgs) Handles ProfileList.SelectionChangeCommitted
