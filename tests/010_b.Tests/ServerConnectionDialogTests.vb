@@ -6,7 +6,7 @@ Public Class ServerConnectionDialogTests
         ProfileManagerBase.ProfilesFilePath = Path.Combine(Path.GetTempPath(), "profiles-" & Guid.NewGuid().ToString("N") & ".xml")
         ProfileManagerBase.AddProfile("CONTOSO\migrator", "secret")
 
-        Using dialog As New b.ServerConnectionDialog()
+        Using dialog As New ServerConnection.ServerConnectionDialog()
             dialog.Show()
             dialog.ProfileList.SelectedIndex = dialog.ProfileList.FindStringExact("CONTOSO\migrator")
 
@@ -22,7 +22,7 @@ Public Class ServerConnectionDialogTests
     ' selects its own entry.
     <Fact>
     Public Sub EachAuthenticationChoiceGivesTheModeItNames()
-        Using dialog As New b.ServerConnectionDialog()
+        Using dialog As New ServerConnection.ServerConnectionDialog()
             dialog.AuthenticationCombobox.SelectedItem = "AnonymousAuthentication"
             Assert.Equal(Pelvera.SharePoint.Remoting.RequestManagement.SPAuthenticationMode.None, dialog.Authmode)
             dialog.AuthenticationCombobox.SelectedItem = "Windows Authentication"

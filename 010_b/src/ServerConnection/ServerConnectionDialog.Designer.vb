@@ -1,4 +1,4 @@
-Namespace b
+Namespace ServerConnection
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class ServerConnectionDialog
     Inherits System.Windows.Forms.Form

@@ -3,7 +3,7 @@ Imports Pelvera.SharePoint.Remoting.RequestManagement
 Imports Pelvera.Windows.Application.Logging
 Imports Pelvera.DMS
 
-Namespace b
+Namespace ServerConnection
 Public Class ServerConnectionDialog
 
     Public Property Password As Boolean

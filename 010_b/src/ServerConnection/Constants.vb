@@ -1,4 +1,4 @@
-Namespace b
+Namespace ServerConnection
 
     ''' <summary>
     ''' Markers of the server connection dialog.
