@@ -11,12 +11,12 @@ Public Class SharePointLoginDialogTests
     Public Sub OkStoresTheTypedAccount()
         ProfileManagerBase.ProfilesFilePath = Path.Combine(Path.GetTempPath(), "profiles-" & Guid.NewGuid().ToString("N") & ".xml")
 
-        Using dialog As New d.SharePointLoginDialog()
+        Using dialog As New SharePointLogin.SharePointLoginDialog()
             dialog.Show()
             dialog.ProfileList.Text = "CONTOSO\ann"
             dialog.PasswordTextBox.Text = "secret"
             dialog.AuthenticationMode = SPAuthenticationMode.WebSso
-            GetType(d.SharePointLoginDialog).GetMethod("OKButton_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(dialog, {dialog, EventArgs.Empty})
+            GetType(SharePointLogin.SharePointLoginDialog).GetMethod("OKButton_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(dialog, {dialog, EventArgs.Empty})
 
             Assert.Equal(DialogResult.OK, dialog.DialogResult)
             Assert.Equal(SPAuthenticationMode.WebSso, dialog.AuthenticationMode)
@@ -25,8 +25,8 @@ Public Class SharePointLoginDialogTests
         Assert.Equal("secret", ProfileManagerBase.GetNetworkCredential("CONTOSO\ann").Password)
     End Sub
 
-    Private Shared Sub ClickOk(dialog As d.SharePointLoginDialog)
-        GetType(d.SharePointLoginDialog).GetMethod("OKButton_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(dialog, {dialog, EventArgs.Empty})
+    Private Shared Sub ClickOk(dialog As SharePointLogin.SharePointLoginDialog)
+        GetType(SharePointLogin.SharePointLoginDialog).GetMethod("OKButton_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(dialog, {dialog, EventArgs.Empty})
     End Sub
 
     ' A missing user name, a name ending in a separator, or a missing password is refused with a
@@ -38,7 +38,7 @@ Public Class SharePointLoginDialogTests
     Public Sub BadLoginIsRefused(user As String, password As String)
         ProfileManagerBase.ProfilesFilePath = Path.Combine(Path.GetTempPath(), "profiles-" & Guid.NewGuid().ToString("N") & ".xml")
         Dim shown = 0
-        Using dialog As New d.SharePointLoginDialog(), timer As New Timer With {.Interval = 100}
+        Using dialog As New SharePointLogin.SharePointLoginDialog(), timer As New Timer With {.Interval = 100}
             dialog.Show()
             dialog.ProfileList.Text = user
             dialog.PasswordTextBox.Text = password
@@ -64,7 +64,7 @@ Public Class SharePointLoginDialogTests
         ProfileManagerBase.ProfilesFilePath = Path.Combine(Path.GetTempPath(), "profiles-" & Guid.NewGuid().ToString("N") & ".xml")
         ProfileManagerBase.AddProfile("CONTOSO\ann", "secret")
 
-        Using dialog As New d.SharePointLoginDialog()
+        Using dialog As New SharePointLogin.SharePointLoginDialog()
             dialog.Show()
             dialog.ProfileList.SelectedIndex = dialog.ProfileList.FindStringExact("CONTOSO\ann")
             If typed IsNot Nothing Then dialog.PasswordTextBox.Text = typed

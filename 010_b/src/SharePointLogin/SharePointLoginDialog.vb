@@ -4,7 +4,7 @@ Imports Pelvera.SharePoint.Remoting.RequestManagement
 
 Imports Pelvera.XPlica
 
-Namespace d
+Namespace SharePointLogin
 ''' <summary>
 ''' Provides a user interface that can be used by the user to enter 
 ''' SharePoint connection details such as username and password.  

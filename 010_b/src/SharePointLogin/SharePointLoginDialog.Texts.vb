@@ -1,4 +1,4 @@
-Namespace d
+Namespace SharePointLogin
 
 ' The dialog's texts and the handler of its first showing.
 Partial Class SharePointLoginDialog

@@ -1,4 +1,4 @@
-Namespace d
+Namespace SharePointLogin
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class SharePointLoginDialog
     Inherits System.Windows.Forms.Form
