@@ -292,7 +292,7 @@ Partial Public Class ScheduleTaskSettings
 			If objTaskService.Connected = False Then objTaskService.Connect()
 			objTaskFolder = objTaskService.GetFolder("\")
 			objRegisteredTask = objTaskFolder.GetTask("\" & strTaskName)
-			mMain.ReadTaskSettings(objRegisteredTask, RetVal)
+			RegisteredTaskReader.ReadTaskSettings(objRegisteredTask, RetVal)
 		Catch ex As Exception
 		Finally
 			objTaskService = Nothing

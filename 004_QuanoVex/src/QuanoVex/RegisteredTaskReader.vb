@@ -1,7 +1,7 @@
 Imports TaskScheduler
 
 Namespace QuanoVex
-Module mMain
+Module RegisteredTaskReader
 
     ''' <summary>
     ''' Filled by ReadXMLText and read by index in ReadCalenderTrigger. Only ReadTaskSettings clears
