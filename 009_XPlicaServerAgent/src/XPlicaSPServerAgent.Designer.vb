@@ -34,10 +34,10 @@ Partial Class XPlicaSPServerAgent
         Me.serviceTimer = New System.Windows.Forms.Timer(Me.components)
         Me.notifyIcon = New System.Windows.Forms.NotifyIcon(Me.components)
         Me.ContextMenuStrip1 = New System.Windows.Forms.ContextMenuStrip(Me.components)
-        Me.openStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
-        Me.HiToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.RestoreToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.CloseToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStripSeparator1 = New System.Windows.Forms.ToolStripSeparator()
-        Me.HelloToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.AboutToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStripSeparator2 = New System.Windows.Forms.ToolStripSeparator()
         Me.StopToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.StartToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
@@ -131,51 +131,51 @@ Partial Class XPlicaSPServerAgent
         Me.ContextMenuStrip1.BackColor = System.Drawing.SystemColors.Menu
         Me.ContextMenuStrip1.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Center
         Me.ContextMenuStrip1.ImeMode = System.Windows.Forms.ImeMode.Off
-        Me.ContextMenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.openStripMenuItem1, Me.HiToolStripMenuItem, Me.ToolStripSeparator1, Me.HelloToolStripMenuItem, Me.ToolStripSeparator2, Me.StopToolStripMenuItem, Me.StartToolStripMenuItem})
+        Me.ContextMenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.RestoreToolStripMenuItem, Me.CloseToolStripMenuItem, Me.ToolStripSeparator1, Me.AboutToolStripMenuItem, Me.ToolStripSeparator2, Me.StopToolStripMenuItem, Me.StartToolStripMenuItem})
         Me.ContextMenuStrip1.LayoutStyle = System.Windows.Forms.ToolStripLayoutStyle.HorizontalStackWithOverflow
         Me.ContextMenuStrip1.Name = "ContextMenuStrip1"
         Me.ContextMenuStrip1.RenderMode = System.Windows.Forms.ToolStripRenderMode.System
         Me.ContextMenuStrip1.ShowItemToolTips = False
         Me.ContextMenuStrip1.Size = New System.Drawing.Size(120, 126)
         '
-        'openStripMenuItem1
+        'RestoreToolStripMenuItem
         '
-        Me.openStripMenuItem1.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.openStripMenuItem1.Image = My.Resources.Resources.Restore
-        Me.openStripMenuItem1.ImageTransparentColor = System.Drawing.Color.White
-        Me.openStripMenuItem1.Name = "openStripMenuItem1"
-        Me.openStripMenuItem1.Size = New System.Drawing.Size(119, 22)
-        Me.openStripMenuItem1.Text = "&Restore"
-        Me.openStripMenuItem1.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.RestoreToolStripMenuItem.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.RestoreToolStripMenuItem.Image = My.Resources.Resources.Restore
+        Me.RestoreToolStripMenuItem.ImageTransparentColor = System.Drawing.Color.White
+        Me.RestoreToolStripMenuItem.Name = "RestoreToolStripMenuItem"
+        Me.RestoreToolStripMenuItem.Size = New System.Drawing.Size(119, 22)
+        Me.RestoreToolStripMenuItem.Text = "&Restore"
+        Me.RestoreToolStripMenuItem.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
         '
-        'HiToolStripMenuItem
+        'CloseToolStripMenuItem
         '
-        Me.HiToolStripMenuItem.BackColor = System.Drawing.SystemColors.Control
-        Me.HiToolStripMenuItem.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.HiToolStripMenuItem.Image = My.Resources.Resources.Delete
-        Me.HiToolStripMenuItem.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
-        Me.HiToolStripMenuItem.ImageTransparentColor = System.Drawing.Color.Magenta
-        Me.HiToolStripMenuItem.Name = "HiToolStripMenuItem"
-        Me.HiToolStripMenuItem.Size = New System.Drawing.Size(119, 22)
-        Me.HiToolStripMenuItem.Text = "&Close"
-        Me.HiToolStripMenuItem.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
-        Me.HiToolStripMenuItem.ToolTipText = "Close the application."
+        Me.CloseToolStripMenuItem.BackColor = System.Drawing.SystemColors.Control
+        Me.CloseToolStripMenuItem.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.CloseToolStripMenuItem.Image = My.Resources.Resources.Delete
+        Me.CloseToolStripMenuItem.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.CloseToolStripMenuItem.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.CloseToolStripMenuItem.Name = "CloseToolStripMenuItem"
+        Me.CloseToolStripMenuItem.Size = New System.Drawing.Size(119, 22)
+        Me.CloseToolStripMenuItem.Text = "&Close"
+        Me.CloseToolStripMenuItem.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.CloseToolStripMenuItem.ToolTipText = "Close the application."
         '
         'ToolStripSeparator1
         '
         Me.ToolStripSeparator1.Name = "ToolStripSeparator1"
         Me.ToolStripSeparator1.Size = New System.Drawing.Size(116, 6)
         '
-        'HelloToolStripMenuItem
+        'AboutToolStripMenuItem
         '
-        Me.HelloToolStripMenuItem.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.HelloToolStripMenuItem.Image = My.Resources.Resources.ViewSampleFilesIcon
-        Me.HelloToolStripMenuItem.ImageTransparentColor = System.Drawing.SystemColors.ControlText
-        Me.HelloToolStripMenuItem.Name = "HelloToolStripMenuItem"
-        Me.HelloToolStripMenuItem.Size = New System.Drawing.Size(119, 22)
-        Me.HelloToolStripMenuItem.Text = "&About..."
-        Me.HelloToolStripMenuItem.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
-        Me.HelloToolStripMenuItem.ToolTipText = "Details about the server agent."
+        Me.AboutToolStripMenuItem.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.AboutToolStripMenuItem.Image = My.Resources.Resources.ViewSampleFilesIcon
+        Me.AboutToolStripMenuItem.ImageTransparentColor = System.Drawing.SystemColors.ControlText
+        Me.AboutToolStripMenuItem.Name = "AboutToolStripMenuItem"
+        Me.AboutToolStripMenuItem.Size = New System.Drawing.Size(119, 22)
+        Me.AboutToolStripMenuItem.Text = "&About..."
+        Me.AboutToolStripMenuItem.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.AboutToolStripMenuItem.ToolTipText = "Details about the server agent."
         '
         'ToolStripSeparator2
         '
@@ -332,13 +332,13 @@ Partial Class XPlicaSPServerAgent
     Friend WithEvents proboxBG As System.Windows.Forms.PictureBox
     Friend WithEvents serviceTimer As System.Windows.Forms.Timer
     Friend WithEvents notifyIcon As System.Windows.Forms.NotifyIcon
-    Friend WithEvents HiToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents HelloToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CloseToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AboutToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents StopToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents StartToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
-    Friend WithEvents openStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents RestoreToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
     Friend WithEvents Label2 As System.Windows.Forms.Label
     Public WithEvents ContextMenuStrip1 As System.Windows.Forms.ContextMenuStrip

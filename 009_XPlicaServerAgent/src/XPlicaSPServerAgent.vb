@@ -120,7 +120,7 @@ Public Class XPlicaSPServerAgent
     ''' </summary>
     Private Delegate Sub StartProcess(ByVal port As String)
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_start.Click
+    Private Sub btn_start_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_start.Click
         If Not String.IsNullOrEmpty(txtPort.Text) Then
             If InvokeRequired Then
                 Invoke(New StartProcess(AddressOf StartService), txtPort.Text)
@@ -295,7 +295,7 @@ Public Class XPlicaSPServerAgent
         End If
     End Sub
 
-    Private Sub HiToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HiToolStripMenuItem.Click
+    Private Sub CloseToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CloseToolStripMenuItem.Click
         Me.Close()
     End Sub
 
@@ -317,7 +317,7 @@ Public Class XPlicaSPServerAgent
     End Sub
 
 
-    Private Sub openStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles openStripMenuItem1.Click
+    Private Sub RestoreToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RestoreToolStripMenuItem.Click
         Me.Show()
         Me.WindowState = FormWindowState.Normal
         notifyIcon.Visible = False
@@ -359,11 +359,11 @@ Public Class XPlicaSPServerAgent
 
     End Sub
 
-    Private Sub HelloToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HelloToolStripMenuItem.Click
+    Private Sub AboutToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AboutToolStripMenuItem.Click
         Try
             AboutDialog.ShowDialog()
         Catch ex As Exception
-            ErrorLog.ActiveErrorLogWriter.WriteToLog("Dockit Server Agent", "HelloToolStripMenuItem", ex.Message)
+            ErrorLog.ActiveErrorLogWriter.WriteToLog("Dockit Server Agent", "AboutToolStripMenuItem", ex.Message)
         End Try
 
     End Sub
