@@ -260,7 +260,7 @@ Partial Public Class TaskActivityViewer
             If e.Url.AbsolutePath = Resources.ContentReportPageNameInFirstMultipage Or e.Url.AbsolutePath = Resources.ContentReportPageNameInNotFirstMultipage Then
                 e.Cancel = True
 
-                'added for ITS:129442 - if the user has not mapped the metadata properties which is available in doclink, 
+                'If the user has not mapped the metadata properties which is available in doclink, 
                 'then we should show an information the metadata properties for this document.
                 Dim csvPath As String = String.Empty
 
