@@ -509,7 +509,7 @@ Namespace Pelvera.DocKIT.Utilities
             fieldname = RpcText.GetRpcInternalName(sysfield.InternalName)
             Try
               If sysfield.InternalName <> DockitResources.version_MODIFIED AndAlso sysfield.InternalName <> DockitResources.version_CREATED Then
-                soapversionsdoc = soap.yn(fileurl, listGuid, CInt(itemID), sysfield.InternalName)
+                soapversionsdoc = soap.GetVersionCollection(fileurl, listGuid, CInt(itemID), sysfield.InternalName)
               End If
             Catch ex As Exception
               LogService.ActiveLogWriter.WriteError(Guid.Empty, DockitResources.CategoryLogistics, DockitResources.PopulateFieldVersionParallel_Calling_ListTextVersions, New String() {ex.Message})
@@ -556,7 +556,7 @@ Namespace Pelvera.DocKIT.Utilities
             Select Case fieldType
               ' Only metadata navigation fields are requested in this pass.
               Case DockitResources.Metadata_Navigation_Type
-                soapversionsdoc = soap.yn(fileurl, listGuid, CInt(itemID), sysfield.InternalName)
+                soapversionsdoc = soap.GetVersionCollection(fileurl, listGuid, CInt(itemID), sysfield.InternalName)
             End Select
           Catch ex As Exception
             LogService.ActiveLogWriter.WriteError(Guid.Empty, DockitResources.CategoryLogistics, DockitResources.PopulateFieldVersionNew_Calling_ListTextVersions, New String() {ex.Message})
@@ -659,7 +659,7 @@ Namespace Pelvera.DocKIT.Utilities
           soapversionsdoc = Nothing
           fieldname = RpcText.GetRpcInternalName(sysfield.InternalName)
           Try
-            soapversionsdoc = soap.yn(fileurl, listGuid, CInt(itemID), sysfield.InternalName)
+            soapversionsdoc = soap.GetVersionCollection(fileurl, listGuid, CInt(itemID), sysfield.InternalName)
 
 
           Catch ex As Exception
@@ -765,7 +765,7 @@ Namespace Pelvera.DocKIT.Utilities
       Dim soapversionsdoc As XmlElement = Nothing
       Try
         web = _affius.ParentWeb
-        soapversionsdoc = web.RequestManager.Soap.yn(web.Url, _affius.ContainingList.ID, CInt(_affius(DockitResources.ID).ToString()), fieldname)
+        soapversionsdoc = web.RequestManager.Soap.GetVersionCollection(web.Url, _affius.ContainingList.ID, CInt(_affius(DockitResources.ID).ToString()), fieldname)
       Catch ex As Exception
         LogService.ActiveLogWriter.WriteError(Guid.Empty, DockitResources.CategoryLogistics, DockitResources.PopulateApproveStatuVersion, New String() {ex.Message})
       End Try

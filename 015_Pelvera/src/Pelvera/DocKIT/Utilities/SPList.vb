@@ -109,7 +109,7 @@ Namespace Pelvera.DocKIT.Utilities
 					' reassigns every list property from the schema, not just the fields.
 					If ParentWeb.RequestManager.VersionFamily < SPFamily.SP2010 Then
 
-						Dim resultListSchema As XmlElement = ParentWeb.RequestManager.Soap.r6tE3Z(ParentWeb.Url, Me.ID, Me.Title, False)
+						Dim resultListSchema As XmlElement = ParentWeb.RequestManager.Soap.GetList(ParentWeb.Url, Me.ID, Me.Title, False)
 						AssignListProperties(resultListSchema) 'Assign Value in fields array
 
 						LogService.ActiveLogWriter.WriteError(Guid.Empty, "SPList", "Fields_Get", resultListSchema.OuterXml)
@@ -1930,7 +1930,7 @@ Namespace Pelvera.DocKIT.Utilities
 				Return ParentWeb.RequestManager.CSOM.GetRootFolderUrl(Me.ParentWeb.Url, Me.ID)
 			End If
 
-			Return Me.ParentWeb.RequestManager.Soap.hgymIZ(Me.ParentWeb.Url, Me.ID.ToString())
+			Return Me.ParentWeb.RequestManager.Soap.GetRootFolderUrl(Me.ParentWeb.Url, Me.ID.ToString())
 
 		End Function
 

@@ -156,7 +156,7 @@ Namespace Pelvera.DocKIT.Utilities
 				If _query Is Nothing Then
 					Dim viewDocument As XmlElement
 					If _parentlist.ParentWeb.RequestManager.VersionFamily <= SPVersionFamily.SharePoint2007 Then
-						viewDocument = DirectCast(ParentList.ParentWeb.RequestManager.Soap.tNNK7(ParentList.ParentWeb.Url, ParentList.ID, ID), XmlElement)
+						viewDocument = DirectCast(ParentList.ParentWeb.RequestManager.Soap.GetView(ParentList.ParentWeb.Url, ParentList.ID, ID), XmlElement)
 					Else
 						viewDocument = ParentList.ParentWeb.RequestManager.CSOM.GetViewSchema(ParentList.ParentWeb, ParentList.ID, ID.ToString())
 					End If
@@ -173,7 +173,7 @@ Namespace Pelvera.DocKIT.Utilities
 				If _viewFields Is Nothing Then
 					Dim viewDocument As XmlElement
 					If _parentlist.ParentWeb.RequestManager.VersionFamily <= SPVersionFamily.SharePoint2007 Then
-						viewDocument = DirectCast(ParentList.ParentWeb.RequestManager.Soap.tNNK7(ParentList.ParentWeb.Url, ParentList.ID, ID), XmlElement)
+						viewDocument = DirectCast(ParentList.ParentWeb.RequestManager.Soap.GetView(ParentList.ParentWeb.Url, ParentList.ID, ID), XmlElement)
 					Else
 						viewDocument = ParentList.ParentWeb.RequestManager.CSOM.GetViewSchema(ParentList.ParentWeb, ParentList.ID, ID.ToString())
 					End If
@@ -188,7 +188,7 @@ Namespace Pelvera.DocKIT.Utilities
 				If _viewData Is Nothing Then
 					Dim viewDocument As XmlElement
 					If _parentlist.ParentWeb.RequestManager.VersionFamily <= SPVersionFamily.SharePoint2007 Then
-						viewDocument = DirectCast(ParentList.ParentWeb.RequestManager.Soap.tNNK7(ParentList.ParentWeb.Url, ParentList.ID, ID), XmlElement)
+						viewDocument = DirectCast(ParentList.ParentWeb.RequestManager.Soap.GetView(ParentList.ParentWeb.Url, ParentList.ID, ID), XmlElement)
 					Else
 						viewDocument = ParentList.ParentWeb.RequestManager.CSOM.GetViewSchema(ParentList.ParentWeb, ParentList.ID, ID.ToString())
 					End If
@@ -203,7 +203,7 @@ Namespace Pelvera.DocKIT.Utilities
 				If _aggregationData Is Nothing Then
 					Dim viewDocument As XmlElement
 					If _parentlist.ParentWeb.RequestManager.VersionFamily <= SPVersionFamily.SharePoint2007 Then
-						viewDocument = DirectCast(ParentList.ParentWeb.RequestManager.Soap.tNNK7(ParentList.ParentWeb.Url, ParentList.ID, ID), XmlElement)
+						viewDocument = DirectCast(ParentList.ParentWeb.RequestManager.Soap.GetView(ParentList.ParentWeb.Url, ParentList.ID, ID), XmlElement)
 					Else
 						viewDocument = ParentList.ParentWeb.RequestManager.CSOM.GetViewSchema(ParentList.ParentWeb, ParentList.ID, ID.ToString())
 					End If

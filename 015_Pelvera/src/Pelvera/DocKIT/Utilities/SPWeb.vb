@@ -360,7 +360,7 @@ Namespace Pelvera.DocKIT.Utilities
                     If Version.Family >= SPVersionFamily.SharePoint2010 Then
                         fieldResult = CType(RequestManager.CSOM.GetAvailableFieldsSchema(Me), XmlElement)
                     Else
-                        fieldResult = RequestManager.Soap.ym(Me.Url)
+                        fieldResult = RequestManager.Soap.GetColumns(Me.Url)
                     End If
                     BuildFieldCollection(fieldResult)
                 End If
@@ -715,7 +715,7 @@ Namespace Pelvera.DocKIT.Utilities
                 If Version.Family >= SPVersionFamily.SharePoint2010 Then
                     list = RequestManager.CSOM.GetListbyID(Me, id)
                 Else
-                    list = New SPList(RequestManager.Soap.r6tE3Z(Url, New Guid(id), "", False), Me)
+                    list = New SPList(RequestManager.Soap.GetList(Url, New Guid(id), "", False), Me)
                 End If
             Catch ex As Exception
                 LogService.ActiveLogWriter.WriteError(Guid.Empty, CommonLog.Category, CommonConst.GetListbyIDEx, id, ex.Message)
@@ -729,7 +729,7 @@ Namespace Pelvera.DocKIT.Utilities
                 If Version.Family >= SPVersionFamily.SharePoint2010 Then
                     list = RequestManager.CSOM.GetListbyTitle(Me, title)
                 Else
-                    list = RequestManager.Soap.wcqjtZ(Me, title)
+                    list = RequestManager.Soap.GetListByTitle(Me, title)
                 End If
             Catch ex As Exception
                 LogService.ActiveLogWriter.WriteError(Guid.Empty, CommonLog.Category, CommonConst.GetListbyTItleEx, title, ex.Message)

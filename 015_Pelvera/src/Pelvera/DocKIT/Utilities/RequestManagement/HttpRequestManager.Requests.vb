@@ -47,21 +47,21 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
         Public Sub SendRequest(type As RequestType, request As IRequest, [option] As Boolean, filePath As String)
             Select Case type
                 Case RequestType.CollectSubWeb
-                    Soap.lNIVfZ(DirectCast(request, IWebCollectRequest))
+                    Soap.CollectSubWebs(DirectCast(request, IWebCollectRequest))
                 Case RequestType.CollectList, RequestType.CollectListWithXmlResult
-                    Soap.yr(DirectCast(request, IListCollectRequest), [option], filePath)
+                    Soap.CollectLists(DirectCast(request, IListCollectRequest), [option], filePath)
                 Case RequestType.CollectView, RequestType.CollectViewWithXmlResult
-                    Soap.yo(DirectCast(request, IViewCollectRequest), VersionFamily)
+                    Soap.CollectViews(DirectCast(request, IViewCollectRequest), VersionFamily)
                 Case RequestType.CollectFolderContent, RequestType.CollectFilesOnly, RequestType.CollectListItemWithXmlResult
-                    Soap.vfAtyZ(DirectCast(request, IListItemCollectRequest), type <> RequestType.CollectFilesOnly)
+                    Soap.CollectListItems(DirectCast(request, IListItemCollectRequest), type <> RequestType.CollectFilesOnly)
                 Case RequestType.CollectFileVersions
-                    Soap.ys(DirectCast(request, IVersionCollectRequest))
+                    Soap.CollectVersions(DirectCast(request, IVersionCollectRequest))
                 Case RequestType.Collect2010FileVersions
                     CSOM.CollectVersions(DirectCast(request, IVersionCollectRequest))
                 Case RequestType.CollectAttachments
-                    Soap.yq(DirectCast(request, IAttachmentCollectRequest))
+                    Soap.CollectAttachments(DirectCast(request, IAttachmentCollectRequest))
                 Case RequestType.CollectMember
-                    Soap.yl(DirectCast(request, IMemberCollectRequest), [option])
+                    Soap.CollectMembers(DirectCast(request, IMemberCollectRequest), [option])
                 Case Else
                     Throw New NotSupportedException(type.ToString())
             End Select

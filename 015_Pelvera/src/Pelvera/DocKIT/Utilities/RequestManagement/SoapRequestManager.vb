@@ -22,7 +22,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
 #Region "Nested Classes"
 
         ''' <summary>
-        ''' Selects the member source in yl.
+        ''' Selects the member source in CollectMembers.
         ''' </summary>
         Public Enum DefinitionType
             Web = 0
@@ -31,7 +31,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
         End Enum
 
         ''' <summary>
-        ''' Holds the editor and modified value of one version, stored by version label in ys.
+        ''' Holds the editor and modified value of one version, stored by version label in CollectVersions.
         ''' </summary>
         Private Structure ChangeAudit
             Public Editor As String
@@ -301,8 +301,8 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                         Me._requestManager.AssociateCredentialConfiguration(Me._listsService, collectRequest.Url)
 
                         ' Get the list.
-                        Dim listNode As XmlElement = Me._requestManager.Soap.r6tE3Z(collectRequest.Url, collectRequest.ListGuid, "", False)
-                        ' The list definition may come from the 30-minute cache in r6tE3Z.
+                        Dim listNode As XmlElement = Me._requestManager.Soap.GetList(collectRequest.Url, collectRequest.ListGuid, "", False)
+                        ' The list definition may come from the 30-minute cache in GetList.
                         Me._listRootFolder = listNode.Attributes(f.hx.ѕ).Value
 
                         Me._listType = CInt(listNode.Attributes(f.hx.ь).Value)
@@ -562,7 +562,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                         Me._timeZoneId = System.Convert.ToInt32(_regionalSettingsNode.GetElementsByTagName(f.hx.ejg)(0).InnerXml)
 
                         ' The web's relative URL comes from the f.hx.Ә/f.hx.ә element, which
-                        ' r6tE3Z adds when the service omits it. Without that element it is taken
+                        ' GetList adds when the service omits it. Without that element it is taken
                         ' from the root folder through HttpRequestManager.vb.
                         Me._serverUrlNode = listNode.Item(f.hx.Ә)
                         If Me._serverUrlNode IsNot Nothing Then
@@ -1390,7 +1390,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
 #Region "Private Fields"
 
         ''' <summary>
-        ''' Single-entry cache of the last list definition read by r6tE3Z, valid for 30 minutes.
+        ''' Single-entry cache of the last list definition read by GetList, valid for 30 minutes.
         ''' </summary>
         Friend _cachedListNode As XmlElement = Nothing
         Friend _cachedListGuid As Guid = Guid.Empty
@@ -1423,7 +1423,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
         ''' Returns the role definitions of the web, or Nothing on a SOAP fault. Other exceptions
         ''' reach the caller.
         ''' </summary>
-        Friend Function yj(webUrl As String, web As SPWeb) As XmlNode
+        Friend Function GetRoleDefinitions(webUrl As String, web As SPWeb) As XmlNode
             Dim userGroupService As UserGroupManagement.UserGroup = Nothing
             Dim roleNode As XmlNode = Nothing
             Try
@@ -1453,7 +1453,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
         ''' Returns the permission collection of objectName, passing f.hx.cps as the object type.
         ''' Returns Nothing on a SOAP fault.
         ''' </summary>
-        Friend Function yk(webUrl As String, objectName As String) As XmlNode
+        Friend Function GetPermissionCollection(webUrl As String, objectName As String) As XmlNode
             Dim permissionService As PermissionManagement.Permissions = Nothing
             Dim permissionNode As XmlNode = Nothing
             Try
@@ -1479,7 +1479,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
         ''' result is reported. A SOAP fault skips the calls after it, but what was already read is
         ''' still reported.
         ''' </summary>
-        Friend Sub yl(request As IMemberCollectRequest, collectGroups As Boolean)
+        Friend Sub CollectMembers(request As IMemberCollectRequest, collectGroups As Boolean)
             Dim userGroupService As UserGroupManagement.UserGroup = Nothing
             Dim userNode As XmlElement = Nothing
             Dim groupNode As XmlElement = Nothing
@@ -1620,12 +1620,12 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                 End If
             End Try
 
-            ' Without a supplied version, yp is asked for one, and it returns Nothing if that
+            ' Without a supplied version, GetWebVersion is asked for one, and it returns Nothing if that
             ' lookup fails.
             If version IsNot Nothing Then
                 remoteWeb = New SPWeb(CType(webNode, XmlElement), version, Me._requestManager, excludeVersion)
             Else
-                remoteWeb = New SPWeb(CType(webNode, XmlElement), Me.yp(webUrl), Me._requestManager, excludeVersion)
+                remoteWeb = New SPWeb(CType(webNode, XmlElement), Me.GetWebVersion(webUrl), Me._requestManager, excludeVersion)
             End If
 
             Return remoteWeb
@@ -1636,7 +1636,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
         ''' <summary>
         ''' Returns the view definition as an XmlElement typed as Object, or Nothing on failure.
         ''' </summary>
-        Friend Function tNNK7(webUrl As String, listID As Guid, viewId As Guid) As Object
+        Friend Function GetView(webUrl As String, listID As Guid, viewId As Guid) As Object
             Dim viewsService As ViewManagement.Views = Nothing
             Dim viewNode As XmlElement = Nothing
             Try
@@ -1666,7 +1666,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
         ''' </summary>
         ''' <param name="webUrl">Specifies the absolute URL of the Web site.</param>
         ''' <returns>The column definitions of the Web site.</returns>
-        Friend Function ym(webUrl As String) As XmlElement
+        Friend Function GetColumns(webUrl As String) As XmlElement
             Dim webService As WebManagement.Webs = Nothing
             Dim columnNode As XmlElement = Nothing
             Try
@@ -1716,7 +1716,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
         ''' <summary>
         ''' Returns the version history of one field of one item, or Nothing on failure.
         ''' </summary>
-        Friend Function yn(webUrl As String, listGuid As Guid, itemId As Integer, fieldName As String) As XmlElement
+        Friend Function GetVersionCollection(webUrl As String, listGuid As Guid, itemId As Integer, fieldName As String) As XmlElement
             Dim listService As Lists = Nothing
             Dim fieldNode As XmlElement = Nothing
             Try
@@ -1744,7 +1744,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
         ''' carries the web's relative URL, both as the f.hx.ђ attribute and as the f.hx.Ә/f.hx.ә
         ''' element. With retry, a failed read is repeated once after 10 s.
         ''' </summary>
-        Friend Function r6tE3Z(webUrl As String, listGuid As Guid, listName As String, Optional retry As Boolean = False) As XmlElement
+        Friend Function GetList(webUrl As String, listGuid As Guid, listName As String, Optional retry As Boolean = False) As XmlElement
             Dim listService As Lists = Nothing
             Dim listNode As XmlElement = Nothing
             Try
@@ -1928,7 +1928,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
         ''' earlier versions use the Views service. A failure on a single view is ignored, and with
         ''' the service any failure ends the method without a report.
         ''' </summary>
-        Friend Sub yo(request As IViewCollectRequest, version As SPVersionFamily, Optional collectFields As Boolean = False)
+        Friend Sub CollectViews(request As IViewCollectRequest, version As SPVersionFamily, Optional collectFields As Boolean = False)
             Dim viewsService As ViewManagement.Views = Nothing
             Dim viewNode As XmlNode = Nothing
             ' SharePoint 2010 and later.
@@ -2089,7 +2089,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
         ''' Returns the list's f.hx.ѕ value, or an empty string when the list cannot be read. The
         ''' service and the list node stay in fields of this instance.
         ''' </summary>
-        Friend Function hgymIZ(webUrl As String, listGuid As String) As String
+        Friend Function GetRootFolderUrl(webUrl As String, listGuid As String) As String
             Dim listUrl As String = String.Empty
 
             Me._listsService = New Lists
@@ -2121,7 +2121,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
         ''' Returns the first list whose f.hx.я value matches listName ignoring case, or Nothing.
         ''' SOAP faults are logged; other failures are rethrown wrapped.
         ''' </summary>
-        Friend Function wcqjtZ(web As SPWeb, listName As String) As SPList
+        Friend Function GetListByTitle(web As SPWeb, listName As String) As SPList
             Dim requiredList As SPList = Nothing
             Dim listService As Lists = Nothing
 
@@ -2159,7 +2159,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
         ''' <summary>
         ''' Returns Nothing when the lookup throws.
         ''' </summary>
-        Friend Function yp(webUrl As String) As SPVersion
+        Friend Function GetWebVersion(webUrl As String) As SPVersion
             Dim version As SPVersion = Nothing
             Try
                 Me._requestManager.Rpc.TestSiteUrlForAuthentication(webUrl, True, version)
@@ -2178,7 +2178,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
         ''' Reports each subweb. A bad entry is logged and skipped; a service failure is logged and
         ''' ends the method without rethrowing.
         ''' </summary>
-        Friend Sub lNIVfZ(request As IWebCollectRequest)
+        Friend Sub CollectSubWebs(request As IWebCollectRequest)
             Dim webService As WebManagement.Webs = Nothing
             Dim webNode As XmlNode = Nothing
             Try
@@ -2218,7 +2218,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
         ''' Reports each attachment by its inner text. Only SOAP faults are caught around the
         ''' service call.
         ''' </summary>
-        Friend Sub yq(request As IAttachmentCollectRequest)
+        Friend Sub CollectAttachments(request As IAttachmentCollectRequest)
             Dim listService As Lists = Nothing
             Dim attachmentNode As XmlElement = Nothing
 
@@ -2263,7 +2263,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
         ''' whole collection is written to filePath instead. Otherwise each list is reported with
         ''' derived URLs and its field titles.
         ''' </summary>
-        Friend Sub yr(request As IListCollectRequest, collectLists As Boolean, Optional filePath As String = "")
+        Friend Sub CollectLists(request As IListCollectRequest, collectLists As Boolean, Optional filePath As String = "")
 
             Dim listService As Lists = Nothing
 
@@ -2351,7 +2351,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                                         ' list definition.
                                         If String.IsNullOrEmpty(defaultViewUrl) Then
                                             Try
-                                                Me._listNode = Me.r6tE3Z(request.Url, New Guid(listNode.Attributes.Item(f.hx.Ω).Value), CStr(False), False)
+                                                Me._listNode = Me.GetList(request.Url, New Guid(listNode.Attributes.Item(f.hx.Ω).Value), CStr(False), False)
                                                 If Me._listNode IsNot Nothing Then
                                                     directoryUrl = Me._listNode.Attributes.Item(f.hx.ѕ).Value
                                                 End If
@@ -2379,9 +2379,9 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                                     End Try
 
                                     ' Each list needs its own definition for the field titles.
-                                    ' r6tE3Z caches a single list, so reading the lists in turn
+                                    ' GetList caches a single list, so reading the lists in turn
                                     ' replaces that entry each time.
-                                    Dim listSchema As XmlElement = Me.r6tE3Z(request.Url, New Guid(listId), listTitle, False)
+                                    Dim listSchema As XmlElement = Me.GetList(request.Url, New Guid(listId), listTitle, False)
 
                                     request.OnCollect(New ListRequestResult(listTitle, listId, "", directoryUrl, webRelativeUrl, isDocumentLibrary, listTemplate, baseType, GetFieldTitles(listSchema)))
                                 End If
@@ -2400,7 +2400,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                                     LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.ј, f.hx.љ, ex.Message, listNode.OuterXml)
                                 End Try
 
-                                Dim listSchema As XmlElement = Me.r6tE3Z(request.Url, New Guid(listId), listTitle, False)
+                                Dim listSchema As XmlElement = Me.GetList(request.Url, New Guid(listId), listTitle, False)
 
                                 request.OnCollect(New ListRequestResult(listTitle, listId, "", directoryUrl, webRelativeUrl, isDocumentLibrary, listTemplate, baseType, GetFieldTitles(listSchema)))
                             End If
@@ -2431,10 +2431,10 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
 
         ''' <summary>
         ''' Reports the versions of one file. From 2010 on, the editor and modified values of each
-        ''' version come from the field history read through yn. Earlier versions also need
+        ''' version come from the field history read through GetVersionCollection. Earlier versions also need
         ''' per-version metadata over RPC.
         ''' </summary>
-        Friend Sub ys(request As IVersionCollectRequest)
+        Friend Sub CollectVersions(request As IVersionCollectRequest)
             Dim versionService As VersionManagement.Versions = Nothing
             Dim metadata As Hashtable
             Dim versionsNode As XmlElement = Nothing
@@ -2477,7 +2477,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                         Dim versionCollection As XmlElement = Nothing
 
                         Try
-                            versionCollection = Me.yn(request.Url, request.ListGuid, request.ItemID, f.hx.р)
+                            versionCollection = Me.GetVersionCollection(request.Url, request.ListGuid, request.ItemID, f.hx.р)
                             If versionCollection IsNot Nothing Then
                                 Dim versionNodes As XmlNodeList = versionCollection.GetElementsByTagName(f.hx.с)
                                 ' Editors and dates are applied only when both sources list the
@@ -2566,7 +2566,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                             Dim versionCollection As XmlElement = Nothing
 
                             Try
-                                versionCollection = Me.yn(request.Url, request.ListGuid, request.ItemID, f.hx.р)
+                                versionCollection = Me.GetVersionCollection(request.Url, request.ListGuid, request.ItemID, f.hx.р)
                                 If versionCollection IsNot Nothing Then
                                     Dim versionNodes As XmlNodeList = versionCollection.GetElementsByTagName(f.hx.с)
                                     If versions.Count = versionNodes.Count Then
@@ -2888,7 +2888,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
         ''' Returns True only if the result of GetActivatedFeatures contains featureId. Any failure
         ''' returns False.
         ''' </summary>
-        Friend Function yu(webUrl As String, featureId As String) As Boolean
+        Friend Function IsFeatureActivated(webUrl As String, featureId As String) As Boolean
             Dim isActivated As Boolean = False
 
             Dim webService As New WebManagement.Webs
@@ -2913,7 +2913,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
         ''' Collects list items synchronously: Collect returns only after the collector has set its
         ''' event. No cache is passed, so the schema and batches are built each time.
         ''' </summary>
-        Friend Sub vfAtyZ(request As IListItemCollectRequest, Optional collectFolders As Boolean = True, Optional allItem As Boolean = False)
+        Friend Sub CollectListItems(request As IListItemCollectRequest, Optional collectFolders As Boolean = True, Optional allItem As Boolean = False)
 
             Dim collector As ListItemCollector = Nothing
 
