@@ -68,7 +68,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
         End Sub
 
         ''' <summary>Whether a field of this type holds lookup values (id;#value) that are read as lookups.</summary>
-        Friend Shared Function va(fieldType As String) As Boolean
+        Friend Shared Function IsLookupFieldType(fieldType As String) As Boolean
             Select Case fieldType
                 Case "Lookup", "LookupMulti", "User", "UserMulti"
                     Return True
@@ -77,12 +77,12 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
         End Function
 
         ''' <summary>A server relative address without its leading slash.</summary>
-        Friend Shared Function vb(url As String) As String
+        Friend Shared Function TrimLeadingSlash(url As String) As String
             Return url.TrimStart("/"c)
         End Function
 
         ''' <summary>The value of a FrontPage RPC metadata entry (type|value), without its type.</summary>
-        Friend Shared Function C5vhlZ(value As String) As String
+        Friend Shared Function GetRpcMetadataValue(value As String) As String
             Return value.Substring(value.IndexOf("|"c) + 1)
         End Function
 

@@ -370,7 +370,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                                             Me._metadataRowTable.Columns.Add(fieldName)
 
                                             ' Add lookup column.
-                                            If isLookup OrElse HttpRequestManager.va(fieldType) Then
+                                            If isLookup OrElse HttpRequestManager.IsLookupFieldType(fieldType) Then
                                                 Me.LookupFields.Add(fieldName)
 
                                                 ' Add related field guid if exists.
@@ -417,7 +417,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                                             Me.metadataSchemaHashTable.Add(fieldName, fieldType)
 
                                             ' Add lookup column.
-                                            If isLookup OrElse HttpRequestManager.va(fieldType) Then
+                                            If isLookup OrElse HttpRequestManager.IsLookupFieldType(fieldType) Then
 
                                                 Me.LookupFields.Add(fieldName)
 
@@ -571,7 +571,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                                 Me._webRelativeUrl = webUrlNode.InnerText
                             End If
                         Else
-                            Me._webRelativeUrl = HttpRequestManager.vb(listNode.Attributes(f.hx.ѕ).Value)
+                            Me._webRelativeUrl = HttpRequestManager.TrimLeadingSlash(listNode.Attributes(f.hx.ѕ).Value)
                         End If
 
                         ' A folder URL that starts with the web's relative URL is made relative to
@@ -2460,7 +2460,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                 If versionsNode IsNot Nothing Then
                     ' fileUrl is made relative to the web and loses its leading f.hx.К. It is used
                     ' only by the RPC call.
-                    Dim fileUrl As String = HttpRequestManager.vb(request.RelativeUrl)
+                    Dim fileUrl As String = HttpRequestManager.TrimLeadingSlash(request.RelativeUrl)
                     If fileUrl.StartsWith(request.ServerRelativeUrl, StringComparison.InvariantCultureIgnoreCase) Then
                         fileUrl = fileUrl.Substring(request.ServerRelativeUrl.Length)
                     End If
@@ -2527,10 +2527,10 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                                         Dim editor As String = changeAudits.Item(versionLabel).Editor
 
                                         ' A blank editor falls back to the f.hx.ш metadata value,
-                                        ' passed through HttpRequestManager.C5vhlZ.
+                                        ' passed through HttpRequestManager.GetRpcMetadataValue.
                                         If String.IsNullOrWhiteSpace(editor) Then
                                             If versionMetadata IsNot Nothing AndAlso versionMetadata.ContainsKey(f.hx.ш) Then
-                                                editor = HttpRequestManager.C5vhlZ(CStr(versionMetadata.Item(f.hx.ш)))
+                                                editor = HttpRequestManager.GetRpcMetadataValue(CStr(versionMetadata.Item(f.hx.ш)))
                                             End If
                                         End If
 
@@ -2621,7 +2621,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
 
                                             If String.IsNullOrWhiteSpace(editor) Then
                                                 If metadata IsNot Nothing AndAlso metadata.ContainsKey(f.hx.ш) Then
-                                                    editor = HttpRequestManager.C5vhlZ(CStr(metadata.Item(f.hx.ш)))
+                                                    editor = HttpRequestManager.GetRpcMetadataValue(CStr(metadata.Item(f.hx.ш)))
                                                 End If
                                             End If
 
