@@ -10,7 +10,7 @@ Namespace a
     ''' them back. A second Open on the same instance does not reset the summary or advanced fields,
     ''' so a value missing from the new file keeps the value from the previous file.
     ''' </summary>
-    Friend Class ac
+    Friend Class OpenXmlDocument
         Implements IFSDocument
 
         Private _summaryProperties As OpenXmlSummaryProperties = New OpenXmlSummaryProperties()
@@ -82,18 +82,18 @@ Namespace a
         End Property
 
         ''' <summary>
-        ''' Reads the package parts of the file into the owning ac instance. OpenXmlPropertyReader
+        ''' Reads the package parts of the file into the owning OpenXmlDocument instance. OpenXmlPropertyReader
         ''' must run before ReadProperties, otherwise there is no store and no file name.
         ''' </summary>
         Public Class XmlPropertyReader
-            Private _PropertyStore As ac = Nothing
+            Private _PropertyStore As OpenXmlDocument = Nothing
             Private _filename As String = String.Empty
 
             ''' <summary>
             ''' The file name is captured here once, so a later change to the store's _fileName is
             ''' not seen by this reader.
             ''' </summary>
-            Public Sub OpenXmlPropertyReader(ByVal propertyStore As ac)
+            Public Sub OpenXmlPropertyReader(ByVal propertyStore As OpenXmlDocument)
                 _PropertyStore = propertyStore
                 _filename = _PropertyStore._fileName
             End Sub

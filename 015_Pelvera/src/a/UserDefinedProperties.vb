@@ -168,7 +168,7 @@ Namespace a
                 End Property
 
                 Private Function ReadXmlBasedDocument(ByVal Filepath As String) As IDictionary(Of String, Object)
-                        Dim oaspose As New ac
+                        Dim oaspose As New OpenXmlDocument
                         Try
                                 oaspose.Open(Filepath, True)
                         Catch ex As Exception

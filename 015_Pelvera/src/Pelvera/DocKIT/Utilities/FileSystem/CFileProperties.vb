@@ -55,7 +55,7 @@ Partial Friend Class CFileProperties
     Private a_intProperty_CharacterCountWithSpaces As Integer
     Private a_objImage As Bitmap
     Private a_objMetadata As System.Drawing.Imaging.Metafile
-    Private a_objXmlParser As New a.ac
+    Private a_objXmlParser As New a.OpenXmlDocument
     Private a_objBinaryReader As IO.BinaryReader
     ''' <summary>
     ''' These Guids are built in every constructor run, so an invalid constant makes every New
