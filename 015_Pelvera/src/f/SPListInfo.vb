@@ -161,23 +161,23 @@ Namespace f
             End Sub
 
             Public Function GetItemByIdAsync(ByVal itemId As String) As Task(Of SPListItemInfo) Implements ISPListInfo.GetItemByIdAsync
-                Dim sPLisManagerAsync As c.SoapListService = New c.SoapListService(Me.Context)
+                Dim sPLisManagerAsync As SoapServices.SoapListService = New SoapServices.SoapListService(Me.Context)
                 Return sPLisManagerAsync.GetListItem(Me, itemId)
             End Function
 
             Public Function GetItemByUrlAsync(ByVal itemUrl As String) As Task(Of SPListItemInfo) Implements ISPListInfo.GetItemByUrlAsync
-                Dim sPLisManagerAsync As c.SoapListService = New c.SoapListService(Me.Context)
+                Dim sPLisManagerAsync As SoapServices.SoapListService = New SoapServices.SoapListService(Me.Context)
                 Return sPLisManagerAsync.GetListItemByUniqueValue(Me, itemUrl)
             End Function
 
             Public Function GetListWorkflowsUsingAgentAsync() As Task(Of WorkflowDetailEncloser) Implements ISPListInfo.GetListWorkflowsUsingAgentAsync
-                Dim sPWebManagerAsync As c.XPlicaServiceHandler = New c.XPlicaServiceHandler(Me.Context)
+                Dim sPWebManagerAsync As SoapServices.XPlicaServiceHandler = New SoapServices.XPlicaServiceHandler(Me.Context)
                 Return sPWebManagerAsync.GetListWorkflows(Me)
             End Function
 
 
             Public Function GetItemPropertiesAsync(ByVal itemId As String, ByVal fields As IEnumerable(Of ISPFieldInfo)) As Task(Of Dictionary(Of String, String)) Implements ISPListInfo.GetItemPropertiesAsync
-                Dim sPLisManagerAsync As c.SoapListService = New c.SoapListService(Me.Context)
+                Dim sPLisManagerAsync As SoapServices.SoapListService = New SoapServices.SoapListService(Me.Context)
                 Return sPLisManagerAsync.GetListItemFieldValues(Me, fields, itemId)
             End Function
 
@@ -201,7 +201,7 @@ Namespace f
                 Return webPartProperties
             End Function
             Public Function GetVersionPropertiesAsync(ByVal itemId As String, ByVal fieldName As Tuple(Of String, String), ByVal fieldType As String) As Task(Of List(Of SPVersionProperty)) Implements ISPListInfo.GetVersionPropertiesAsync
-                Dim sPLisManagerAsync As c.SoapListService = New c.SoapListService(Me.Context)
+                Dim sPLisManagerAsync As SoapServices.SoapListService = New SoapServices.SoapListService(Me.Context)
                 Return sPLisManagerAsync.GetVersionPropertyHistory(Me, itemId, fieldName, fieldType)
             End Function
             Public Function GetPropertiesFromFieldsAsync(ByVal listNode As XmlElement) As Boolean
@@ -445,7 +445,7 @@ Namespace f
             End Function
 
             Public Function GetAlerts(ByVal ItemId As String, ByVal cancelToken As System.Threading.CancellationToken) As XPlicaListManagement12.AlertDetail() Implements ISPListInfo.GetAlerts
-                Dim SpListManagertAsync As c.SoapListService = New c.SoapListService(Me.Context)
+                Dim SpListManagertAsync As SoapServices.SoapListService = New SoapServices.SoapListService(Me.Context)
                 Return SpListManagertAsync.GetAlerts(Me.ParentWeb)
             End Function
 
@@ -874,7 +874,7 @@ Namespace f
             End Property
 
             Public Async Function EnumerateItemsAsync(ByVal folderRelativeUrl As String, ByVal traversor As Func(Of SPListItemInfo, Task), ByVal cancelToken As System.Threading.CancellationToken) As Task Implements ISPListInfo.EnumerateItemsAsync
-                Dim spList As c.SoapListService = New c.SoapListService(Me.Context)
+                Dim spList As SoapServices.SoapListService = New SoapServices.SoapListService(Me.Context)
                 Dim itemCollectionPosition = New SPItemTraversalResult()
                 Do
                     ' Paging starts from an empty position and continues while the server returns
@@ -884,7 +884,7 @@ Namespace f
             End Function
 
             Public Async Function TraverseItemsSequentiallyAsync(ByVal traversor As Func(Of SPListItemInfo, Task), ByVal cancelToken As System.Threading.CancellationToken) As Task Implements ISPListInfo.TraverseItemsSequentiallyAsync
-                Dim spList As c.SoapListService = New c.SoapListService(Me.Context)
+                Dim spList As SoapServices.SoapListService = New SoapServices.SoapListService(Me.Context)
                 Dim itemCollectionPosition = New SPItemTraversalResult()
                 Do
                     ' The loop also stops when cancellation is requested. It completes normally,
@@ -900,8 +900,8 @@ Namespace f
                 ' Only the 2007 family is handled. Other families complete without invoking the
                 ' traversor.
                 If Me._context.VersionFamily = SPVersionFamily.SharePoint2007 Then
-                    Dim sPWebManagerAsync As c.XPlicaServiceHandler = New c.XPlicaServiceHandler(Me._context)
-                    Dim result As c.XPlicaServiceHandler.SPItemSecurity = Await sPWebManagerAsync.GetAssociatedPermissionForItem(Me, itemUrl)
+                    Dim sPWebManagerAsync As SoapServices.XPlicaServiceHandler = New SoapServices.XPlicaServiceHandler(Me._context)
+                    Dim result As SoapServices.XPlicaServiceHandler.SPItemSecurity = Await sPWebManagerAsync.GetAssociatedPermissionForItem(Me, itemUrl)
                     If (result IsNot Nothing) Then
                         ' Assignments are reported only for items with unique permissions.
                         ' Inherited items yield nothing.
@@ -935,7 +935,7 @@ Namespace f
                 ' Only the 2007 family is handled. For others the task completes with no
                 ' callbacks.
                 If Me._context.VersionFamily = SPVersionFamily.SharePoint2007 Then
-                    Dim spWebManager As c.XPlicaServiceHandler = New c.XPlicaServiceHandler(Me._context)
+                    Dim spWebManager As SoapServices.XPlicaServiceHandler = New SoapServices.XPlicaServiceHandler(Me._context)
                     Dim result() As XPlicaListManagement12.RoleAssignment = Await spWebManager.GetAssociatedPermissionForList(Me)
                     If (result IsNot Nothing) Then
                         For Each XPlicaListManagement12RoleAssignment As XPlicaListManagement12.RoleAssignment In result
@@ -946,7 +946,7 @@ Namespace f
             End Function
 
             Public Async Function GetItemPropertiesAsync(ByVal itemId As String, ByVal folderUrl As String) As Task(Of Dictionary(Of String, String)) Implements ISPListInfo.GetItemPropertiesAsync
-                Dim itemProperties As String = Await New c.SoapListService(Me.Context).GetFirstItemXml(Me, itemId, folderUrl)
+                Dim itemProperties As String = Await New SoapServices.SoapListService(Me.Context).GetFirstItemXml(Me, itemId, folderUrl)
                 Dim fieldsWithName As Dictionary(Of String, String) = New Dictionary(Of String, String)
                 ' An empty response, or one without the pairs attribute, gives an empty dictionary
                 ' rather than an error.
@@ -959,7 +959,7 @@ Namespace f
                 End If
                 Dim allFields As String = fieldNames.Attribute(hx.ebg).Value
                 If (Me._fields Is Nothing OrElse Me._fields.Count < 0) Then
-                    Dim spListManager As c.SoapListService = New c.SoapListService(Me._context)
+                    Dim spListManager As SoapServices.SoapListService = New SoapServices.SoapListService(Me._context)
                     Dim xmlNode As XmlNode = Await spListManager.GetListSchema(Me.ParentWeb, Me.Id.ToString())
                     Dim fieldsNode As XmlElement = xmlNode(hx.Щ)
                     Me._fields = New List(Of ISPFieldInfo)()
@@ -1013,7 +1013,7 @@ Namespace f
                 ' On the first call the cache is filled while the traversor runs, with each field
                 ' passed on as soon as it is built. Later calls replay the cached list.
                 If (Me._fields Is Nothing OrElse Me._fields.Count < 0) Then
-                    Dim spListManager As c.SoapListService = New c.SoapListService(Me._context)
+                    Dim spListManager As SoapServices.SoapListService = New SoapServices.SoapListService(Me._context)
                     Dim xmlNode As XmlNode = Await spListManager.GetListSchema(Me.ParentWeb, Me.Id.ToString())
                     Dim fieldsNode As XmlElement = xmlNode(hx.Щ)
                     Me._fields = New List(Of ISPFieldInfo)()
@@ -1030,12 +1030,12 @@ Namespace f
             End Function
 
             Public Async Function GetViewsAsync(ByVal traversor As Func(Of SPViewInfo, Task), ByVal cancelToken As System.Threading.CancellationToken) As Task Implements ISPListInfo.GetViewsAsync
-                Dim spListManager As c.SoapListService = New c.SoapListService(Me.Context)
+                Dim spListManager As SoapServices.SoapListService = New SoapServices.SoapListService(Me.Context)
                 Await spListManager.TraverseViews(Me, traversor, cancelToken)
             End Function
 
             Public Async Function GetViewAsync(ByVal viewId As String) As Task Implements ISPListInfo.GetViewAsync
-                Dim sPListManagerAsync As c.SoapListService = New c.SoapListService(Me.Context)
+                Dim sPListManagerAsync As SoapServices.SoapListService = New SoapServices.SoapListService(Me.Context)
                 Dim result = Await sPListManagerAsync.GetView(Me, viewId)
             End Function
 
@@ -1070,12 +1070,12 @@ Namespace f
             End Property
 
             Public Async Function GetListContentTypesAsync(ByVal traversor As Func(Of ISPContentTypeInfo, Task), ByVal cancelToken As System.Threading.CancellationToken) As Task Implements ISPListInfo.GetListContentTypesAsync
-                Dim sPListManagerAsync As c.SoapListService = New c.SoapListService(Me.Context)
+                Dim sPListManagerAsync As SoapServices.SoapListService = New SoapServices.SoapListService(Me.Context)
                 Await sPListManagerAsync.TraverseContentTypes(Me, traversor, cancelToken)
             End Function
 
             Public Async Function GetVersionsAsync(ByVal itemRelativeUrl As String, ByVal traversor As Func(Of SPListItemVersionInfo, Task), ByVal cancelToken As System.Threading.CancellationToken) As Task Implements ISPListInfo.GetVersionsAsync
-                Dim sPListItemManagerAsync As c.SoapListService = New c.SoapListService(Me.Context)
+                Dim sPListItemManagerAsync As SoapServices.SoapListService = New SoapServices.SoapListService(Me.Context)
                 Try
 
                     Dim result As Boolean = Await sPListItemManagerAsync.TraverseItemVersions(Me, itemRelativeUrl, traversor, cancelToken)
@@ -1092,7 +1092,7 @@ Namespace f
             End Function
 
             Public Async Function MountAsync() As Task Implements ISPListInfo.MountAsync
-                Dim spListMetadata = Await New c.SoapListService(Me._context).GetListMetadata(Me.ParentWeb, Me.Id.ToString())
+                Dim spListMetadata = Await New SoapServices.SoapListService(Me._context).GetListMetadata(Me.ParentWeb, Me.Id.ToString())
                 Me.LastModified = spListMetadata.LastModified
                 ' The server reports inherited security, so the flag is inverted: inherited means
                 ' no unique permissions.
@@ -1239,7 +1239,7 @@ Namespace f
             End Function
 
             Public Async Function GetAttachmentAsync(ItemId As String, traversor As Func(Of String, Task), ByVal cancelToken As System.Threading.CancellationToken) As Task Implements ISPListInfo.GetAttachmentAsync
-                Dim spListManagerAsync As c.SoapListService = New c.SoapListService(Me.Context)
+                Dim spListManagerAsync As SoapServices.SoapListService = New SoapServices.SoapListService(Me.Context)
                 Dim result As Boolean = Await spListManagerAsync.TraverseItemAttachments(Me, ItemId, traversor, cancelToken)
                 ' A False result triggers a single retry. The retry's outcome is not checked.
                 If result Then Return

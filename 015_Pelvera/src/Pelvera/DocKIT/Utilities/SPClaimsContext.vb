@@ -936,7 +936,7 @@ Namespace Pelvera.DocKIT.Utilities
         ''' </summary>
         Public Function GetWebAsync(webUrl As String) As Task(Of SPWebInfo)
             Try
-                Dim webLoader As New c.SoapWebOperations(Me)
+                Dim webLoader As New SoapServices.SoapWebOperations(Me)
                 Return webLoader.GetWebAsync(New Uri(webUrl))
             Catch ex As Exception
                 LogService.ActiveLogWriter.WriteError(Guid.Empty, Constants.activeDirEventSource, Constants.logErrorGetServerWeb, New String() {ex.Message})
@@ -1152,7 +1152,7 @@ Namespace Pelvera.DocKIT.Utilities
             End Function
 
             Private Function LoadUserInformationByCamlInModernSite() As Task
-                Dim usersInforController As New c.SitePermissionReader(_context)
+                Dim usersInforController As New SoapServices.SitePermissionReader(_context)
                 ' Each callback adds one principal and returns a 1 ms delay task.
                 Return usersInforController.GetSiteUsersAsync(_context.Web, Function(principal As ISPPrincipal)
                                                                                                    Principals.Add(principal)
@@ -1161,7 +1161,7 @@ Namespace Pelvera.DocKIT.Utilities
             End Function
 
             Private Function LoadUserInformationByClientContext() As Task
-                Dim usersInforController As New c.SitePermissionReader(_context)
+                Dim usersInforController As New SoapServices.SitePermissionReader(_context)
                 Return usersInforController.GetSiteUsersAndGroupsAsync(_context.Web, Function(principal As ISPPrincipal)
                                                                                     Principals.Add(principal)
                                                                                     Return Task.Delay(1)
@@ -1311,7 +1311,7 @@ Namespace Pelvera.DocKIT.Utilities
 
         'Resolves the site url, loads the web information and the users of the site
         Private Async Function InitializeAsync() As Task
-            Dim webLoader As New c.SoapWebOperations(Me)
+            Dim webLoader As New SoapServices.SoapWebOperations(Me)
             Dim webUrl As String = Me.BaseAddress.OriginalString
             Dim partialUrl As String = String.Empty
 

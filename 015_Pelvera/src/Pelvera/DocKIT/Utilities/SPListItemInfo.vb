@@ -184,7 +184,7 @@ Public Class SPListItemInfo
     Implements ISPListItemInfo.GetVersionsAsync
     ' Versions are read through the item's relative URL, which is Nothing for items built without
     ' FileRef.
-    Await New c.SoapListService(Context).TraverseItemVersions(_containingList, _url, Function(v) traversor(v), cancelToken)
+    Await New SoapServices.SoapListService(Context).TraverseItemVersions(_containingList, _url, Function(v) traversor(v), cancelToken)
   End Function
 
 

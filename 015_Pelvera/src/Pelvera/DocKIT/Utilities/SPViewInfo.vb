@@ -233,7 +233,7 @@ Namespace Pelvera.DocKIT.Utilities
 		''' keep earlier values or stay False and Nothing.
 		''' </summary>
 		Public Async Function MountAsync() As Task
-			Dim mounter As New c.SoapListService(_containingList.Context)
+			Dim mounter As New SoapServices.SoapListService(_containingList.Context)
 			Dim viewCollectionNode As XmlNode = Await mounter.GetView(_containingList, Me.Id.ToString())
 			' The XmlNode indexer returns the first child element with this name, or Nothing when
 			' there is none.

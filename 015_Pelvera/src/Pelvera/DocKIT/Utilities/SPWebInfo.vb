@@ -29,7 +29,7 @@ Namespace Pelvera.DocKIT.Utilities
         ''' </summary>
         Public Shared Property BuiltInWorkflows As New Dictionary(Of String, String)
 
-        Private _webResolver As c.XPlicaServiceHandler
+        Private _webResolver As SoapServices.XPlicaServiceHandler
         Private _id As Guid
         Private ReadOnly _siteId As Guid
         Private ReadOnly _title As String
@@ -80,7 +80,7 @@ Namespace Pelvera.DocKIT.Utilities
         ''' </summary>
         Friend Sub New(Context As SPClaimsContext, node As XmlElement)
             Me._context = Context
-            Me._webResolver = New c.XPlicaServiceHandler(_context)
+            Me._webResolver = New SoapServices.XPlicaServiceHandler(_context)
 
             ' The web id attribute is optional. Without it the id stays Guid.Empty until
             ' MountAsync reads the metadata.
@@ -154,7 +154,7 @@ Namespace Pelvera.DocKIT.Utilities
         End Function
 
         Public Function GetListTemplates() As Task(Of List(Of RequestManagement.ListTemplate))
-            Dim resolver As New c.SoapWebOperations(_context)
+            Dim resolver As New SoapServices.SoapWebOperations(_context)
             Return resolver.GetListTemplatesAsync(Me)
         End Function
 
@@ -362,32 +362,32 @@ Namespace Pelvera.DocKIT.Utilities
         End Function
 
         Public Function GetActivatedSiteFeaturesAsync(traversor As Func(Of String, Task), ByVal cancelToken As CancellationToken) As Task
-            Dim resolver As New c.SoapWebOperations(_context)
-            Return resolver.GetFeaturesAsync(Me, c.SoapWebOperations.FeatureType.SiteFeature, Function(featureId) traversor.Invoke(featureId), cancelToken)
+            Dim resolver As New SoapServices.SoapWebOperations(_context)
+            Return resolver.GetFeaturesAsync(Me, SoapServices.SoapWebOperations.FeatureType.SiteFeature, Function(featureId) traversor.Invoke(featureId), cancelToken)
         End Function
 
         Public Function GetActivatedWebFeaturesAsync(traversor As Func(Of String, Task), ByVal cancelToken As CancellationToken) As Task
-            Dim resolver As New c.SoapWebOperations(_context)
-            Return resolver.GetFeaturesAsync(Me, c.SoapWebOperations.FeatureType.WebFeature, Function(featureId) traversor.Invoke(featureId), cancelToken)
+            Dim resolver As New SoapServices.SoapWebOperations(_context)
+            Return resolver.GetFeaturesAsync(Me, SoapServices.SoapWebOperations.FeatureType.WebFeature, Function(featureId) traversor.Invoke(featureId), cancelToken)
         End Function
 
         Public Function GetFieldsAsync(traversor As Func(Of ISPFieldInfo, Task), cancelToken As CancellationToken) As Task
-            Dim resolver As New c.SoapWebOperations(_context)
+            Dim resolver As New SoapServices.SoapWebOperations(_context)
             Return resolver.GetColumnsAsync(Me, Function(_field) traversor.Invoke(_field), cancelToken)
         End Function
 
         Public Function GetRoleAssignmentsUsingCsomAsync(traversor As Func(Of RoleAssignment, Task), cancelToken As CancellationToken) As Task
-            Dim resolver As New c.SoapWebOperations(_context)
+            Dim resolver As New SoapServices.SoapWebOperations(_context)
             Return resolver.GetRoleAssignmentsUsingCsomAsync(Me, Function(roleAssignment) traversor(roleAssignment), cancelToken)
         End Function
 
         Public Function GetTermSetAsync(field As ISPFieldInfo) As Task(Of TermSetInfo)
-            Dim resolver As New c.SoapWebOperations(_context)
+            Dim resolver As New SoapServices.SoapWebOperations(_context)
             Return resolver.GetTermSetInfoAsync(Me, field)
         End Function
 
         Public Function GetListTraversorAsync(traversor As Func(Of ISPListInfo, Task), cancelToken As CancellationToken) As Task
-            Dim resolver As New c.SoapListService(_context)
+            Dim resolver As New SoapServices.SoapListService(_context)
             Return resolver.TraverseLists(Me, Function(list) traversor(list), cancelToken)
         End Function
 
@@ -400,7 +400,7 @@ Namespace Pelvera.DocKIT.Utilities
         End Function
 
         Public Function GetMembersAsync(principal As ISPPrincipal) As Task(Of List(Of ISPPrincipal))
-            Dim resolver As New c.SitePermissionReader(_context)
+            Dim resolver As New SoapServices.SitePermissionReader(_context)
             Return resolver.GetGroupMembersAsync(Me, principal)
         End Function
 
@@ -483,7 +483,7 @@ Namespace Pelvera.DocKIT.Utilities
 
             Try
 
-                Dim sWebMetadata As _sWebMetadata = Await New c.SoapWebOperations(Context).GetWebMetadataAsync(Url)
+                Dim sWebMetadata As _sWebMetadata = Await New SoapServices.SoapWebOperations(Context).GetWebMetadataAsync(Url)
 
                 ' HasUniquePermission is the inverse of InheritedSecurity.
                 Me.HasUniquePermission = IIf(sWebMetadata.InheritedSecurity = True, False, True)
@@ -564,7 +564,7 @@ Namespace Pelvera.DocKIT.Utilities
         ''' </summary>
         Public Async Function GetListAsync(listId As String) As Task(Of ISPListInfo)
             Try
-                Dim resolver As New c.SoapListService(_context)
+                Dim resolver As New SoapServices.SoapListService(_context)
                 ' ConfigureAwait(False) means the rest runs without the captured context. Nothing
                 ' after it touches UI state.
                 Return Await resolver.GetList(Me, listId).ConfigureAwait(False)
@@ -580,7 +580,7 @@ Namespace Pelvera.DocKIT.Utilities
         ''' </summary>
         Public Async Function GetRoleAssignmentsUsingAgentAsync(traversor As Func(Of RoleAssignmentInfo, Task), cancelToken As CancellationToken) As Task
             Try
-                Dim resolver As New c.SitePermissionReader(_context)
+                Dim resolver As New SoapServices.SitePermissionReader(_context)
                 Await resolver.GetSiteUsersAndGroupsAsync(Me,
                     Async Function(principal As ISPPrincipal)
                         ' A failure for one principal is logged with its name and login, and the
@@ -602,7 +602,7 @@ Namespace Pelvera.DocKIT.Utilities
             ' list whatever field is passed. If the first call throws, the flag stays False and
             ' the next call retries.
             If _hasAllTerms = False Then
-                Dim onPremResolver As New c.SoapWebOperations(_context)
+                Dim onPremResolver As New SoapServices.SoapWebOperations(_context)
                 AllTerms = Await onPremResolver.GetAnnotationsAsync(Me, field)
                 _hasAllTerms = True
             End If
@@ -610,34 +610,34 @@ Namespace Pelvera.DocKIT.Utilities
         End Function
 
         Public Async Function GetTermHierarchy(field As ISPFieldInfo, termId As String, termValue As String) As Task(Of String)
-            Dim resolver As New c.SoapWebOperations(_context)
+            Dim resolver As New SoapServices.SoapWebOperations(_context)
             Return Await resolver.GetAnnotationsByLabelAsync(Me, field, termId, termValue)
         End Function
 
         Public Async Function GetListsAsync() As Task(Of List(Of ISPListInfo))
-            Dim resolver As New c.SoapListService(_context)
+            Dim resolver As New SoapServices.SoapListService(_context)
             Return Await resolver.GetLists(Me).ConfigureAwait(False)
         End Function
 
         Public Async Function GetWebTraversorAsync(traversor As Func(Of SPWebInfo, Task), cancelToken As CancellationToken) As Task
-            Dim resolver As New c.SoapWebOperations(_context)
+            Dim resolver As New SoapServices.SoapWebOperations(_context)
             Await resolver.GetSubWebsAsync(Me, Function(webInfo) traversor(webInfo), cancelToken)
         End Function
 
         Public Async Function GetWebCollectionAsync(traversor As Func(Of SPWebInfo, Task), cancelToken As CancellationToken) As Task
-            Dim resolver As New c.SoapWebOperations(_context)
+            Dim resolver As New SoapServices.SoapWebOperations(_context)
             Await resolver.GetSubWebsAsync(Me).ConfigureAwait(False)
         End Function
 
         Public Async Function GetContentTypesAsync(traversor As Func(Of ISPContentTypeInfo, Task), cancelToken As CancellationToken) As Task
-            Dim resolver As New c.SoapWebOperations(_context)
+            Dim resolver As New SoapServices.SoapWebOperations(_context)
             Await resolver.GetContentTypesAsync(Me, Function(ctinfo) traversor(ctinfo), cancelToken)
         End Function
 
         Public Async Function GetPermissionLevelAsync() As Task
             ' Each call starts a fresh list, discarding levels from a previous call.
             PermissionLevel = New List(Of SPPermissionLevelInfo)
-            Dim resolver As New c.SitePermissionReader(_context)
+            Dim resolver As New SoapServices.SitePermissionReader(_context)
             ' One task is shared by every callback, so the delay is paid once and not per role
             ' definition.
             Dim doneTask As Task = Task.Delay(1)

@@ -2,7 +2,7 @@ Imports System.Threading
 Imports Microsoft.SharePoint.Client
 Imports Pelvera.DocKIT.Utilities
 
-Namespace c
+Namespace SoapServices
 
     Partial Friend Class SoapWebOperations
 

@@ -5,7 +5,7 @@ Imports Pelvera.DocKIT.Utilities
 Imports Pelvera.DocKIT.Utilities.SiteDataManagement
 Imports sp2013 = Pelvera.DocKIT.Utilities.WebManagement
 
-Namespace c
+Namespace SoapServices
 
     Partial Friend Class SoapWebOperations
 

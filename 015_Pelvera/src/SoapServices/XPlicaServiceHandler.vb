@@ -1,7 +1,7 @@
 Imports Pelvera.DocKIT.Core.Logging
 Imports Pelvera.DocKIT.Utilities
 Imports Pelvera.DocKIT.Utilities.XPlicaListManagement12
-Namespace c
+Namespace SoapServices
 ''' <summary>
 ''' Calls the companion service at the web URL plus the management path. Verify must succeed first,
 ''' because GetWebTemplate sends the ticket it stores. Until then the ticket is an empty string.

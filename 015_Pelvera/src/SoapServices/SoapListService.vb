@@ -2,7 +2,7 @@ Imports Pelvera.Dockit
 Imports Pelvera.DocKIT.Utilities
 Imports Pelvera.DocKIT.Utilities.XPlicaListManagement12
 
-Namespace c
+Namespace SoapServices
     Partial Friend Class SoapListService
 
         'Get user alerts information.

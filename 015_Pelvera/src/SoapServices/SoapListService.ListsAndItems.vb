@@ -5,7 +5,7 @@ Imports System.Web
 Imports Pelvera.Dockit
 Imports Pelvera.DocKIT.Utilities
 
-Namespace c
+Namespace SoapServices
     Partial Class SoapListService
 
         Public _serviceParity As String

@@ -4,7 +4,7 @@ Imports Pelvera.DocKIT.Utilities
 Imports Pelvera.DocKIT.Utilities.SoapServiceHandlers
 Imports Pelvera.DocKIT.Utilities.UserGroupManagement
 
-Namespace c
+Namespace SoapServices
 ''' <summary>
 ''' Reads users, groups and permission levels through the user-and-group web service. Every public
 ''' method logs its own failures and never lets them reach the caller.

@@ -8,7 +8,7 @@ Imports Pelvera.DocKIT.Utilities.Data
 Imports Pelvera.DocKIT.Utilities.TaxonomyManagement
 Imports sp2013 = Pelvera.DocKIT.Utilities.WebManagement
 
-Namespace c
+Namespace SoapServices
 
     Partial Friend Class SoapWebOperations
 

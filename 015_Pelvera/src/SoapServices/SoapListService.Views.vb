@@ -3,7 +3,7 @@ Imports System.Xml
 Imports Pelvera.Dockit
 Imports Pelvera.DocKIT.Utilities
 
-Namespace c
+Namespace SoapServices
     Partial Class SoapListService
         'This method is used to get views in the specified list through the View web service GetViewCollection method.
         Friend Async Function TraverseViews(ByVal listInfo As ISPListInfo, ByVal onViewReceived As Func(Of SPViewInfo, Task), ByVal cancellationToken As CancellationToken) As Task

@@ -3,7 +3,7 @@ Imports System.Xml
 Imports Pelvera.Dockit
 Imports Pelvera.DocKIT.Utilities
 
-Namespace c
+Namespace SoapServices
     Partial Class SoapListService
 
         'Get the Version History information of a list item by calling GetVersions method of Web service Versions.

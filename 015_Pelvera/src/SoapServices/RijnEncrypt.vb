@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.Security.Cryptography
 Imports System.Text
 
-Namespace c
+Namespace SoapServices
 Friend Class RijnEncrypt
 
     ''' <summary>

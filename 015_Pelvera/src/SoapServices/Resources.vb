@@ -1,4 +1,4 @@
-Namespace c
+Namespace SoapServices
     ''' <summary>
     ''' Service paths, reply attribute names, request fragments and log texts of the web, list
     ''' template and taxonomy readers. The five list template attributes are the ones the list

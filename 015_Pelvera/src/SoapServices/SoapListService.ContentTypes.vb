@@ -3,7 +3,7 @@ Imports Pelvera.DocKIT.Utilities
 
 Imports System.Threading
 Imports System.Xml
-Namespace c
+Namespace SoapServices
     Partial Class SoapListService
         'Get content types in the specified lists by using the GetListContentTypes method of Webservice Lists.
         Friend Async Function TraverseContentTypes(ByVal listInfo As ISPListInfo, ByVal onListContentTypeReceived As Func(Of ISPContentTypeInfo, Task), ByVal cancellationToken As CancellationToken) As Task
