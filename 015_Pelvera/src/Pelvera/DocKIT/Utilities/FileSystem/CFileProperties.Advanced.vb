@@ -11,7 +11,7 @@ Partial Friend Class CFileProperties
     Private Function GetSummaryAndAdvancedProperties(ByVal filename As String) As IFSAdvancedProperties
         Dim FProp As New CFileProperties
         Dim IStg As IPropertySetStorage = Nothing
-        Dim hr As Integer = a.MSStorageIO.StgOpenStorageEx(filename, &H10, &H4, 0, 0, 0, IID_IPropertySetStorage, IStg)
+        Dim hr As Integer = FileParsers.MSStorageIO.StgOpenStorageEx(filename, &H10, &H4, 0, 0, 0, IID_IPropertySetStorage, IStg)
         If hr <> 0 Then
             Throw New Exception(String.Format(KDocProperties.PropertiesReadError, CType(hr, StorageHResults).ToString(), hr))
         End If

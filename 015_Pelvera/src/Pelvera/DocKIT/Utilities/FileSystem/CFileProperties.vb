@@ -55,7 +55,7 @@ Partial Friend Class CFileProperties
     Private a_intProperty_CharacterCountWithSpaces As Integer
     Private a_objImage As Bitmap
     Private a_objMetadata As System.Drawing.Imaging.Metafile
-    Private a_objXmlParser As New a.OpenXmlDocument
+    Private a_objXmlParser As New FileParsers.OpenXmlDocument
     Private a_objBinaryReader As IO.BinaryReader
     ''' <summary>
     ''' These Guids are built in every constructor run, so an invalid constant makes every New
@@ -516,7 +516,7 @@ Partial Friend Class CFileProperties
     Private Function GetMetafileSpecialProperties(ByVal filename As String) As IDictionary(Of String, Object)
         Dim d = New Dictionary(Of String, Object)
         Try
-            Dim imgg As New a.PictureDescriptor(filename)
+            Dim imgg As New FileParsers.PictureDescriptor(filename)
             d.Add(KDocProperties.ImageProperty_Width, imgg.Width)
             d.Add(KDocProperties.ImageProperty_Height, imgg.Height)
             d.Add(KDocProperties.ImageProperty_Dimensions, imgg.Dimensions)
@@ -535,7 +535,7 @@ Partial Friend Class CFileProperties
     Private Function GetPSDSpecialProperties(ByVal filename As String) As IDictionary(Of String, Object)
         Dim d = New Dictionary(Of String, Object)
         Try
-            Dim imgg As New a.XmpMetadata(filename)
+            Dim imgg As New FileParsers.XmpMetadata(filename)
             d.Add(KDocProperties.ImageProperty_Width, imgg.Width)
             d.Add(KDocProperties.ImageProperty_Height, imgg.Height)
             d.Add(KDocProperties.ImageProperty_HorizontalResolution, imgg.HorizontalResolution)
@@ -553,7 +553,7 @@ Partial Friend Class CFileProperties
     Private Function GetAIDocumentSpecialProperties(ByVal filename As String) As IDictionary(Of String, Object)
         Dim d = New Dictionary(Of String, Object)
         Try
-            Dim imgg As New a.CustomOpenXml(filename)
+            Dim imgg As New FileParsers.CustomOpenXml(filename)
             d.Add(KDocProperties.ImageProperty_DateTimeCreated, imgg.DateTimeOriginal)
             d.Add(KDocProperties.ImageProperty_DateTimeMadified, imgg.DateTimeModified)
             d.Add(KDocProperties.ImageProperty_CreationSoftware, imgg.CreationSoftware)
@@ -570,7 +570,7 @@ Partial Friend Class CFileProperties
         Dim d As IDictionary(Of String, Object) = New Dictionary(Of String, Object)
         Try
 
-            Dim imgp As New a.ImageHandler(filename)
+            Dim imgp As New FileParsers.ImageHandler(filename)
             d.Add(KDocProperties.ImageProperty_Artist, imgp.Artist)
             d.Add(KDocProperties.ImageProperty_BitsPerSample, imgp.BitsPerSample.ToString)
             d.Add(KDocProperties.ImageProperty_Brightness, imgp.Brightness)
@@ -778,7 +778,7 @@ Partial Friend Class CFileProperties
     Private Function GetEMLSpecialProperties(ByVal filename As String) As IDictionary(Of String, Object)
         Dim d = New Dictionary(Of String, Object)
         Try
-            Dim eml As New a.EmlFileReader(filename)
+            Dim eml As New FileParsers.EmlFileReader(filename)
             d.Add(KDocProperties.EMLProperty_AttachmentCount, eml.AttachmentCount)
             d.Add(KDocProperties.EMLProperty_BccCount, eml.BccCount)
             d.Add(KDocProperties.EMLProperty_Body, eml.Body)
@@ -829,7 +829,7 @@ Partial Friend Class CFileProperties
     Private Function GetPDFSpecialProperties(ByVal filename As String) As IDictionary(Of String, Object)
         Dim d As IDictionary(Of String, Object) = New Dictionary(Of String, Object)
         Try
-            Dim pdfFile As New a.PDFInfo(filename)
+            Dim pdfFile As New FileParsers.PDFInfo(filename)
             ' Page height, width, size and orientation describe page index 0 only.
             Dim PageIndex As Integer = 0
             d.Add(KDocProperties.PDFProperty_Author, pdfFile.Author)
@@ -861,7 +861,7 @@ Partial Friend Class CFileProperties
     Private Function GetWMASpecialProperties(ByVal filename As String) As IDictionary(Of String, Object)
         Dim d = New Dictionary(Of String, Object)
         Try
-            Dim wma As New a.WMAV(filename)
+            Dim wma As New FileParsers.WMAV(filename)
             d.Add(KDocProperties.WMAVProperty_Album, wma.album)
             d.Add(KDocProperties.WMAVProperty_Copyright, wma.copyright)
             d.Add(KDocProperties.WMAVProperty_Genre, wma.genre)
@@ -878,7 +878,7 @@ Partial Friend Class CFileProperties
     Private Function GetMP3SpecialProperties(ByVal filename As String) As IDictionary(Of String, Object)
         Dim d = New Dictionary(Of String, Object)
         Try
-            Dim mp3File As New a.MP3(filename)
+            Dim mp3File As New FileParsers.MP3(filename)
             ' The WMAV keys are reused so that MP3 and WMA/WMV results share names.
             d.Add(KDocProperties.WMAVProperty_Album, mp3File.album)
             d.Add(KDocProperties.WMAVProperty_Genre, mp3File.genre)
@@ -893,7 +893,7 @@ Partial Friend Class CFileProperties
     Private Function GetMSGSpecialProperties(ByVal filename As String) As IDictionary(Of String, Object)
         Dim d As IDictionary(Of String, Object) = New Dictionary(Of String, Object)
         Try
-            Dim msg As New a.TNEFReader(filename)
+            Dim msg As New FileParsers.TNEFReader(filename)
             d.Add(KDocProperties.EMLProperty_AttachmentCount, msg.AttachmentCount)
             d.Add(KDocProperties.EMLProperty_Body, msg.Body)
             d.Add(KDocProperties.EMLProperty_CcCount, msg.ccCount)
@@ -965,7 +965,7 @@ Partial Friend Class CFileProperties
     Private Function GetPackageSpecialProperties(ByVal filename As String) As IDictionary(Of String, Object)
         Dim d = New Dictionary(Of String, Object)
         Try
-            Dim pak As New a.DocumentCompressionInfo(filename)
+            Dim pak As New FileParsers.DocumentCompressionInfo(filename)
             d.Add(KDocProperties.PackageProperty_FileNames, pak.FileNames)
             d.Add(KDocProperties.PackageProperty_FileCount, pak.FileCount)
             d.Add(KDocProperties.PackageProperty_LastModifiedDates, pak.LastModifiedDates)
@@ -984,7 +984,7 @@ Partial Friend Class CFileProperties
         Try
             ' BMP, GIF, TIF, TIFF and DXF all read through ImageInfo and differ only in their key
             ' prefix.
-            Dim obj As New a.OpenDocumentProperties(filename)
+            Dim obj As New FileParsers.OpenDocumentProperties(filename)
             d.Add(KDocProperties.BMPProperty_Author, obj.Author)
             d.Add(KDocProperties.BMPProperty_Comment, obj.Comment)
             d.Add(KDocProperties.BMPProperty_CreationDate, obj.CreationDate)
@@ -1003,7 +1003,7 @@ Partial Friend Class CFileProperties
     Private Function GetGIFSpecialProperties(ByVal filename As String) As IDictionary(Of String, Object)
         Dim d = New Dictionary(Of String, Object)
         Try
-            Dim obj As New a.OpenDocumentProperties(filename)
+            Dim obj As New FileParsers.OpenDocumentProperties(filename)
             d.Add(KDocProperties.GIFProperty_Author, obj.Author)
             d.Add(KDocProperties.GIFProperty_Comment, obj.Comment)
             d.Add(KDocProperties.GIFProperty_CreationDate, obj.CreationDate)
@@ -1022,7 +1022,7 @@ Partial Friend Class CFileProperties
     Private Function GetTIFSpecialProperties(ByVal filename As String) As IDictionary(Of String, Object)
         Dim d = New Dictionary(Of String, Object)
         Try
-            Dim obj As New a.OpenDocumentProperties(filename)
+            Dim obj As New FileParsers.OpenDocumentProperties(filename)
             d.Add(KDocProperties.TIFProperty_Author, obj.Author)
             d.Add(KDocProperties.TIFProperty_Comment, obj.Comment)
             d.Add(KDocProperties.TIFProperty_CreationDate, obj.CreationDate)
@@ -1041,7 +1041,7 @@ Partial Friend Class CFileProperties
     Private Function GetTIFFSpecialProperties(ByVal filename As String) As IDictionary(Of String, Object)
         Dim d = New Dictionary(Of String, Object)
         Try
-            Dim obj As New a.OpenDocumentProperties(filename)
+            Dim obj As New FileParsers.OpenDocumentProperties(filename)
             d.Add(KDocProperties.TIFFProperty_Author, obj.Author)
             d.Add(KDocProperties.TIFFProperty_Comment, obj.Comment)
             d.Add(KDocProperties.TIFFProperty_CreationDate, obj.CreationDate)
@@ -1060,7 +1060,7 @@ Partial Friend Class CFileProperties
     Private Function GetDXFSpecialProperties(ByVal filename As String) As IDictionary(Of String, Object)
         Dim d = New Dictionary(Of String, Object)
         Try
-            Dim obj As New a.OpenDocumentProperties(filename)
+            Dim obj As New FileParsers.OpenDocumentProperties(filename)
             d.Add(KDocProperties.DXFProperty_Author, obj.Author)
             d.Add(KDocProperties.DXFProperty_Comment, obj.Comment)
             d.Add(KDocProperties.DXFProperty_CreationDate, obj.CreationDate)
@@ -1160,7 +1160,7 @@ Partial Friend Class CFileProperties
 
             Dim hr As Integer = 0
 
-            hr = a.MSStorageIO.StgOpenStorageEx(sFileName, PSSTGM_READ, STGFMT_ANY, reserved0, reserved1, reserved2, IID_IPropertySetStorage, IStg)
+            hr = FileParsers.MSStorageIO.StgOpenStorageEx(sFileName, PSSTGM_READ, STGFMT_ANY, reserved0, reserved1, reserved2, IID_IPropertySetStorage, IStg)
             ' Any nonzero HRESULT from the open throws. The message carries the StorageHResults
             ' name, or the bare number when the value is not in that enum.
             If hr <> 0 Then
@@ -1299,7 +1299,7 @@ Partial Friend Class CFileProperties
 
             Dim hr As Integer = 0
 
-            hr = a.MSStorageIO.StgOpenStorageEx(sFileName, PSSTGM_READ, STGFMT_ANY, reserved0, reserved1, reserved2, IID_IPropertySetStorage, IStg)
+            hr = FileParsers.MSStorageIO.StgOpenStorageEx(sFileName, PSSTGM_READ, STGFMT_ANY, reserved0, reserved1, reserved2, IID_IPropertySetStorage, IStg)
             ' Any nonzero HRESULT from the open throws. Every extension not routed elsewhere ends
             ' here, so a file this call cannot open makes GetSummaryProperties fail.
             If hr <> 0 Then
@@ -1437,7 +1437,7 @@ Partial Friend Class CFileProperties
 
     Private Function GetWMAorWMVSummary(ByVal Filename As String) As IFSSummaryProperties
         Try
-            Dim wmv As New a.WMAV(Filename)
+            Dim wmv As New FileParsers.WMAV(Filename)
             Dim wmas As New CFileProperties
             wmas.Author = wmv.artist
             ' The WMA/WMV description goes into Keywords, not Comments.
@@ -1452,7 +1452,7 @@ Partial Friend Class CFileProperties
 
     Private Function GetMP3Summary(ByVal Filename As String) As IFSSummaryProperties
         Try
-            Dim wmv As New a.MP3(Filename)
+            Dim wmv As New FileParsers.MP3(Filename)
             Dim wmas As New CFileProperties
             wmas.Author = wmv.artist
             ' The MP3 comment goes into Comments.

@@ -18,7 +18,7 @@ Public Class FSFile
 
     Private oMetaDataExtractor As CFileProperties = New CFileProperties
     Private sFilePath As String = String.Empty
-    Private oCustomPropertiesReader As a.UserDefinedProperties = New a.UserDefinedProperties
+    Private oCustomPropertiesReader As FileParsers.UserDefinedProperties = New FileParsers.UserDefinedProperties
 
 #End Region
 
@@ -82,7 +82,7 @@ Public Class FSFile
         Dim bIsFileOpened As Boolean = True
         Try
             Dim iProperty As IPropertySetStorage = Nothing
-            Dim iid As Guid = a.MSStorageIO.IID_IPropertySetStorage()
+            Dim iid As Guid = FileParsers.MSStorageIO.IID_IPropertySetStorage()
             Dim file As String = filename
             ' Direct and Read are both zero, so mode is only the ShareExclusive bit, &H10. Nobody
             ' else may hold the file while it is probed.
@@ -92,7 +92,7 @@ Public Class FSFile
             Dim reserved1 As Integer = 0
             Dim reserved2 As Integer = 0
             Dim reserved4 As Integer = 0
-            Dim iResult As Integer = a.MSStorageIO.StgOpenStorageEx(file, mode, attrib, reserved1, reserved2, reserved4, iid, iProperty)
+            Dim iResult As Integer = FileParsers.MSStorageIO.StgOpenStorageEx(file, mode, attrib, reserved1, reserved2, reserved4, iid, iProperty)
 
             If iResult <> 0 Then
                 bIsFileOpened = False

@@ -33,7 +33,7 @@ Namespace Pelvera.DocKIT.Utilities.FileSystem.OleStorage
 
         Public Sub New(fileName As String, mode As Modes)
             _mode = mode
-            Dim hr As Integer = a.MSStorageIO.StgOpenStorage(fileName, Nothing, mode, 0, 0, _storage)
+            Dim hr As Integer = FileParsers.MSStorageIO.StgOpenStorage(fileName, Nothing, mode, 0, 0, _storage)
             If hr <> 0 Then Marshal.ThrowExceptionForHR(hr)
         End Sub
 

@@ -8,7 +8,7 @@ Imports System.Collections.Specialized
 Imports Pelvera.DocKIT.Core.Logging
 Imports System.Text.RegularExpressions
 
-Namespace a
+Namespace FileParsers
 ''' <summary>
 ''' Parses the header blocks of a saved message into a MailMessage, fills its address lists from
 ''' those headers, and copies the results into private fields once, during construction. The public

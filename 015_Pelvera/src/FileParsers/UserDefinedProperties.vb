@@ -1,6 +1,6 @@
 Imports Pelvera.DocKIT.Utilities.FileSystem
 Imports Pelvera.DocKIT.Core.Logging
-Namespace a
+Namespace FileParsers
         ''' <summary>
         ''' Reads custom properties. Files whose extension is listed in XmlDocumentType go through
         ''' the OpenXml reader, and all others go through the compound-file property set storage.

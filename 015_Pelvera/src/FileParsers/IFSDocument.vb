@@ -1,4 +1,4 @@
-Namespace a
+Namespace FileParsers
     Friend Interface IFSDocument
         Property CustomProperties() As Pelvera.DocKIT.Utilities.FileSystem.IFSCustomProperties
         Property IsOleFile As String

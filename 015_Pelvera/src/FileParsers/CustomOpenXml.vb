@@ -1,6 +1,6 @@
 Imports System.Xml
 Imports Pelvera.DocKIT.Core.Logging
-Namespace a
+Namespace FileParsers
 	Class CustomOpenXml
 #Region "Variables"
 		Private mDocumentProperty As String = String.Empty

@@ -1,6 +1,6 @@
 Imports Pelvera.BrivoLix.Core.Logging
 
-Namespace a
+Namespace FileParsers
 ''' <summary>
 ''' Reads document metadata from one XML entry inside a zip package. Every field starts as an empty
 ''' string, so a missing entry or element leaves that property empty.

@@ -1,4 +1,4 @@
-Namespace a
+Namespace FileParsers
     ' The encoded string table of the mail reader is not part of these sources. Each getter the
     ' files call is declared so that they compile; nothing is decoded, so each returns an empty
     ' string.

@@ -1,4 +1,4 @@
-Namespace a
+Namespace FileParsers
 ''' <summary>
 ''' Holds the ole32 structured storage entry points and the interface ID needed to open property
 ''' sets.

@@ -1,6 +1,6 @@
 Imports Pelvera.BrivoLix.Core.Logging
 
-Namespace a
+Namespace FileParsers
 ''' <summary>
 ''' Summarizes a zip package as flat strings. Each entry is listed by name, followed by a separator
 ''' and its value.

@@ -1,4 +1,4 @@
-Namespace a
+Namespace FileParsers
     ''' <summary>
     ''' The tag of an MP3 file: the text frames of an ID3v2 tag at its start, else the ID3v1 tag in
     ''' its last 128 bytes.

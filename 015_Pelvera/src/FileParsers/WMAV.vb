@@ -1,4 +1,4 @@
-Namespace a
+Namespace FileParsers
     ''' <summary>
     ''' The tags of a Windows Media audio or video file, read from the content description and
     ''' extended content description objects of its ASF header.

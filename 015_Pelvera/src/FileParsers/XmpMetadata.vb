@@ -1,6 +1,6 @@
 Imports System.Xml
 
-Namespace a
+Namespace FileParsers
 ''' <summary>
 ''' Reads the whole file as ASCII text, cuts out the first XMP packet and keeps selected
 ''' rdf:Description child values as raw strings.

@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.Xml
 Imports Pelvera.DocKIT.Utilities.FileSystem
 
-Namespace a
+Namespace FileParsers
 
     ''' <summary>
     ''' Holds the summary, advanced and custom property sets for one file. The nested

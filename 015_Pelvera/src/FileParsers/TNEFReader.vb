@@ -1,7 +1,7 @@
 Imports System.Net.Mail
 Imports System.IO
 
-Namespace a
+Namespace FileParsers
 ''' <summary>
 ''' Reads a saved message file once, in the constructor, into the fields below; the properties only
 ''' return what was collected then. Address properties prefer values from the transport header block

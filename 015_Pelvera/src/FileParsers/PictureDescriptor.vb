@@ -5,7 +5,7 @@ Imports System.Text
 Imports System.Runtime.InteropServices
 Imports Pelvera.DocKIT.Core.Logging
 
-Namespace a
+Namespace FileParsers
 <System.Runtime.InteropServices.ComVisibleAttribute(False)>
 Friend Class PictureDescriptor
     Implements IDisposable

@@ -2,7 +2,7 @@ Imports System.Drawing
 Imports System.Drawing.Imaging
 Imports Pelvera.DocKIT.Core.Logging
 
-Namespace a
+Namespace FileParsers
 
     ''' <summary>
     ''' Wraps one GDI+ Bitmap loaded from a file and reads or writes its property items by numeric

@@ -5,7 +5,7 @@ Imports System.Runtime.CompilerServices
 Imports System.Text
 Imports Pelvera.DocKIT.Core.Logging
 
-Namespace a
+Namespace FileParsers
     ''' <summary>
     ''' Wraps the PDFFile and Document opened for one file name. Getters log read errors and return
     ''' defaults. Setters write straight to Document.Info or Document with no error handling, and
