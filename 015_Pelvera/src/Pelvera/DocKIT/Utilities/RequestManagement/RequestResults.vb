@@ -18,9 +18,9 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
         Public BaseType As Integer
         Public ListUrl As String
         ''' <summary>How many items of the page are still to come, this one included.</summary>
-        Public vu As Integer
+        Public RemainingItemCount As Integer
         ''' <summary>Whether another page follows.</summary>
-        Public MgHX1 As Boolean
+        Public HasNextPage As Boolean
         Public ListItemNode As XmlElement
         ''' <summary>The page's rows as a data set, for DataRow results.</summary>
         Public MetadataSet As DataSet
@@ -39,7 +39,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
         Inherits RequestResult
         Public ReadOnly ListItemNode As XmlElement
         ''' <summary>The number of items of the page.</summary>
-        Public vu As Integer
+        Public PageItemCount As Integer
         Public Sub New(itemNode As XmlElement)
             ListItemNode = itemNode
         End Sub

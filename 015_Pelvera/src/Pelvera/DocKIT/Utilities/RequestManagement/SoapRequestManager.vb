@@ -961,7 +961,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                                         ' row is given the full page item count.
                                         For Each itemNode As XmlElement In dataNode.ChildNodes
                                             Dim rawResult As New ListItemRequestResultEx(itemNode)
-                                            rawResult.vu = Me._pageItemCount
+                                            rawResult.PageItemCount = Me._pageItemCount
                                             Await Me._collectRequest.OnCollect(rawResult)
                                         Next
 
@@ -1077,8 +1077,8 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                                                 ' index counts the items already reported on this
                                                 ' page. With a page of 50, the first reported item
                                                 ' gets 50 and the next one 49.
-                                                result.vu = Me._pageItemCount - index
-                                                result.MgHX1 = Me._hasNextPage
+                                                result.RemainingItemCount = Me._pageItemCount - index
+                                                result.HasNextPage = Me._hasNextPage
                                                 result.ListItemNode = itemNode
 
                                                 ' Ignored items go to OnIgnore and do not advance
