@@ -25,7 +25,7 @@ Namespace Pelvera.DocKIT.Utilities
     ''' The file whose history this holds. Every URL, list, locale and time zone below is read from
     ''' it, so it must be set before any member runs.
     ''' </summary>
-    Dim _affius As SPFile
+    Dim _file As SPFile
     Dim _dataloaded As Boolean = True
     ''' <summary>
     ''' One entry per field per history node. It is Nothing until PopulateFieldVersionParallel runs,
@@ -42,7 +42,7 @@ Namespace Pelvera.DocKIT.Utilities
     ''' </summary>
     Dim lockforhash As New Object
     Friend Sub New(ByVal file As SPFile)
-      _affius = file
+      _file = file
     End Sub
 
     ''' <summary>
@@ -67,11 +67,11 @@ Namespace Pelvera.DocKIT.Utilities
         If versionresult.VersionNode IsNot Nothing Then
           If versionresult.VersionNode.HasAttribute(DockitResources.version_Version_Column) Then
             If Not versionresult.VersionNode.Attributes.Item(DockitResources.version_Version_Column).Value.StartsWith(DockitResources.version_Default) Then
-              Me.InnerList.Add(New SPFileVersion(versionresult.VersionNode, versionresult.Properties, _affius))
+              Me.InnerList.Add(New SPFileVersion(versionresult.VersionNode, versionresult.Properties, _file))
             End If
           End If
         Else
-          Me.InnerList.Add(New SPFileVersion(versionresult.FileVersion, _affius))
+          Me.InnerList.Add(New SPFileVersion(versionresult.FileVersion, _file))
         End If
       Catch ex As Exception
         ' A failing version is logged and dropped, and the rest of the collection is unaffected.
@@ -80,55 +80,55 @@ Namespace Pelvera.DocKIT.Utilities
     End Function
     Public ReadOnly Property FileUrl As String Implements Pelvera.DocKIT.Utilities.RequestManagement.IVersionCollectRequest.FileUrl
       Get
-        Dim serveruri As New Uri(_affius.AbsoluteUrl)
-        Return _affius.AbsoluteUrl.Substring(serveruri.GetLeftPart(UriPartial.Authority).Length)
+        Dim serveruri As New Uri(_file.AbsoluteUrl)
+        Return _file.AbsoluteUrl.Substring(serveruri.GetLeftPart(UriPartial.Authority).Length)
       End Get
     End Property
 
     Public ReadOnly Property FolderUrl As String Implements Pelvera.DocKIT.Utilities.RequestManagement.IVersionCollectRequest.FolderUrl
       Get
-        Return _affius.ContainingList.AbsoluteUrl
+        Return _file.ContainingList.AbsoluteUrl
       End Get
     End Property
 
     Public ReadOnly Property ItemID As Integer Implements Pelvera.DocKIT.Utilities.RequestManagement.IVersionCollectRequest.ItemID
       Get
-        Return _affius.ID
+        Return _file.ID
       End Get
     End Property
 
     Public ReadOnly Property ListTemplate As Integer Implements Pelvera.DocKIT.Utilities.RequestManagement.IVersionCollectRequest.ListTemplate
       Get
-        Return _affius.ContainingList.ServerTemplate
+        Return _file.ContainingList.ServerTemplate
       End Get
     End Property
 
     Public ReadOnly Property RelativeUrl As String Implements Pelvera.DocKIT.Utilities.RequestManagement.IVersionCollectRequest.RelativeUrl
       Get
-        Return _affius.Url
+        Return _file.Url
       End Get
     End Property
 
     Public ReadOnly Property ServerRelativeUrl As String Implements Pelvera.DocKIT.Utilities.RequestManagement.IVersionCollectRequest.ServerRelativeUrl
       Get
         ' Family above 0 uses OriginalServerRelativeUrl, and other families use ServerRelativeUrl.
-        If (_affius.ContainingList.ParentWeb.Version.Family > 0) Then
-          Return _affius.ContainingList.OriginalServerRelativeUrl
+        If (_file.ContainingList.ParentWeb.Version.Family > 0) Then
+          Return _file.ContainingList.OriginalServerRelativeUrl
         Else
-          Return _affius.ContainingList.ServerRelativeUrl
+          Return _file.ContainingList.ServerRelativeUrl
         End If
       End Get
     End Property
 
     Public ReadOnly Property ListGuid As Guid Implements Pelvera.DocKIT.Utilities.RequestManagement.IVersionCollectRequest.ListGuid
       Get
-        Return _affius.ContainingList.ID
+        Return _file.ContainingList.ID
       End Get
     End Property
 
     Public ReadOnly Property Url As String Implements Pelvera.DocKIT.Utilities.RequestManagement.IVersionCollectRequest.Url
       Get
-        Return _affius.ParentWeb.Url
+        Return _file.ParentWeb.Url
       End Get
     End Property
 
@@ -146,20 +146,20 @@ Namespace Pelvera.DocKIT.Utilities
       ' Finally holds the previous node's value and the current UTC time.
       For Each xnnode As XmlElement In xNode.ChildNodes
         Try
-          ModifiedDate = RpcRequestManager.GetDateObject(xnnode.Attributes(DockitResources.version_MODIFIED).Value, New System.Globalization.CultureInfo(_affius.ContainingList.Locale))
+          ModifiedDate = RpcRequestManager.GetDateObject(xnnode.Attributes(DockitResources.version_MODIFIED).Value, New System.Globalization.CultureInfo(_file.ContainingList.Locale))
           fieldvalue = CStr(IIf(xnnode.Attributes(fieldname).Value IsNot DBNull.Value, xnnode.Attributes(fieldname).Value, ""))
           If Not String.Equals(fieldname, DockitResources.XFile_Modified, StringComparison.InvariantCultureIgnoreCase) Then
             Dim modified As DateTime = DateTime.MinValue
-            DateTime.TryParse(fieldvalue, New Globalization.CultureInfo(_affius.ContainingList.Locale),
+            DateTime.TryParse(fieldvalue, New Globalization.CultureInfo(_file.ContainingList.Locale),
                                   Globalization.DateTimeStyles.None, modified)
             ' This shifts the parsed time forward by the list's TimeZone minutes: with TimeZone
             ' 60, 10:00 becomes 11:00. An unparseable value stays at DateTime.MinValue, and a
             ' negative TimeZone then makes AddMinutes throw, which the catch logs.
-            fieldvalue = modified.AddMinutes(_affius.ContainingList.TimeZone).ToString(New Globalization.CultureInfo(_affius.ContainingList.Locale).DateTimeFormat)
+            fieldvalue = modified.AddMinutes(_file.ContainingList.TimeZone).ToString(New Globalization.CultureInfo(_file.ContainingList.Locale).DateTimeFormat)
           Else
             ' For the XFile_Modified field the node's own value is ignored, and every entry gets
             ' the file's TimeCreated.
-            fieldvalue = _affius.TimeCreated.ToString(New Globalization.CultureInfo(_affius.ContainingList.Locale).DateTimeFormat)
+            fieldvalue = _file.TimeCreated.ToString(New Globalization.CultureInfo(_file.ContainingList.Locale).DateTimeFormat)
           End If
 
           Continue For
@@ -195,7 +195,7 @@ Namespace Pelvera.DocKIT.Utilities
       End If
       For Each xnnode As XmlElement In xNode.ChildNodes
         Try
-          ModifiedDate = RpcRequestManager.GetDateObject(xnnode.Attributes(DockitResources.version_MODIFIED).Value, New System.Globalization.CultureInfo(_affius.ContainingList.Locale))
+          ModifiedDate = RpcRequestManager.GetDateObject(xnnode.Attributes(DockitResources.version_MODIFIED).Value, New System.Globalization.CultureInfo(_file.ContainingList.Locale))
           ' Multi-line text and enhanced rich text are read from their own attributes, not from
           ' the attribute named by fieldname.
           If String.Equals(fieldname, DockitResources.version_MultipleLineOfText, StringComparison.InvariantCultureIgnoreCase) Then
@@ -217,15 +217,15 @@ Namespace Pelvera.DocKIT.Utilities
               fieldvalue = SPFile.TrimTaggedID(untouchedvalue)
 
               If String.Equals(field.Format, DockitResources.DateOnly, StringComparison.InvariantCultureIgnoreCase) Then
-                Dim culture As New System.Globalization.CultureInfo(_affius.ContainingList.Locale, False)
+                Dim culture As New System.Globalization.CultureInfo(_file.ContainingList.Locale, False)
                 Dim dt As DateTime = RpcRequestManager.GetDateObject(fieldvalue, culture)
                 ' Date-only values move by -(TimeZone - 60) minutes: TimeZone 120 moves them back
                 ' 60 minutes, and TimeZone 60 leaves them unchanged. Only the short date is kept.
                 ' Full date-time values below get no shift here.
-                dt = dt.AddMinutes(-(_affius.ContainingList.TimeZone - 60))
+                dt = dt.AddMinutes(-(_file.ContainingList.TimeZone - 60))
                 fieldvalue = dt.ToString(culture.DateTimeFormat.ShortDatePattern)
               Else
-                Dim culture As New System.Globalization.CultureInfo(_affius.ContainingList.Locale, False)
+                Dim culture As New System.Globalization.CultureInfo(_file.ContainingList.Locale, False)
                 Dim dt As DateTime = RpcRequestManager.GetDateObject(fieldvalue, culture)
                 fieldvalue = dt.ToString(culture.DateTimeFormat)
               End If
@@ -237,10 +237,10 @@ Namespace Pelvera.DocKIT.Utilities
               ' tag-stripped text.
               Select Case field.ResultType
                 Case DockitResources.DateTime_Type
-                  Dim culture As New System.Globalization.CultureInfo(_affius.ContainingList.Locale, False)
+                  Dim culture As New System.Globalization.CultureInfo(_file.ContainingList.Locale, False)
                   Dim dt As DateTime = RpcRequestManager.GetDateObject(fieldvalue, culture)
                   If String.Equals(field.Format, DockitResources.DateOnly, StringComparison.InvariantCultureIgnoreCase) Then
-                    dt = dt.AddMinutes(-(_affius.ContainingList.TimeZone - 60))
+                    dt = dt.AddMinutes(-(_file.ContainingList.TimeZone - 60))
                     fieldvalue = dt.ToString(culture.DateTimeFormat.ShortDatePattern)
                   Else
                     fieldvalue = dt.ToString(culture.DateTimeFormat)
@@ -250,7 +250,7 @@ Namespace Pelvera.DocKIT.Utilities
             Case DockitResources.User_Type
               ' The SOAP parser extracts the user part, then GetSingleUser turns an ID into a
               ' login name where it can.
-              fieldvalue = _affius.ParentWeb.RequestManager.Soap.ParseUserValueFromListItemVersionResult(fieldvalue)
+              fieldvalue = _file.ParentWeb.RequestManager.Soap.ParseUserValueFromListItemVersionResult(fieldvalue)
               fieldvalue = GetSingleUser(fieldvalue)
             Case DockitResources.UserMulti_Type
               fieldvalue = GetMultiUserEx(fieldvalue)
@@ -291,26 +291,26 @@ Namespace Pelvera.DocKIT.Utilities
         Finally
           Dim fieldInternalName As String = RpcText.GetRpcInternalName(fieldname)
           If fieldname = DockitResources.version_ApprovalStatus Then
-            If _affius.ContainingList.ModerationStatusTable IsNot Nothing Then
+            If _file.ContainingList.ModerationStatusTable IsNot Nothing Then
               ' Each status text is looked up by the number the code pairs with it in
               ' ModerationStatusTable, falling back to the key for 2 and then to an empty string.
               ' Text matching none of the cases passes through unchanged.
               Select Case fieldvalue
                 Case DockitResources.Modified_With_No_Content_Approval_Status_Text
-                  fieldvalue = CStr(IIf(_affius.ContainingList.ModerationStatusTable.ContainsValue(0), _affius.ContainingList.ModerationStatusTable.Where(Function(x) x.Value = 0).FirstOrDefault().Key,
-                                        CStr(IIf(_affius.ContainingList.ModerationStatusTable.ContainsValue(2), _affius.ContainingList.ModerationStatusTable.Where(Function(x) x.Value = 2).FirstOrDefault().Key, String.Empty))))
+                  fieldvalue = CStr(IIf(_file.ContainingList.ModerationStatusTable.ContainsValue(0), _file.ContainingList.ModerationStatusTable.Where(Function(x) x.Value = 0).FirstOrDefault().Key,
+                                        CStr(IIf(_file.ContainingList.ModerationStatusTable.ContainsValue(2), _file.ContainingList.ModerationStatusTable.Where(Function(x) x.Value = 2).FirstOrDefault().Key, String.Empty))))
                 Case DockitResources.Approved_Approval_Status_Text
-                  fieldvalue = CStr(IIf(_affius.ContainingList.ModerationStatusTable.ContainsValue(1), _affius.ContainingList.ModerationStatusTable.Where(Function(x) x.Value = 1).FirstOrDefault().Key,
-                                        CStr(IIf(_affius.ContainingList.ModerationStatusTable.ContainsValue(2), _affius.ContainingList.ModerationStatusTable.Where(Function(x) x.Value = 2).FirstOrDefault().Key, String.Empty))))
+                  fieldvalue = CStr(IIf(_file.ContainingList.ModerationStatusTable.ContainsValue(1), _file.ContainingList.ModerationStatusTable.Where(Function(x) x.Value = 1).FirstOrDefault().Key,
+                                        CStr(IIf(_file.ContainingList.ModerationStatusTable.ContainsValue(2), _file.ContainingList.ModerationStatusTable.Where(Function(x) x.Value = 2).FirstOrDefault().Key, String.Empty))))
                 Case DockitResources.Pending_Approval_Status_Text
-                  fieldvalue = CStr(IIf(_affius.ContainingList.ModerationStatusTable.ContainsValue(2), _affius.ContainingList.ModerationStatusTable.Where(Function(x) x.Value = 2).FirstOrDefault().Key,
-                                         CStr(IIf(_affius.ContainingList.ModerationStatusTable.ContainsValue(2), _affius.ContainingList.ModerationStatusTable.Where(Function(x) x.Value = 2).FirstOrDefault().Key, String.Empty))))
+                  fieldvalue = CStr(IIf(_file.ContainingList.ModerationStatusTable.ContainsValue(2), _file.ContainingList.ModerationStatusTable.Where(Function(x) x.Value = 2).FirstOrDefault().Key,
+                                         CStr(IIf(_file.ContainingList.ModerationStatusTable.ContainsValue(2), _file.ContainingList.ModerationStatusTable.Where(Function(x) x.Value = 2).FirstOrDefault().Key, String.Empty))))
                 Case DockitResources.Rejected_Approval_Status_Text
-                  fieldvalue = CStr(IIf(_affius.ContainingList.ModerationStatusTable.ContainsValue(3), _affius.ContainingList.ModerationStatusTable.Where(Function(x) x.Value = 3).FirstOrDefault().Key,
-                                        CStr(IIf(_affius.ContainingList.ModerationStatusTable.ContainsValue(2), _affius.ContainingList.ModerationStatusTable.Where(Function(x) x.Value = 2).FirstOrDefault().Key, String.Empty))))
+                  fieldvalue = CStr(IIf(_file.ContainingList.ModerationStatusTable.ContainsValue(3), _file.ContainingList.ModerationStatusTable.Where(Function(x) x.Value = 3).FirstOrDefault().Key,
+                                        CStr(IIf(_file.ContainingList.ModerationStatusTable.ContainsValue(2), _file.ContainingList.ModerationStatusTable.Where(Function(x) x.Value = 2).FirstOrDefault().Key, String.Empty))))
                 Case DockitResources.Draft_Approval_Status_Text
-                  fieldvalue = CStr(IIf(_affius.ContainingList.ModerationStatusTable.ContainsValue(4), _affius.ContainingList.ModerationStatusTable.Where(Function(x) x.Value = 4).FirstOrDefault().Key,
-                                        CStr(IIf(_affius.ContainingList.ModerationStatusTable.ContainsValue(2), _affius.ContainingList.ModerationStatusTable.Where(Function(x) x.Value = 2).FirstOrDefault().Key, String.Empty))))
+                  fieldvalue = CStr(IIf(_file.ContainingList.ModerationStatusTable.ContainsValue(4), _file.ContainingList.ModerationStatusTable.Where(Function(x) x.Value = 4).FirstOrDefault().Key,
+                                        CStr(IIf(_file.ContainingList.ModerationStatusTable.ContainsValue(2), _file.ContainingList.ModerationStatusTable.Where(Function(x) x.Value = 2).FirstOrDefault().Key, String.Empty))))
               End Select
             Else
               ' Without a moderation table, each known status text maps to a fixed resource
@@ -485,13 +485,13 @@ Namespace Pelvera.DocKIT.Utilities
       Dim list As SPList = Nothing
       Dim listGuid As Guid = Nothing
       Dim itemID As String = String.Empty
-      web = _affius.ParentWeb
+      web = _file.ParentWeb
       fileurl = web.Url
-      list = _affius.ContainingList
+      list = _file.ContainingList
       listGuid = list.ID
       ' The item ID is read as text and converted with CInt for each request. A non-numeric ID
       ' throws and is logged.
-      itemID = _affius(DockitResources.ID).ToString()
+      itemID = _file(DockitResources.ID).ToString()
       _mdVersions = New List(Of MetadataVersions)
       Try
         ' Fields is non-generic, so it is cast to Object for Parallel.ForEach. The limit is twice
@@ -503,7 +503,7 @@ Namespace Pelvera.DocKIT.Utilities
             Dim soap As SoapRequestManager = Nothing
             Dim soapversionsdoc As XmlElement = Nothing
             Dim fieldname As String = String.Empty
-            soap = _affius.ParentWeb.RequestManager.Soap
+            soap = _file.ParentWeb.RequestManager.Soap
             ci = New System.Globalization.CultureInfo(list.Locale, False)
             soapversionsdoc = Nothing
             fieldname = RpcText.GetRpcInternalName(sysfield.InternalName)
@@ -542,11 +542,11 @@ Namespace Pelvera.DocKIT.Utilities
       Dim itemID As String = String.Empty
       Dim ci As Globalization.CultureInfo = System.Globalization.CultureInfo.InvariantCulture
       Try
-        fileurl = _affius.ParentWeb.Url
-        soap = _affius.ParentWeb.RequestManager.Soap
-        list = _affius.ContainingList
+        fileurl = _file.ParentWeb.Url
+        soap = _file.ParentWeb.RequestManager.Soap
+        list = _file.ContainingList
         listGuid = list.ID
-        itemID = _affius(DockitResources.ID).ToString()
+        itemID = _file(DockitResources.ID).ToString()
         ci = New System.Globalization.CultureInfo(list.Locale, False)
         For Each sysfield As SPField In list.Fields
           soapversionsdoc = Nothing
@@ -569,7 +569,7 @@ Namespace Pelvera.DocKIT.Utilities
             Try
               vertable = New Schema.ItemHistory.FieldVersionDataTable
               Me.ProcessRpcface(sysfield.InternalName, soapversionsdoc)
-              properties = _affius.Properties
+              properties = _file.Properties
 
               If properties IsNot Nothing Then
                 ' AssumeUniversal with AdjustToUniversal treats a value without an offset as UTC
@@ -645,11 +645,11 @@ Namespace Pelvera.DocKIT.Utilities
       Dim itemID As String = String.Empty
       Dim culture = System.Globalization.CultureInfo.InvariantCulture
       Try
-        fileurl = _affius.ParentWeb.Url
-        soap = _affius.ParentWeb.RequestManager.Soap
-        list = _affius.ContainingList
+        fileurl = _file.ParentWeb.Url
+        soap = _file.ParentWeb.RequestManager.Soap
+        list = _file.ContainingList
         listGuid = list.ID
-        itemID = _affius(DockitResources.ID).ToString()
+        itemID = _file(DockitResources.ID).ToString()
         culture = New System.Globalization.CultureInfo(list.Locale, False)
         For Each sysfield As SPField In list.Fields
           ' Or evaluates both sides. Either a non-date-time type or the MODIFIED field skips the
@@ -677,7 +677,7 @@ Namespace Pelvera.DocKIT.Utilities
             Try
               vertable = New Schema.ItemHistory.FieldVersionDataTable
               Me.ProcessRpcface(sysfield.InternalName, soapversionsdoc)
-              properties = _affius.Properties
+              properties = _file.Properties
 
               If properties IsNot Nothing Then
                 If properties.ContainsKey(DockitResources.version_Date_Modified_In_History) AndAlso DateTime.TryParse(CStr(properties.Item(DockitResources.version_Date_Modified_In_History)), culture, System.Globalization.DateTimeStyles.AdjustToUniversal Or System.Globalization.DateTimeStyles.AssumeUniversal, fielModifiedTime) Then
@@ -730,8 +730,8 @@ Namespace Pelvera.DocKIT.Utilities
       Dim list As SPList = Nothing
       Dim properties As Hashtable = Nothing
       Try
-        fileurl = _affius.ParentWeb.Url
-        list = _affius.ContainingList
+        fileurl = _file.ParentWeb.Url
+        list = _file.ContainingList
         For Each sysfield As SPField In list.Fields
           Dim fieldname As String
           Try
@@ -764,8 +764,8 @@ Namespace Pelvera.DocKIT.Utilities
       Dim fieldname As String = DockitResources.version_ApprovalStatus
       Dim soapversionsdoc As XmlElement = Nothing
       Try
-        web = _affius.ParentWeb
-        soapversionsdoc = web.RequestManager.Soap.GetVersionCollection(web.Url, _affius.ContainingList.ID, CInt(_affius(DockitResources.ID).ToString()), fieldname)
+        web = _file.ParentWeb
+        soapversionsdoc = web.RequestManager.Soap.GetVersionCollection(web.Url, _file.ContainingList.ID, CInt(_file(DockitResources.ID).ToString()), fieldname)
       Catch ex As Exception
         LogService.ActiveLogWriter.WriteError(Guid.Empty, DockitResources.CategoryLogistics, DockitResources.PopulateApproveStatuVersion, New String() {ex.Message})
       End Try
@@ -778,13 +778,13 @@ Namespace Pelvera.DocKIT.Utilities
         Try
           vertable = New Schema.ItemHistory.FieldVersionDataTable
           Me.ProcessRpcface(fieldname, soapversionsdoc)
-          properties = _affius.Properties
+          properties = _file.Properties
           If properties IsNot Nothing Then
             Try
               ' The number of history nodes is passed as the version ID to look up.
               Dim fieldvalue As String = Me.GetFieldValueByFilter(soapversionsdoc.ChildNodes.Count, vertable)
               If Not String.IsNullOrEmpty(fieldvalue) Then
-                properties(fieldname) = _affius.ContainingList.GetApprovalStatusText(CInt(fieldvalue))
+                properties(fieldname) = _file.ContainingList.GetApprovalStatusText(CInt(fieldvalue))
               End If
             Catch ex As Exception
               LogService.ActiveLogWriter.WriteError(Guid.Empty, DockitResources.CategoryLogistics, DockitResources.PopulateApproveStatuVersion, New String() {DockitResources.current_version, ex.Message, fieldname})
@@ -799,7 +799,7 @@ Namespace Pelvera.DocKIT.Utilities
               If properties IsNot Nothing Then
                 Dim fieldvalue As String = ""
                 If Not String.IsNullOrEmpty(fieldvalue) Then
-                  properties(fieldname) = _affius.ContainingList.GetApprovalStatusText(CInt(fieldvalue))
+                  properties(fieldname) = _file.ContainingList.GetApprovalStatusText(CInt(fieldvalue))
                 End If
                 versionCount += 1
               End If
@@ -827,8 +827,8 @@ Namespace Pelvera.DocKIT.Utilities
       Dim IsMultiChoiceField As Boolean = False
       Try
 
-        fileurl = _affius.ParentWeb.Url
-        list = _affius.ContainingList
+        fileurl = _file.ParentWeb.Url
+        list = _file.ContainingList
 
         For Each sysfield As SPField In list.Fields
           IsBooleanField = False
@@ -845,7 +845,7 @@ Namespace Pelvera.DocKIT.Utilities
               Dim properties As Hashtable = Nothing
               Dim fvalue As String = Nothing
               Dim prevValue As String = Nothing
-              properties = Me._affius.Properties
+              properties = Me._file.Properties
               If properties IsNot Nothing Then
 
                 'Update property with new value
@@ -944,7 +944,7 @@ Namespace Pelvera.DocKIT.Utilities
               fieldValues.Add(DockitResources.version_Guid_Display_Name, fieldValues(DockitResources.version_Guid).ToString())
             End If
             If fieldValues.ContainsKey(DockitResources.ContentTypeId) Then
-              Dim contentType As SPContentType = _affius.ContainingList.ContentTypes.GetContentTypeByID(fieldValues(DockitResources.ContentTypeId).ToString())
+              Dim contentType As SPContentType = _file.ContainingList.ContentTypes.GetContentTypeByID(fieldValues(DockitResources.ContentTypeId).ToString())
               If contentType IsNot Nothing AndAlso Not fieldValues.ContainsKey(DockitResources.ContentType_Name) Then
                 fieldValues.Add(DockitResources.ContentType_Name, contentType.Name)
               End If
@@ -963,8 +963,8 @@ Namespace Pelvera.DocKIT.Utilities
       Dim list As SPList = Nothing
       Dim IsLookupField As Boolean = False
       Try
-        fileurl = _affius.ParentWeb.Url
-        list = _affius.ContainingList
+        fileurl = _file.ParentWeb.Url
+        list = _file.ContainingList
         For Each sysfield As SPField In list.Fields
           IsLookupField = False
           Try
@@ -977,7 +977,7 @@ Namespace Pelvera.DocKIT.Utilities
               Dim properties As Hashtable = Nothing
               Dim fvalue As String = Nothing
               Dim lookupValue As String = Nothing
-              properties = Me._affius.Properties
+              properties = Me._file.Properties
               If properties IsNot Nothing Then
                 'Update property with new value
                 fvalue = CStr(properties(fieldname))
@@ -1036,7 +1036,7 @@ Namespace Pelvera.DocKIT.Utilities
       Select Case field.InternalName
         Case DockitResources.version_ApprovalStatus
           ' CInt throws on non-numeric text. The caller logs it per version.
-          properties(DockitResources.version_ApprovalStatus) = _affius.ContainingList.GetApprovalStatusText(CInt(fieldvalue))
+          properties(DockitResources.version_ApprovalStatus) = _file.ContainingList.GetApprovalStatusText(CInt(fieldvalue))
         Case DockitResources.version__Hidden
           ' Hidden goes under the alias key, and the original key is left as read.
           properties(DockitResources.version_Hidden_Key) = fieldvalue
@@ -1045,7 +1045,7 @@ Namespace Pelvera.DocKIT.Utilities
         Case Else
           Select Case field.Type
             Case DockitResources.DateTime_Type
-              Dim culture As New System.Globalization.CultureInfo(_affius.ContainingList.Locale, False)
+              Dim culture As New System.Globalization.CultureInfo(_file.ContainingList.Locale, False)
               Dim dt As DateTime = RpcRequestManager.GetDateObject(fieldvalue, culture)
               ' Date-only values get no time-zone shift. Full date-time values are moved forward
               ' by TimeZone minutes.
@@ -1053,7 +1053,7 @@ Namespace Pelvera.DocKIT.Utilities
                 fieldvalue = dt.ToString(culture.DateTimeFormat.ShortDatePattern)
                 properties(fieldname) = fieldvalue
               Else
-                properties(fieldname) = dt.AddMinutes(_affius.ContainingList.TimeZone).ToString(culture.DateTimeFormat)
+                properties(fieldname) = dt.AddMinutes(_file.ContainingList.TimeZone).ToString(culture.DateTimeFormat)
               End If
             Case DockitResources.Boolean_Type
               fieldvalue = value.Replace(DockitResources.Yes_Boolean_Value, DockitResources.True_Boolean_Value)
@@ -1061,7 +1061,7 @@ Namespace Pelvera.DocKIT.Utilities
             Case DockitResources.Metadata_Navigation_Type
               Select Case field.ResultType
                 Case DockitResources.DateTime_Type
-                  Dim culture As New System.Globalization.CultureInfo(_affius.ContainingList.Locale, False)
+                  Dim culture As New System.Globalization.CultureInfo(_file.ContainingList.Locale, False)
                   Dim dt As DateTime = RpcRequestManager.GetDateObject(fieldvalue, culture)
                   properties(fieldname) = dt.ToString(culture.DateTimeFormat)
                 Case Else
@@ -1076,9 +1076,9 @@ Namespace Pelvera.DocKIT.Utilities
             Case DockitResources.User_Type
               ' The ID is read from the raw value, not the trimmed one.
               fieldvalue = SPFile.GetTaggedID(value)
-              properties(fieldname) = _affius.ParentWeb.QueryUserName(fieldvalue)
+              properties(fieldname) = _file.ParentWeb.QueryUserName(fieldvalue)
             Case DockitResources.UserMulti_Type
-              properties(fieldname) = _affius.GetMultiUser(fieldvalue)
+              properties(fieldname) = _file.GetMultiUser(fieldvalue)
             Case DockitResources.Taxonomy_Type_Single
               If Not String.IsNullOrEmpty(fieldvalue) Then
                 Dim termGuid As Guid = SPFile.GetTaggedTermGuid(fieldvalue)
@@ -1121,8 +1121,8 @@ Namespace Pelvera.DocKIT.Utilities
       Dim list As SPList = Nothing
       Dim IsUserField As Boolean = False
       Try
-        web = _affius.ParentWeb
-        list = _affius.ContainingList
+        web = _file.ParentWeb
+        list = _file.ContainingList
         For Each sysfield As SPField In list.Fields
           IsUserField = False
           Try
@@ -1134,7 +1134,7 @@ Namespace Pelvera.DocKIT.Utilities
             If IsUserField Then
               Dim properties As Hashtable = Nothing
               Dim fvalue As String = Nothing
-              properties = Me._affius.Properties
+              properties = Me._file.Properties
               If properties IsNot Nothing Then
 
                 'Update property with new value
@@ -1206,7 +1206,7 @@ Namespace Pelvera.DocKIT.Utilities
       userID = SPFile.GetTaggedID(taggedUser)
       userLoginName = SPFile.TrimTaggedID(taggedUser)
       If Not userID.Trim = String.Empty Then
-        Dim resolvedLoginName As String = Me._affius.ContainingList.ParentWeb.QueryUserName(userID)
+        Dim resolvedLoginName As String = Me._file.ContainingList.ParentWeb.QueryUserName(userID)
         If Not resolvedLoginName Is Nothing Then
           If Not resolvedLoginName = String.Empty Then
             userLoginName = resolvedLoginName
@@ -1227,7 +1227,7 @@ Namespace Pelvera.DocKIT.Utilities
       Dim index As Integer = 0
       For Each userID As String In user
         If Integer.TryParse(userID, result) Then
-          Dim resolvedLoginName As String = Me._affius.ContainingList.ParentWeb.QueryUserName(CType(result, String))
+          Dim resolvedLoginName As String = Me._file.ContainingList.ParentWeb.QueryUserName(CType(result, String))
           If resolvedLoginName IsNot Nothing AndAlso Not resolvedLoginName = String.Empty Then
             fieldvalue &= resolvedLoginName & DockitResources.Semicolon_Replacement
           Else
