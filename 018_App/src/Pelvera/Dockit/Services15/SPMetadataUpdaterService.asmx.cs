@@ -1914,8 +1914,8 @@ namespace Pelvera.Dockit.Services15
                                 {
                                     foreach (IFilter filter in filterCollection)
                                     {
-                                        FilterBase base1 = (FilterBase)filter;
-                                        filters.Add(base1.Name);
+                                        FilterBase filterBase = (FilterBase)filter;
+                                        filters.Add(filterBase.Name);
                                     }
                                 }
                             }
@@ -2407,11 +2407,11 @@ namespace Pelvera.Dockit.Services15
             {
                 SPWeb web = SPContext.Current.Web;
                 SPQuery query = new SPQuery();
-                foreach (SPWeb web1 in web.Webs)
+                foreach (SPWeb subweb in web.Webs)
                 {
-                    if (web1.Title == WorkSpaceTitle)
+                    if (subweb.Title == WorkSpaceTitle)
                     {
-                        workspace = web1;
+                        workspace = subweb;
                         break;
                     }
                 }
