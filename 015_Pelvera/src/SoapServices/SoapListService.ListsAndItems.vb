@@ -282,7 +282,7 @@ Namespace SoapServices
                 ' No Try block, so service errors reach the caller. DirectCast throws if the
                 ' result is not an XmlElement.
                 Dim xmlNode As XmlNode = Await ServiceTaskHelper.GetListTask(listServiceHandler, listName)
-                Return f.SPListInfoFactory.Create(Me.claimsContext, webInfo, DirectCast(xmlNode, XmlElement))
+                Return SPListInfoFactory.Create(Me.claimsContext, webInfo, DirectCast(xmlNode, XmlElement))
             End Using
 
         End Function
@@ -317,7 +317,7 @@ Namespace SoapServices
                     ' For Each with an XmlElement loop variable throws on any non-element child.
                     ' That failure also ends in the Nothing return.
                     For Each listNode As XmlElement In listCollectionNode.ChildNodes
-                        sPListInfo.Add(f.SPListInfoFactory.Create(Me.claimsContext, webInfo, listNode))
+                        sPListInfo.Add(SPListInfoFactory.Create(Me.claimsContext, webInfo, listNode))
                     Next
                     Return sPListInfo
                 Catch ex As Exception
@@ -343,7 +343,7 @@ Namespace SoapServices
                         If cancellationToken.IsCancellationRequested Then
                             Exit For
                         End If
-                        Await onListReceived(f.SPListInfoFactory.Create(Me.claimsContext, webInfo, listNode))
+                        Await onListReceived(SPListInfoFactory.Create(Me.claimsContext, webInfo, listNode))
                     Next
                 Catch ex As Exception
                     Pelvera.DocKIT.Core.Logging.LogService.ActiveLogWriter.WriteError([Guid].Empty, f.hx.ejx(), f.hx.ega(), ex.Message)

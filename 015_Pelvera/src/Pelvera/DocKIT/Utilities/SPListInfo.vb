@@ -6,8 +6,9 @@ Imports Microsoft.Office.Server.ReputationModel
 Imports Microsoft.SharePoint.Client
 Imports Pelvera.DocKIT.Core
 Imports Pelvera.DocKIT.Utilities
+Imports f
 
-Namespace f
+Namespace Pelvera.DocKIT.Utilities
     Friend Class SPListInfoFactory
 
         ''' <summary>
