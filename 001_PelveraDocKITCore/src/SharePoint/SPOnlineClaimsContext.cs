@@ -639,7 +639,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             return personalSiteWrapper;
         }
 
-        // A repeat of GetPersonalSiteInformation in SPOnlineClaimsContext.6.cs, left out of the build: it reads the answer in a form PersonalSiteInformation does not take.
+        // A repeat of GetPersonalSiteInformation in SPOnlineClaimsContext.UsersAndDocuments.cs, left out of the build: it reads the answer in a form PersonalSiteInformation does not take.
 #if SPONLINECLAIMSCONTEXT_REPEATS
         public async Task<PersonalSiteInformation> GetPersonalSiteInformation(string accountName)
         {
