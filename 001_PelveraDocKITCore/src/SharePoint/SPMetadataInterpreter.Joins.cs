@@ -12,9 +12,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
         /// <summary>The migrated item, with the source list it comes from.</summary>
         private Azure.CMPackageCloudStorageClient.SourceItemInfo SourceItem => azureSourceItem;
 
-        private partial class nv
+        private partial class ListReferenceInterpreter
         {
-            public nv(SPFieldCache field, SPMetadataInterpreter interpreter) : base(field, interpreter) { }
+            public ListReferenceInterpreter(SPFieldCache field, SPMetadataInterpreter interpreter) : base(field, interpreter) { }
         }
 
         private abstract partial class InterpreterBase

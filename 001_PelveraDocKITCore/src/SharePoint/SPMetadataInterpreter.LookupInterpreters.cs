@@ -13,7 +13,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 {
     public sealed partial class SPMetadataInterpreter
     {
-        private partial class nv : InterpreterBase
+        private partial class ListReferenceInterpreter : InterpreterBase
         {
             /// <summary>
             /// Two requests are made: one for the title and ID, one for the server-relative URL. If
@@ -165,9 +165,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
 				base.Result.Fields [0].Value = "{" + text + "}";
 			}
 		}
-		private partial class evT78Z : LookupFieldInterpreterBase
+		private partial class SingleLookupFieldInterpreter : LookupFieldInterpreterBase
 		{
-			public evT78Z (SPFieldCache field, SPMetadataInterpreter interpreter) : base (field, interpreter)
+			public SingleLookupFieldInterpreter (SPFieldCache field, SPMetadataInterpreter interpreter) : base (field, interpreter)
 			{
 				// The lookup result is stored as the item ID, so the property is typed as an
 				// integer.
