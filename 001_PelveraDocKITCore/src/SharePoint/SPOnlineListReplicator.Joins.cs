@@ -61,7 +61,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             }
             else
             {
-                var created = await mrqis(list, new LibraryCreationInformation { TargetSiteUrl = targetWebUrl, TargetListEntityName = list.Title, TargetListTemplateId = list.BaseTemplate });
+                var created = await CreateTargetListAsync(list, new LibraryCreationInformation { TargetSiteUrl = targetWebUrl, TargetListEntityName = list.Title, TargetListTemplateId = list.BaseTemplate });
                 result.Remarks = created.Item3;
                 if (!created.Item1 || created.Item2 == Guid.Empty)
                     return result;

@@ -83,7 +83,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
         /// Posts an empty body to the target list endpoint and reports progress before and after.
         /// Returns true only on a success status; exceptions are logged and yield false.
         /// </summary>
-        private async Task<bool> bkg(ISPListInfo list, string targetPath, string targetSiteUrl, Guid targetListId)
+        private async Task<bool> UpdateTargetListAsync(ISPListInfo list, string targetPath, string targetSiteUrl, Guid targetListId)
         {
             bool isUpdated = false;
             CMPackageCloudUploadProgressReport cmpackageCloudUploadProgressReport = new CMPackageCloudUploadProgressReport();
@@ -166,7 +166,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
         /// Builds the metadata object describing the replicated list. Only template types 433 and
         /// 851 get a lookup query; any other type leaves the query null.
         /// </summary>
-        private async Task<object> bnr(ISPListInfo list, int parsedListTemplateType, string targetPath)
+        private async Task<object> BuildListMetadataAsync(ISPListInfo list, int parsedListTemplateType, string targetPath)
         {
             string baseQuery = null;
             // Takes the last URL segment as the list name; a URL without '/' yields the whole
@@ -211,7 +211,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
         /// throw, so created can be true with an empty id if the failure came after the first
         /// ExecuteQuery.
         /// </summary>
-        private async Task<Tuple<bool, Guid, string>> mrqis(ISPListInfo list, LibraryCreationInformation libCreationInformation)
+        private async Task<Tuple<bool, Guid, string>> CreateTargetListAsync(ISPListInfo list, LibraryCreationInformation libCreationInformation)
         {
             bool listCreated = false;
             Guid listId = Guid.Empty;
