@@ -13,13 +13,6 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
         private sealed partial class SPPrincipalManager
         {
-            private SPOnlineClaimsContext def => _context;
-
-            /// <summary>Login names already sent to the server's EnsureUser.</summary>
-            private ConcurrentDictionary<string, int> deg => _principalIdsByKey;
-
-            private Task deh() => LoadAllPrincipalsAsync();
-
             /// <summary>Reads the site's id and path, then every user and group; false on failure.</summary>
             public Task<bool> MountAsync() => InitializeAsync();
 

@@ -22,7 +22,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             /// Exposes the owning context that supplies documents and client contexts for this
             /// cache.
             /// </summary>
-            public SPOnlineClaimsContext Context { get { return this.def; } }
+            public SPOnlineClaimsContext Context { get { return this._context; } }
             public string Id { get; private set; }
             public string ServerRelativeUrl { get; private set; }
 
@@ -132,9 +132,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     // The login name is recorded before the server call, so each name is sent to
                     // EnsureUser only once per instance. Any later call for the same name returns
                     // NotFound without a lookup, even if the first call succeeded or threw.
-                    if (deg.TryAdd(loginName, 0))
+                    if (_principalIdsByKey.TryAdd(loginName, 0))
                     {
-                        using (ClientContext _ClientContext = def.CreateClientContext())
+                        using (ClientContext _ClientContext = _context.CreateClientContext())
                         {
                             User _User = _ClientContext.Web.EnsureUser(loginName);
 
@@ -182,14 +182,14 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 {
                     // Webs with this template are not processed, and the caller gets false as for
                     // a failure.
-                    if (this.def.Web.WebTemplate.Equals("ExcludedWebTemplate", StringComparison.InvariantCultureIgnoreCase))
+                    if (this._context.Web.WebTemplate.Equals("ExcludedWebTemplate", StringComparison.InvariantCultureIgnoreCase))
                     {
                         return false;
                     }
 
-                    var webInfoTask = this.def.GetDocumentAsync($"{def.Web.ServerRelativeUrl.TrimEnd('/')}/_api/web/allproperties/siteuniqueid?Select=Value", true);
+                    var webInfoTask = this._context.GetDocumentAsync($"{_context.Web.ServerRelativeUrl.TrimEnd('/')}/_api/web/allproperties/siteuniqueid?Select=Value", true);
 
-                    var contextInfoTask = this.def.GetDocumentAsync($"{def.Web.ServerRelativeUrl.TrimEnd('/')}/_layouts/15/getcontextwebinformation.aspx", true);
+                    var contextInfoTask = this._context.GetDocumentAsync($"{_context.Web.ServerRelativeUrl.TrimEnd('/')}/_layouts/15/getcontextwebinformation.aspx", true);
 
                     // Both requests run at the same time. After WhenAll completes, reading Result
                     // does not block.
@@ -200,7 +200,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                     // This runs only after Id and ServerRelativeUrl have both been assigned. If
                     // either lookup throws, it is skipped and the method returns false.
-                    await deh().ConfigureAwait(false);
+                    await LoadAllPrincipalsAsync().ConfigureAwait(false);
 
                     return true;
                 }
@@ -227,7 +227,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             {
                 try
                 {
-                    var relativeWebSourceViewName = def.Web.ServerRelativeUrl.TrimEnd('/') + "/_catalogs/users/simple.aspx";
+                    var relativeWebSourceViewName = _context.Web.ServerRelativeUrl.TrimEnd('/') + "/_catalogs/users/simple.aspx";
 
                     // Pages are read until the list table has no MoreLinks value, which holds the
                     // address of the next page. If the table is missing, SelectSingleNode returns
@@ -235,7 +235,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     // already read stay cached.
                     do
                     {
-                        var xpath = await this.def.GetDocumentAsync(relativeWebSourceViewName, true);
+                        var xpath = await this._context.GetDocumentAsync(relativeWebSourceViewName, true);
 
                         var navigator = xpath.CreateNavigator();
 
