@@ -52,12 +52,12 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 await _site.GetSiteQuota().ConfigureAwait(false);
             }
 
-            _termStoreCache = new SPPrincipalManager(this);
+            _userInfoListContainer = new SPPrincipalManager(this);
             // The principals cache is taken from the term store only when mounting succeeds. On
             // failure it is logged and _allPrincipalsCache keeps its previous value.
-            if (await _termStoreCache.MountAsync())
+            if (await _userInfoListContainer.MountAsync())
             {
-                _allPrincipalsCache = _termStoreCache._allPrincipalsCache;
+                _allPrincipalsCache = _userInfoListContainer._allPrincipalsCache;
             }
             else
             {

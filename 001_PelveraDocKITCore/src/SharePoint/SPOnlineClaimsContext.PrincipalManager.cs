@@ -9,7 +9,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
     public partial class SPOnlineClaimsContext
     {
         /// <summary>The site's users and groups, loaded when the context mounts its web.</summary>
-        private SPPrincipalManager _termStoreCache;
+        private SPPrincipalManager _userInfoListContainer;
 
         private sealed partial class SPPrincipalManager
         {

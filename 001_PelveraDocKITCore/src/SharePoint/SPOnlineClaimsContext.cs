@@ -46,8 +46,6 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
         private SPSiteCache _site;
 
-        private SPPrincipalManager _userInfoListContainer => _termStoreCache;
-
         public SPAuthenticationMode _authenticationMode = SPAuthenticationMode.ClaimsBased;
 
         private string clientId;
