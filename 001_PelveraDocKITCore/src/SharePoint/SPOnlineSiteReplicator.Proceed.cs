@@ -66,10 +66,10 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 // it is kept, and the else branch near the end records it as already existing.
                 if(targetWeb != null && entity.SiteOptions.MigrationOption == Settings.SiteOption.DeleteAndCreate)
                 {
-                    bks.Push(new SubSiteInfo { URL = targetWeb.Url, Id = targetWeb.ID.ToString(), Title = targetWeb.Title });
+                    _subSites.Push(new SubSiteInfo { URL = targetWeb.Url, Id = targetWeb.ID.ToString(), Title = targetWeb.Title });
 
                     // The push just above always makes this true, so deletion always runs here.
-                    if(bks.Count > 0)
+                    if(_subSites.Count > 0)
                     {
                         // Child sites are removed before the site itself.
                         await LoadSubSitesAsync(_storageClient.TargetContext, targetWeb.Url);

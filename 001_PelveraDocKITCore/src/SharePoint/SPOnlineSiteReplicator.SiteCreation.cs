@@ -47,7 +47,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
 			try
 			{
-				// The target's existing features are read first so vfvWGZ holds them before any
+				// The target's existing features are read first so _targetFeatureIds holds them before any
 				// activation. The callback's skip checks depend on that set being filled.
 				XPathDocument document = await SPOnlineClaimsContext.CurrentContext.GetDocumentAsync(string.Format(Pelvera.DocKIT.UX.View.ata.ilr(), targetPath), true).ConfigureAwait(false);
 
@@ -63,7 +63,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 					// without it throws here and aborts the whole run through the outer catch.
 					string title = current.SelectSingleNode(Pelvera.DocKIT.UX.View.ata.ils(), SPOnlineClaimsContext.DefaultNamespaces).Value;
 
-					vfvWGZ.Add(title);
+					_targetFeatureIds.Add(title);
 				}
 
 				progressReport.PercentageCompleted = 25;
@@ -79,8 +79,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
 				await featureReader.MountAsync().ConfigureAwait(false);
 
 				// The total is the count of features already on the target, taken before any
-				// activation; later additions to vfvWGZ do not change it.
-				Interlocked.Exchange(ref _storageClient._statisticsReport._totalFeatures, (long)vfvWGZ.Count);
+				// activation; later additions to _targetFeatureIds do not change it.
+				Interlocked.Exchange(ref _storageClient._statisticsReport._totalFeatures, (long)_targetFeatureIds.Count);
 
 				_storageClient.StatisticsReporter.Report(_storageClient._statisticsReport);
 
@@ -100,7 +100,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 					// Blank ids, ids already on the target and ids rejected by
 					// CanAllowSiteORWebFeature are dropped before the entity count, so they never
 					// appear in the statistics or progress reports.
-					if (string.IsNullOrWhiteSpace(featureId) || vfvWGZ.Contains(featureId, StringComparer.InvariantCultureIgnoreCase) || !_storageClient.CanAllowSiteORWebFeature(featureId)) return;
+					if (string.IsNullOrWhiteSpace(featureId) || _targetFeatureIds.Contains(featureId, StringComparer.InvariantCultureIgnoreCase) || !_storageClient.CanAllowSiteORWebFeature(featureId)) return;
 
 					Interlocked.Increment(ref _storageClient._statisticsReport._entities);
 
@@ -127,7 +127,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 						// after trimming; an Ignored report is still sent by the finally block.
 						featureId = featureId.Trim();
 
-						if (vfvWGZ.Contains(featureId, StringComparer.InvariantCultureIgnoreCase))
+						if (_targetFeatureIds.Contains(featureId, StringComparer.InvariantCultureIgnoreCase))
 						{
 							replicateProgressReport.UploadState = CMPackageCloudUploadState.Ignored;
 
@@ -163,11 +163,11 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
 								if (response.IsSuccessStatusCode)
 								{
-									// Added to vfvWGZ so later callbacks naming the same feature
+									// Added to _targetFeatureIds so later callbacks naming the same feature
 									// are skipped.
 									_storageClient.TargetContext.CacheFormDigestIfAvailable(response);
 
-									vfvWGZ.Add(dependentFeature.Id);
+									_targetFeatureIds.Add(dependentFeature.Id);
 
 									Interlocked.Increment(ref _storageClient._statisticsReport._totalCompletedFeatures);
 

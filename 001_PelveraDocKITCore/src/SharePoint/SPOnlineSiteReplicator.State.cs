@@ -12,14 +12,14 @@ namespace Pelvera.DocKIT.Core.SharePoint
         /// <summary>The job this replicator works for: its target, reports, audit and cancel.</summary>
         private readonly CMPackageCloudStorageClient _storageClient;
         /// <summary>The target's subsites waiting to be deleted, most recently found first.</summary>
-        private readonly System.Collections.Concurrent.ConcurrentStack<SubSiteInfo> bks = new System.Collections.Concurrent.ConcurrentStack<SubSiteInfo>();
+        private readonly System.Collections.Concurrent.ConcurrentStack<SubSiteInfo> _subSites = new System.Collections.Concurrent.ConcurrentStack<SubSiteInfo>();
 
         /// <summary>The id of the target web this replicator created or found (its address is _targetWebUrl).</summary>
         private string _newWebEntityValue;
         /// <summary>What went wrong while the web was replicated, for its report.</summary>
         private string _exceptionInfo = string.Empty;
         /// <summary>The features active on the target web, and those activated since.</summary>
-        private readonly List<string> vfvWGZ = new List<string>();
+        private readonly List<string> _targetFeatureIds = new List<string>();
 
         /// <summary>True for a web whose target entity keeps no name of its own.</summary>
         public bool IsSpecialWebs { get; set; }

@@ -17,7 +17,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
     public partial class SPOnlineSiteReplicator
     {
         /// <summary>
-        /// Reads the subsites of siteUrl from a web service response and queues each one on bks,
+        /// Reads the subsites of siteUrl from a web service response and queues each one on _subSites,
         /// then recurses into it through SK5hnZ. A subsite is pushed before its own children are
         /// visited, so children sit above their parent on the stack.
         /// </summary>
@@ -47,7 +47,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             siteInfo.URL = url;
                             siteInfo.Id = id;
                             siteInfo.Title = title;
-                            bks.Push(siteInfo);
+                            _subSites.Push(siteInfo);
                             await LoadSubSitesAsync(context, url);
                         }
                         catch (Exception ex)
@@ -67,7 +67,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
         /// <summary>
         /// Pops queued subsites and deletes them one by one, writing an audit entry for each
-        /// success. Because bks is a stack, the most recently pushed subsites go first, so children
+        /// success. Because _subSites is a stack, the most recently pushed subsites go first, so children
         /// are deleted before the parents that were pushed ahead of them.
         /// </summary>
         protected async Task<DeleteSubSiteResult> DeleteSubSitesAsync()
@@ -78,10 +78,10 @@ namespace Pelvera.DocKIT.Core.SharePoint
             var targetContext = _storageClient.TargetContext;
             try
             {
-                while (bks.Count > 0)
+                while (_subSites.Count > 0)
                 {
                     SubSiteInfo siteInfo = null;
-                    if (bks.TryPop(out siteInfo))
+                    if (_subSites.TryPop(out siteInfo))
                     {
                         var deleteSubSiteUrl = string.Format(global::Pelvera.DocKIT.UX.View.Strings.sp2010DeleteWebEndpoint, siteInfo.URL);
                         using (var response = await RestApiHelper.DeleteContentRequestAsync(string.Empty,
@@ -95,7 +95,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                 var errorMessage = await _storageClient.TargetContext.GetMessage(response);
                                 deleteSubSiteResult.Remarks = errorMessage;
                                 // Stops at the first failed deletion, and SiteInfo names that
-                                // subsite. Entries still on bks stay queued, and the earlier
+                                // subsite. Entries still on _subSites stay queued, and the earlier
                                 // deletions in this call have already been audited.
                                 return deleteSubSiteResult;
                             }
@@ -139,7 +139,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
         /// <summary>
         /// Turns on, depth first, every feature that featureInfo depends on, and returns the ids
         /// that could not be turned on. An empty list means every dependency is active or was
-        /// already in vfvWGZ.
+        /// already in _targetFeatureIds.
         /// </summary>
         private async Task<List<string>> DeployDependentFeaturesAsync(FeatureInfo featureInfo, string targetPath, SPFeatureReader reader)
         {
@@ -148,7 +148,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             {
                 // Skips any feature already turned on in this run. The match ignores case, so ids
                 // that differ only in letter case count as one.
-                if (vfvWGZ.Contains(featureId, System.StringComparer.InvariantCultureIgnoreCase)) continue;
+                if (_targetFeatureIds.Contains(featureId, System.StringComparer.InvariantCultureIgnoreCase)) continue;
                 try
                 {
                     FeatureInfo depfeaturelist = reader.TryGetDependentFeatures(featureId);
@@ -182,7 +182,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                 _storageClient.TargetContext.CacheFormDigestIfAvailable(result);
                                 // Records success so that later features sharing this dependency
                                 // skip it.
-                                vfvWGZ.Add(depfeaturelist.Id);
+                                _targetFeatureIds.Add(depfeaturelist.Id);
                             }
                             else
                             {

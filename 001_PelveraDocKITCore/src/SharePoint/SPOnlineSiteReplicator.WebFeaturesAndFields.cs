@@ -45,10 +45,10 @@ namespace Pelvera.DocKIT.Core.SharePoint
             try
             {
                 XPathDocument response = await SPOnlineClaimsContext.CurrentContext.GetDocumentAsync(string.Format(View.ata.ilt(), targetPath), true).ConfigureAwait(false);
-                // Seeds vfvWGZ with the features already active on the target, so the callback
+                // Seeds _targetFeatureIds with the features already active on the target, so the callback
                 // skips them and the feature total below counts them.
                 foreach (XPathNavigator item in response.CreateNavigator().Select(View.ata.к(), SPOnlineClaimsContext.DefaultNamespaces))                
-                    this.vfvWGZ.Add(item.SelectSingleNode(View.ata.ils(), SPOnlineClaimsContext.DefaultNamespaces).Value);
+                    this._targetFeatureIds.Add(item.SelectSingleNode(View.ata.ils(), SPOnlineClaimsContext.DefaultNamespaces).Value);
 
                 progressReport.PercentageCompleted = 25; 
                 progressReport.UploadState = CMPackageCloudUploadState.InProgress;
@@ -61,7 +61,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 // The total is raised by the number of ids known before any activation, that is
                 // the features already on the target; the completed counter only grows as
                 // activations succeed.
-                Interlocked.Add(ref this._storageClient._statisticsReport._totalFeatures, this.vfvWGZ.Count);
+                Interlocked.Add(ref this._storageClient._statisticsReport._totalFeatures, this._targetFeatureIds.Count);
                 this._storageClient.StatisticsReporter.Report(this._storageClient._statisticsReport);
 
                 // The callback runs once per activated source feature; cancellation is checked per
@@ -75,7 +75,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         progressReport.PercentageCompleted = 0;
                         progressReport.UploadState = CMPackageCloudUploadState.Cancelled;
                     }
-                    else if (!string.IsNullOrWhiteSpace(featureId) && !this.vfvWGZ.Contains(featureId, StringComparer.InvariantCultureIgnoreCase))
+                    else if (!string.IsNullOrWhiteSpace(featureId) && !this._targetFeatureIds.Contains(featureId, StringComparer.InvariantCultureIgnoreCase))
                     {
                         // Features rejected by this filter are neither counted as entities nor
                         // reported.
@@ -106,7 +106,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                 // trimmed id, case-sensitively, against the set, including ids
                                 // added by earlier callbacks in this run.
                                 featureId = featureId.Trim();
-                                if (this.vfvWGZ.Contains(featureId))
+                                if (this._targetFeatureIds.Contains(featureId))
                                 {
                                     // The return skips the activation, but the finally block still
                                     // reports this Ignored state.
@@ -161,7 +161,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                             // Recording the id stops a later callback for the same
                                             // feature, or a dependency activated through bkw, from
                                             // activating it again.
-                                            this.vfvWGZ.Add(featureId);
+                                            this._targetFeatureIds.Add(featureId);
                                             Interlocked.Increment(ref this._storageClient._statisticsReport._totalCompletedFeatures);
                                             this._storageClient.StatisticsReporter.Report(this._storageClient._statisticsReport);
                                         }
