@@ -74,7 +74,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             _listid = existing.ToString();
             _storageClient._mappedSourceTargetListsCache[list.Id] = target;
             _listTitle = target.Title;
-            bja = target.ServerRelativeUrl;
+            targetListUrl = target.ServerRelativeUrl;
             result.Result = true;
             result.StatusMessage = ReplicationState.Complete;
             return result;

@@ -25,9 +25,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
             {
                 // The target context is rebuilt on every call; when it is null nothing is created
                 // and the method returns false.
-                this.TargetContext = this.CreateSharePointOnlineContext(SPOnlineClaimsContext.CurrentContext.CreateClientContext());
+                this._targetTermSets = this.PersistTermSetInformation(SPOnlineClaimsContext.CurrentContext.CreateClientContext());
 
-                if (this.TargetContext != null)
+                if (this._targetTermSets != null)
                 {
                     SPOnlineClaimsContext targetOnlineContext = SPOnlineClaimsContext.CurrentContext;
                     // The web is resolved first because its server-relative URL is needed to load
@@ -42,7 +42,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     XPathNavigator listDocumentNavigator = listDocument.CreateNavigator().SelectSingleNode(ApiEnum.Element.ToDescription(), SPOnlineClaimsContext.DefaultNamespaces);
                     Guid targetListId = new Guid(listDocumentNavigator.SelectSingleNode(ApiEnum.Id.ToDescription(), SPOnlineClaimsContext.DefaultNamespaces).Value);
 
-                    SPFieldCreatorInfo fieldCreator = new SPFieldCreatorInfo(list, list.Title, this.TargetContext);
+                    SPFieldCreatorInfo fieldCreator = new SPFieldCreatorInfo(list, list.Title, this._targetTermSets);
                     // The schema needs the target web and list IDs, so both documents must be
                     // loaded before this call.
                     XElement xml = await fieldCreator.GenerateFieldSchemaAsync(field, webCache.ID, targetListId);

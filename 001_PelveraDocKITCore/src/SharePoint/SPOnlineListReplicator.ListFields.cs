@@ -11,17 +11,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
     /// <summary>The list field step's state and helpers under the names it reads them.</summary>
     public partial class SPOnlineListReplicator
     {
-        /// <summary>The target's term sets, read once, as the field schemas are generated against them.</summary>
-        private List<TaxonomyDetails> TargetContext
-        {
-            get => bit;
-            set => bit = value;
-        }
-
         /// <summary>Why the last list column was not created.</summary>
         public string ErrorMessage { get; private set; }
-
-        private List<TaxonomyDetails> CreateSharePointOnlineContext(ClientContext clientContext) => PersistTermSetInformation(clientContext);
 
         /// <summary>A column the target already has takes the source column's title, description and settings; false when it has none.</summary>
         private async Task<bool> MergeListFieldAsync(string targetPath, ISPFieldInfo field)

@@ -59,7 +59,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         Pelvera.DocKIT.Core.Logging.LogService.ActiveLogWriter.WriteError(Guid.Empty, Pelvera.DocKIT.UX.View.ata.hki(), Pelvera.DocKIT.UX.View.ata.lqu(), new string[]
                         {
                             _listTitle,
-                            bja,
+                            targetListUrl,
                             Pelvera.DocKIT.UX.View.ata.lqv()
                         });
                     }
@@ -72,7 +72,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     Pelvera.DocKIT.Core.Logging.LogService.ActiveLogWriter.WriteError(Guid.Empty, Pelvera.DocKIT.UX.View.ata.hki(), Pelvera.DocKIT.UX.View.ata.lqu(), new string[]
                     {
                         _listTitle,
-                        bja,
+                        targetListUrl,
                         ex.Message
                     });
                 }

@@ -413,7 +413,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
         {
             get
             {
-                return bja;
+                return targetListUrl;
             }
         }
         public string TargetListTitle => _listTitle;
@@ -425,7 +425,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
         public Guid TargetListId => new Guid(_listid);
 
 
-        public string TargetListUrl => bja;
+        public string TargetListUrl => targetListUrl;
 
         /// <summary>
         /// Throws if LookupListID is null or not a GUID string, because the Guid(string)

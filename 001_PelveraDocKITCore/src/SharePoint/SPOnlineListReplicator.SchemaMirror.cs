@@ -219,7 +219,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     // throws and the catch marks the report Faulted.
                     progressReport.WebID = targetWeb.ID;
                     progressReport.UniqueID = new Guid(_listid);
-                    progressReport.TargetPath = this.bja;
+                    progressReport.TargetPath = this.targetListUrl;
                     // 25 marks the list itself as replicated. Permissions, columns, views and
                     // content types still follow.
                     progressReport.PercentageCompleted = 25;

@@ -54,9 +54,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             XPathDocument doc = new XPathDocument(stream);
                             var content = new SiteFieldNode(doc.CreateNavigator().SelectSingleNode(Resources.D, SPOnlineClaimsContext.DefaultNamespaces));
                             result.Content = content;
-                            // Each created field node is added to bir, which later lookups search
+                            // Each created field node is added to _siteFields, which later lookups search
                             // by cached source id or by internal name.
-                            bir.Add(content);
+                            _siteFields.Add(content);
                         }
                     }
                     else

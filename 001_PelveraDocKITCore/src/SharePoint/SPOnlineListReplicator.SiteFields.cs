@@ -103,7 +103,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     // A site column whose internal name matches one already replicated in this
                     // job, compared case-insensitively, is not created again; it is audited as
                     // cancelled and reported as Ignored, and the method returns null.
-                    if (bir.Any(c => string.Equals(c.Name, field.InternalName, StringComparison.InvariantCultureIgnoreCase)))
+                    if (_siteFields.Any(c => string.Equals(c.Name, field.InternalName, StringComparison.InvariantCultureIgnoreCase)))
                     {
                         await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
                         {
@@ -199,7 +199,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                             // are caught by the duplicate check above.
                                             var responseNavigator = responseDocument.CreateNavigator().SelectSingleNode(Local.XPathToEntry, SPOnlineClaimsContext.DefaultNamespaces);
                                             replicatedField = new SiteFieldNode(responseNavigator);
-                                            bir.Add(replicatedField);
+                                            _siteFields.Add(replicatedField);
                                         }
                                     }
                                     else

@@ -17,7 +17,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
         /// <summary>The target list: its id, title and server-relative address.</summary>
         private string _listid;
         private string _listTitle;
-        private string bja;
+        private string targetListUrl;
         /// <summary>The source list being replicated.</summary>
         private ISPListInfo _sourceList;
         /// <summary>The target the list step was given.</summary>
@@ -31,9 +31,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
         /// <summary>Why the last column was not created, for its skip audit.</summary>
         private string operationError = string.Empty;
         /// <summary>The site fields created on the target, searched by later lookups.</summary>
-        private readonly List<SiteFieldNode> bir = new List<SiteFieldNode>();
+        private readonly List<SiteFieldNode> _siteFields = new List<SiteFieldNode>();
         /// <summary>The target's open term sets, read once.</summary>
-        private List<TaxonomyDetails> bit;
+        private List<TaxonomyDetails> _targetTermSets;
         /// <summary>The site replicator whose web this replicator creates site columns for: lookup site columns wait on it for a later pass.</summary>
         internal SPOnlineSiteReplicator _replicateRequest;
 
@@ -51,7 +51,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             _contextUrl = contextUrl;
             _listid = listId;
             _listTitle = listTitle;
-            bja = listUrl;
+            targetListUrl = listUrl;
         }
     }
 }

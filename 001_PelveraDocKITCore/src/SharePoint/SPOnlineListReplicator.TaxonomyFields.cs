@@ -155,7 +155,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
         /// </summary>
         private bool CanReplicateFieldUsingSchemaXml(ISPListInfo list, ISPFieldInfo field, out SiteFieldNode targetField)
         {
-            targetField = bir.FirstOrDefault(node => node.Name.Equals(field.InternalName, StringComparison.OrdinalIgnoreCase));
+            targetField = _siteFields.FirstOrDefault(node => node.Name.Equals(field.InternalName, StringComparison.OrdinalIgnoreCase));
             return targetField == null && !string.IsNullOrEmpty(field.SchemaXml);
         }
 

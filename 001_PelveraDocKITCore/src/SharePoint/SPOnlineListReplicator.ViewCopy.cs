@@ -34,11 +34,6 @@ namespace Pelvera.DocKIT.Core.SharePoint
             set => _listTitle = value;
         }
 
-        private string targetListUrl
-        {
-            get => bja;
-            set => bja = value;
-        }
 
         /// <summary>The absolute address of the target list's web, as the list copy step found it.</summary>
         private string targetListPath;

@@ -332,7 +332,7 @@ namespace Pelvera.DocKIT.Core.SharePoint {
                                 WebId = targetWeb.ID,
                                 ListId = new Guid(_listid),
                                 SourceUrl = new Uri(new Uri(list.ParentWeb.Url), list.Url).OriginalString,
-                                TargetUrl = new Uri(new Uri(targetWeb.Url), bja).OriginalString,
+                                TargetUrl = new Uri(new Uri(targetWeb.Url), targetListUrl).OriginalString,
                                 Action = "List/View Migration",
                                 Object = list.Title,
                                 Status = "Failed",
@@ -413,7 +413,7 @@ namespace Pelvera.DocKIT.Core.SharePoint {
                                 alertInfo.TargetWebUrl = targetWeb.Url;
                                 alertInfo.TargetListId = _listid;
                                 alertInfo.TargetListTitle = _listTitle;
-                                alertInfo.TargetListUrl = bja;
+                                alertInfo.TargetListUrl = targetListUrl;
                                 // A null alert time is stored as an empty string, so the record
                                 // never holds null here.
                                 if (alert.AlertTime != null) {

@@ -69,10 +69,10 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
         private List<TaxonomyDetails> PersistTermSetInformation(ClientContext clientContext)
         {
-            // The term-set list is computed once and reused; this method never assigns bit, so the
+            // The term-set list is computed once and reused; this method never assigns _targetTermSets, so the
             // cache must be filled by the caller.
-            if (bit != null)
-                return bit;
+            if (_targetTermSets != null)
+                return _targetTermSets;
             List<TaxonomyDetails> termSetList = new List<TaxonomyDetails>();
 
             // Failures are caught per term group, per term store and for the whole session, so one
@@ -237,7 +237,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         {
                             // This reads the cached term-set list directly and throws if it has
                             // not been filled yet, for example by PersistTermSetInformation.
-                            taxonomyDetails = bit.Where(taxDetails => taxDetails.IsOpenForCreation == true).ToList();
+                            taxonomyDetails = _targetTermSets.Where(taxDetails => taxDetails.IsOpenForCreation == true).ToList();
                             // The term set is opened only when at least one open term set is known
                             // and the field's own term set is not among them; with an empty open
                             // list, nothing is opened.
@@ -329,7 +329,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 isDependentFieldOfTargetTaxonomy = true;
                 // The created field is matched first by its cached source id, ignoring case, and
                 // only then by internal name.
-                siteField = bir.FirstOrDefault(fieldInfo =>
+                siteField = _siteFields.FirstOrDefault(fieldInfo =>
                 {
                     var targetFieldSourceId = fieldInfo.Attributes[Resources.CachedId];
                     return targetFieldSourceId != null && targetFieldSourceId.Value.Equals(field.SourceID, StringComparison.OrdinalIgnoreCase);
@@ -337,7 +337,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
                 if (siteField == null)
                 {
-                    siteField = bir.FirstOrDefault(fieldInfo => fieldInfo.Name.Equals(field.InternalName, StringComparison.OrdinalIgnoreCase));
+                    siteField = _siteFields.FirstOrDefault(fieldInfo => fieldInfo.Name.Equals(field.InternalName, StringComparison.OrdinalIgnoreCase));
                 }
             }
 
@@ -445,7 +445,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
             {
                 // While persisting the list, if a list was migrated then we should not migrate
                 // but map to the recently migrated site column.
-                siteField = bir.FirstOrDefault(fieldInfo =>
+                siteField = _siteFields.FirstOrDefault(fieldInfo =>
                 {
                     var spSourceIdAttribute = fieldInfo.Attributes[Resources.CachedId];
 
@@ -528,7 +528,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         {
                             // The created node is picked by internal name so a field replicated
                             // twice links to the right entry.
-                            isRemoteFieldReplicated = await ManageSiteFieldLink(targetPath, bir.FirstOrDefault(fieldInfo => fieldInfo.Name.Equals(field.InternalName, StringComparison.OrdinalIgnoreCase))); // Disambiguation for dual taxonomy replication
+                            isRemoteFieldReplicated = await ManageSiteFieldLink(targetPath, _siteFields.FirstOrDefault(fieldInfo => fieldInfo.Name.Equals(field.InternalName, StringComparison.OrdinalIgnoreCase))); // Disambiguation for dual taxonomy replication
 
                             if (isRemoteFieldReplicated)
                             {
