@@ -28,8 +28,6 @@ namespace Pelvera.DocKIT.Core.SharePoint
             set { IncludeFormsAuthHeaders = value; }
         }
 
-        private bool boo => IncludeFormsAuthHeaders;
-
         /// <summary>The version the server reported when the context signed in.</summary>
         private string _onlineVersion;
 
@@ -37,12 +35,6 @@ namespace Pelvera.DocKIT.Core.SharePoint
         public string FedAuth { get; set; }
 
         public string XsrfCookieName { get; set; }
-
-        private ConcurrentDictionary<Guid, string> bop => _filenameCache;
-
-        private Lazy<List<TermSet>> rGbNO => _termSetCache;
-
-        private SPWebCache LvuS0Z => _web;
 
         private ConcurrentQueue<FormDigestCache> _caches => _formDigestCache;
 

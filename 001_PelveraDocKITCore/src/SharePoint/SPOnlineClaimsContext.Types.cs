@@ -584,7 +584,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
         {
             get
             {
-                return rGbNO.Value;
+                return _termSetCache.Value;
             }
         }
         #endregion Properties
@@ -616,20 +616,20 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
         public bool TryGetTermSetCache(Guid termSetId, out string value)
         {
-            return bop.TryGetValue(termSetId, out value);
+            return _cachedTermsByTermSet.TryGetValue(termSetId, out value);
         }
 
         public void UpdateTermSetCache(Guid termSetId, string value)
         {
             // Last write wins. An existing entry is replaced by the new value.
-            bop.AddOrUpdate(termSetId, value, (termId, data) => value);
+            _cachedTermsByTermSet.AddOrUpdate(termSetId, value, (termId, data) => value);
         }
 
         public bool TryRemoveTermSetCache(Guid termSetId)
         {
             string value = null;
             // Returns false when the term set was not cached. The removed value is discarded.
-            return bop.TryRemove(termSetId, out value);
+            return _cachedTermsByTermSet.TryRemove(termSetId, out value);
         }
 
         public void Configure(SoapHttpClientProtocol protocol)
@@ -645,13 +645,13 @@ namespace Pelvera.DocKIT.Core.SharePoint
             {
                 // Only protocols that implement IHttpWebRequestConfiguration get the forms-auth
                 // header choice. Others receive credentials and cookies only.
-                configurable.IncludeFormsAuthAcceptedHeader = boo;
+                configurable.IncludeFormsAuthAcceptedHeader = IncludeFormsAuthHeaders;
             }
         }
 
         public void Configure(WebRequest request)
         {
-            if (boo)
+            if (IncludeFormsAuthHeaders)
             {
                 request.Headers.Add("X-FORMS_BASED_AUTH_ACCEPTED", "f");
             }
@@ -700,7 +700,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
         private void PrintLog()
         {
-            LogService.ActiveLogWriter.WriteLine(Guid.Empty, "SPOnlineClaimsContext", "ControlTemplate", new string[] { "BaseAddress and Url : ", this.BaseAddress.ToString(), LvuS0Z.Url });
+            LogService.ActiveLogWriter.WriteLine(Guid.Empty, "SPOnlineClaimsContext", "ControlTemplate", new string[] { "BaseAddress and Url : ", this.BaseAddress.ToString(), _web.Url });
         }
 
 

@@ -30,7 +30,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
 
         private SPVersionFamily _version = SPVersionFamily.SharePointOnline;
 
-        private readonly ConcurrentDictionary<Guid, string> _filenameCache;
+        private readonly ConcurrentDictionary<Guid, string> _cachedTermsByTermSet;
 
         public readonly HttpClientHandler _handler;
 
@@ -61,7 +61,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
         {
             base.BaseAddress = siteUri;
             _handler = httpMessageHandler;
-            _filenameCache = new ConcurrentDictionary<Guid, string>();
+            _cachedTermsByTermSet = new ConcurrentDictionary<Guid, string>();
             // The term-set walk is deferred until the cache is first read. Lazy runs it at most
             // once, so a failed walk that returned null stays cached as null for the life of this
             // instance.
