@@ -34,14 +34,12 @@ namespace Pelvera.DocKIT.UX.ViewModel
         public SharePointBreadCrumbControlViewModel BreadCrumbViewModel { get; set; }
         private SharePointBreadCrumbControlViewModel _breadCrumbViewModel => BreadCrumbViewModel;
         private SharePointBreadCrumbControlViewModel _navigationViewModel => BreadCrumbViewModel;
-        private SharePointBreadCrumbControlViewModel tJDpSZ => BreadCrumbViewModel;
         private SharePointBreadCrumbControlViewModel sharePointExplorerTreeItemDataModel => BreadCrumbViewModel;
         private SharePointBreadCrumbControlViewModel _SharePointBreadCrumbViewModel => BreadCrumbViewModel;
         private SharePointBreadCrumbControlViewModel breadCrumbVM => BreadCrumbViewModel;
 
         /// <summary>The sites, lists, folders, files or users the list shows.</summary>
         public ObservableCollection<SharePointItemModel> SharePointItems { get; set; } = new ObservableCollection<SharePointItemModel>();
-        public ObservableCollection<SharePointItemModel> FCWcO => SharePointItems;
         public ObservableCollection<SharePointItemModel> Items => SharePointItems;
         private ObservableCollection<SharePointItemModel> _sharePointItems => SharePointItems;
         private ObservableCollection<SharePointItemModel> FolderItems => SharePointItems;

@@ -69,7 +69,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
 
                 // The current site is added before its subsites and lists are parsed, so it is the
                 // first entry of this load in the collection.
-                this.FCWcO.Add(sharePointItem);
+                this.SharePointItems.Add(sharePointItem);
 
                 XPathNodeIterator subSitesnodeIterator = await this.GetSubSitesFromSharePoint(url, context);
 
@@ -85,7 +85,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                 // this, the displayed count could miss items still being parsed.
                 await Task.WhenAll(subSitesTask, listsTask);
 
-                await FileProperties.DisplaySharePointItemsCount(this.FCWcO.Count);
+                await FileProperties.DisplaySharePointItemsCount(this.SharePointItems.Count);
 
                 await this.SwitchLocation();
 
@@ -155,7 +155,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
 
 
                 // This runs after both parses, so the count covers subsites and lists alike.
-                await FileProperties.DisplaySharePointItemsCount(this.FCWcO.Count);
+                await FileProperties.DisplaySharePointItemsCount(this.SharePointItems.Count);
 
                 await this.SwitchLocation();
 
@@ -224,9 +224,9 @@ namespace Pelvera.DocKIT.UX.ViewModel
         private void ClearLastBreadCrumbChildren()
         {
             // This guard keeps LastOrDefault from returning null on an empty breadcrumb list.
-            if (this.tJDpSZ.SharePointBreadCrumbItems.Count > 0)
+            if (this.BreadCrumbViewModel.SharePointBreadCrumbItems.Count > 0)
             {
-                this.tJDpSZ.SharePointBreadCrumbItems.LastOrDefault().ItemChildren.Clear();
+                this.BreadCrumbViewModel.SharePointBreadCrumbItems.LastOrDefault().ItemChildren.Clear();
             }
         }
 
@@ -240,7 +240,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
 
             // Every entry is reset first, so items with nothing queued show a blank count and no
             // flag.
-            foreach (SharePointItemModel item in FCWcO)
+            foreach (SharePointItemModel item in SharePointItems)
             {
                 item.TotalItems = string.Empty;
                 item.IsItemsAvailable = false;
@@ -251,7 +251,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
             {
                 // Only OneDrive entries whose SiteUrl equals the user's location exactly are
                 // updated. Users without such an entry are skipped.
-                SharePointItemModel current = this.FCWcO.Where(i => i.ItemCategory == SharePointItemCategory.OneDrive && i.SiteUrl == user.OneDriveLocation).FirstOrDefault();
+                SharePointItemModel current = this.SharePointItems.Where(i => i.ItemCategory == SharePointItemCategory.OneDrive && i.SiteUrl == user.OneDriveLocation).FirstOrDefault();
 
                 if (current != null)
                 {
