@@ -371,7 +371,7 @@ Public Class ScheduleTaskSettings
             Return mPasswordChanged
         End Get
         Set(ByVal value As Boolean)
-            mPasswordChanged = False
+            mPasswordChanged = value
         End Set
     End Property
     Public ReadOnly Property CurrentState() As String
@@ -610,9 +610,8 @@ Public Class ScheduleTaskSettings
         Dim blnSaved As Boolean = True
         ' Builds a fresh definition from this object's properties and registers it in the root
         ' folder under ScheduleTaskName. On failure it returns False and puts the exception text
-        ' in ErrorMessage; on success ErrorMessage is left untouched. TransFormToRegisterTask and
-        ' the Configure methods catch their own exceptions, so only connection and registration
-        ' errors reach this Catch.
+        ' in ErrorMessage; on success ErrorMessage is left untouched. Errors from
+        ' TransFormToRegisterTask and the Configure methods also reach this Catch.
         Try
             Dim typeTaskSchedulerType As Type = GetTypeFromCLSID(New Guid("0F87369F-A4E5-4CFC-BD3E-73E6154572DD"))
             Dim taskService As TaskScheduler.ITaskService = CType(Activator.CreateInstance(typeTaskSchedulerType), TaskScheduler.TaskScheduler)
@@ -650,10 +649,8 @@ Public Class ScheduleTaskSettings
     ''' </summary>
     ''' <remarks>Method checks if there are any actions e-mail, message, etc..</remarks>
     Public Sub Start(ByVal strTaskName As String)
-        ' Calls Run once per action in the registered definition, so a task with two actions gets
-        ' two Run calls. Every error, including a missing task, is swallowed, and the caller gets
-        ' no signal.
-        Dim objActionCollection As TaskScheduler.IActionCollection
+        ' Calls Run once for the registered task, with no parameters. Every error, including a
+        ' missing task, is passed to the caller.
         Dim objRegisteredTask As TaskScheduler.IRegisteredTask
         Dim objTaskService As TaskScheduler.ITaskService
         Dim objTaskFolder As TaskScheduler.ITaskFolder
@@ -664,12 +661,9 @@ Public Class ScheduleTaskSettings
             objTaskFolder = objTaskService.GetFolder("\")
             ' Paths are built as "\" plus the name, so only tasks in the root folder are found.
             objRegisteredTask = objTaskFolder.GetTask("\" & strTaskName)
-            objActionCollection = objRegisteredTask.Definition.Actions
-            ' actions is typed Object, so .Type is late-bound and needs Option Strict Off.
-            For Each actions As Object In objActionCollection
-                objRegisteredTask.Run(actions.Type)
-            Next
+            objRegisteredTask.Run(Nothing)
         Catch ex As Exception
+            Throw
         Finally
             objTaskService = Nothing
             objTaskFolder = Nothing
@@ -677,7 +671,7 @@ Public Class ScheduleTaskSettings
         End Try
     End Sub
     Public Sub StopTask(ByVal strTaskName As String)
-        ' Errors, including a missing task, are swallowed.
+        ' Errors, including a missing task, are passed to the caller.
         Dim objRegisteredTask As TaskScheduler.IRegisteredTask
         Dim objTaskService As TaskScheduler.ITaskService
         Dim objTaskFolder As TaskScheduler.ITaskFolder
@@ -689,6 +683,7 @@ Public Class ScheduleTaskSettings
             objRegisteredTask = objTaskFolder.GetTask("\" & strTaskName)
             objRegisteredTask.Stop(0)
         Catch ex As Exception
+            Throw
         Finally
             objTaskService = Nothing
             objTaskFolder = Nothing
@@ -723,7 +718,7 @@ Public Class ScheduleTaskSettings
     ''' Method Deletes the Existing Image or Created task image
     ''' </summary>
     Public Sub DeleteTask(ByVal strTaskName As String)
-        ' Deletes from the root folder. Errors, including a missing task, are swallowed.
+        ' Deletes from the root folder. Errors, including a missing task, are passed to the caller.
         Dim objTaskService As TaskScheduler.ITaskService
         Dim objTaskFolder As TaskScheduler.ITaskFolder
         Try
@@ -733,6 +728,7 @@ Public Class ScheduleTaskSettings
             objTaskFolder = objTaskService.GetFolder("\")
             objTaskFolder.DeleteTask(strTaskName, 0)
         Catch ex As Exception
+            Throw
         Finally
             objTaskService = Nothing
             objTaskFolder = Nothing
@@ -748,7 +744,7 @@ Public Class ScheduleTaskSettings
     Private Sub TransFormToRegisterTask(ByRef objtaskDefinition As TaskScheduler.ITaskDefinition)
         ' Copies the settings first, then the triggers, then the actions. One Try covers the whole
         ' method, so an exception in the settings block also skips the trigger and action setup,
-        ' and SaveSettings still registers whatever was set.
+        ' and the exception is passed to SaveSettings, which reports the failure.
         Try
             ' RunLevel and RunOnlyIfIdle are written only when True; otherwise the empty
             ' definition's default stays.
@@ -799,6 +795,7 @@ Public Class ScheduleTaskSettings
             Me.ConfigureTriggerInformation(objtaskDefinition)
             Me.ConfigureAction(objtaskDefinition)
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
@@ -808,7 +805,7 @@ Public Class ScheduleTaskSettings
     ''' <param name="objTaskDefinition">Task Definition </param>
     Private Sub ConfigureTriggerInformation(ByRef objTaskDefinition As TaskScheduler.ITaskDefinition)
         ' Each ScheduleTrigger becomes one COM trigger. The Try wraps the whole loop, so the first
-        ' exception drops that trigger's remaining properties and every later trigger. A Nothing
+        ' exception ends it and is passed to the caller. A Nothing
         ' Triggers list adds no triggers at all.
         Try
             Dim objTriggerCollection As TaskScheduler.ITriggerCollection = objTaskDefinition.Triggers
@@ -826,6 +823,7 @@ Public Class ScheduleTaskSettings
                         objCreateTrigger.StartBoundary = CType(trigger.StartDateTime.ToString(DateTimeFormatExpectedByCOM), String)
                         objCreateTrigger.MonthsOfYear = CType(Me.CalculateSelectedMonths(trigger.SelectedMonths), Integer)
                         objCreateTrigger.WeeksOfMonth = CType(Me.CalculateSelectedWeekPart(trigger.SelectedWeekParts), Integer)
+                        If Not IsNothing(trigger.SelectedWeekParts) AndAlso trigger.SelectedWeekParts.ToLower.Contains("last") Then objCreateTrigger.RunOnLastWeekOfMonth = True
                         objCreateTrigger.DaysOfWeek = CType(Me.CalculateSelectedWeek(trigger.SelectedWeekDays), Integer)
                         Me.ConfigureAdvancedTriggerSettings(objCreateTrigger, trigger)
                     ElseIf trigger.ScheduleRunType = ScheduleTaskRunType.RunAtStartup Then
@@ -877,6 +875,7 @@ Public Class ScheduleTaskSettings
                 Next
             End With
         Catch ex As Exception
+            Throw
         End Try
     End Sub
     ''' <summary>
@@ -885,7 +884,7 @@ Public Class ScheduleTaskSettings
     ''' <param name="objTaskDefinition">Parameter passed back from get_ITaskDefinition type</param>
     Private Sub ConfigureAction(ByRef objTaskDefinition As TaskScheduler.ITaskDefinition)
         ' Action types other than the three handled here add nothing. As with triggers, one
-        ' exception ends the loop and drops every later action.
+        ' exception ends the loop and is passed to the caller.
         Dim objTaskAction As TaskScheduler.IAction
         Dim objActionCollection As TaskScheduler.IActionCollection
         Dim objEmailAction As TaskScheduler.IEmailAction
@@ -924,6 +923,7 @@ Public Class ScheduleTaskSettings
                 End If
             Next
         Catch ex As Exception
+            Throw
         End Try
     End Sub
     ''' <summary>
@@ -1226,7 +1226,8 @@ Public Class ScheduleTaskSettings
     End Function
     Private Function CalculateSelectedWeekPart(ByVal strSelectedWeekPart As String) As Integer
         ' Builds the WeeksOfMonth mask: "first" is 1, "second" 2, "third" 4 and "fourth" 8. "last"
-        ' adds 0, so "last" alone gives 0 and "first|last" gives 1.
+        ' adds 0, so "last" alone gives 0 and "first|last" gives 1; the last week is set through
+        ' the trigger's RunOnLastWeekOfMonth instead.
         Dim RetVal As Integer = 0
         Try
             Dim strArray() As String
