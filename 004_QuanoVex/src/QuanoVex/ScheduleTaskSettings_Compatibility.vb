@@ -15,14 +15,15 @@ Partial Public Class ScheduleTaskSettings
 		' Writes this object's current properties, not values read from the registered task; the
 		' task only has to exist under ScheduleTaskName. Errors are swallowed.
 		Dim xmlser As New XmlSerializer(GetType(TaskSettings))
-		' The writer is opened before the existence check, so XMLPath is created or truncated even
-		' when no settings get written.
-		Dim xmlwrite As New IO.StreamWriter(XMLPath)
+		' The writer is opened only after the existence check, so XMLPath is left untouched when
+		' the task is not registered.
+		Dim xmlwrite As IO.StreamWriter = Nothing
 		Dim objTaskSettings As New TaskSettings
 		Dim mlstTrigger As New List(Of Trigger)
 		Dim mlsActions As New List(Of Actions)
 		Try
 			If IsTaskExists(Me.ScheduleTaskName) = True Then
+				xmlwrite = New IO.StreamWriter(XMLPath)
 				Dim objRegInfo As New RegistrationInfo
 				Dim objSettings As New Settings
 				Dim objPrincipals As New Principals
@@ -43,7 +44,7 @@ Partial Public Class ScheduleTaskSettings
 			End If
 		Catch ex As Exception
 		Finally
-			xmlwrite.Close()
+			If Not IsNothing(xmlwrite) Then xmlwrite.Close()
 		End Try
 	End Sub
 	''' <summary>
@@ -225,9 +226,8 @@ Partial Public Class ScheduleTaskSettings
 			End If
 			If objScheduleTrigger.IsRepeated Then
 				objTrigger.IsRepeated = CType(objScheduleTrigger.IsRepeated, Boolean)
-				' Stored from the task-wide StopTaskIfStillRunning, not from the trigger's own
-				' flag.
-				objTrigger.StopTaskIfStillRunning = Me.StopTaskIfStillRunning
+				' Stored from the trigger's own StopTaskIfStillRunning flag.
+				objTrigger.StopTaskIfStillRunning = objScheduleTrigger.StopTaskIfStillRunning
 				objTrigger.RepeatCount = CType(objScheduleTrigger.RepeatCount, String)
 				objTrigger.RepeatDuration = CType(objScheduleTrigger.RepeatDuration, String)
 			End If
@@ -360,16 +360,17 @@ Partial Public Class ScheduleTaskSettings
 	''' </summary>
 	''' <param name="objPrincipal">Holds the Principal info</param>
 	Private Sub GetPrincipalInformation(ByVal objPrincipal As Principals)
-		' Only the flag for the matched logon type is set and the others keep their current
-		' values, so a reused object can still carry an earlier RunOnlyWhenUserIsLoggedOn. An
-		' unknown string changes nothing.
+		' The non-interactive logon types clear RunOnlyWhenUserIsLoggedOn; other flags keep their
+		' current values. An unknown string changes nothing.
 		Try
 			Me.UserName = objPrincipal.UserName
 			If String.Equals(objPrincipal.LogonType, "Interactive Token", StringComparison.InvariantCultureIgnoreCase) Then
 				Me.RunOnlyWhenUserIsLoggedOn = True
 			ElseIf String.Equals(objPrincipal.LogonType, "S4U", StringComparison.InvariantCultureIgnoreCase) Then
+				Me.RunOnlyWhenUserIsLoggedOn = False
 				Me.DoNotStorePassword = True
 			ElseIf String.Equals(objPrincipal.LogonType, "Interactive OR Password Token", StringComparison.InvariantCultureIgnoreCase) Then
+				Me.RunOnlyWhenUserIsLoggedOn = False
 				Me.DoNotStorePassword = False
 			End If
 		Catch
@@ -421,15 +422,23 @@ Partial Public Class ScheduleTaskSettings
 					Me.RestartCount = objSettings.Restart.Count
 				End If
 			End If
-			' RunOnlyOnNetworkAvailable is read only when a NetworkName is present.
+			' NetworkName is read only when it is present.
 			If Not IsNothing(objSettings.network) Then
+				Me.RunOnlyOnNetworkAvailable = objSettings.network.RunOnlyIfNetworkAvailable
 				If Not IsNothing(objSettings.network.NetworkName) Then
-					Me.RunOnlyOnNetworkAvailable = objSettings.network.RunOnlyIfNetworkAvailable
 					Me.NetworkName = objSettings.network.NetworkName
 				End If
 			End If
 			Me.IsStartTaskAfterMissed = objSettings.StartWhenAvailable
-			Me.TaskInstance = CType(objSettings.TaskInstance, ScheduleTaskMultipleInstance)
+			If IsNumeric(objSettings.TaskInstance) Then
+				Me.TaskInstance = CType(objSettings.TaskInstance, ScheduleTaskMultipleInstance)
+			Else
+				For Each objInstance As Object In [Enum].GetValues(GetType(ScheduleTaskMultipleInstance))
+					If String.Equals(Me.MapMultipleInstance(CType(objInstance, ScheduleTaskMultipleInstance)).ToString, objSettings.TaskInstance) Then
+						Me.TaskInstance = CType(objInstance, ScheduleTaskMultipleInstance)
+					End If
+				Next
+			End If
 		Catch ex As Exception
 		End Try
 	End Sub
