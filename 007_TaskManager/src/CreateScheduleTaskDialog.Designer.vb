@@ -303,10 +303,12 @@ Partial Class CreateScheduleTaskDialog
         '
         Me.nudMonthDay.Location = New System.Drawing.Point(64, 20)
         Me.nudMonthDay.Maximum = New Decimal(New Integer() {31, 0, 0, 0})
+        Me.nudMonthDay.Minimum = New Decimal(New Integer() {1, 0, 0, 0})
         Me.nudMonthDay.Name = DialogResources.MonthDayName
         Me.nudMonthDay.Size = New System.Drawing.Size(56, 21)
         Me.nudMonthDay.TabIndex = 1
         Me.nudMonthDay.Tag = DialogResources.MonthDayTag
+        Me.nudMonthDay.Value = New Decimal(New Integer() {1, 0, 0, 0})
         '
         'optDay
         '
