@@ -361,12 +361,13 @@ Public Class CreateScheduleTaskDialog
         ' captured at load, the stored account differs from it, or no password is stored.
         ' Cancelling it blocks the save.
         If ((txtRunAs.Text.Trim <> _userName) Or (_scheduleSettings.UserName <> _userName) Or (String.IsNullOrEmpty(_scheduleSettings.Password))) Then
-            Dim SchedulePasswordDialog As SchedulePasswordDialog = New SchedulePasswordDialog(Me._scheduleSettings)
-            If SchedulePasswordDialog.ShowDialog(Me.FindForm()) = DialogResult.OK Then
-                Return True
-            Else
-                Return False
-            End If
+            Using SchedulePasswordDialog As SchedulePasswordDialog = New SchedulePasswordDialog(Me._scheduleSettings)
+                If SchedulePasswordDialog.ShowDialog(Me.FindForm()) = DialogResult.OK Then
+                    Return True
+                Else
+                    Return False
+                End If
+            End Using
         End If
 
         Return True
@@ -516,7 +517,7 @@ Public Class CreateScheduleTaskDialog
                             scheduleDescription = scheduleDescription + DialogResources.InStr + selectedText
 
                         Case DialogResources.ScheduleTaskRunTypeOnce
-                            scheduleDescription = scheduleDescription & DialogResources.EveryMonthStr + dtpOnce.Value.ToShortDateString()
+                            scheduleDescription = scheduleDescription & DialogResources.At + dtpOnce.Value.ToShortDateString()
 
                         Case DialogResources.ScheduleTaskRunTypeIdle
                             scheduleDescription = DialogResources.TaskStartsEveryIdleTime
@@ -671,7 +672,7 @@ Public Class CreateScheduleTaskDialog
 
         End Select
 
-        If _scheduleSettings.Triggers Is Nothing Then
+        If _scheduleSettings.Triggers Is Nothing OrElse _scheduleSettings.Triggers.Count = 0 Then
             scheduleTaskTriggers.Add(scheduleTaskTrigger)
             _scheduleSettings.Triggers = scheduleTaskTriggers
         End If
@@ -723,12 +724,13 @@ Public Class CreateScheduleTaskDialog
 
     Private Sub cmdPassword_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdPassword.Click
 
-        Dim SchedulePasswordDialog As SchedulePasswordDialog = New SchedulePasswordDialog(Me._scheduleSettings)
-        If SchedulePasswordDialog.ShowDialog(Me.FindForm()) = DialogResult.OK Then
-            Me.Refresh()
-            ' Set only when the password dialog returns OK.
-            _scheduleSettings.HasPasswordChanged = True
-        End If
+        Using SchedulePasswordDialog As SchedulePasswordDialog = New SchedulePasswordDialog(Me._scheduleSettings)
+            If SchedulePasswordDialog.ShowDialog(Me.FindForm()) = DialogResult.OK Then
+                Me.Refresh()
+                ' Set only when the password dialog returns OK.
+                _scheduleSettings.HasPasswordChanged = True
+            End If
+        End Using
 
     End Sub
 
@@ -738,16 +740,15 @@ Public Class CreateScheduleTaskDialog
 
     Private Sub cmdSelectMonths_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSelectMonths.Click
 
-        Dim ScheduleMonthOptionsDialog As ScheduleMonthOptionsDialog = New ScheduleMonthOptionsDialog(Me._scheduleSettings)
-        ScheduleMonthOptionsDialog.DoDataExchange(True)
+        Using ScheduleMonthOptionsDialog As ScheduleMonthOptionsDialog = New ScheduleMonthOptionsDialog(Me._scheduleSettings)
+            ScheduleMonthOptionsDialog.DoDataExchange(True)
 
-        ' The description is refreshed only when the month dialog returns OK.
-        If ScheduleMonthOptionsDialog.ShowDialog(Me.FindForm()) = DialogResult.OK Then
-            ScheduleMonthOptionsDialog.DoDataExchange(False)
-            DisplayScheduleDescription()
-        End If
-
-        ScheduleMonthOptionsDialog = Nothing
+            ' The description is refreshed only when the month dialog returns OK.
+            If ScheduleMonthOptionsDialog.ShowDialog(Me.FindForm()) = DialogResult.OK Then
+                ScheduleMonthOptionsDialog.DoDataExchange(False)
+                DisplayScheduleDescription()
+            End If
+        End Using
 
     End Sub
 
