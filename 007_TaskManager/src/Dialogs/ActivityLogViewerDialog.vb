@@ -57,13 +57,18 @@ Public Class ActivityLogViewerDialog
         Set(ByVal Value As ITaskActivityViewer)
             _activityViewer = Value
             ' The viewer must derive from TaskActivityViewerBase, or this cast throws.
-            CType(_activityViewer, TaskActivityViewerBase).SetProcessStatusUpdater(processStatusUpdater)
+            _viewerBase = CType(_activityViewer, TaskActivityViewerBase)
+            _viewerBase.SetProcessStatusUpdater(processStatusUpdater)
+            SaveButton.Visible = _viewerBase.CanSerialize
+            OpenLogFolderButton.Visible = _viewerBase.CanOpenLogFolder
             ' If the viewer is assigned before the first activation, OnActivated builds the pages.
             ' After that, they are rebuilt here straight away.
             If isActivated = True Then
 
+                Call LoadTaskActivity()
                 LoadTaskActivityPages()
                 Me.Refresh()
+                LoadSelectedTaskActivityPage()
 
 
             End If
@@ -121,9 +126,9 @@ Public Class ActivityLogViewerDialog
 
         ' OnActivated runs every time the dialog regains focus. This guard makes the header and
         ' page load happen only on the first activation.
+        MyBase.OnActivated(e)
         If Me.isActivated = False Then
             Me.isActivated = True
-            MyBase.OnActivated(e)
 
 
             Me.Refresh()
