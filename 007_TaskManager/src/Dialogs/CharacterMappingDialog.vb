@@ -124,6 +124,8 @@ Public Class CharacterMappingDialog
                 MessageBox.Show("Unable to create ""Converted Automation Character Mapping"" profile named """ & CharacterMappingNameTextBox.Text & """. " & vbNewLine & ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End Try
+            ' A renamed profile replaces the old one, unless the old name is still in use.
+            If CharacterMappingNameTextBox.Tag IsNot Nothing AndAlso Not New Global.TaskManager.TaskManager().IsNamingRuleBeginUsed(CharacterMappingNameTextBox.Tag) Then m_CharacterMapping.Delete(CharacterMappingNameTextBox.Tag)
         End If
 
         ErrorProvider1.Clear()
@@ -141,6 +143,7 @@ Public Class CharacterMappingDialog
         m_CharacterMapping.Save(False)
         If CharacterMappingNameTextBox.Text <> CharacterMappingNameTextBox.Tag Then
             ProfilesListBox.Items.Add(CharacterMappingNameTextBox.Text)
+            If CharacterMappingNameTextBox.Tag IsNot Nothing AndAlso Not m_CharacterMapping.Exists(CharacterMappingNameTextBox.Tag) Then ProfilesListBox.Items.Remove(CharacterMappingNameTextBox.Tag)
             ProfilesListBox.SelectedIndex = ProfilesListBox.Items.Count - 1
         End If
         CharacterMappingNameTextBox.ReadOnly = True
@@ -155,8 +158,9 @@ Public Class CharacterMappingDialog
     End Sub
 
     Private Sub MappingCancel_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MappingCancel_Button.Click
-        ' During an edit the name box is writable, so this branch clears the grid.
-        If CharacterMappingNameTextBox.ReadOnly Then
+        ' With a profile selected, the shared handler has already shown its name, so its rows are
+        ' kept. Only with no profile selected is the grid cleared.
+        If CharacterMappingNameTextBox.ReadOnly OrElse ProfilesListBox.SelectedIndex >= 0 Then
             CharacterMappingControl1.Rows = m_CharacterMapping.Mappings(CharacterMappingNameTextBox.Text)
         Else
             CharacterMappingControl1.Clear()
