@@ -30,9 +30,9 @@ Public Class CleanupHistoryDialog
     End Sub
 
     Private Sub CleanupOptions_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles rdbRetainByDays.CheckedChanged, rdbRetainByRuns.CheckedChanged
-        'Pass True just to avoid passing the cmdClose accessibility as dimming of cmdCleanup and cmdCline should be decided by CleanupOption and Retain parameters. 
+        'Pass the current cmdClose accessibility so that a running cleanup keeps cmdCleanup and cmdClose dimmed. 
         'Only to dim/undim cmdClose false/true should be passed.
-        InvalidateControls(True)
+        InvalidateControls(cmdClose.Enabled)
     End Sub
     Private Sub cmdCleanup_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdCleanup.Click
         'Cleanup the task history and performs the task history record for retained records.
@@ -65,9 +65,9 @@ Public Class CleanupHistoryDialog
     End Sub
 
     Private Sub RetainText_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtRetainByDays.TextChanged, txtRetainByRuns.TextChanged
-        'Pass True just to avoid passing the cmdClose accessibility as dimming of cmdCleanup and cmdCline should be decided by CleanupOption and Retain parameters. 
+        'Pass the current cmdClose accessibility so that a running cleanup keeps cmdCleanup and cmdClose dimmed. 
         'Only to dim/undim cmdClose false/true should be passed.
-        InvalidateControls(True)
+        InvalidateControls(cmdClose.Enabled)
     End Sub
 
     Public ReadOnly Property IsDirty() As Boolean
@@ -160,6 +160,8 @@ Public Class CleanupHistoryDialog
         Dim manager As Pelvera.DMS.TaskManager = Nothing
         'dataset table that represents the task history
         Dim taskHistoryTable As DataTable = Nothing
+        'text of the error that stopped the cleanup, if any
+        Dim failureText As String = Nothing
 
         ' Whatever fails inside this block, the Finally re-enables the controls through Invoke on
         ' the UI thread. Without that, cmdClose stays disabled and the Closing handler refuses to
@@ -169,7 +171,7 @@ Public Class CleanupHistoryDialog
             ' The option is read once so that every folder in this pass uses the same option.
             Dim CleanupByRunCount As Boolean = rdbRetainByRuns.Checked
             Dim CleanUpByDate As Boolean = rdbRetainByDays.Checked
-            Cursor = Cursors.WaitCursor
+            Me.Invoke(New MethodInvoker(Sub() Cursor = Cursors.WaitCursor))
 
             OnProcessStatusUpdate(AppMessage.PERFORMING_CLEANUP_OF_TASK_HISTORY, 0)
 
@@ -216,6 +218,7 @@ Public Class CleanupHistoryDialog
             '' Fix Bug 9088 - UI hangs when cleanupoption is pressed in modal dialog
             ' Log into the Error log file if there is any exception.
             ErrorLog.ActiveErrorLogWriter.WriteToLog(ERROR_SOURCE, "CleanupTaskHistory", ex.Message)
+            failureText = ex.Message
         Finally
             'dispose the dataset data
             If Not (taskHistoryTable Is Nothing) Then
@@ -229,12 +232,16 @@ Public Class CleanupHistoryDialog
                 manager = Nothing
             End If
             '' Fix Bug 9088 - UI hangs when cleanupoption is pressed in modal dialog
-            OnProcessStatusUpdate(AppMessage.COMPLETE, 0)
+            If failureText Is Nothing Then
+                OnProcessStatusUpdate(AppMessage.COMPLETE, 0)
+            Else
+                OnProcessStatusUpdate(failureText, 0)
+            End If
             ' Fix for Bug - 8174 - UI hangs when a large number of tasks are being cleaned
             Me.Invoke(invalidateControlsCallBack, True)
 
             'Restore the cursor state
-            Cursor = Cursors.Default
+            Me.Invoke(New MethodInvoker(Sub() Cursor = Cursors.Default))
         End Try
     End Sub
 
@@ -337,6 +344,10 @@ Public Class CleanupHistoryDialog
     ''' <param name="sender">The Object that received the event.</param>
     ''' <param name="e">The Event argument containing the status text.</param>
     Private Sub updatableObject_ProcessStatusUpdate(ByVal sender As Object, ByVal e As ProcessStatusUpdateEventArgs) Handles updatableObject.ProcessStatusUpdate
+        If Me.InvokeRequired Then
+            Me.Invoke(New MethodInvoker(Sub() updatableObject_ProcessStatusUpdate(sender, e)))
+            Return
+        End If
         lblTaskName.Text = e.StatusText
         lblTaskName.Refresh()
         ' ProgressBar throws for values outside its default range of 0 to 100; the percentages
