@@ -85,14 +85,14 @@ Public Class CopyTaskDialog
         ElseIf Pelvera.DMS.TaskManager.IsTaskExists(destinationName) Then
             MessageBox.Show("Task " & destinationName & " already exists.", "Task Name", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         ElseIf scheduleSettings.IsTaskExists(SourceName) Then
-            ' Credentials are demanded only when the source already has schedule settings. The
-            ' password is not trimmed, so a password of spaces is accepted, while the run-as name
-            ' must have non-blank text.
+            ' Credentials are demanded only when the source already has schedule settings and
+            ' scheduling is enabled. The password is not trimmed, so a password of spaces is
+            ' accepted, while the run-as name must have non-blank text.
             If scheduleSettings.IsTaskExists(destinationName) Then
                 MessageBox.Show("Schedule information for task " & destinationName & " has already been configured.", "Task Name", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-            ElseIf Me.txtRunAs.Text.Trim.Length = 0 Then
+            ElseIf Me.txtRunAs.Enabled AndAlso Me.txtRunAs.Text.Trim.Length = 0 Then
                 MessageBox.Show(My.Resources.Dialogs.UsernameRequired, "Task Name", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-            ElseIf Me.txtPassword.Text = "" Then
+            ElseIf Me.txtPassword.Enabled AndAlso Me.txtPassword.Text = "" Then
                 MessageBox.Show(My.Resources.Dialogs.PasswordRequired, "Task Name", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Else
                 threadStartRequired = True
@@ -123,12 +123,12 @@ Public Class CopyTaskDialog
                     ITaskManager.CopyTask(Me.SourceName, Me.DestinationName, Me.UserName, Me.Password)
                 End If
 
+                ' DialogResult is set to OK only when CopyTask finished.
+                Me.DialogResult = System.Windows.Forms.DialogResult.OK
+
             Catch ex As Exception
                 Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(My.Resources.Labels.TaskDialog, My.Resources.Dialogs.CopiedTaskFailed, Me.SourceName, ex.Message)
-            Finally
-                ' DialogResult is set to OK whether CopyTask finished or threw. A failure is only
-                ' logged, so the caller gets the same result either way.
-                Me.DialogResult = System.Windows.Forms.DialogResult.OK
+                Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
             End Try
         End If
     End Sub
