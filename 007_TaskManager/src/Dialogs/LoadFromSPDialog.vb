@@ -208,8 +208,9 @@ Public Class LoadFromSPDialog
     ''' </summary>
     ''' <remarks>This code uses functions which belong to assembly DMS (Assembly).</remarks>
     Private Sub cmdBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdBrowse.Click
-        Dim profileManager As New ProfileManagerDialog
-        profileManager.ShowDialog(Me)
+        Using profileManager As New ProfileManagerDialog
+            profileManager.ShowDialog(Me)
+        End Using
         ' Reloading picks up profiles added or removed in the manager. The selection returns to
         ' "Current Credentials".
         LoadProfiles()
@@ -228,9 +229,9 @@ Public Class LoadFromSPDialog
 
     Private Sub SharePointURLTextBox_PreviewKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.PreviewKeyDownEventArgs) Handles SharePointURLTextBox.PreviewKeyDown
         If e.KeyCode = Keys.Enter Then
-            ' Only text not already starting with "https" (case-sensitive) is completed when Enter
-            ' is pressed.
-            If Not SharePointURLTextBox.Text.StartsWith("https") Then
+            ' Only text not already starting with "https" or "http://" (any case) is completed when
+            ' Enter is pressed.
+            If Not (SharePointURLTextBox.Text.StartsWith("https", StringComparison.OrdinalIgnoreCase) OrElse SharePointURLTextBox.Text.StartsWith("http://", StringComparison.OrdinalIgnoreCase)) Then
                 Dim Keyword As String = SharePointURLTextBox.Text
                 Dim Found As String = Array.Find(Of String)(_values.ToArray(), Function(x) x.ToUpper.Contains(Keyword.ToUpper))
                 If Not String.IsNullOrEmpty(Found) Then
