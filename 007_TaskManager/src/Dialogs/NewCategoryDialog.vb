@@ -101,12 +101,14 @@ Public Partial Class NewCategoryDialog
                 rc.Height = e.Bounds.Height - 5
                 ' Others has no colour, so it is drawn as text only.
                 If item.Name <> My.Resources.Language.Category_Others Then
-                    e.Graphics.FillRectangle(New SolidBrush(item.Color), rc)
+                    Using swatchBrush As New SolidBrush(item.Color)
+                        e.Graphics.FillRectangle(swatchBrush, rc)
+                    End Using
                     e.Graphics.DrawRectangle(SystemPens.WindowText, rc)
                 End If
                 Dim br As Brush = SystemBrushes.WindowText
 
-                e.Graphics.DrawString(item.Name, Font, br, CSng(e.Bounds.X + rc.X + rc.Width + 2), CSng(e.Bounds.Y + (e.Bounds.Height - Font.Height) / 2))
+                e.Graphics.DrawString(item.Name, Font, br, CSng(rc.X + rc.Width + 2), CSng(e.Bounds.Y + (e.Bounds.Height - Font.Height) / 2))
                 ' The focus rectangle is drawn only when bit 512 of the item state is clear.
                 If ((e.State And 512) = 0) Then
                     e.DrawFocusRectangle()
