@@ -138,7 +138,7 @@ Public Class ProfileManagerDialog
 
     Private Sub AddButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles AddButton.Click
         'Open new profiling dialog box
-        Dim newProfileDialog As New ProfileDialog
+        Using newProfileDialog As New ProfileDialog
 
         'If OK button is clicked in new profile dialog
         If newProfileDialog.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
@@ -165,6 +165,7 @@ Public Class ProfileManagerDialog
             End If
             Invalidate()
         End If
+        End Using
     End Sub
 
     Private Sub RemoveButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles RemoveButton.Click
