@@ -105,7 +105,7 @@ Public Class ScheduleMonthOptionsDialog
             If m_resourceManger IsNot Nothing Then
                 message = m_resourceManger.GetString(My.q.aou)
             End If
-            MessageBox.Show(message, IIf(String.IsNullOrEmpty(_scheduleSettings.ScheduleTaskDescription), _scheduleSettings.ScheduleTaskDescription, _scheduleSettings.ScheduleTaskDescription), MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            MessageBox.Show(message, IIf(String.IsNullOrEmpty(_scheduleSettings.ScheduleTaskDescription), Me.Text, _scheduleSettings.ScheduleTaskDescription), MessageBoxButtons.OK, MessageBoxIcon.Warning)
             bReturn = False
         End If
 
