@@ -261,12 +261,13 @@ Partial Public Class ShowMetadataForm
                             Exit For
                         End If
                         Dim row As DataRow = m_DataTable.Rows(rowIndex - 1)
-                        ' The array is sized for all columns, but hidden columns are skipped. So
-                        ' the filled values move left and the trailing slots stay Nothing.
+                        ' The array is sized for all columns, and values are taken from the same
+                        ' columns the headers were built from. Skipped columns leave the trailing
+                        ' slots as Nothing.
                         Dim values(_columnCount - 1) As Object
                         Dim valueIndex As Integer = 0
                         For columnIndex As Integer = 0 To _columnCount - 1
-                            If m_DataTable.Columns(columnIndex).ColumnMapping <> MappingType.Hidden Then
+                            If Not ItemsToImportMode OrElse m_DataTable.Columns(columnIndex).ColumnName <> "ItemStatus" And Not (m_DataTable.Columns(columnIndex).ColumnMapping = MappingType.Hidden) Then
                                 values(valueIndex) = row(columnIndex)
                                 valueIndex += 1
                             End If
@@ -281,6 +282,7 @@ Partial Public Class ShowMetadataForm
                 Catch ex As Exception
                     ErrorLog.ActiveErrorLogWriter.WriteToLog("MetadataView", "processStatusUpdater_ProcessStart", ex.Message)
                 Finally
+                    Pelvera.DMS.GridView.LockWindowUpdate(IntPtr.Zero)
                     processStatusUpdater.OnProcessStatusUpdate("Loading records...", 100)
                     Me.Invoke(New GeneralMethodCallBack(AddressOf EnableNavigationButtons))
                 End Try
@@ -300,6 +302,7 @@ Partial Public Class ShowMetadataForm
                     batchTable = m_tasksettings.LoadBatchTable(contentFileName, contentSheetName)
                 End If
                 Dim totalCount As Double = batchTable.Rows.Count
+                _stopLoading = False
                 processStatusUpdater.CanCancel = True
                 Dim totalSize As Long = 0
                 For Each batchRow As DataRow In batchTable.Rows
