@@ -113,9 +113,6 @@ Partial Public Class TaskActivityViewer
                 'Processing the Metadata log file
                 If _metadataActivityLog IsNot Nothing Then
                     Dim _documentsProcessed As Integer = 0
-                    ' This is the count of every child element of the metadata log. It is the
-                    ' divisor for the progress percentage below.
-                    Dim _totalDocuments As Integer = CType(_metadataActivityLog.Elements().Count(), Integer)
 
                     For Each _fileTag As XElement In _metadataActivityLog.Elements()
                         Dim _fileName As String = String.Empty
@@ -164,7 +161,7 @@ Partial Public Class TaskActivityViewer
                     Next
 
                     'Processing the Database column details of the task
-                    Dim _databaseColumns As IEnumerable(Of XElement) = _taskDetailsTag.Elements().Where(Function(taskdetail) String.Equals(taskdetail.Name.ToString(), My.Resources.ComponentImportStringConstants.DatabaseColumns))
+                    Dim _databaseColumns As IEnumerable(Of XElement) = If(_taskDetailsTag Is Nothing, Enumerable.Empty(Of XElement)(), _taskDetailsTag.Elements().Where(Function(taskdetail) String.Equals(taskdetail.Name.ToString(), My.Resources.ComponentImportStringConstants.DatabaseColumns)))
                     ' One block is written for each database columns element under the task
                     ' details. Each block ends with the blank separator row below.
                     For Each databaseColumn As XElement In _databaseColumns.ToList()
@@ -186,7 +183,7 @@ Partial Public Class TaskActivityViewer
                         ' The percentage uses floating division and then CInt, which rounds to the
                         ' nearest value. For example, 1 of 3 gives 33.33, reported as 33, and 2 of
                         ' 3 gives 66.67, reported as 67.
-                        Me.processStatusUpdater.OnProcessStatusUpdate(My.Resources.ApplicationStatusConstants.SucessfullImportLogMessage, CInt(_documentsProcessed / _totalDocuments * 100))
+                        Me.processStatusUpdater.OnProcessStatusUpdate(My.Resources.ApplicationStatusConstants.SucessfullImportLogMessage, CInt(_documentsProcessed / _databaseColumns.Count() * 100))
                     Next
                 End If
             Else
