@@ -69,7 +69,7 @@ Partial Public Class TaskActivityViewer
             If loadSuccessfull = True Then
                 ' Only direct children whose full name, namespace included, equals
                 ' Constants.Process are matched.
-                Dim processDetailsDocument = resultsDocument.Elements().Where(Function(processDetails) String.Equals(processDetails.Name.ToString(), Constants.Process))
+                Dim processDetailsDocument = If(resultsDocument Is Nothing, Enumerable.Empty(Of XElement)(), resultsDocument.Elements().Where(Function(processDetails) String.Equals(processDetails.Name.ToString(), Constants.Process)))
                 ' The summary sections need exactly one process element. With none or several they
                 ' are skipped, but the metadata section below still runs.
                 If processDetailsDocument.Count() = 1 AndAlso processDetailsDocument IsNot Nothing Then
@@ -126,10 +126,10 @@ Partial Public Class TaskActivityViewer
                     End If
                     AddRow(grid, New Object() {EmptyString}, False, DataGridViewContentAlignment.TopLeft, DataGridViewContentAlignment.TopLeft, "")
                     AddRow(grid, New Object() {Constants.Source, Constants.Column, Constants.Value}, True, DataGridViewContentAlignment.TopLeft, DataGridViewContentAlignment.TopLeft, "")
-                    ' The XAttribute object is passed here, not its Value. A missing attribute
+                    ' The attribute's value is passed here. A missing attribute
                     ' passes Nothing.
-                    AddRow(grid, New Object() {Constants.EmptyString, Constants.Connector, processDetails.Attribute(Constants.ConnectorName)}, False, DataGridViewContentAlignment.TopLeft, DataGridViewContentAlignment.TopLeft, "")
-                    AddRow(grid, New Object() {Constants.EmptyString, Constants.Location, processDetails.Attribute(Constants.LocationColumn)}, False, DataGridViewContentAlignment.TopLeft, DataGridViewContentAlignment.TopLeft, "")
+                    AddRow(grid, New Object() {Constants.EmptyString, Constants.Connector, CStr(processDetails.Attribute(Constants.ConnectorName))}, False, DataGridViewContentAlignment.TopLeft, DataGridViewContentAlignment.TopLeft, "")
+                    AddRow(grid, New Object() {Constants.EmptyString, Constants.Location, CStr(processDetails.Attribute(Constants.LocationColumn))}, False, DataGridViewContentAlignment.TopLeft, DataGridViewContentAlignment.TopLeft, "")
                     AddRow(grid, New Object() {EmptyString}, False, DataGridViewContentAlignment.TopLeft, DataGridViewContentAlignment.TopLeft, "")
                     ' Reporting and list-based synchronization tasks never show the move-result
                     ' section, whatever the attribute holds.
