@@ -328,13 +328,13 @@ Partial Public Class TaskActivityViewer
             resolutionBrowser.DocumentText = Resources.StrErrorLoadingResolution & exp.Message & Resources.StrConfirmContactAdministrator
             Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(Resources.ActivityViewerCaption, Resources.StrLoadingResolutionLogMessage, exp)
         Finally
-            While resolutionBrowser.IsBusy = False
+            If resolutionBrowser.IsBusy = False Then
                 If Not fileStream Is Nothing Then
                     fileStream.Close()
                     fileStream.Dispose()
                     fileStream = Nothing
                 End If
-            End While
+            End If
 
         End Try
 
