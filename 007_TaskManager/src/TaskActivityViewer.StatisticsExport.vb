@@ -81,8 +81,8 @@ Partial Public Class TaskActivityViewer
                             sFileSize = IIf(dFileSize.Equals(0.0), csNotAvailable, ProductStatisticsManager.ConvertSize(CStr(dFileSize * 1024)))
                             ' Only the two minimum attributes accept an empty value, which becomes
                             ' 0. An empty value in any other numeric attribute throws.
-                            iMinDocCount = IIf(String.IsNullOrEmpty(TaskNode.Attribute(cs_MinDocumentCount).Value), 0, Convert.ToInt32(TaskNode.Attribute(cs_MinDocumentCount).Value))
-                            iMinCPUTime = IIf(String.IsNullOrEmpty(TaskNode.Attribute(cs_MinCPUTime).Value), 0, Convert.ToInt32(TaskNode.Attribute(cs_MinCPUTime).Value))
+                            iMinDocCount = If(String.IsNullOrEmpty(TaskNode.Attribute(cs_MinDocumentCount).Value), 0, Convert.ToInt32(TaskNode.Attribute(cs_MinDocumentCount).Value))
+                            iMinCPUTime = If(String.IsNullOrEmpty(TaskNode.Attribute(cs_MinCPUTime).Value), 0, Convert.ToInt32(TaskNode.Attribute(cs_MinCPUTime).Value))
                             iAvgDocCount = TaskNode.Attribute(cs_AvgDocumentCount).Value
                             iMaxDocCount = TaskNode.Attribute(cs_MaxDocumentCount).Value
                             dAvgFileSize = TaskNode.Attribute(cs_AvgFileSize).Value
@@ -96,14 +96,14 @@ Partial Public Class TaskActivityViewer
                             ' iCount is incremented only after every attribute has parsed, so a
                             ' process that fails during parsing takes no row number.
                             iCount = iCount + 1
-                            ' The job column is inserted only while iCount is 1, so only the first
-                            ' counted process can add it. SetOrdinal places it among the existing
+                            ' The job column is inserted by the first counted process that has job
+                            ' values. SetOrdinal places it among the existing
                             ' columns, and the job entry in each value array below must stay in
                             ' step with that position. AcceptChanges then commits the header label
                             ' written into datarow1.
                             If iJobDone > 0 Or iJobCount > 0 Then
                                 If Not (TaskType = csJobOperation Or TaskType = csLibraryMerge) Then
-                                    If iCount = 1 Then
+                                    If Not dtTask.Columns.Contains(csFileAvgCount) Then
                                         dtTask.Columns.Add(csFileAvgCount).SetOrdinal(3)
                                         datarow1(csFileAvgCount) = csFileAvgCountHeader
                                         dtTask.AcceptChanges()
@@ -113,8 +113,8 @@ Partial Public Class TaskActivityViewer
                                         CStr(iJobDone) & csForwardSlash & CStr(iJobCount) & csRoundFileCount, iMaxDocCount.ToString & " (" & iMaxCPUTime.ToString & csSizeSeparator &
                                         sMaxFileSize, iAvgDocCount.ToString & " (" & iAvgCPUTime.ToString & csSizeSeparator & sAvgFileSize})
                                 Else
-                                    If iCount = 1 Then
-                                        dtTask.Columns.Add(csFileAvgCount).SetOrdinal(1)
+                                    If Not dtTask.Columns.Contains(csFileAvgCount) Then
+                                        dtTask.Columns.Add(csFileAvgCount).SetOrdinal(2)
                                         datarow1(csFileAvgCount) = csFileAvgCountHeader
                                         dtTask.AcceptChanges()
                                     End If
