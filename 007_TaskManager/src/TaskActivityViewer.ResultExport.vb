@@ -67,8 +67,8 @@ Partial Public Class TaskActivityViewer
                         Dim xelementBulkAll As Boolean = xelementTaskOptions1.Attribute(My.Messages.BulkAll).Value
                         Dim xelementMoveProcess As Integer = xelementTaskOptions1.Attribute(My.Messages.MoveProcess).Value
                         Dim xelementIsAllDone As Boolean = xelementTaskOptions1.Attribute(My.Messages.IsAllDone).Value
-                        Dim xelementSType As String = IIf(xelementTaskOptions1.Attribute(My.Messages.StructureType) Is DBNull.Value, "", xelementTaskOptions1.Attribute(My.Messages.StructureType).Value)
-                        Dim txtExportedFolrer As String = IIf(xelementTaskOptions1.Attribute(My.Messages.ExporteFolder) Is DBNull.Value, "", xelementTaskOptions1.Attribute(My.Messages.ExporteFolder).Value)
+                        Dim xelementSType As String = If(xelementTaskOptions1.Attribute(My.Messages.StructureType) Is Nothing, "", xelementTaskOptions1.Attribute(My.Messages.StructureType).Value)
+                        Dim txtExportedFolrer As String = If(xelementTaskOptions1.Attribute(My.Messages.ExporteFolder) Is Nothing, "", xelementTaskOptions1.Attribute(My.Messages.ExporteFolder).Value)
                         ' start EXO-1020                        
                         Dim IsMove As Boolean = IIf(xelementSType = My.Messages.Move, True, False)
                         ' End EXO-1020
@@ -174,7 +174,7 @@ Partial Public Class TaskActivityViewer
                         AddRow(dtExcel, New Object() {"", My.Messages.PageDetailsMaintainCheckOutState, SayYesOrNo(CBool(xElementTaskPage.Attribute(My.Messages.MaintainCheckOutState).Value))})
                         AddRow(dtExcel, New Object() {"", My.Messages.PageDetailsSourceFolder, xElementTaskPage.Attribute(My.Messages.TargetFolder).Value})
                         AddRow(dtExcel, New Object() {"", My.Messages.PageDetailsDestinationFolder, xElementTaskPage.Attribute(My.Messages.DestinationFolder).Value})
-                        Dim xelementMapColumnUpdate = From contentTypeName In xElementTaskPage.Elements Where Object.Equals(contentTypeName, My.Messages.ColumnMapUpDate)
+                        Dim xelementMapColumnUpdate = From contentTypeName In xElementTaskPage.Elements Where String.Equals(contentTypeName.Name.ToString(), My.Messages.ColumnMapUpDate)
                         If xelementMapColumnUpdate.Count > 0 Then
                             AddRow(dtExcel, New Object() {My.Messages.CategoryColumnMaps, My.Messages.ContentTypeTitle})
                             Dim strfolderFilterNamestart As String = My.Messages.TasklogSpace
@@ -184,7 +184,7 @@ Partial Public Class TaskActivityViewer
                                 strfolderFilterNamestart = ""
                             Next
                         End If
-                        Dim xelementFolderFilterUpdate = From metadataColumnName In xElementTaskPage.Elements Where Object.Equals(metadataColumnName, My.Messages.ImportFolderFlt)
+                        Dim xelementFolderFilterUpdate = From metadataColumnName In xElementTaskPage.Elements Where String.Equals(metadataColumnName.Name.ToString(), My.Messages.ImportFolderFlt)
                         If xelementFolderFilterUpdate.Count > 0 Then
                             AddRow(dtExcel, New Object() {My.Messages.CategoryFolderFilters, My.Messages.MetadataTitle, My.Messages.ValueTitle})
                             Dim isAddNotNot As Boolean = False
