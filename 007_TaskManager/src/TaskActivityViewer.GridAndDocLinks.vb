@@ -305,6 +305,8 @@ Partial Public Class TaskActivityViewer
                         ' Errors while loading or showing the dialog go only to this message box.
                         ' The outer catch, which only logs, handles everything else.
                         MessageBox.Show(ex.Message, Resources.MetadataCaption, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                    Finally
+                        contentForm.Dispose()
                     End Try
                 Else
                     MessageBox.Show(String.Format(Resources.InformationExists, csvPath), Resources.MetadataCaption, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -341,6 +343,8 @@ Partial Public Class TaskActivityViewer
                         contentForm.ShowDialog(Me._settingsActivityView.View.ParentForm)
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, Resources.MappingCaption, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                    Finally
+                        contentForm.Dispose()
                     End Try
                 Else
                     MessageBox.Show(String.Format(Resources.InformationExists, tasksettings.MappingMetadata.MetadataFile), Resources.MappingCaption, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -377,6 +381,8 @@ Partial Public Class TaskActivityViewer
                         contentform.ShowDialog(Me._settingsActivityView.View.ParentForm)
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, Resources.BatchDetailsCaption, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                    Finally
+                        contentform.Dispose()
                     End Try
                 Else
                     MessageBox.Show(String.Format(Resources.InformationExists, tasksettings.BatchFile.BatchFileName), Resources.BatchDetailsCaption, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -454,12 +460,14 @@ Partial Public Class TaskActivityViewer
                     prevalidate.ActivityLogPath = String.Format(Resources.ValidationResultRelativeFolder, Pelvera.DMS.TaskManager.TasksFolderPath, Me.TaskName)
                     Dim lastRunTime As DateTime = DateTime.Now
                     ' TryParse overwrites lastRunTime on failure too, with DateTime.MinValue, so
-                    ' the Now set above never survives. An unparsable last-run text reaches the
-                    ' dialog as MinValue.
-                    DateTime.TryParse(prevalidaterun, lastRunTime)
+                    ' Now is set again when the last-run text does not parse.
+                    If Not DateTime.TryParse(prevalidaterun, lastRunTime) Then
+                        lastRunTime = DateTime.Now
+                    End If
                     prevalidate.lastRun = lastRunTime
 
                     prevalidate.ShowDialog()
+                    prevalidate.Dispose()
 
                 End If
 
@@ -520,24 +528,28 @@ Partial Public Class TaskActivityViewer
     ''' </summary>
     Private Function ResizeIcon(ByVal bitmapSource As Bitmap) As Icon
         Dim iconSize As Size = SystemInformation.SmallIconSize
-        Dim target As New Bitmap(iconSize.Width, iconSize.Height)
-        Using g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(target)
-            g.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
-            g.DrawImage(bitmapSource, New Rectangle(Point.Empty, iconSize))
+        Using target As New Bitmap(iconSize.Width, iconSize.Height)
+            Using g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(target)
+                g.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
+                g.DrawImage(bitmapSource, New Rectangle(Point.Empty, iconSize))
+            End Using
+            Return Icon.FromHandle(target.GetHicon)
         End Using
-        Return Icon.FromHandle(target.GetHicon)
     End Function
     ''' <summary>
     ''' This produces the same small-icon scaling, applied to the system Information icon.
     ''' </summary>
     Private Function ResizeIcon() As Icon
         Dim iconSize As Size = SystemInformation.SmallIconSize
-        Dim target As New Bitmap(iconSize.Width, iconSize.Height)
-        Using g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(target)
-            g.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
-            g.DrawImage(System.Drawing.SystemIcons.Information.ToBitmap(), New Rectangle(Point.Empty, iconSize))
+        Using target As New Bitmap(iconSize.Width, iconSize.Height)
+            Using g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(target)
+                g.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
+                Using infoBitmap As Bitmap = System.Drawing.SystemIcons.Information.ToBitmap()
+                    g.DrawImage(infoBitmap, New Rectangle(Point.Empty, iconSize))
+                End Using
+            End Using
+            Return Icon.FromHandle(target.GetHicon)
         End Using
-        Return Icon.FromHandle(target.GetHicon)
     End Function
 #End Region
 
