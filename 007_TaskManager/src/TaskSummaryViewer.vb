@@ -761,7 +761,7 @@ Public Class TaskSummaryViewer
                             AddColumnMappingTableRow(My.Resources.FILE_MODIFIED_DATE_COLUMN_NAME, My.Resources.EXCEL_COLUMN,
                                                                          taskMappingSettings.MetadataSettings.FileModifiedDate, taskMappingSettings.MetadataSettings.AlternateFileModifiedDate)
                         Case Pelvera.DMS.Controls.MetadataSystemDateUpdateOptions.FileProperty
-                            AddColumnMappingTableRow(My.Resources.DOCUMENT_FILE_EXISTANCE_COLUMN_NAME, My.Resources.FILE_PROPERTIES,
+                            AddColumnMappingTableRow(My.Resources.FILE_MODIFIED_DATE_COLUMN_NAME, My.Resources.FILE_PROPERTIES,
                                                                          "", taskMappingSettings.MetadataSettings.AlternateFileModifiedDate)
                         Case Pelvera.DMS.Controls.MetadataSystemDateUpdateOptions.MetadataCustomize
                             AddColumnMappingTableRow(My.Resources.FILE_MODIFIED_DATE_COLUMN_NAME, My.Resources.DESTINATION_METADATA_MAPPING_HTML,
@@ -917,6 +917,9 @@ Public Class TaskSummaryViewer
 
                 'Column mapping columns
                 If taskMappingSettings.ColumnMapping.Columns.Count > 0 Then
+                    EndTable()
+                    EndParagraph()
+                    isColumnMappingTableStarted = False
                     StartParagraph()
                     WriteTableTitle(My.Resources.COLUMN_MAP_COLUMNS)
                     StartTemplateTable()
@@ -1440,6 +1443,8 @@ Public Class TaskSummaryViewer
                         defaultQueryRule = defaultQueryRule.Replace(My.Resources.XML_RIGHT_ANGULAR_BRACKET, My.Resources.HTML_RIGHT_ANGULAR_BRACKET)
                         AddTableRow(My.Resources.QUERY_RULE, defaultQueryRule)
                     End If
+                    EndTable()
+                    EndParagraph()
 
                     StartParagraph()
                     WriteTableTitle(My.Resources.FOLDER_CONDITIONS_TO_IMPORT)
@@ -1490,6 +1495,10 @@ Public Class TaskSummaryViewer
                     folderRuleSettings = settings.FolderRule
                     If (folderRuleSettings IsNot Nothing) Then
                         If (folderRuleSettings.Rules.DisplayRules().Count > 0) Then
+                            If (fileRuleSettings IsNot Nothing AndAlso fileRuleSettings.Rules.DisplayRules().Count > 0) Then
+                                EndTable()
+                                EndParagraph()
+                            End If
                             StartParagraph()
                             WriteTableTitle(My.Resources.FOLDER_CONDITIONS_TO_IMPORT)
                             StartTable()
@@ -1533,6 +1542,7 @@ Public Class TaskSummaryViewer
     End Sub
 
     Private Sub WriteMoveFileOptions(settings As TaskSettings)
+        Dim isMoveTableStarted As Boolean = False
         Try
             ' Skipped for all-SharePoint and online import tasks, and whenever the move option is
             ' None. Both task type comparisons are evaluated before MoveOption is read.
@@ -1540,6 +1550,7 @@ Public Class TaskSummaryViewer
                 StartParagraph()
                 WriteTableTitle(My.Resources.MOVE_ITEM_TITLE)
                 StartTable()
+                isMoveTableStarted = True
                 ' A move option other than copy, move or delete writes no operation row, but the
                 ' remaining rows still follow.
                 If settings.SourceMoveItem.MoveOption = Importing.Model.SourceMoveItem.MoveOptions.Copy Then
@@ -1568,8 +1579,10 @@ Public Class TaskSummaryViewer
         Catch exp As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog(My.Resources.GENERATE_XML_METHOD_NAME, My.Resources.FILE_OPTION_MOVE_ITEM_ERROR, exp.Message)
         Finally
-            EndTable()
-            EndParagraph()
+            If (isMoveTableStarted) Then
+                EndTable()
+                EndParagraph()
+            End If
         End Try
     End Sub
 
