@@ -168,7 +168,7 @@ Public Class XPlicaSPServerAgent
                 Exit Sub
             End If
         Catch ex As Exception
-            MessageBox.Show(ex.InnerException.ToString(), Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(If(ex.InnerException, ex).ToString(), Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
             lblStatus.Text = "Service started."
 
         End Try
@@ -197,7 +197,7 @@ Public Class XPlicaSPServerAgent
                 End If
             End If
         Catch ex As Exception
-            MessageBox.Show(ex.InnerException.ToString(), Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(If(ex.InnerException, ex).ToString(), Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
             ErrorLog.ActiveErrorLogWriter.WriteToLog("DockitServerAgent", "stopRunningWithoutAlert", ex.Message)
             lblStatus.Text = "Service is running..."
             serviceRunning = True
@@ -334,7 +334,7 @@ Public Class XPlicaSPServerAgent
             notifyIcon.Visible = False
         Else
             notifyIcon.Visible = True
-            notifyIcon.BalloonTipText = "Service is started."
+            notifyIcon.BalloonTipText = If(serviceRunning, "Service is started.", "Service is stopped.")
             notifyIcon.ShowBalloonTip(3000)
         End If
 
