@@ -55,8 +55,9 @@ Handles ProfileList.KeyPress
     End Sub
 
     Private Sub ProfileBrowseButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ProfileBrowseButton.Click
-        Dim dlg = New ProfileManagerDialog()
-        dlg.ShowDialog(Me)
+        Using dlg As New ProfileManagerDialog()
+            dlg.ShowDialog(Me)
+        End Using
         ' Reload after the manager closes, whatever its result, because profiles may have been
         ' added or removed. Clearing the items also drops the current selection.
         LoadAllAuthenticationProfile()
@@ -116,11 +117,11 @@ Handles ProfileList.KeyPress
         Dim username As String = ProfileList.Text.Trim()
         Dim password As String = PasswordTextBox.Text
         ' UpdateProfile runs only when the profile exists and the password was edited (the tag is
-        ' not the token). Every other case goes to AddProfile.
+        ' not the token). AddProfile runs only for an edited password on a new profile.
         If ProfileManagerBase.IsProfileExists(username) AndAlso _
             String.Compare(PASSWORD_TOKEN, CStr(PasswordTextBox.Tag), StringComparison.InvariantCultureIgnoreCase) <> 0 Then
             ProfileManagerBase.UpdateProfile(username, password)
-        Else
+        ElseIf String.Compare(PASSWORD_TOKEN, CStr(PasswordTextBox.Tag), StringComparison.InvariantCultureIgnoreCase) <> 0 Then
             ProfileManagerBase.AddProfile(username, password)
         End If
     End Sub
