@@ -7,8 +7,8 @@ Class InternetShortcutFile
 
 
     ''' <summary>
-    ''' Holds the key/value lines read after the section header up to the first empty line, keyed in
-    ''' lower case.
+    ''' Holds the key/value lines read after the section header up to the first empty line, the end
+    ''' of the data or the next section header, keyed in lower case.
     ''' </summary>
     Private ReadOnly _PARENT_OBJECT As IDictionary(Of String, String) = New Dictionary(Of String, String)()
 
@@ -118,9 +118,9 @@ Class InternetShortcutFile
             file1.Read(msgbytes, 0, CInt(file1.Length))
             file1.Dispose()
 
-            ' Encoding change from unicode to ascii
-            Dim data As String = New String(System.Text.Encoding.ASCII.GetChars(msgbytes))
-            ' Because of the ASCII decoding, any byte above 0x7F reaches Parse as '?'.
+            ' Decodes the bytes with the system default code page
+            Dim data As String = New String(System.Text.Encoding.Default.GetChars(msgbytes))
+            ' Bytes above 0x7F are decoded as characters of that code page.
             Parse(New StringReader(data))
         Catch ex As Exception
             ' Any failure, including a missing file or no section header, surfaces as this one
@@ -152,8 +152,8 @@ Class InternetShortcutFile
             Do
             Loop While Not SetLine(data.ReadLine()).Contains(PropertyName.BEGIN_PARENT_OBJECT)
 
-            ' The section ends at the first empty line.
-            While (Not String.IsNullOrEmpty(SetLine(data.ReadLine()).TrimEnd(New Char())))
+            ' The section ends at the first empty line, the end of the data or the next section header.
+            While (Not String.IsNullOrEmpty(If(SetLine(data.ReadLine()), String.Empty).TrimEnd(New Char())) AndAlso Not Line.TrimStart().StartsWith("["))
                 If Line.Contains(PropertyName.EQUAL) Then
                     Dim key As String = Line.Substring(0, Line.IndexOf("="c)).ToLower()
                     If (Not String.IsNullOrEmpty(key) AndAlso Line.Substring(Line.IndexOf("="c) + 1).TrimStart(" "c).Length > 0) Then
