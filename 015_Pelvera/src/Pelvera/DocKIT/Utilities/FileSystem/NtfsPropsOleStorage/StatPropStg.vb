@@ -1,12 +1,12 @@
 Imports System.Runtime.InteropServices
 
 Namespace Pelvera.DocKIT.Utilities.FileSystem.NtfsPropsOleStorage
-    <StructLayout(LayoutKind.Explicit, Size:=12, CharSet:=CharSet.Unicode)> _
+    <StructLayout(LayoutKind.Sequential, CharSet:=CharSet.Unicode)> _
     <ComVisibleAttribute(False)> _
     Public Structure StatPropStg
-        <FieldOffset(0), MarshalAs(UnmanagedType.LPWStr)> Friend PropName As String
-        <FieldOffset(4)> Friend PropID As Integer
-        <FieldOffset(8)> Friend VariantType As Short
+        <MarshalAs(UnmanagedType.LPWStr)> Friend PropName As String
+        Friend PropID As Integer
+        Friend VariantType As Short
 
         Public ReadOnly Property Type() As System.Runtime.InteropServices.VarEnum
             Get
@@ -40,9 +40,10 @@ Namespace Pelvera.DocKIT.Utilities.FileSystem.NtfsPropsOleStorage
         ''' <c>true</c> if the specified Object is equal to the current Object; otherwise, <c>false</c>.
         ''' </returns>
         Public Overloads Overrides Function Equals(ByVal objA As Object) As Boolean
-            ' Equality rests on the upper-cased name's hash, so names differing only in case
-            ' compare equal; objA must not be Nothing.
-            Return objA.GetHashCode = GetHashCode()
+            ' Equality rests on the upper-cased name, so names differing only in case
+            ' compare equal.
+            If Not TypeOf objA Is StatPropStg Then Return False
+            Return String.Equals(CType(objA, StatPropStg).Name.ToUpper, Name.ToUpper)
         End Function
 
         ''' <summary>
