@@ -5,7 +5,7 @@ Namespace Pelvera.DocKIT.Utilities.FileSystem
 
     ''' <summary>
     ''' Mirrors the 16-byte COM variant: type tag at offset 0, value from offset 8, so every field
-    ''' at 8 reads the same bytes.
+    ''' at 8 reads the same bytes. A decimal fills all 16 bytes from offset 0.
     ''' </summary>
     <StructLayout(LayoutKind.Explicit, Size:=16)> _
     Friend Structure [Variant]
@@ -21,7 +21,7 @@ Namespace Pelvera.DocKIT.Utilities.FileSystem
         <FieldOffset(8)> _
         Private [Double] As Double
 
-        <FieldOffset(8)> _
+        <FieldOffset(0)> _
         Private [Decimal] As Decimal
 
         <FieldOffset(8)> _
@@ -46,9 +46,8 @@ Namespace Pelvera.DocKIT.Utilities.FileSystem
         End Function
 
         Public Function GetInteger() As Integer
-            ' In a 64-bit process this throws OverflowException when the value exceeds the Int32
-            ' range.
-            Return Me.Ptr.ToInt32
+            ' Reads the low four bytes as a signed 32-bit value.
+            Return CInt((Me.[Long] << 32) >> 32)
         End Function
 
         Public Function GetDouble() As Integer
