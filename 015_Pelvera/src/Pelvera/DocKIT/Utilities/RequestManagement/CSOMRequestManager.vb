@@ -62,6 +62,10 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                     fResult = True
                 Catch exp As Exception
                     fResult = False
+                Finally
+                    If objStream IsNot Nothing Then
+                        objStream.Close()
+                    End If
                 End Try
             End Using
             Return fResult
@@ -77,9 +81,10 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                 Try
                     Dim oFileInfo As FileInformation = Microsoft.SharePoint.Client.File.OpenBinaryDirect(clientonTxCSOM, strRel)
                     clientonTxCSOM.ExecuteQuery()
-                    Dim objStream As System.IO.Stream = oFileInfo.Stream
                     Dim memStream As New MemoryStream
-                    objStream.CopyTo(memStream)
+                    Using objStream As System.IO.Stream = oFileInfo.Stream
+                        objStream.CopyTo(memStream)
+                    End Using
                     memStream.Position = 0
                     Return memStream
                 Catch exp As Exception
@@ -148,7 +153,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                 Dim spaceId As String = StringFunctions.Zero
                 Dim oSPList As List = clientonTxCSOM.Web.Lists.GetById(New Guid(strListId))
                 Dim camlQuery As CamlQuery = New CamlQuery()
-                camlQuery.ViewXml = StringFunctions.BeginQueryString() + fileName + StringFunctions.EndQueryString()
+                camlQuery.ViewXml = StringFunctions.BeginQueryString() + System.Security.SecurityElement.Escape(fileName) + StringFunctions.EndQueryString()
                 Dim collListItem As ListItemCollection = oSPList.GetItems(camlQuery)
                 clientonTxCSOM.Load(collListItem)
                 clientonTxCSOM.ExecuteQuery()
@@ -171,7 +176,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                 Dim spaceId As String = String.Empty
                 Dim oSPList As List = clientonTxCSOM.Web.Lists.GetById(New Guid(strListId))
                 Dim camlQuery As CamlQuery = New CamlQuery()
-                camlQuery.ViewXml = StringFunctions.BeginQueryStringLayout() + fileName + StringFunctions.EndQuery()
+                camlQuery.ViewXml = StringFunctions.BeginQueryStringLayout() + System.Security.SecurityElement.Escape(fileName) + StringFunctions.EndQuery()
                 Dim collItems As ListItemCollection = oSPList.GetItems(camlQuery)
                 clientonTxCSOM.Load(collItems)
                 clientonTxCSOM.ExecuteQuery()
@@ -348,6 +353,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                             xws = New XmlTextWriter(targetFilePath, System.Text.Encoding.UTF8)
                             xws.Formatting = Formatting.Indented
                             Try
+                            Try
                                 collItems = clientContext.LoadQuery(listCollection.Include(Function(li) li.DefaultViewUrl, Function(ti) ti.Title, Function(ID) ID.Id, Function(PWU) PWU.ParentWebUrl))
                                 clientContext.ExecuteQuery()
                             Catch exCSOM As WebException
@@ -389,15 +395,17 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                                     ' above, so every element carries all four attributes.
                                     xmlElement.Attributes.Append(xmlAttriListDefaultViewUrl)
                                     xmlElement.Attributes.Append(xmlAttriListParentWebUrl)
-                                    xmlDoc.DocumentElement.WriteContentTo(xws)
+                                    xmlElement.WriteTo(xws)
                                 Catch exInner As Exception
                                     LogService.ActiveLogWriter.WriteError(Guid.Empty, StringFunctions.Message(), StringFunctions.ErrorInListString(), StringFunctions.TitleString(), oListItem.Title, exInner.Message)
                                 End Try
                             Next
+                            Finally
                             If xws IsNot Nothing Then
                                 xws.Flush()
                                 xws.Close()
                             End If
+                            End Try
                         Else
                             Try
                                 collItems = clientContext.LoadQuery(listCollection.Include(Function(l) l.SchemaXml))
@@ -854,7 +862,9 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                         Dim webUrlUnEscaped As String = spw.Url
                         webUrlUnEscaped = HttpRequestManager.UnescapeDataString(spw.Url)
                         Dim webUrl As String = New Uri(webUrlUnEscaped).GetLeftPart(UriPartial.Authority)
-                        foundWeb = New SPWeb(clientWeb, _requestManager, webUrl & spw.ServerRelativeUrl)
+                        clientCtx.Load(spw, Function(Os) Os.HasUniqueRoleAssignments)
+                        clientCtx.ExecuteQuery()
+                        foundWeb = New SPWeb(spw, _requestManager, webUrl & spw.ServerRelativeUrl)
                         Exit For
                     End If
                 Next
@@ -897,12 +907,12 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
         Friend Sub GetListSettings(ByVal web As SPWeb, ByVal idList As Guid, ByRef autoVersion As Boolean, ByRef contentTypeAllowed As Boolean, ByRef lastItemModifiedDate As DateTime)
             Using clientContext As ClientContext = web.RequestManager.CreateClientContext(web.Url)
                 Dim oSPList As List = clientContext.Web.Lists.GetById(idList)
-                clientContext.Load(oSPList, Function(s) s.ContentTypesEnabled, Function(sp) sp.OnQuickLaunch, Function(s1) s1.LastItemModifiedDate)
+                clientContext.Load(oSPList, Function(s) s.ContentTypesEnabled, Function(sp) sp.EnableVersioning, Function(s1) s1.LastItemModifiedDate)
                 Try
                     clientContext.ExecuteQuery()
                     lastItemModifiedDate = oSPList.LastItemModifiedDate
-                    autoVersion = oSPList.ContentTypesEnabled
-                    contentTypeAllowed = oSPList.OnQuickLaunch
+                    autoVersion = oSPList.EnableVersioning
+                    contentTypeAllowed = oSPList.ContentTypesEnabled
                 Catch ex As Exception
                     LogService.ActiveLogWriter.WriteError(Guid.Empty, StringFunctions.Message(), StringFunctions.CannotGetItemsString(), ex.Message)
                 End Try
