@@ -159,6 +159,9 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
             Else
                 ' On failure, version is left as the caller passed it.
                 result = _status
+                If result = WebExceptionStatus.Success Then
+                    result = WebExceptionStatus.UnknownError
+                End If
             End If
             Return result
         End Function
@@ -547,7 +550,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                     ' Any other layout is parsed with cultureInfo.
                     result = DateTime.Parse(s, cultureInfo)
                 Catch exp As Exception
-                    LogService.ActiveLogWriter.WriteError(Guid.Empty, UtilitiesLogClass, RpcRequestManager_GetDateObjectParse, ex.Message)
+                    LogService.ActiveLogWriter.WriteError(Guid.Empty, UtilitiesLogClass, RpcRequestManager_GetDateObjectParse, exp.Message)
                     ' If both parses fail, the current local time is returned. Only the log tells
                     ' this apart from a real timestamp.
                     result = DateTime.Now
@@ -581,7 +584,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
         Friend Function GetStreamForURL(ByVal url As String) As Stream
             Dim dataStream As Stream = Nothing
             Dim memStream As Stream = New MemoryStream()
-            Dim wc As WebClient
+            Dim wc As WebClient = Nothing
             Try
                 wc = New CookedWebClient()
                 wc.Credentials = requestManager.Credentials
@@ -604,6 +607,13 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                 Return memStream
             Catch ex As Exception
                 LogService.ActiveLogWriter.WriteError(Guid.Empty, DocListCntClass, DocListCntMethodGetItemContstream, ex.Message, url)
+            Finally
+                If dataStream IsNot Nothing Then
+                    dataStream.Close()
+                End If
+                If wc IsNot Nothing Then
+                    wc.Dispose()
+                End If
             End Try
             ' On failure the same stream is returned, holding whatever was copied, rather than
             ' Nothing. Its Position is 0 only if the copy finished.
@@ -612,10 +622,10 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
 
         Friend Function GetStreamForURL(ByVal url As String, ByVal writer As BinaryWriter) As Boolean
             Dim status As Boolean
+            Dim dataStream As Stream = Nothing
+            Dim wc As WebClient = Nothing
             Try
 
-                Dim dataStream As Stream = Nothing
-                Dim wc As WebClient
                 wc = New CookedWebClient()
                 wc.Credentials = requestManager.Credentials
                 DirectCast(wc, CookedWebClient).RequestManager = requestManager
@@ -638,6 +648,13 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
             Catch ex As Exception
                 LogService.ActiveLogWriter.WriteError(Guid.Empty, DocListCntClass, DocListCntMethodGetItemContstream, ex.Message, url)
                 status = False
+            Finally
+                If dataStream IsNot Nothing Then
+                    dataStream.Close()
+                End If
+                If wc IsNot Nothing Then
+                    wc.Dispose()
+                End If
             End Try
             Return status
         End Function
@@ -663,10 +680,9 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
             requestText.AppendFormat(StrStringExistOnXML, DestinationUrls,
                                      IIf(fileVersion = ZeroLengthString, "", MethodCommand & fileVersion))
 
-            ' filePostData is empty here, so the POST is unbuffered. binaryData is sent after the
-            ' command text as part of the request body, and a non-Nothing binaryData triggers the
-            ' authenticate pre-request.
-            If Not XmlHtml(siteUrl, DocListNewItemProcess, requestText.ToString, binaryData, Not String.IsNullOrEmpty(filePostData)) Then
+            ' filePostData receives the decoded reply header. The bytes after it are written to
+            ' binaryData as the file.
+            If Not XmlHtml(siteUrl, DocListNewItemProcess, requestText.ToString, If(binaryData Is Nothing, Nothing, New BinaryWriter(binaryData)), filePostData) Then
                 Throw New Exception(xmlResponse)
             End If
             ' ParseValue replaces hashTable with a new collection, so any entries the caller
@@ -1060,13 +1076,14 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                             ' One more byte after the marker still belongs to the header text. The
                             ' file body starts at the byte after it.
                             intData = responseStream.ReadByte
-                            memStream.Append(Convert.ToChar(intData))
+                            If intData >= 0 Then
+                                memStream.Append(Convert.ToChar(intData))
+                            End If
                             Exit While
                         End If
                     End If
                     intData = responseStream.ReadByte
                 End While
-                memStream.Append(Convert.ToChar(intData))
 
                 httpPostData = memStream.ToString
 
@@ -1133,7 +1150,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
             Dim userAgent As String = String.Empty
             Dim htmlRequest As HttpWebRequest = Nothing
             Dim htmlResponse As HttpWebResponse = Nothing
-            Dim requestStream As Stream
+            Dim requestStream As Stream = Nothing
             Dim responseStream As Stream = Nothing
             Dim reader As StreamReader = Nothing
 
@@ -1220,6 +1237,14 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                     LogService.ActiveLogWriter.WriteError(Guid.Empty, UtilitiesLogClass, RpcRequestManager_XmlHtml3, ex.Message)
                 Finally
 
+                    If requestStream IsNot Nothing Then
+                        Try
+                            requestStream.Close()
+                        Catch ex As Exception
+                            LogService.ActiveLogWriter.WriteError(Guid.Empty, UtilitiesLogClass, RpcRequestManager_XmlHtml3, ex.Message)
+                        End Try
+                        requestStream = Nothing
+                    End If
                     If reader IsNot Nothing Then
                         reader.Close()
                         reader.Dispose()
@@ -1326,8 +1351,8 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                 ' Log Web Exception Status.
                 LogService.ActiveLogWriter.WriteError(Guid.Empty, UtilitiesLogClass, RpcRequestManager_XmlHtml2, requestUri.ToString(), ex.Message)
                 ' Only a WebException updates _status, and TestSiteUrlForAuthentication returns it
-                ' on failure. Any other failure reports whatever status the last WebException
-                ' left, which starts as Success.
+                ' on failure. Any other failure leaves whatever status the last WebException
+                ' left, which starts as Success and is then reported as UnknownError.
                 _status = ex.Status
                 xmlResponse = ex.Message
                 serverRegResponse = False
@@ -1394,6 +1419,9 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                 resultString = ex.Message
             Catch ex As WebException
                 htmlResponse = CType(ex.Response, HttpWebResponse)
+                If htmlResponse Is Nothing Then
+                    Return False
+                End If
                 Dim reader As StreamReader = New StreamReader(htmlResponse.GetResponseStream())
                 resultString = reader.ReadToEnd()
                 ' For an error reply, the body is checked for UrlIDHeader; if it is absent, the
@@ -1408,6 +1436,11 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                 ' Any other failure gives False.
                 sts = False
                 resultString = ex.Message
+            Finally
+                If htmlResponse IsNot Nothing Then
+                    htmlResponse.Close()
+                    htmlResponse = Nothing
+                End If
             End Try
             Return sts
         End Function
