@@ -417,6 +417,14 @@ Namespace Pelvera.DocKIT.Utilities
                     responseStream.Dispose()
                     responseStream = Nothing
                 End If
+                If (rpcRequestStream IsNot Nothing) Then
+                    Try
+                        rpcRequestStream.Close()
+                    Catch ex As Exception
+                        LogService.ActiveLogWriter.WriteError(Guid.Empty, Constants.rpcEventSource, Constants.logErrorGetRpcResponse, New String() {logBuilder.ToString(), ex.Message})
+                    End Try
+                    rpcRequestStream = Nothing
+                End If
                 If (response IsNot Nothing) Then
                     response.Close()
                     response = Nothing
@@ -539,13 +547,14 @@ Namespace Pelvera.DocKIT.Utilities
                             ' One byte past the closing tag is taken into the head, so it does not
                             ' lead the file content written to contentStream.
                             currentByte = responseStream.ReadByte()
-                            firstHtmlBuilder.Append(Convert.ToChar(currentByte))
+                            If (currentByte >= 0) Then
+                                firstHtmlBuilder.Append(Convert.ToChar(currentByte))
+                            End If
                             Exit While
                         End If
                     End If
                     currentByte = responseStream.ReadByte()
                 End While
-                firstHtmlBuilder.Append(Convert.ToChar(currentByte))
                 response = firstHtmlBuilder.ToString()
                 If (contentStream IsNot Nothing) Then
                     ' A VB array declared with bound 4096 holds 4097 bytes, so each read takes up
@@ -1200,13 +1209,18 @@ Namespace Pelvera.DocKIT.Utilities
             Dim context As New SPClaimsContext(New Uri(fullyDecoded), httpClientHandler)
             context._fullVersion = siteInformation.Version
             context.SetSiteVersion(siteInformation)
-            Await context.InitializeAsync()
+            Try
+                Await context.InitializeAsync()
+            Catch
+                context.Dispose()
+                Throw
+            End Try
             s_currentContext = context
             Return context
         End Function
 
         ''' <summary>
-        ''' Walks the URL up one segment at a time until a successful reply typed as JSON arrives.
+        ''' Walks the URL up one segment at a time until a successful reply not typed as JSON arrives.
         ''' The first such reply ends the walk even when it has no ServerRelativeUrl node. Errors
         ''' are logged and "" is returned.
         ''' </summary>
@@ -1220,7 +1234,7 @@ Namespace Pelvera.DocKIT.Utilities
                         Do
                             Dim serverSourceUrl As String = String.Format(UrlStrings._sourceUrl, url)
                             Using responseMessage As HttpResponseMessage = Await httpClient.GetAsync(serverSourceUrl)
-                                If responseMessage.IsSuccessStatusCode AndAlso IsJsonMediaType(responseMessage.Content) Then
+                                If responseMessage.IsSuccessStatusCode AndAlso Not IsJsonMediaType(responseMessage.Content) Then
                                     Dim navigator As XPathNavigator
                                     Using responseStream As Stream = Await responseMessage.Content.ReadAsStreamAsync()
                                         Dim readerSettings As New XmlReaderSettings()
@@ -1289,7 +1303,12 @@ Namespace Pelvera.DocKIT.Utilities
             ' Also sent as the server version in RPC method lines.
             context._rpcServerVersion = siteInformation.Version
             context.SetSiteVersion(siteInformation)
-            Await context.InitializeAsync()
+            Try
+                Await context.InitializeAsync()
+            Catch
+                context.Dispose()
+                Throw
+            End Try
             s_currentContext = context
             Return context
         End Function
