@@ -164,7 +164,7 @@ Partial Public Class SPField
                             If xPathNodeIteratorCollection.Count >= 1 Then ' Yes found them, get each of them and see
 
                                 While xPathNodeIteratorCollection.MoveNext()
-                                    Dim innerNodeNew As XPath.XPathNavigator = xPathNodeIteratorCollection.Current
+                                    Dim innerNodeNew As XPath.XPathNavigator = xPathNodeIteratorCollection.Current.Clone()
                                     Dim attributeCrowds As String = innerNodeNew.GetAttribute(ElementKeys.ATTRIBUTE_Crowds_XML, String.Empty)
 
                                     ' Matches sit two levels below the term node. The term is
