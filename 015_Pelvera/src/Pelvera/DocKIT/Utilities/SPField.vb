@@ -205,10 +205,13 @@ Partial Public Class SPField
             updateField.Type = source.Type
             updateField.FromBaseType = source.FromBaseType
 
-            updateField.Choices.AddRange(source.Choices)
+            If source.Choices IsNot Nothing Then
+                updateField.Choices.AddRange(source.Choices)
+            End If
         ElseIf copy = RemoteObjectCopyType.DataLossSafe Then
             updateField = DirectCast(GetUpdateSchema(Me, RemoteObjectCopyType.Equivalent), FieldUpdateSchema)
         End If
+        Return updateField
     End Function
 
 
@@ -322,7 +325,7 @@ Partial Public Class SPField
             End If
 
             If value.Length >= posNum Then
-                lastIndexOfN = Integer.Parse(value.Substring(posNum).Trim())
+                lastIndexOfN = Integer.Parse(value.Substring(posNum).TrimStart(")"c).Trim())
             End If
 
             Dim posString As String = String.Empty
@@ -828,6 +831,7 @@ Partial Public Class SPField
                     throttlinLimit = Me._ContainingList.MaxItemsPerThrottledOperation
                     If Me.Indexed = False AndAlso itemCount > throttlinLimit Then
                         Me._fetchedReferenceCountOccured = True
+                        Me._isReferenceCachingRequired = True
                     Else
                         Me._fetchedReferenceCountOccured = True
                         Me._isReferenceCachingRequired = False
@@ -1030,8 +1034,12 @@ Partial Public Class SPField
                     End If
 
 
+                    If elem.HasAttribute(SPConstants.ATTRIBUTE_LOB_ENTITY_NAME) Then
+                        Me._lobEntityName = elem.Attributes(SPConstants.ATTRIBUTE_LOB_ENTITY_NAME).Value
+                    End If
+
                     If elem.HasAttribute(XmlElementKeys.Attr_EntityNameSpace) Then
-                        Me._lobEntityName = elem.Attributes(XmlElementKeys.Attr_EntityNameSpace).Value
+                        Me._lobEntityNameSpace = elem.Attributes(XmlElementKeys.Attr_EntityNameSpace).Value
                     End If
 
                     If elem.HasAttribute(XmlElementKeys.Attr_RelatedField) Then
@@ -1241,7 +1249,7 @@ Partial Public Class SPField
                             showColumn = LookupShowField
 
                             queryNode = itemsDoc.CreateElement("Query")
-                            queryNode.InnerXml = ElementKeys.QUERY_WHERE_BEGIN & columnValueTarget & ElementKeys.QUERY_WHERE_END
+                            queryNode.InnerXml = ElementKeys.QUERY_WHERE_BEGIN & FIELD_ID_ATTRIBUTE & ElementKeys.QUERY_WHERE_MIDDLE & columnValueTarget & ElementKeys.QUERY_WHERE_END
                             viewFieldNode = itemsDoc.CreateElement("View")
                             viewFieldNode.InnerXml = ElementKeys.QUERY_OPTION_VIEWFIELDS_BEGIN & showColumn & ElementKeys.QUERY_OPTION_VIEWFIELDS_END
 
