@@ -517,8 +517,11 @@ Namespace Pelvera.DocKIT.Utilities
 
                     If targetSite IsNot Nothing Then
                         ' The List attribute points at the MetadataStorageList of that site. It
-                        ' stays empty when no site was found.
-                        metadataListId = targetSite.GetListbyTitle(MetadataStorageList).ID.ToString()
+                        ' stays empty when no site or no such list was found.
+                        Dim metadataList As SPList = targetSite.GetListbyTitle(MetadataStorageList)
+                        If metadataList IsNot Nothing Then
+                            metadataListId = metadataList.ID.ToString()
+                        End If
                         targetSiteId = targetSite.ID
                     End If
                     ' Term sets are matched by name, ignoring case. The first match in the mapping
@@ -739,7 +742,7 @@ Namespace Pelvera.DocKIT.Utilities
                                             Next
 
                                             If Not String.IsNullOrEmpty(targetFieldIds) Then
-                                                fieldIdsElement.Value = targetFieldIds.Substring(targetFieldIds.IndexOf("01J") + 2)
+                                                fieldIdsElement.Value = targetFieldIds.Substring(targetFieldIds.IndexOf("01J") + 3)
                                             End If
                                         End If
                                     End If
@@ -961,7 +964,7 @@ Namespace Pelvera.DocKIT.Utilities
                     newFieldSchema.SetAttributeValue(ListAttributeName, metadataListId)
                     Dim customization As XElement = newFieldSchema.Element(targetSiteNamespace + CustomPropertiesKey)
                     If isEntityNameAvailable Then
-                        newFieldSchema.SetAttributeValue(SspIdAttribute, _targetListName)
+                        newFieldSchema.SetAttributeValue(SspIdAttribute, termStoreGuid)
                         newFieldSchema.SetAttributeValue(LookupWebIdAttribute, targetSiteId.ToString())
                         If customization IsNot Nothing Then
                             customization = customization.Element(targetSiteNamespace + CustomPropertyKey)
