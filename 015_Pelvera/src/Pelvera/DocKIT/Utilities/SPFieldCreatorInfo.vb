@@ -123,11 +123,11 @@ Public Class SPFieldCreatorInfo
       ' Both throw when the attribute is absent.
       _displaynode.Value = _Fieldnode.Attribute(Constants.[ID]).Value
       _deliveryurnode.Value = _Fieldnode.Attribute(Constants.NAME).Value
-      _modifiedNode.Value = Constants.HIDDEN_FIELD_TYPE
+      _modifiedNode.Value = Constants.FIELD_LIST_VERSION
 
-      _listnode.Value = Constants.HIDDEN_FIELD_GROUP
-      _fieldRefNode.Value = Constants.HIDDEN_FIELD_GROUP
-      _idNode.Value = Constants.FIELD_LIST_VERSION
+      _listnode.Value = Constants.HIDDEN_FIELD_TYPE
+      _fieldRefNode.Value = If(CStr(_Fieldnode.Attribute(Constants.[STATIC_NAME])), _Fieldnode.Attribute(Constants.NAME).Value)
+      _idNode.Value = Constants.HIDDEN_FIELD_GROUP
 
       'remove the ReadOnly attribute from the schema
       If _Fieldnode.Attributes(Constants.[ReadOnly]) IsNot Nothing Then
