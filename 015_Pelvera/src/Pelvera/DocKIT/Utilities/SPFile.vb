@@ -334,7 +334,7 @@ Namespace Pelvera.DocKIT.Utilities
                                 If resultList IsNot Nothing Then
                                     Dim userArray As Microsoft.SharePoint.Client.FieldUserValue() = CType(resultList, Microsoft.SharePoint.Client.FieldUserValue())
                                     For Each member As Microsoft.SharePoint.Client.FieldUserValue In userArray
-                                        Dim parsedString As String = ""
+                                        Dim parsedString As String = member.LookupValue
                                         If metadataValue = String.Empty Then
                                             metadataValue = parsedString & LanguageConstants.SRS
                                         Else
@@ -1159,9 +1159,9 @@ Namespace Pelvera.DocKIT.Utilities
                     ' 2010 and later use the Eq prefix and older families the fs prefix; both
                     ' match on the file's Title.
                     If _containingFile.ParentWeb.Version.Family >= SPVersionFamily.SharePoint2010 Then
-                        ViewQuery.Query = LanguageConstants.Eq & _containingFile.Title & LanguageConstants.XP
+                        ViewQuery.Query = LanguageConstants.Eq & System.Security.SecurityElement.Escape(_containingFile.Title) & LanguageConstants.XP
                     Else
-                        ViewQuery.Query = LanguageConstants.fs & _containingFile.Title & LanguageConstants.XP
+                        ViewQuery.Query = LanguageConstants.fs & System.Security.SecurityElement.Escape(_containingFile.Title) & LanguageConstants.XP
                     End If
                     Logging.LogService.ActiveLogWriter.WriteError(Guid.Empty, ValidationProfile.Constants.category, LanguageConstants.fileMetadataGet, LanguageConstants.folder1, ViewQuery.Query)
                     _containingFile.ContainingList.ParentWeb.RequestManager.SendRequest(RequestType.CollectListItemWithXmlResult, Me, False, "")
