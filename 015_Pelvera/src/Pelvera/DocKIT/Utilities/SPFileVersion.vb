@@ -120,7 +120,7 @@ Namespace Pelvera.DocKIT.Utilities
                 ' A zero size is not cached, so the table is checked again on every call until a
                 ' non-zero value is found.
                 If Me._Size = 0 Then
-                    If Me._Properties.ContainsKey(DocKITResourceManager.PowsfilesizePropertyName) Then
+                    If Me._Properties IsNot Nothing AndAlso Me._Properties.ContainsKey(DocKITResourceManager.PowsfilesizePropertyName) Then
                         Me._Size = CType(Me._Properties(DocKITResourceManager.PowsfilesizePropertyName), Integer)
                     End If
                 End If
@@ -418,6 +418,7 @@ Namespace Pelvera.DocKIT.Utilities
             ' The version URL is relative, so it is joined to the web URL to form the address
             ' OpenBinary and WriteBinaryTo fetch from.
             _strFileVerUrl = Me.File.ContainingList.ParentWeb.Url & DocKITResourceManager.Slash & version.Url
+            Me._Url = _strFileVerUrl
 
         End Sub
 
