@@ -838,7 +838,7 @@ Namespace Pelvera.DocKIT.Utilities
               Case DockitResources.Boolean_Type
                 IsBooleanField = True
               Case DockitResources.Attachment_Type, DockitResources.MultiValueLookup_Type
-                IsMultiChoiceField = False
+                IsMultiChoiceField = True
             End Select
             fieldname = RpcText.GetRpcInternalName(sysfield.InternalName)
             If IsBooleanField Or IsMultiChoiceField Then
@@ -1056,8 +1056,9 @@ Namespace Pelvera.DocKIT.Utilities
                 properties(fieldname) = dt.AddMinutes(_file.ContainingList.TimeZone).ToString(culture.DateTimeFormat)
               End If
             Case DockitResources.Boolean_Type
-              fieldvalue = value.Replace(DockitResources.Yes_Boolean_Value, DockitResources.True_Boolean_Value)
+              fieldvalue = fieldvalue.Replace(DockitResources.Yes_Boolean_Value, DockitResources.True_Boolean_Value)
               fieldvalue = fieldvalue.Replace(DockitResources.One_Boolean_Value, DockitResources.True_Boolean_Value)
+              properties(fieldname) = fieldvalue
             Case DockitResources.Metadata_Navigation_Type
               Select Case field.ResultType
                 Case DockitResources.DateTime_Type
@@ -1231,10 +1232,12 @@ Namespace Pelvera.DocKIT.Utilities
           If resolvedLoginName IsNot Nothing AndAlso Not resolvedLoginName = String.Empty Then
             fieldvalue &= resolvedLoginName & DockitResources.Semicolon_Replacement
           Else
-            ' When the last part is numeric and unresolved, this index is past the end and throws
-            ' IndexOutOfRangeException to the caller.
-            resolvedLoginName = user(index + 1)
-            fieldvalue &= resolvedLoginName & DockitResources.Semicolon_Replacement
+            ' When the last part is numeric and unresolved, there is no element after it and
+            ' nothing is added.
+            If index + 1 < user.Length Then
+              resolvedLoginName = user(index + 1)
+              fieldvalue &= resolvedLoginName & DockitResources.Semicolon_Replacement
+            End If
           End If
         End If
         index += 1
