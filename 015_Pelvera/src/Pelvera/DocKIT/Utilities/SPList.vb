@@ -135,20 +135,22 @@ Namespace Pelvera.DocKIT.Utilities
 		''' <remarks></remarks>
 		Public ReadOnly Property Views() As SPViewCollection
 			Get
+				Dim viewCollection As SPViewCollection = _Views
 				Try
-					If _Views Is Nothing Then
-						' The collection is cached before the request is sent. If the request
-						' fails, the exception is logged and later calls return the same
-						' collection without retrying.
-						_Views = New SPViewCollection(ParentWeb.Url, Me)
-						ParentWeb.RequestManager.SendRequest(Pelvera.DocKIT.Utilities.RequestManagement.RequestType.CollectViewWithXmlResult, _Views, False, "")
+					If viewCollection Is Nothing Then
+						' The collection is cached only after the request succeeds. If the
+						' request fails, the exception is logged, the unpopulated collection is
+						' returned, and the next call tries again.
+						viewCollection = New SPViewCollection(ParentWeb.Url, Me)
+						ParentWeb.RequestManager.SendRequest(Pelvera.DocKIT.Utilities.RequestManagement.RequestType.CollectViewWithXmlResult, viewCollection, False, "")
+						_Views = viewCollection
 					End If
 				Catch ex As Exception
 
 					LogService.ActiveLogWriter.WriteError(Guid.Empty, "SPList", "Views_Get", ex.Message)
 
 				End Try
-				Return _Views
+				Return viewCollection
 			End Get
 		End Property
 
@@ -863,7 +865,7 @@ Namespace Pelvera.DocKIT.Utilities
 		''' <returns></returns>
 		''' <remarks></remarks>
 		Public Function HasUniqueRoleAssignment() As Boolean
-			' Stays False when neither branch runs, which is the case for SP2007.
+			' Stays False when neither branch runs.
 			Dim inheritedSecurity As Boolean = False
 
 			' Consider the 2010 list permission inheritance status.
@@ -871,8 +873,8 @@ Namespace Pelvera.DocKIT.Utilities
 				inheritedSecurity = Not Me.ParentWeb.RequestManager.CSOM.HasListUniquePermissions(Me.ParentWeb, Me.ID)
 			Else
 
-				If Me.ParentWeb.Version.Family = SPFamily.SP2003 Then
-					' For SP2003 the SOAP InheritedSecurity flag is negated, so True means the
+				If Me.ParentWeb.Version.Family <= SPFamily.SP2007 Then
+					' For SP2007 and earlier the SOAP InheritedSecurity flag is negated, so True means the
 					' list does not inherit. The SP2010-and-later branch returns the CSOM result
 					' as it is.
 					inheritedSecurity = Not Me.ParentWeb.RequestManager.Soap.GetListMetadata(Me.ParentWeb.Url, Me.Title).InheritedSecurity
@@ -1683,8 +1685,9 @@ Namespace Pelvera.DocKIT.Utilities
 			' Runs only when the schema lacks WebFullUrl. Each Substring up to LastIndexOf(Slash)
 			' drops one trailing segment: first the default view page, then any page still ending
 			' in CommonConstants.AspxExt, then the library folder for BaseType 1. Other base types
-			' cut at the last CommonConstants.Period instead. This block is outside any Try, so a
-			' URL without the searched character makes Substring throw out of the constructor.
+			' cut at the last CommonConstants.Period instead, or give an empty result when there is
+			' none. This block is outside any Try, so a URL without a searched slash makes
+			' Substring throw out of the constructor.
 			If (_WebFullUrl = String.Empty) AndAlso (Not String.IsNullOrEmpty(_DefaultViewUrl)) Then
 				Dim potentialWebUrl As String = String.Empty
 				If (Me.DefaultViewUrl.EndsWith(CommonConstants.DefaultViewPage, StringComparison.InvariantCultureIgnoreCase)) Then
@@ -1698,7 +1701,7 @@ Namespace Pelvera.DocKIT.Utilities
 				If (BaseType = 1) Then 'Special Case for Documents Library
 					_WebFullUrl = potentialWebUrl.Substring(0, potentialWebUrl.LastIndexOf(CommonConstants.Slash, StringComparison.InvariantCultureIgnoreCase)).Trim()
 				Else
-					_WebFullUrl = potentialWebUrl.Substring(0, potentialWebUrl.LastIndexOf(CommonConstants.Period, StringComparison.InvariantCultureIgnoreCase)).Trim()
+					_WebFullUrl = potentialWebUrl.Substring(0, Math.Max(0, potentialWebUrl.LastIndexOf(CommonConstants.Period, StringComparison.InvariantCultureIgnoreCase))).Trim()
 				End If
 				' An empty result becomes a slash, matching the ResetAllVariables default.
 				If _WebFullUrl = String.Empty Then
