@@ -41,6 +41,7 @@ Namespace Pelvera.DocKIT.Utilities
         Public Function OnCollect(result As RequestManagement.RequestResult) As Task Implements RequestManagement.IListCollectQueryRequest.OnCollect
             Dim resultEx = CType(result, RequestManagement.ListRequestResultEx)
             Me.Add(New SPList(resultEx.ListXmlNode, m_lParent))
+            Return Task.FromResult(0)
         End Function
 
 
