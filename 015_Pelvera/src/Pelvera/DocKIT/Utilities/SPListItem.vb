@@ -61,6 +61,8 @@ Namespace Pelvera.DocKIT.Utilities
         Private _name As String = String.Empty
         ''' <summary>Specifies the size of the item.</summary>
         Private _size As String = String.Empty
+        ''' <summary>Specifies the size of the item computed from its properties.</summary>
+        Private _sizeFromProperties As String = String.Empty
         ''' <summary>Stores the title value.</summary>
         Private _title As String = String.Empty
         ''' <summary>Contains the icon value of the list item.</summary>
@@ -259,8 +261,7 @@ Namespace Pelvera.DocKIT.Utilities
                         ' The size is the ASCII byte count of all user-set metadata values joined
                         ' together. ASCII encodes each character as one byte, so for values "ab"
                         ' and "cde" the result is "5", and with no metadata it is "0". The result
-                        ' is cached in _size, which SizeFromProperties shares, so whichever
-                        ' property is read first sets the value for both.
+                        ' is cached in _size.
                         _size = System.Text.Encoding.ASCII.GetBytes(metadataItems.ToString).Length.ToString
                     End If
                 Catch ex As Exception
@@ -276,21 +277,21 @@ Namespace Pelvera.DocKIT.Utilities
         Public ReadOnly Property SizeFromProperties() As String
             Get
                 Try
-                    If String.IsNullOrEmpty(_size) Then
+                    If String.IsNullOrEmpty(_sizeFromProperties) Then
                         Dim metadataItems As New System.Text.StringBuilder
                         For Each key As String In _siteCollectionPropertyHashTable.Keys
                             Dim value As String = CStr(_siteCollectionPropertyHashTable(key))
                             metadataItems.Append(value)
                         Next
                         ' This sums the values of the RPC property table instead of the user
-                        ' metadata, but it writes the same _size cache as Size. If the table is
-                        ' Nothing, the exception is swallowed and the current _size, possibly
-                        ' empty, is returned.
-                        _size = System.Text.Encoding.ASCII.GetBytes(metadataItems.ToString).Length.ToString
+                        ' metadata, and caches it in _sizeFromProperties. If the table is
+                        ' Nothing, the exception is swallowed and the current _sizeFromProperties,
+                        ' possibly empty, is returned.
+                        _sizeFromProperties = System.Text.Encoding.ASCII.GetBytes(metadataItems.ToString).Length.ToString
                     End If
                 Catch ex As Exception
                 End Try
-                Return _size
+                Return _sizeFromProperties
             End Get
         End Property
 
@@ -463,13 +464,17 @@ Namespace Pelvera.DocKIT.Utilities
                     Dim xmlObjectType As String = String.Empty
                     Dim itemType As RemoteObjectType = RemoteObjectType.Unknown
                     If ParentWeb.Version.Family >= SPVersionFamily.SharePoint2010 Then
-                        ' On 2010 and later, an FSObjType of "0" means File, any other value means
-                        ' Folder, and a missing key gives Unknown. ListItem is never returned on
-                        ' this path. A table that is Nothing throws, and the catch logs the error
-                        ' and returns Unknown.
+                        ' On 2010 and later, an FSObjType of "0" means File in document libraries
+                        ' and ListItem in other lists, any other value means Folder, and a missing
+                        ' key gives Unknown. A table that is Nothing throws, and the catch logs the
+                        ' error and returns Unknown.
                         If _siteCollectionPropertyHashTable(RpcTextDataStructure.OWS_FSObjType) IsNot Nothing Then
                             If _siteCollectionPropertyHashTable(RpcTextDataStructure.OWS_FSObjType).ToString = InternalSymbol.ZeroString Then
-                                itemType = RemoteObjectType.File
+                                If ContainingList.BaseType = SPBaseType.DocumentLibrary Then
+                                    itemType = RemoteObjectType.File
+                                Else
+                                    itemType = RemoteObjectType.ListItem
+                                End If
                             Else
                                 itemType = RemoteObjectType.Folder
                             End If
@@ -1422,11 +1427,11 @@ Namespace Pelvera.DocKIT.Utilities
                                     If String.Equals(field.InternalName, CreatedByColumnKey, StringComparison.InvariantCultureIgnoreCase) Then
                                         _authorID = CStr(fieldUserValue.LookupId)
                                         _originalCreatedBy = intProperty.Value
-                                        propertyValue = _authorString
+                                        propertyValue = fieldUserValue.LookupValue
                                     ElseIf String.Equals(field.InternalName, ModifiedByColumnKey, StringComparison.InvariantCultureIgnoreCase) Then
                                         _editorID = CStr(fieldUserValue.LookupId)
                                         _originalModifiedBy = intProperty.Value
-                                        propertyValue = _editorString
+                                        propertyValue = fieldUserValue.LookupValue
                                     End If
 
                                 Case RpcTextDataStructure.FieldType_UserMulti
