@@ -69,8 +69,7 @@ Public Class SPListItemInfo
     Try
 
       If itemElement.HasAttribute(Constants.rowModifiedUtc) Then
-        Dim format As New Globalization.CultureInfo(list.LocaleId, False)
-        Date.TryParse(Text.StringFormat.IgnoreTag(itemElement.Attributes(Constants.rowModifiedUtc).Value), format, Globalization.DateTimeStyles.None, Me._modified)
+        Date.TryParse(Text.StringFormat.IgnoreTag(itemElement.Attributes(Constants.rowModifiedUtc).Value), Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.AdjustToUniversal Or Globalization.DateTimeStyles.AssumeUniversal, Me._modified)
       ElseIf itemElement.HasAttribute(Constants.rowModified) Then
         Date.TryParse(Text.StringFormat.IgnoreTag(itemElement.Attributes(Constants.rowModified).Value), Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.AdjustToUniversal Or Globalization.DateTimeStyles.AssumeUniversal, Me._modified)
 
