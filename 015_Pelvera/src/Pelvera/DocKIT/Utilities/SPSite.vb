@@ -100,7 +100,8 @@ Namespace Pelvera.DocKIT.Utilities
 				End If
 			End Try
 
-			Return _topSiteUrl
+			' As in GetTopSiteUrl, the web is treated as its own top-level site when no relative part is resolved.
+			Return SharedValues.Frontslash
 		End Function
 	End Class
 End Namespace
