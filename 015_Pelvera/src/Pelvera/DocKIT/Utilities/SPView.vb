@@ -279,7 +279,7 @@ Namespace Pelvera.DocKIT.Utilities
 			Dim aggregationDataNode As XmlElement = Nothing
 
 			Try
-				' Any exception from here on ends parsing silently. Properties set before the
+				' Any exception from here on ends parsing and is logged. Properties set before the
 				' failure keep their new values and the rest keep their old ones.
 				If viewDocument.ChildNodes.Count > 0 Then
 					queryNode = DirectCast(viewDocument.Item(SharedValues.Node_Query), XmlElement)
@@ -353,7 +353,8 @@ Namespace Pelvera.DocKIT.Utilities
 						_aggregationData = aggregationDataNode.InnerXml
 					End If
 				End If
-			Catch
+			Catch ex As Exception
+				LogService.ActiveLogWriter.WriteError(Guid.Empty, SharedValues.Namespace & SharedValues.Dot & SharedValues.Cls_SPView, SharedValues.Mtd_UpdateProperties, ex.Message, _name)
 			Finally
 				viewFieldsNode = Nothing
 				rowLimitNode = Nothing
@@ -425,6 +426,7 @@ Namespace Pelvera.DocKIT.Utilities
 				End If
 				InnerList.Add(_view)
 			End If
+			Return Task.FromResult(True)
 		End Function
 
 		Public ReadOnly Property ListGuid() As Guid Implements IViewCollectRequest.ListGuid
