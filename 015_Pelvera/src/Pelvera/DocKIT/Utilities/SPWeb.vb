@@ -602,7 +602,7 @@ Namespace Pelvera.DocKIT.Utilities
                 webMetadata = RequestManager.Soap.GetWebMetadata(Url)
                 _webId = New Guid(webMetadata.WebID)
                 _inheritSecurity = webMetadata.InheritedSecurity
-                _lastModifiedDate = DateTime.MinValue
+                _lastModifiedDate = webMetadata.LastModified
             Catch ex As Exception
                 LogService.ActiveLogWriter.WriteError(Guid.Empty, CommonLog.Category, CommonLog.EventXmlWrite, CommonConst.SoapException, ex.Message)
             End Try
