@@ -54,6 +54,7 @@ Namespace Pelvera.DocKIT.Utilities
         Public Function OnCollect(ByVal result As RequestResult) As Task Implements IWebCollectRequest.OnCollect
             Dim webResult As WebRequestResult = result
             Me.Add(New SPWeb(webResult.Title, webResult.Url, Me._parentWeb))
+            Return Task.FromResult(0)
         End Function
 
         Public ReadOnly Property Url As String Implements IWebCollectRequest.Url
