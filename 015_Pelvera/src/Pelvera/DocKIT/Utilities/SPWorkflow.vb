@@ -15,7 +15,9 @@ Namespace Pelvera.DocKIT.Utilities
 
             ' The wrapper's first node is taken as the instance element, so callers must place the
             ' instance first inside it.
-            Me._workflowInstanceItem = workflowInstanceItem.FirstNode
+            If Not workflowInstanceItem Is Nothing Then
+                Me._workflowInstanceItem = workflowInstanceItem.FirstNode
+            End If
             If Not Me._xmlData Is Nothing Then
                 Me.InitializeWorkflow()
             End If
