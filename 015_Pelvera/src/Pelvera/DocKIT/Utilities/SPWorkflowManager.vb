@@ -10,7 +10,7 @@ Namespace Pelvera.DocKIT.Utilities
         ''' <summary>
         ''' Starts the template on the item through the workflow web service. Nothing is returned in
         ''' any case, and failures reach only the log; service errors carry the SOAP fault detail
-        ''' and the item URL.
+        ''' (or the fault message when it has no detail) and the item URL.
         ''' </summary>
         Public Shared Function StartWorkflow(ByVal item As SPListItem, ByVal templateId As Guid, ByVal workflowParameters As XmlNode)
             Dim workflowManager As Workflow = New Workflow()
@@ -20,7 +20,7 @@ Namespace Pelvera.DocKIT.Utilities
             Try
                 workflowManager.StartWorkflow(item.AbsoluteUrl, templateId, workflowParameters)
             Catch sex As SoapException
-                LogService.ActiveLogWriter.WriteError(Guid.Empty, [Enum].EventSource.SPWorkflowManager, [Enum].EventMessage.WorkflowItemInitiationException, item.AbsoluteUrl, sex.Detail.InnerText)
+                LogService.ActiveLogWriter.WriteError(Guid.Empty, [Enum].EventSource.SPWorkflowManager, [Enum].EventMessage.WorkflowItemInitiationException, item.AbsoluteUrl, If(sex.Detail Is Nothing, sex.Message, sex.Detail.InnerText))
             Catch ex As Exception
                 LogService.ActiveLogWriter.WriteError(Guid.Empty, [Enum].EventSource.SPWorkflowManager, [Enum].EventMessage.WorkflowStartException, ex.Message)
             End Try
