@@ -141,7 +141,7 @@ Namespace Pelvera.DocKIT.Utilities.Schema
             Name = sName
             Description = sDescription
             OwnerId = sOwnerId
-            OwnerIsUser = True
+            OwnerIsUser = bOwnerIsUser
         End Sub
 
         Sub New()
@@ -172,7 +172,7 @@ Namespace Pelvera.DocKIT.Utilities.Schema
             Name = sName
             Description = sDescription
             OwnerId = sOwnerId
-            OwnerIsUser = True
+            OwnerIsUser = bOwnerIsUser
         End Sub
 
         Sub New()
@@ -272,7 +272,7 @@ Namespace Pelvera.DocKIT.Utilities.Schema
     End Class
 
     <System.Serializable()>
-    Friend Class RoleInfoDescriptor
+    Public Class RoleInfoDescriptor
 
         <XmlArray("GetRoleInfo"), XmlArrayItem("Role")>
         Public RoleInfo As New List(Of XRole)
