@@ -14,7 +14,7 @@ Namespace Pelvera.DocKIT.Utilities.Text
                 For Each [ch] As Char In query
                     Select Case [ch]
                         Case "["c
-                            builder.Append(CStr("["))
+                            builder.Append(CStr("[[]"))
                             Exit Select
                         Case "]"c
                             builder.Append(CStr("]"))
@@ -50,7 +50,7 @@ Namespace Pelvera.DocKIT.Utilities.Text
                 For Each [ch] As Char In query
                     Select Case [ch]
                         Case "["c
-                            builder.Append(CStr("["))
+                            builder.Append(CStr("[[]"))
                             Exit Select
                         Case "]"c
                             builder.Append(CStr("]"))
