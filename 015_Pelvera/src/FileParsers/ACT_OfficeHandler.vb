@@ -175,6 +175,9 @@ Namespace FileParsers
                             End If
                         Catch ex As Exception
                             Throw New Exception(ex.Message)
+                        Finally
+                            If zipArchive IsNot Nothing Then zipArchive.Dispose()
+                            fileStream.Dispose()
                         End Try
                     End If
                 Catch ex As Exception
