@@ -12,13 +12,13 @@ Namespace FileParsers
 
 		Public Sub New(ByVal Filename As String)
 			Try
-				Dim fp As New IO.FileStream(Filename, IO.FileMode.Open)
-				Dim buffer(fp.Length) As Byte
-				fp.Read(buffer, 0, fp.Length)
-				fp.Dispose()
-				' Bytes are decoded as ASCII, so any byte above 127 becomes '?'. The tag and the
-				' values read below must be plain ASCII to match.
-				ExtractXmlMetaInfo(New IO.StringReader(New String(Text.Encoding.ASCII.GetChars(buffer))))
+				Using fp As New IO.FileStream(Filename, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
+					Dim buffer(fp.Length) As Byte
+					fp.Read(buffer, 0, fp.Length)
+					' Bytes are decoded as ASCII, so any byte above 127 becomes '?'. The tag and the
+					' values read below must be plain ASCII to match.
+					ExtractXmlMetaInfo(New IO.StringReader(New String(Text.Encoding.ASCII.GetChars(buffer))))
+				End Using
 			Catch ex As Exception
                 LogService.ActiveLogWriter.WriteError(Guid.Empty, My.Settings.LogWriter_XmlDoc, My.Settings.XmlDoc_Constructor_SRId, {My.Settings.XmlDoc_Constructor_Message & ex.Message})
             End Try
@@ -35,13 +35,13 @@ Namespace FileParsers
 
 		Private Sub ExtractXmlMetaInfo(ByVal reader As IO.StringReader)
 			Try
-				' Lines are consumed until one contains the start tag, and that line is not passed
-				' on. If the tag never appears, ReadLine returns Nothing and Contains throws, so
+				' Lines are consumed until one contains the start tag, and that line is kept from
+				' the tag onwards. If the tag never appears, ReadLine returns Nothing and Contains throws, so
 				' the error is logged and all fields stay empty.
 				Do Until GetXmlData(reader.ReadLine).Contains(My.Settings.XmlDoc_CompanyDocument_tag)
 					' skip the rows before the "Document Property tag"
 				Loop
-				Dim data() As String = Split(reader.ReadToEnd, My.Settings.XmlDoc_CompanyDocument_endTag)
+				Dim data() As String = Split(mDocumentProperty.Substring(mDocumentProperty.IndexOf(My.Settings.XmlDoc_CompanyDocument_tag)) & vbLf & reader.ReadToEnd, My.Settings.XmlDoc_CompanyDocument_endTag)
 				' Only the text before the first end tag is kept. The end tag is appended again so
 				' LoadXml receives a closed element.
 				Dim xmldata As String = data(0) & My.Settings.XmlDoc_CompanyDocument_endTag
