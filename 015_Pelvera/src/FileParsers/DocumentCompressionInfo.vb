@@ -51,10 +51,14 @@ Class DocumentCompressionInfo
                 Try
                     oZip = FileSystem.ZipFile.ReadZipFile(zipStream)
                     PopulateDetails(oZip)
-                    oZip.Dispose()
                 Catch ex As Exception
                     ' Read or summary failures are logged here and not passed to the caller.
                     LogService.ActiveLogWriter.WriteError(System.Guid.Empty, f.hx.dsa(), f.hx.dsl(), f.hx.dsm() & ex.Message)
+                Finally
+                    If oZip IsNot Nothing Then
+                        oZip.Dispose()
+                    End If
+                    zipStream.Dispose()
                 End Try
 
 
