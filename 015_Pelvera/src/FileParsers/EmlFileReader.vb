@@ -40,7 +40,7 @@ Friend Class EmlFileReader
         ' were not filled return Nothing, or 0 for counts.
         Try
             ' First convert the file content to ASCII text
-            Dim Stream As New FileStream(Filename, FileMode.Open)
+            Dim Stream As New FileStream(Filename, FileMode.Open, FileAccess.Read, FileShare.Read)
             ' Dim buffer(n) allocates n + 1 bytes, and the extra last byte stays zero.
             ' Stream.Length is a Long, so a file beyond Integer range fails on conversion and
             ' lands in the catch below.
@@ -586,9 +586,9 @@ Friend Class EmlFileReader
             ' list is empty.
             If emailMessage.CC.Count = 0 Then
                 If Not String.IsNullOrEmpty(emailMessage.Headers(ResourceStrings.matchCC)) Then
-                    ' Split on commas only, so a quoted display name containing a comma is split
-                    ' as well, and each piece is validated on its own.
-                    CCAddrs = emailMessage.Headers(ResourceStrings.matchCC).Split(","c)
+                    ' Split on commas outside quoted display names, and each piece is validated
+                    ' on its own.
+                    CCAddrs = SplitAddressList(emailMessage.Headers(ResourceStrings.matchCC))
                     For CounterAddrs = 0 To CCAddrs.Length - 1
                         ' Pieces that fail IsValidAddress are dropped without a log entry.
                         If IsValidAddress(CCAddrs(CounterAddrs)) = True Then
@@ -604,7 +604,7 @@ Friend Class EmlFileReader
         Try
             If emailMessage.[To].Count = 0 Then
                 If Not String.IsNullOrEmpty(emailMessage.Headers(ResourceStrings.matchTo)) Then
-                    CCAddrs = emailMessage.Headers(ResourceStrings.matchTo).Split(","c)
+                    CCAddrs = SplitAddressList(emailMessage.Headers(ResourceStrings.matchTo))
                     For CounterAddrs = 0 To CCAddrs.Length - 1
                         If IsValidAddress(CCAddrs(CounterAddrs)) = True Then
                             MyAddresses = New System.Net.Mail.MailAddress(CCAddrs(CounterAddrs))
@@ -786,7 +786,7 @@ Friend Class EmlFileReader
 
     ''' <summary>
     ''' With an empty boundary nothing is skipped, and the next header block is read from the
-    ''' current position. This always ends by calling ReadHeaders again.
+    ''' current position. Unless the input is exhausted, this ends by calling ReadHeaders again.
     ''' </summary>
     Private Sub SkipToBoundary(ByVal BoundaryEnd As String, ByVal reader As StringReader)
         Try
@@ -794,6 +794,7 @@ Friend Class EmlFileReader
                 Do
                 Loop Until SetCurrentLine(reader.ReadLine()).TrimEnd.Contains(BoundaryEnd)
             End If
+            If reader.Peek() = -1 Then Exit Sub
             ReadHeaders(reader)
         Catch ex As Exception
             LogService.ActiveLogWriter.WriteError(Guid.Empty, MethodBase.GetCurrentMethod().DeclaringType.Name(), ResourceStrings.sMsgBoundary, ex.Message)
@@ -855,6 +856,28 @@ Friend Class EmlFileReader
         Catch ex As Exception
             Throw New Exception(ex.Message)
         End Try
+    End Function
+
+    Friend Shared Function SplitAddressList(ByVal header As String) As String()
+        Dim parts As New List(Of String)
+        Dim start As Integer = 0
+        Dim inQuotes As Boolean = False
+        Dim escaped As Boolean = False
+        For i As Integer = 0 To header.Length - 1
+            Dim c As Char = header(i)
+            If escaped Then
+                escaped = False
+            ElseIf c = "\"c AndAlso inQuotes Then
+                escaped = True
+            ElseIf c = """"c Then
+                inQuotes = Not inQuotes
+            ElseIf c = ","c AndAlso Not inQuotes Then
+                parts.Add(header.Substring(start, i - start))
+                start = i + 1
+            End If
+        Next
+        parts.Add(header.Substring(start))
+        Return parts.ToArray()
     End Function
 
     Private Function MatchesAddressPattern(ByVal Email As String) As Boolean
@@ -926,6 +949,9 @@ Friend Class EmlFileReader
                 End If
                 If emailMessage.[To] IsNot Nothing Then
                     sendToCountValue = CStr(emailMessage.[To].Count)
+                End If
+                If emailMessage.CC IsNot Nothing Then
+                    ccCountValue = CStr(emailMessage.CC.Count)
                 End If
             Catch ex As Exception
                 LogService.ActiveLogWriter.WriteError(Guid.Empty, MethodBase.GetCurrentMethod().DeclaringType.Name(), ResourceStrings.sMsgHeaderProp, ResourceStrings.sMsgCountFields, ex.Message)
