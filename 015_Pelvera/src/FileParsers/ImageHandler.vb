@@ -736,7 +736,7 @@ Namespace FileParsers
         ''' </summary>
         Private _charEncoder As System.Text.ASCIIEncoding = System.Text.Encoding.ASCII
         ''' <summary>
-        ''' Source of the save path for every setter, through FileInfo. Nothing until assigned.
+        ''' Source of the save path for every setter, through FileInfo. Set by the constructor.
         ''' </summary>
         Private _filePath As String = Nothing
 
@@ -747,6 +747,7 @@ Namespace FileParsers
                 ' error is only logged and _ImageBitmap stays Nothing. Every later member that
                 ' touches it then throws NullReferenceException, and that member's own handler
                 ' wraps or logs it.
+                _filePath = Filename
                 _ImageBitmap = Bitmap.FromFile(Filename)
             Catch ex As Exception
                 ' Logged with an empty Guid. The constructor does not throw on a bad or unreadable
@@ -801,7 +802,7 @@ Namespace FileParsers
                 Return _ImageBitmap.VerticalResolution
             End Get
             Set(ByVal Value As UInt32)
-                SetResolution(TagNames.ResolutionY, Value, _ImageBitmap.HorizontalResolution)
+                SetResolution(TagNames.ResolutionY, _ImageBitmap.HorizontalResolution, Value)
             End Set
         End Property
 
@@ -818,7 +819,7 @@ Namespace FileParsers
                 Return _ImageBitmap.HorizontalResolution
             End Get
             Set(ByVal Value As UInt32)
-                SetResolution(TagNames.ResolutionX, Value, _ImageBitmap.HorizontalResolution)
+                SetResolution(TagNames.ResolutionX, Value, _ImageBitmap.VerticalResolution)
             End Set
         End Property
 
@@ -879,7 +880,7 @@ Namespace FileParsers
                 Return DTD
             End Get
             Set(ByVal Value As DateTime)
-                SetPropertyString(TagNames.DTDigitized, Value, ImageTypes.AsciiString, FileInfo.FullName)
+                SetPropertyString(TagNames.DTDigitized, Value.ToString(f.hx.dxa()), ImageTypes.AsciiString, FileInfo.FullName)
             End Set
         End Property
 
@@ -898,10 +899,8 @@ Namespace FileParsers
                 End If
             End Get
             Set(ByVal Value As Double)
-                Dim MinVal As Single = CSng(System.Math.Pow(Math.Sqrt(2.0), Value))
-                Dim ValueMinusMin As New Decimal(Value - MinVal)
-
-                Dim SafeValue As New Decimal(Value + Convert.ToDouble(ValueMinusMin))
+                ' Stored as the APEX value 2 * log2(f-number), the inverse of the getter.
+                Dim SafeValue As New Decimal(2.0 * System.Math.Log(Value, 2.0))
                 SetPropertyRational(TagNames.LensAperture, SafeValue, ImageTypes.UnsignedRational, FileInfo.FullName)
             End Set
         End Property
@@ -1549,7 +1548,9 @@ Namespace FileParsers
                     Throw New ArgumentException(f.hx.dwn(), f.hx.dwi())
                 End If
                 Line1 = System.BitConverter.ToUInt16(Data, 0)
-                Line2 = System.BitConverter.ToUInt16(Data, 1)
+                If Data.Length >= 4 Then
+                    Line2 = System.BitConverter.ToUInt16(Data, 2)
+                End If
                 ResultRatio = CUInt(Line1) & f.hx.dso() & CUInt(Line2)
             Catch ex As Exception
                 LogService.ActiveLogWriter.WriteError(System.Guid.Empty, f.hx.dvx(), f.hx.dwo(), ex.Message)
@@ -1938,12 +1939,12 @@ Namespace FileParsers
             Set(ByVal Value As DateTime)
                 Try
                     ' Written with the same format string the getter parses, so a value set here
-                    ' reads back. Any failure while formatting, writing or saving is discarded,
-                    ' and the caller gets no error.
+                    ' reads back. Any failure while formatting, writing or saving reaches the
+                    ' caller as a plain Exception.
                     SetPropertyString(TagNames.DateTimeOrig, Value.ToString(f.hx.dxa()), ImageTypes.AsciiString, FileInfo.FullName)
 
                 Catch ex As Exception
-
+                    Throw New Exception(ex.Message)
                 End Try
             End Set
         End Property
@@ -2277,7 +2278,7 @@ Namespace FileParsers
         ''' <remarks></remarks>
         Public Property PixYDim() As Object
             Get
-                If CheckSmallItem(&HA002) Then
+                If CheckSmallItem(&HA003) Then
                     Return GetPropertyUInt16(&HA003, Nothing)
                 Else
                     Return GetPropertyUInt32(&HA003, Nothing)
@@ -2385,7 +2386,9 @@ Namespace FileParsers
                     Dim CompConfigBytes As Byte() = GetPropertyBytes(&H9101)
                     Dim ResultCompConfig As Integer = 0
                     For i As Integer = 0 To CompConfigBytes.Length - 1
-                        ResultCompConfig = CStr(ResultCompConfig) & CStr(i)
+                        If CompConfigBytes(i) <> 0 Then
+                            ResultCompConfig = CStr(ResultCompConfig) & CStr(CompConfigBytes(i))
+                        End If
                     Next
 
                     If [Enum].IsDefined(GetType(CompConfigs), ResultCompConfig) Then
@@ -2715,7 +2718,7 @@ Namespace FileParsers
 
         Public ReadOnly Property ThumbnailSize() As UInt32
             Get
-                If CheckSmallItem(20500) Then
+                If CheckSmallItem(&H5018) Then
                     Return GetPropertyUInt16(&H5018)
                 Else
                     Return GetPropertyUInt32(&H5018)
@@ -3606,8 +3609,7 @@ Namespace FileParsers
         Public ReadOnly Property FileInfo() As System.IO.FileInfo
             Get
                 ' Rebuilt from _filePath on every access. Every setter takes its save path from
-                ' here, so _filePath must hold a path before any setter runs, otherwise the
-                ' FileInfo constructor throws ArgumentNullException.
+                ' here.
                 Return New System.IO.FileInfo(_filePath)
             End Get
         End Property
@@ -3841,6 +3843,7 @@ Namespace FileParsers
                 ' length 2.
                 _Value(0) = CByte(Data And &HFF)
                 _Value(1) = CByte((Data And &HFF00) >> 8)
+                _PropertyItem = _ImageBitmap.PropertyItems(0)
                 _PropertyItem.Id = PropertyName
                 _PropertyItem.Value = _Value
                 _PropertyItem.Type = Type
@@ -3864,6 +3867,7 @@ Namespace FileParsers
         ''' <remarks></remarks>
         Public Sub SetPropertyBytes(ByVal PropertyName As TagNames, ByVal Data As Byte(), ByVal Type As ImageTypes, ByVal FileName As String)
             Try
+                _PropertyItem = _ImageBitmap.PropertyItems(0)
                 _PropertyItem.Id = PropertyName
                 _PropertyItem.Value = Data
                 _PropertyItem.Type = Type
@@ -3889,6 +3893,7 @@ Namespace FileParsers
                     _Value(CInt(i)) = CByte(Data And &HFF)
                     Data = Data >> 8
                 Next
+                _PropertyItem = _ImageBitmap.PropertyItems(0)
 
                 _PropertyItem.Id = PropertyName
                 _PropertyItem.Value = _Value
@@ -3914,6 +3919,7 @@ Namespace FileParsers
                 ' The encoding depends on Data's runtime type. The two type names tested by
                 ' IsDecimal get one decimal place over 10. Anything else is converted to UInt32
                 ' and stored over 1.
+                _PropertyItem = _ImageBitmap.PropertyItems(0)
                 If IsDecimal(Data) Then
 
                     SetDecimaltoByte(PropertyName, Data, _PropertyItem, Type)
@@ -3949,6 +3955,7 @@ Namespace FileParsers
                     _ImageBitmap.Save(FileName)
 
                 Else
+                    _PropertyItem = _ImageBitmap.PropertyItems(0)
                     SetIntToByte(propertyName, data, _PropertyItem, type)
                     _ImageBitmap.SetPropertyItem(_PropertyItem)
                     _ImageBitmap.Save(FileName)
@@ -4009,7 +4016,7 @@ Namespace FileParsers
 
                 Dim bytes1 As Byte() = BitConverter.GetBytes(one)
                 Dim bytes2 As Byte() = BitConverter.GetBytes(two)
-                Array.Copy(bytes1, 0, _Value, 0, 3)
+                Array.Copy(bytes1, 0, _Value, 0, 4)
                 Array.Copy(bytes2, 0, _Value, 4, 4)
 
 
@@ -4168,8 +4175,9 @@ Namespace FileParsers
             Try
                 ' Scales into a new bitmap and saves only that copy. This instance keeps its
                 ' original size for all later reads and saves.
-                Dim copy As New Bitmap(_ImageBitmap, width, height)
-                copy.Save(FileInfo.FullName)
+                Using copy As New Bitmap(_ImageBitmap, width, height)
+                    copy.Save(FileInfo.FullName)
+                End Using
             Catch ex As Exception
                 Throw New Exception(ex.Message)
             End Try
@@ -4205,7 +4213,9 @@ Namespace FileParsers
                 ' aspect ratio. Every later read or save on this instance works on the thumbnail.
                 ' GetThumbnailImage returns the image's embedded thumbnail when it has one, and
                 ' otherwise scales the full image.
+                Dim original As Bitmap = _ImageBitmap
                 _ImageBitmap = _ImageBitmap.GetThumbnailImage(40, 40, cb, IntPtr.Zero)
+                original.Dispose()
                 _ImageBitmap.Save(saveLoc)
             Catch ex As Exception
                 Throw New Exception(ex.Message)
