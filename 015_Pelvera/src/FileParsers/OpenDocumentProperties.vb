@@ -88,7 +88,9 @@ Friend Class OpenDocumentProperties
 
 
 
-        myZipFile = FileSystem.ZipFile.ReadZipFile(New IO.FileStream(filename, IO.FileMode.Open, IO.FileAccess.Read))
+        Dim zipFileStream As New IO.FileStream(filename, IO.FileMode.Open, IO.FileAccess.Read)
+        Try
+        myZipFile = FileSystem.ZipFile.ReadZipFile(zipFileStream)
 
 
         If myZipFile IsNot Nothing Then
@@ -116,6 +118,10 @@ Friend Class OpenDocumentProperties
             End Try
 
         End If
+        Finally
+            If myZipFile IsNot Nothing Then myZipFile.Dispose()
+            zipFileStream.Close()
+        End Try
     End Sub
 
     Public ReadOnly Property Author() As String
