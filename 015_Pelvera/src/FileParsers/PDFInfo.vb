@@ -19,9 +19,8 @@ Namespace FileParsers
         Dim pdfFileName As String = Nothing
 
         ''' <summary>
-        ''' If opening fails, only FileName is logged, not the exception, and pdfFile, pdfDocument
-        ''' and pdfFileName all stay Nothing. Later getters then fail inside their own Try blocks
-        ''' and return empty or zero values, while setters throw.
+        ''' If opening fails, FileName and the exception message are logged and the original
+        ''' exception is rethrown to the caller, so no half-built object is returned.
         ''' </summary>
         Public Sub New(ByVal FileName As String)
             Try
@@ -29,7 +28,8 @@ Namespace FileParsers
                 pdfDocument = pdfFile.Document
                 pdfFileName = FileName
             Catch ex As Exception
-                LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.drw, FileName, f.hx.drx)
+                LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.drw, FileName, f.hx.drx, ex.Message)
+                Throw
             End Try
         End Sub
 
@@ -204,7 +204,7 @@ Namespace FileParsers
                 End Try
             End Get
             Set(ByVal value As String)
-                pdfDocument.Info.Subject = value
+                pdfDocument.Info.Font = value
             End Set
         End Property
         Public ReadOnly Property FileInfo() As System.IO.FileInfo
@@ -407,7 +407,7 @@ Namespace FileParsers
 
         Private Function IsReadableText(ByVal MacWriteString As String) As Object
             Dim Buf As String = String.Empty
-            If Not (String.IsNullOrEmpty(Buf)) Then
+            If Not (String.IsNullOrEmpty(MacWriteString)) Then
                 Dim Data() As Byte = Encoding.ASCII.GetBytes(MacWriteString)
                 Buf = Encoding.ASCII.GetString(Data)
             End If
