@@ -631,7 +631,7 @@ Friend Class TNEFReader
             ' loop stops there and that header is not stored.
             If line.Substring(line.IndexOf(CChar(":")) + 1).TrimStart(CChar(" ")).Length > 0 Then
                 mailMessage.Headers(headerKey) = line.Substring(line.IndexOf(CChar(":")) + 1).TrimStart(CChar(" "))
-                mailMessage.Headers(headerKey) = GetHeaderValue(mailMessage.Headers, headerKey) & f.hx.dbk() & currentLine.TrimStart(CChar(vbTab), CChar(" "))
+                SetCurrentLine(line)
                 lastHeaderKey = headerKey
                 Return True
             End If
@@ -1108,14 +1108,14 @@ Friend Class TNEFReader
     ''' <returns>parsed date time</returns>
     Public Shared Function GetUtcTimeFromBytes(ByVal dateBytes As Byte()) As DateTime
         ' Bytes 0 to 3 are assembled little-endian: 01 02 00 00 gives 1 + 256 * 2 = 513.
-        Dim localTime As Integer = dateBytes(0) + 256 * (dateBytes(1) + 256 * (dateBytes(2) + 256 * dateBytes(3)))
-        Dim timeHigh As Integer = dateBytes(4) + 256 * (dateBytes(5) + 256 * (dateBytes(6) + 256 * dateBytes(7)))
+        Dim localTime As Integer = BitConverter.ToInt32(dateBytes, 0)
+        Dim timeHigh As Integer = BitConverter.ToInt32(dateBytes, 4)
 
         Dim fileTime As New System.Runtime.InteropServices.ComTypes.FILETIME()
         fileTime.dwLowDateTime = localTime
         fileTime.dwHighDateTime = timeHigh
 
-        Return DateTime.FromFileTimeUtc(fileTime.dwHighDateTime + 32L + fileTime.dwLowDateTime)
+        Return DateTime.FromFileTimeUtc((CLng(fileTime.dwHighDateTime) << 32) Or (CLng(fileTime.dwLowDateTime) And &HFFFFFFFFL))
     End Function
 #End Region
 
