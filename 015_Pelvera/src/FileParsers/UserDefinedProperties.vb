@@ -54,11 +54,11 @@ Namespace FileParsers
 #Region "Methods"
 
                 Private Function ParseFile() As IDictionary(Of String, Object)
+                        Dim isthstore As IPropertySetStorage = Nothing
+                        Dim ThePropertySetStorage As IPropertyStorage = Nothing
+                        Dim eIpss As IEnumStatPropertyStorage = Nothing
                         Try
                                 Dim hRes As Integer
-                                Dim isthstore As IPropertySetStorage = Nothing
-                                Dim ThePropertySetStorage As IPropertyStorage
-                                Dim eIpss As IEnumStatPropertyStorage
                                 Dim sps As StatPropStg
                                 Dim celtFetched As Integer
                                 Dim rgelt As [Variant]
@@ -77,7 +77,7 @@ Namespace FileParsers
                                 ' handler.
                                 hRes = isthstore.Open(FMTID_UserDefinedProperties, FSFileOpenAttr.Type.ShareExclusive, ThePropertySetStorage)
                                 If hRes <> StorageHResults.S_OK Then
-                                        Runtime.InteropServices.Marshal.ReleaseComObject(isthstore) : Return aCustom
+                                        Return aCustom
                                 End If
                                 eIpss = Nothing
                                 hRes = ThePropertySetStorage.Enum(eIpss)
@@ -124,12 +124,13 @@ Namespace FileParsers
                                                 End If
                                         End If
                                 Loop While (celtFetched <> 0)
-                                Runtime.InteropServices.Marshal.ReleaseComObject(eIpss)
-                                Runtime.InteropServices.Marshal.ReleaseComObject(isthstore)
-                                Runtime.InteropServices.Marshal.ReleaseComObject(ThePropertySetStorage)
                                 Return aCustom
                         Catch ex As Exception
                                 LogService.ActiveLogWriter.WriteError(Guid.Empty, My.Settings.LogWriter_FileProps, My.Settings.IPSStorage_Create_SRId, {My.Settings.IPSStorage_ReadData_Message & ex.Message})
+                        Finally
+                                If eIpss IsNot Nothing Then Runtime.InteropServices.Marshal.ReleaseComObject(eIpss)
+                                If ThePropertySetStorage IsNot Nothing Then Runtime.InteropServices.Marshal.ReleaseComObject(ThePropertySetStorage)
+                                If isthstore IsNot Nothing Then Runtime.InteropServices.Marshal.ReleaseComObject(isthstore)
                         End Try
                         Return Nothing
                 End Function
@@ -144,7 +145,7 @@ Namespace FileParsers
                                 If [Enum].IsDefined(GetType(XmlDocumentType), LCase(IO.Path.GetExtension(mFilePath)).TrimStart("."c)) Then
                                         Return ReadXmlBasedDocument(mFilePath).Count
                                 Else
-                                        Return GetItem.Count
+                                        Return If(GetItem, New Dictionary(Of String, Object)).Count
                                 End If
                         End Get
                 End Property
