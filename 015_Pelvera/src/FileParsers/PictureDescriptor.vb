@@ -22,14 +22,14 @@ Friend Class PictureDescriptor
 #Region " Methods "
 
     ''' <summary>
-    ''' A load failure is logged and not rethrown. oPicture then stays Nothing, and every property
-    ''' or Dispose call fails on it.
+    ''' A load failure is logged and then rethrown, so no instance is left without an image.
     ''' </summary>
     Public Sub New(ByVal Filename As String)
         Try
             oPicture = System.Drawing.Image.FromFile(Filename)
         Catch ex As Exception
             LogService.ActiveLogWriter.WriteError(Guid.Empty, Resource.IO_Utilities_Rasterization_LogTitle_Constructor, Resource.IO_Utilities_Rasterization_LogSubTitle_Constructor + ex.Message)
+            Throw
         End Try
     End Sub
 
