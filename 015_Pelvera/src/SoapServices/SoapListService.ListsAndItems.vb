@@ -331,8 +331,8 @@ Namespace SoapServices
 
         ''' <summary>
         ''' Hands each list to the callback in response order, checking cancellation only between
-        ''' lists. Errors, including those thrown by the callback, are logged and swallowed, so the
-        ''' returned task completes normally.
+        ''' lists. Errors, including those thrown by the callback, are logged and rethrown, so the
+        ''' returned task faults.
         ''' </summary>
         Friend Async Function TraverseLists(ByVal webInfo As SPWebInfo, ByVal onListReceived As Func(Of ISPListInfo, Task), ByVal cancellationToken As CancellationToken) As Task
             Using listServiceHandler As New ListManagement.Lists(Me.claimsContext)
@@ -347,6 +347,7 @@ Namespace SoapServices
                     Next
                 Catch ex As Exception
                     Pelvera.DocKIT.Core.Logging.LogService.ActiveLogWriter.WriteError([Guid].Empty, f.hx.ejx(), f.hx.ega(), ex.Message)
+                    Throw
                 End Try
 
             End Using
@@ -440,10 +441,10 @@ Namespace SoapServices
                     Next
                 End If
             Catch ex As Exception
-                ' Failures are logged, not rethrown. The result then holds only what was parsed
-                ' before the error, possibly zero counts and no position.
+                ' Failures are logged and then rethrown to the caller.
                 Pelvera.DocKIT.Core.Logging.LogService.ActiveLogWriter.WriteError(listInfo.Id, f.hx.ejx(), f.hx.elf(), ex.Message)
                 Pelvera.DocKIT.Core.Logging.LogService.ActiveLogWriter.WriteError(listInfo.Id, f.hx.ejx(), f.hx.elf(), f.hx.elg())
+                Throw
             End Try
 
             Return itemTraveralResult
