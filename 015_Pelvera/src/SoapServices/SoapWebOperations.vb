@@ -276,6 +276,11 @@ Namespace SoapServices
                     Dim typeName As String = String.Empty
 
                     For Each Template In templates
+                        internalName = String.Empty
+                        [Type] = String.Empty
+                        baseType = String.Empty
+                        contentType = String.Empty
+                        typeName = String.Empty
                         If Template.Attributes(Resources.OnQuickLaunchAttribute) IsNot Nothing Then
                             internalName = Template.Attributes(Resources.OnQuickLaunchAttribute).Value
                         End If
