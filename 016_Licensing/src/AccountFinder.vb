@@ -36,6 +36,7 @@ Public Class AccountFinder
                 pos = 0
                 For idx = 0 To names.Length - 1
                     resolvedName = String.Empty
+                    isDeleted = False
                     If Not ActivationModule.MatchesKeyPattern(names(idx)) Then
                         ' The lookup uses the trimmed name, but the replacement below targets the
                         ' untrimmed segment, so the spaces around it are replaced as well.
@@ -45,7 +46,7 @@ Public Class AccountFinder
                         found = True
                     End If
                     If isDeleted Then
-                        rtb.Select(rtb.Text.IndexOf(names(idx)), names(idx).Length())
+                        rtb.Select(rtb.Text.IndexOf(names(idx), pos), names(idx).Length())
                         pos = rtb.SelectionStart
                         rtb.SelectedText = String.Empty
                     ElseIf Not String.IsNullOrEmpty(resolvedName) Then
@@ -56,7 +57,7 @@ Public Class AccountFinder
                         ' gives pos 19.
                         pos = (rtb.SelectionStart + resolvedName.Length)
                         rtb.SelectedText = resolvedName
-                        rtb.SelectionStart = rtb.Text.IndexOf(resolvedName)
+                        rtb.SelectionStart = pos - resolvedName.Length
                         rtb.SelectionLength = resolvedName.Length()
                         rtb.SelectionColor = SystemColors.WindowText
                         rtb.SelectionFont = fnt2
@@ -270,6 +271,7 @@ Public Class AccountFinder
         Finally
             srcher = Nothing
             dirEntry = Nothing
+            If ldt IsNot Nothing Then ldt.Dispose()
             ldt = Nothing
             TryLookupAccounts = found
         End Try
@@ -321,6 +323,7 @@ Public Class AccountFinder
         Finally
             dirEntry = Nothing
             srcher = Nothing
+            If ldt IsNot Nothing Then ldt.Dispose()
             ldt = Nothing
 
         End Try
@@ -390,6 +393,8 @@ Public Class AccountFinder
             MessageBox.Show(ex.Message, ActivationModule.ApplicationTitle & PayloadStore.blw(), MessageBoxButtons.OK, MessageBoxIcon.Information)
             found = False
         Finally
+            If srcher IsNot Nothing Then srcher.Dispose()
+            If dirEntry IsNot Nothing Then dirEntry.Close()
             srcher = Nothing
             dirEntry = Nothing
             SearchDirectory = found
