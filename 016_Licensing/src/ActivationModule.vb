@@ -2122,6 +2122,10 @@ ShowError:
             WriteLogEntry(LogPath, Err.Number, ex.Message, PayloadStore.ј(), PayloadStore.җ())
             MessageBox.Show(ex.Message, ApplicationTitle & PayloadStore.Қ(), MessageBoxButtons.OK, MessageBoxIcon.Information)
         Finally
+            If entry IsNot Nothing Then
+                entry.Close()
+                entry = Nothing
+            End If
             result = path
         End Try
         Return result
