@@ -65,7 +65,7 @@ Partial Class ContactLookupForm
                 ' The trailing asterisk turns each name into a prefix match. Escaping is applied
                 ' before it, so a star, bracket or backslash typed in a name is matched literally
                 ' and cannot change the filter. For example, "O(Bri" becomes "O\28Bri*".
-                sUserDetails = "(&(objectcategory=person)(&(givenname=" & EscapeLdapValue(First_Name) & "*)(sn= " & EscapeLdapValue(Last_Name) & "*)))"
+                sUserDetails = "(&(objectcategory=person)(&(givenname=" & EscapeLdapValue(First_Name) & "*)(sn=" & EscapeLdapValue(Last_Name) & "*)))"
             Else
                 sUserDetails = "&(objectcategory=person)"
             End If
@@ -106,6 +106,7 @@ Partial Class ContactLookupForm
                             WebpageTextBox.Text = mail
                         Next
                     End If
+                    doCollection.Dispose()
                 End If
                 doSearcher.Dispose()
             End If
