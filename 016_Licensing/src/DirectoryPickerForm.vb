@@ -154,10 +154,14 @@ Friend Class DirectoryPickerForm
                     listName = result.Properties(PayloadStore.aih)(0).ToString + PayloadStore.ble + result.Properties(PayloadStore.Й)(0).ToString + PayloadStore.ans
 
                     ' Identify the kind of the object from its schema class.
-                    If result.GetDirectoryEntry().SchemaClassName.ToLower = PayloadStore.azz Then
+                    Dim schemaClass As String
+                    Using entry As DirectoryServices.DirectoryEntry = result.GetDirectoryEntry()
+                        schemaClass = entry.SchemaClassName.ToLower
+                    End Using
+                    If schemaClass = PayloadStore.azz Then
                         ' Set the image key of the object.
                         imageKey = PayloadStore.blf
-                    ElseIf result.GetDirectoryEntry().SchemaClassName.ToLower = PayloadStore.baa Then
+                    ElseIf schemaClass = PayloadStore.baa Then
                         ' Set the image key of the object.
                         imageKey = PayloadStore.blg
                     Else
@@ -342,6 +346,7 @@ Friend Class DirectoryPickerForm
                 propertiesForm.ShowDialog()
 
                 ' Clean up the variables.
+                propertiesForm.Dispose()
                 propertiesForm = Nothing
             End If ' Not UserTree.SelectedNode is Nothing, then
         Catch ex As Exception
