@@ -283,7 +283,7 @@ Public Class FindNamesDialog
 
         Dim objEntry As DirectoryEntry = Nothing
         Dim objSearcher As DirectorySearcher = Nothing
-        Dim objResults As SearchResultCollection
+        Dim objResults As SearchResultCollection = Nothing
         Dim objResult As SearchResult
         Dim nIndex As Int32
         Dim sImage As String
@@ -363,14 +363,15 @@ Public Class FindNamesDialog
                         NoEntriesLabel.Visible = True
                     End If
                 End If
-                ' The searcher is disposed only when it was created.
-                objSearcher.Dispose()
             End If
-            objEntry.Close()
         Catch ex As Exception
             ActivationModule.WriteLogEntry(ActivationModule.LogPath, Err.Number, ex.Message, PayloadStore.bac(), PayloadStore.bad())
             MessageBox.Show(ex.Message, ActivationModule.ApplicationTitle & PayloadStore.bae(), MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
         Finally
+            If objResults IsNot Nothing Then objResults.Dispose()
+            ' The searcher is disposed only when it was created.
+            If objSearcher IsNot Nothing Then objSearcher.Dispose()
+            If objEntry IsNot Nothing Then objEntry.Close()
             objSearcher = Nothing
             objEntry = Nothing
         End Try
@@ -470,6 +471,7 @@ Public Class FindNamesDialog
                 UserPropDlg.SearchValue = ResultsList.SelectedItems.Item(0).Name
                 ' The form is modal, so this dialog waits until it closes.
                 UserPropDlg.ShowDialog()
+                UserPropDlg.Dispose()
                 UserPropDlg = Nothing
             End If
         Catch ex As Exception
