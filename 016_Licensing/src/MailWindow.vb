@@ -508,6 +508,12 @@ Friend Class MailWindow
                 PicPelveraLogo.Image.Save(m, PicPelveraLogo.Image.RawFormat)
                 Dim bytes() As Byte = m.ToArray()
                 Dim imSt As Stream = New MemoryStream(bytes)
+                Dim lrLogo As New LinkedResource(imSt)
+                lrLogo.ContentId = "logotype"
+                For Each codec As System.Drawing.Imaging.ImageCodecInfo In System.Drawing.Imaging.ImageCodecInfo.GetImageDecoders()
+                    If codec.FormatID = PicPelveraLogo.Image.RawFormat.Guid Then lrLogo.ContentType = New System.Net.Mime.ContentType(codec.MimeType)
+                Next
+                av2.LinkedResources.Add(lrLogo)
 
                 ' In multipart/alternative the last part is the preferred one, so clients normally
                 ' render av2.
@@ -525,7 +531,7 @@ Friend Class MailWindow
                     bMailSend = True
                     'очищаем
                     objMessage.Attachments.Clear()
-                    EmailClient = Nothing
+                    EmailClient.Dispose()
                 Catch exc As SmtpFailedRecipientsException
                     'ошибка при отправке письма
                     bMailSend = False
@@ -561,7 +567,9 @@ Friend Class MailWindow
 
                 'очищаем
                 objMessage.Attachments.Clear()
+                If EmailClient IsNot Nothing Then EmailClient.Dispose()
                 EmailClient = Nothing
+                objMessage.Dispose()
                 imSt.Dispose()
                 m.Dispose()
             Else
@@ -729,7 +737,10 @@ Friend Class MailWindow
                                 sFrom = result.Properties("")(0).ToString
                             Next
                         End If
+                        results.Dispose()
                     End If
+                    If objDirectorySearcher IsNot Nothing Then objDirectorySearcher.Dispose()
+                    objRootEntry.Dispose()
                 End If
 
             End If
