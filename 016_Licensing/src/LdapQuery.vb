@@ -84,7 +84,8 @@ Friend Class LdapQuery
     ''' Runs synchronously, so both events are raised on the calling thread before this returns.
     ''' </summary>
     Public Sub Search()
-        ' A failing step is not thrown to the caller; execution continues with the next statement.
+        ' A failing setup step is not thrown to the caller; execution continues with the next statement.
+        ' A failure of the search itself is thrown to the caller once the search objects are released.
         On Error Resume Next
         Dim sd As SearchResultCollection
         Dim oResult As SearchResult
@@ -100,6 +101,7 @@ Friend Class LdapQuery
         ' A value of zero turns off paged search.
         oLDAPSrch.PageSize = PageSize
         oLDAPSrch.Filter = Filter
+        Err.Clear()
         sd = oLDAPSrch.FindAll
         For Each oResult In sd
             ' The flag is checked before each result, so a ResultFound handler that sets it stops
@@ -110,6 +112,15 @@ Friend Class LdapQuery
                 Exit For
             End If
         Next
+        Dim oErr As Exception = Nothing
+        If Err.Number <> 0 Then oErr = Err.GetException()
+        If sd IsNot Nothing Then sd.Dispose()
+        oLDAPSrch.Dispose()
+        oDirEntry.Dispose()
+        If oErr IsNot Nothing Then
+            On Error GoTo 0
+            Throw oErr
+        End If
         ' Raised both after a full run and after an early stop, so handlers cannot tell the two
         ' apart.
         RaiseEvent Completed()
