@@ -315,9 +315,13 @@ Public Class FindNamesDialog
                             ' The lowered schema class name is used directly as the ImageList key,
                             ' so the keys set on the image list must match these class names; any
                             ' other class gets the default image.
-                            If objResult.GetDirectoryEntry().SchemaClassName.ToLower() = PayloadStore.azz() Then
+                            Dim schemaClass As String
+                            Using entry As DirectoryEntry = objResult.GetDirectoryEntry()
+                                schemaClass = entry.SchemaClassName.ToLower()
+                            End Using
+                            If schemaClass = PayloadStore.azz() Then
                                 sImage = PayloadStore.azz()
-                            ElseIf objResult.GetDirectoryEntry().SchemaClassName.ToLower() = PayloadStore.baa() Then
+                            ElseIf schemaClass = PayloadStore.baa() Then
                                 sImage = PayloadStore.baa()
                             Else
                                 sImage = PayloadStore.bab()
