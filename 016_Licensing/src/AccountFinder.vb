@@ -89,12 +89,12 @@ Public Class AccountFinder
     Public Function ResolveAccountName(ByVal user_name As String, ByRef emp_name As String, ByRef is_del As Boolean, ByVal ctr As Short) As Boolean
         ResolveAccountName = False
         Dim ufrm As DirectoryPickerForm = Nothing
+        Dim ldt As SearchResultCollection = Nothing
         Try
             If String.IsNullOrEmpty(user_name) Then
                 Exit Function
             End If
             Dim sr As SearchResult = Nothing
-            Dim ldt As SearchResultCollection = Nothing
             If SearchDirectory(ldt, user_name) Then
                 ' Zero matches or several matches both send the choice to the picker. Exactly one
                 ' match is taken directly.
@@ -125,6 +125,8 @@ Public Class AccountFinder
             ActivationModule.WriteLogEntry(ActivationModule.LogPath, Err.Number, ex.Message, PayloadStore.blu(), PayloadStore.bml())
             MessageBox.Show(ex.Message, ActivationModule.ApplicationTitle & PayloadStore.bmm(), MessageBoxButtons.OK, MessageBoxIcon.Information)
         Finally
+            If ldt IsNot Nothing Then ldt.Dispose()
+            If ufrm IsNot Nothing Then ufrm.Dispose()
             ufrm = Nothing
         End Try
     End Function
@@ -357,6 +359,7 @@ Public Class AccountFinder
                 ufrm.ShowDialog()
             End If
 
+            ufrm.Dispose()
             ufrm = Nothing
         Catch ex As Exception
             ActivationModule.WriteLogEntry(ActivationModule.LogPath, Err.Number, ex.Message, PayloadStore.blu(), PayloadStore.blx())
