@@ -408,6 +408,7 @@ Friend Class MailWindow
                             vAddr = sArAddr(iAddr).Trim
                         Else
                             'поищем получателя по имени
+                            vAddr = String.Empty
                             objFinder = New AccountFinder
                             objFinder.TryLookupAccount(sArAddr(iAddr).Trim, vAddr)
                         End If
