@@ -1425,6 +1425,7 @@ Public Class TaskSummaryViewer
     Private Sub WriteImportConditions(settings As TaskSettings)
         Dim fileRuleSettings As Pelvera.Dockit.Importing.Model.MetadataRuleSettings
         Dim folderRuleSettings As Pelvera.Dockit.Importing.Model.FolderMetadataRuleSettings
+        Dim isConditionTableStarted As Boolean = False
         Try
             If (settings.Rule.ApplyImportCondition) OrElse (settings.FolderRule.ApplyImportCondition) Then
 
@@ -1434,6 +1435,7 @@ Public Class TaskSummaryViewer
                     StartParagraph()
                     WriteTableTitle(My.Resources.CONDITIONS_TO_IMPORT)
                     StartTable()
+                    isConditionTableStarted = True
 
                     If (Not String.IsNullOrEmpty(settings.Rule.FileRuleQuery)) Then
                         Dim defaultQueryRule As String = settings.Rule.FileRuleQuery
@@ -1467,6 +1469,7 @@ Public Class TaskSummaryViewer
                             StartParagraph()
                             WriteTableTitle(My.Resources.CONDITIONS_TO_IMPORT)
                             StartTable()
+                            isConditionTableStarted = True
 
                             If fileRuleSettings.ApplyImportCondition Then
                                 AddTableRow(My.Resources.RE_IMPORT_FAILED_ITEMS, My.Resources.ON_TO_FALSE_RULES)
@@ -1502,6 +1505,7 @@ Public Class TaskSummaryViewer
                             StartParagraph()
                             WriteTableTitle(My.Resources.FOLDER_CONDITIONS_TO_IMPORT)
                             StartTable()
+                            isConditionTableStarted = True
                             If folderRuleSettings.ApplyImportCondition Then
                                 AddTableRow(My.Resources.RE_IMPORT_FAILED_ITEMS, My.Resources.ON_TO_FALSE_RULES)
 
@@ -1529,14 +1533,17 @@ Public Class TaskSummaryViewer
                 WriteTableTitle(My.Resources.STRING_CONDITION_NOT_APPLIED_DEF)
 
                 StartTable()
+                isConditionTableStarted = True
                 AddTableRow(My.Resources.RE_IMPORT_FAILED_ITEMS, My.Resources.CONDITION_NONE)
             End If
 
         Catch exp As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog(My.Resources.GENERATE_XML_METHOD_NAME, My.Resources.FOLDER_OPTION_ERROR, exp.Message)
         Finally
-            EndTable()
-            EndParagraph()
+            If (isConditionTableStarted) Then
+                EndTable()
+                EndParagraph()
+            End If
         End Try
 
     End Sub
