@@ -51,11 +51,11 @@ Public Class SchedulePasswordDialog
         ' Both boxes empty shows a warning and leaves the dialog open. One box empty and the other
         ' not, e.g. "" and "x", falls through to the mismatch warning.
         If txtPassword.Text = "" And txtConfirmPassword.Text = "" Then
-            MessageBox.Show(My.Resources.Dialogs.SchedulePasswordDialog_ValidatePassword_MessageBox_Show1_Text, IIf(String.IsNullOrEmpty(_scheduleTaskSettings.ScheduleTaskDescription), _scheduleTaskSettings.ScheduleTaskDescription, _scheduleTaskSettings.ScheduleTaskDescription), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            MessageBox.Show(My.Resources.Dialogs.SchedulePasswordDialog_ValidatePassword_MessageBox_Show1_Text, IIf(String.IsNullOrEmpty(_scheduleTaskSettings.ScheduleTaskDescription), Me.Text, _scheduleTaskSettings.ScheduleTaskDescription), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         ElseIf txtPassword.Text = txtConfirmPassword.Text Then
             DialogResult = Windows.Forms.DialogResult.OK
         Else
-            MessageBox.Show(My.Resources.Dialogs.SchedulePasswordDialog_ValidatePassword_MessageBox_Show_Text, IIf(String.IsNullOrEmpty(_scheduleTaskSettings.ScheduleTaskDescription), _scheduleTaskSettings.ScheduleTaskDescription, _scheduleTaskSettings.ScheduleTaskDescription), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            MessageBox.Show(My.Resources.Dialogs.SchedulePasswordDialog_ValidatePassword_MessageBox_Show_Text, IIf(String.IsNullOrEmpty(_scheduleTaskSettings.ScheduleTaskDescription), Me.Text, _scheduleTaskSettings.ScheduleTaskDescription), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End If
     End Sub
     Private Sub UpdateUIControls()
