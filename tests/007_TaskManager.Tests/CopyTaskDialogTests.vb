@@ -48,7 +48,7 @@ Public Class CopyTaskDialogTests
     End Sub
 
     ' A copy is refused for an empty name, the source's own name in any case, a
-    ' name that leaves the tasks folder, a task that exists, or a scheduled source with no run-as account.
+    ' name that leaves the tasks folder, a task that exists, or a scheduled source with no password.
     <Theory>
     <InlineData("", False)>
     <InlineData("shares a", False)>
@@ -59,7 +59,7 @@ Public Class CopyTaskDialogTests
         Call New Pelvera.Dockit.Importing.Model.TaskSettings("Shares A", "Dockit.Import").Save(False)
         Call New Pelvera.Dockit.Importing.Model.TaskSettings("Existing", "Dockit.Import").Save(False)
         If scheduled Then
-            Dim schedule As New QuanoVex.ScheduleTaskSettings With {.ScheduleTaskName = "Shares A", .UserName = "tester", .RunOnlyWhenUserIsLoggedOn = True,
+            Dim schedule As New QuanoVex.ScheduleTaskSettings With {.ScheduleTaskName = "Shares A", .UserName = "tester", .RunOnlyWhenUserIsLoggedOn = True, .EnableSchedule = True,
                 .Triggers = New List(Of QuanoVex.ScheduleTrigger), .Actions = New List(Of QuanoVex.ScheduleTaskAction)}
             Assert.True(schedule.SaveSettings(""))
         End If
@@ -71,5 +71,23 @@ Public Class CopyTaskDialogTests
             Assert.NotEqual(DialogResult.OK, dialog.DialogResult)
         End Using
         Assert.False(Pelvera.DMS.TaskManager.IsTaskExists("Shares B"))
+    End Sub
+
+    ' A source whose schedule is turned off is copied without the run-as account and password,
+    ' whose boxes stay disabled.
+    <Fact>
+    Public Sub CopyOfAnUnscheduledSourceNeedsNoAccount()
+        Call New Pelvera.Dockit.Importing.Model.TaskSettings("Shares A", "Dockit.Import").Save(False)
+        Dim schedule As New QuanoVex.ScheduleTaskSettings With {.ScheduleTaskName = "Shares A", .UserName = "tester", .RunOnlyWhenUserIsLoggedOn = True,
+            .Triggers = New List(Of QuanoVex.ScheduleTrigger), .Actions = New List(Of QuanoVex.ScheduleTaskAction)}
+        Assert.True(schedule.SaveSettings(""))
+
+        Using dialog As New Global.TaskManager.Dialogs.CopyTaskDialog("Shares A", "Dockit.Import")
+            dialog.Show()
+            Field(Of TextBox)(dialog, "txtDestinationName").Text = "Shares B"
+            DismissingMessages(Sub() Click(dialog, "cmdOK_Click"))
+            Assert.Equal(DialogResult.OK, dialog.DialogResult)
+        End Using
+        Assert.True(Pelvera.DMS.TaskManager.IsTaskExists("Shares B"))
     End Sub
 End Class

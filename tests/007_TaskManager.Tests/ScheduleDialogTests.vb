@@ -80,6 +80,20 @@ Public Class ScheduleDialogTests
         Assert.Equal(If(kept, "31", "1"), Assert.Single(New ScheduleTaskSettings().LoadScheduleSettings("Import A").Triggers).DaysOfMonth.Trim())
     End Sub
 
+    ' A stored schedule with no trigger is saved with the one the dialog builds.
+    <Fact>
+    Public Sub ScheduleWithoutTriggerGetsTheChosenOne()
+        Dim schedule As New ScheduleTaskSettings With {.ScheduleTaskName = "Import A", .UserName = "tester", .RunOnlyWhenUserIsLoggedOn = True, .EnableSchedule = True,
+            .Triggers = New List(Of ScheduleTrigger), .Actions = New List(Of ScheduleTaskAction)}
+        Assert.True(schedule.SaveSettings(""))
+
+        Using dialog = OpenDialog()
+            ClickScheduleOk(dialog, "secret")
+            Assert.Equal(DialogResult.OK, dialog.DialogResult)
+        End Using
+        Assert.Equal(ScheduleTaskRunType.RunDaily, Assert.Single(New ScheduleTaskSettings().LoadScheduleSettings("Import A").Triggers).ScheduleRunType)
+    End Sub
+
     ' A weekly schedule with no day chosen is refused and nothing is registered.
     <Fact>
     Public Sub WeeklyScheduleWithoutDaysIsRefused()
