@@ -1913,13 +1913,12 @@ Namespace Pelvera.DocKIT.Utilities
             Public Sub OnPrepareCollect() Implements IListItemCollectRequest.OnPrepareCollect
             End Sub
 
-#Disable Warning BC42105 ' Function doesn't return a value on all code paths
             Public Overloads Function OnCollect(ByVal result As RequestResult) As System.Threading.Tasks.Task Implements IListItemCollectRequest.OnCollect
-#Enable Warning BC42105 ' Function doesn't return a value on all code paths
                 ' The result must be a ListItemRequestResultEx, and any other type makes this cast
                 ' throw.
                 Dim listItemNode As XmlElement = CType(result, ListItemRequestResultEx).ListItemNode
                 _listItem.SetPropertiesFromNode(listItemNode)
+                Return System.Threading.Tasks.Task.FromResult(0)
             End Function
 
 #Disable Warning BC42105 ' Function doesn't return a value on all code paths
