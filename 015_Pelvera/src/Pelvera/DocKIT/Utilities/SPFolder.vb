@@ -1295,6 +1295,7 @@ Namespace Pelvera.DocKIT.Utilities
                     isFolder = False
                 End If
             End If
+            Return Task.FromResult(0)
         End Function
         Public Function OnEndCollect(ByVal state As ListItemCollectState) As Task Implements IListItemCollectRequest.OnEndCollect
         End Function
@@ -1635,6 +1636,7 @@ Namespace Pelvera.DocKIT.Utilities
                 Else
                     LogService.ActiveLogWriter.WriteError(Guid.Empty, Constants.RequestComponentID, Constants.NotFolderError, Constants.NotFolderDetail)
                 End If
+                Return Task.FromResult(0)
             End Function
             Public Sub OnNotify(ByVal notificationEventType As NotificationEventType) Implements IListItemCollectRequest.OnNotify
             End Sub
