@@ -41,4 +41,14 @@ Public Class SynchronousModelTests
         End Using
     End Sub
 
+    ' On a 2007 server the web's last change comes from the site data service.
+    <Fact>
+    Public Sub WebOnA2007ServerReadsItsLastChange()
+        _server.Seed("{""Version"":""12.0.0.6421"",""Sites"":[{""RootWeb"":{""Title"":""Team"",""ServerRelativeUrl"":""/sites/team"",""LastItemModifiedDate"":""2024-03-05T07:08:09Z""}}]}")
+        Using context = SPClaimsContext.CreateContextAsync(_server.BaseUrl & "/sites/team", New NetworkCredential("admin", "secret", "standin")).Result
+            Dim web As SPWeb = New HttpRequestManager(context).Soap.GetRemoteWeb(_server.BaseUrl & "/sites/team")
+            Assert.Equal(New DateTime(2024, 3, 5, 7, 8, 9), web.LastModified.ToUniversalTime())
+        End Using
+    End Sub
+
 End Class
