@@ -3987,7 +3987,7 @@ Namespace FileParsers
                 Dim two As UInt32 = 10
                 Dim bytes1 As Byte() = BitConverter.GetBytes(one)
                 Dim bytes2 As Byte() = BitConverter.GetBytes(two)
-                Array.Copy(bytes1, 0, _Value, 0, 3)
+                Array.Copy(bytes1, 0, _Value, 0, 4)
                 Array.Copy(bytes2, 0, _Value, 4, 4)
                 prop.Id = PropertyName
                 prop.Value = _Value
@@ -4043,7 +4043,7 @@ Namespace FileParsers
                 Dim temp As UInt32 = 1
                 Dim bytes1 As Byte() = BitConverter.GetBytes(one)
                 Dim bytes2 As Byte() = BitConverter.GetBytes(temp)
-                Array.Copy(bytes1, 0, tempVal, 0, 3)
+                Array.Copy(bytes1, 0, tempVal, 0, 4)
                 Array.Copy(bytes2, 0, tempVal, 4, 4)
 
 
@@ -4072,7 +4072,7 @@ Namespace FileParsers
                 Dim two As Integer = 1
                 Dim bytes1 As Byte() = BitConverter.GetBytes(one)
                 Dim bytes2 As Byte() = BitConverter.GetBytes(two)
-                Array.Copy(bytes1, 0, tempVal, 0, 3)
+                Array.Copy(bytes1, 0, tempVal, 0, 4)
                 Array.Copy(bytes2, 0, tempVal, 4, 4)
 
 
