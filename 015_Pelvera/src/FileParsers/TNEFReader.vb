@@ -565,10 +565,10 @@ Friend Class TNEFReader
             ' win. Each field has its own Try, so a bad CC header does not stop To, From, Reply-To
             ' and Subject from being filled.
             If mailMessage.CC.Count = 0 AndAlso Not String.IsNullOrEmpty(mailMessage.Headers(f.hx.duk())) Then
-                ' The header is split on commas. Each part must pass both the pattern and the
-                ' MailAddress constructor; a part that fails either is dropped without a log
-                ' entry.
-                Dim ccParts As String() = mailMessage.Headers(f.hx.duk()).Split(CChar(","))
+                ' The header is split on commas outside quoted display names. Each part must pass
+                ' both the pattern and the MailAddress constructor; a part that fails either is
+                ' dropped without a log entry.
+                Dim ccParts As String() = EmlFileReader.SplitAddressList(mailMessage.Headers(f.hx.duk()))
                 For i As Integer = 0 To ccParts.Length - 1
                     If IsValidAddress(ccParts(i)) Then
                         Dim Address As New System.Net.Mail.MailAddress(ccParts(i))
@@ -582,7 +582,7 @@ Friend Class TNEFReader
 
         Try
             If mailMessage.To.Count = 0 AndAlso Not String.IsNullOrEmpty(mailMessage.Headers(f.hx.dun())) Then
-                Dim toParts As String() = mailMessage.Headers(f.hx.dun()).Split(CChar(","))
+                Dim toParts As String() = EmlFileReader.SplitAddressList(mailMessage.Headers(f.hx.dun()))
                 For i As Integer = 0 To toParts.Length - 1
                     If IsValidAddress(toParts(i)) Then
                         Dim receiver As New System.Net.Mail.MailAddress(toParts(i))
