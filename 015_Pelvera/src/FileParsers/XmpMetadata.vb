@@ -23,7 +23,7 @@ Friend Class XmpMetadata
 
         Try
 
-            Dim stream As New System.IO.FileStream(Filename, IO.FileMode.Open)
+            Dim stream As New System.IO.FileStream(Filename, IO.FileMode.Open, IO.FileAccess.Read)
             ' The upper bound is the length, so the array holds one more byte than the file and
             ' that last byte stays zero. CInt throws OverflowException for files over 2 GB.
             Dim data(CInt(stream.Length)) As Byte
