@@ -1,0 +1,3 @@
+Imports System.Runtime.CompilerServices
+
+<Assembly: InternalsVisibleTo("015_Pelvera.Tests")>
