@@ -1,0 +1,61 @@
+Imports System.IO
+Imports System.Text
+Imports Pelvera.DocKIT.Core.Logging
+Imports Pelvera.DocKIT.Utilities.FileSystem
+
+' Reads a file's properties as the file-system export does: open the file, then read its sets.
+Public Class FileParserTests
+    Implements IDisposable
+
+    Private ReadOnly _folder As String = Path.Combine(Path.GetTempPath(), "015-files-" & Guid.NewGuid().ToString("N"))
+
+    Public Sub New()
+        SyncLock GetType(LogService)
+            If LogService.ActiveLogWriter Is Nothing Then LogService.CreateLogWriter(Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "015-tests-" & Guid.NewGuid().ToString("N"))).FullName, "015_Pelvera.Tests", New Dictionary(Of String, String))
+        End SyncLock
+        Directory.CreateDirectory(_folder)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(_folder, True)
+    End Sub
+
+    Private Function WriteFile(name As String, content As String) As String
+        Dim filePath As String = Path.Combine(_folder, name)
+        File.WriteAllText(filePath, content, New UTF8Encoding(False))
+        Return filePath
+    End Function
+
+    ' FSFile.SpecialProperties asks this reader once Open has kept the path; under Mono Open fails
+    ' on the OLE probe before it keeps the path, so the reader is asked here.
+    Private Function SpecialProperties(filePath As String) As IDictionary(Of String, Object)
+        Return New CFileProperties().GetSpecialPropertiesInfo(filePath)
+    End Function
+
+    ' A shortcut that also carries the Unicode section: the URL of the first section is read.
+    <Fact>
+    Public Sub InternetShortcutWithAUnicodeSectionGivesItsUrl()
+        Dim file = WriteFile("site.url", "[InternetShortcut]" & vbCrLf & "URL=http://intranet/home" & vbCrLf & "[InternetShortcut.W]" & vbCrLf & "URL=http://intranet/home" & vbCrLf)
+        Assert.Equal("http://intranet/home", SpecialProperties(file)("Url"))
+    End Sub
+
+    ' An illustration whose packet header and root element share a line: its metadata is read.
+    <Fact>
+    Public Sub IllustrationPacketOnOneLineGivesItsCreator()
+        Dim file = WriteFile("logo.ai", "%PDF-1.5" & vbLf &
+            "<?xpacket begin="""" id=""W5M0MpCehiHzreSzNTczkc9d""?><x:xmpmeta xmlns:x=""adobe:ns:meta/"">" & vbLf &
+            "<rdf:RDF xmlns:rdf=""http://www.w3.org/1999/02/22-rdf-syntax-ns#""><rdf:Description rdf:about="""" xmlns:xmp=""http://ns.adobe.com/xap/1.0/"">" & vbLf &
+            "<xmp:CreatorTool>Illustrator</xmp:CreatorTool></rdf:Description></rdf:RDF>" & vbLf &
+            "</x:xmpmeta>" & vbLf & "<?xpacket end=""w""?>" & vbLf)
+        Assert.Equal("Illustrator", SpecialProperties(file)("Creation Software"))
+    End Sub
+
+    ' A file with no custom property set counts none.
+    <Fact>
+    Public Sub FileWithoutCustomPropertiesCountsNone()
+        Dim reader As New FileParsers.UserDefinedProperties()
+        reader.OpenPropertyReader(WriteFile("notes.txt", "plain text"))
+        Assert.Equal(0, reader.Count)
+    End Sub
+
+End Class
