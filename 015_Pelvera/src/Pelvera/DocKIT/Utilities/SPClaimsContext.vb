@@ -588,6 +588,14 @@ Namespace Pelvera.DocKIT.Utilities
                     responseStream.Dispose()
                     responseStream = Nothing
                 End If
+                If (rpcRequestStream IsNot Nothing) Then
+                    Try
+                        rpcRequestStream.Close()
+                    Catch ex As Exception
+                        LogService.ActiveLogWriter.WriteError(Guid.Empty, Constants.rpcEventSource, Constants.logErrorGetRpcResponseOfErrorResponse, New String() {ex.Message})
+                    End Try
+                    rpcRequestStream = Nothing
+                End If
                 If (httpwebResponse IsNot Nothing) Then
                     httpwebResponse.Close()
                     httpwebResponse = Nothing
