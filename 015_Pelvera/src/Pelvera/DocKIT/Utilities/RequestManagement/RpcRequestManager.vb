@@ -946,6 +946,14 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                 xmlResponse = ex.Message
 
             Finally
+                If requestStream IsNot Nothing Then
+                    Try
+                        requestStream.Close()
+                    Catch ex As Exception
+                        LogService.ActiveLogWriter.WriteError(Guid.Empty, UtilitiesLogClass, RpcRequestManager_XmlHtml1, ex.Message)
+                    End Try
+                    requestStream = Nothing
+                End If
                 htmlRequest = Nothing
             End Try
             ' Returned open for the caller to read and close. It is Nothing on failure, with the
@@ -1117,6 +1125,14 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                 serverRegResponse = False
             Finally
 
+                If requestStream IsNot Nothing Then
+                    Try
+                        requestStream.Close()
+                    Catch ex As Exception
+                        LogService.ActiveLogWriter.WriteError(Guid.Empty, UtilitiesLogClass, RpcRequestManager_XmlHtml1, ex.Message)
+                    End Try
+                    requestStream = Nothing
+                End If
                 If reader IsNot Nothing Then
                     reader.Close()
                     reader.Dispose()
@@ -1363,6 +1379,14 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
 
             Finally
 
+                If requestStream IsNot Nothing Then
+                    Try
+                        requestStream.Close()
+                    Catch ex As Exception
+                        LogService.ActiveLogWriter.WriteError(Guid.Empty, UtilitiesLogClass, RpcRequestManager_XmlHtml2, ex.Message)
+                    End Try
+                    requestStream = Nothing
+                End If
                 If reader IsNot Nothing Then
                     reader.Close()
                     reader.Dispose()
