@@ -66,4 +66,13 @@ Public Class ConnectionRuleTests
         Assert.Equal(New DateTime(2024, 3, 5, 7, 8, 9), RpcRequestManager.GetDateObject(value, New CultureInfo(culture)))
     End Sub
 
+    ' A 2013 or 2016 connection looks up the web's server-relative address from the REST answer,
+    ' which comes back as XML unless JSON is asked for.
+    <Fact>
+    Public Sub ServerRelativeUrlIsReadFromTheWebAnswer()
+        Using context = Connect("15.0.0.4569", "/sites/team")
+            Assert.Equal("/sites/team", SPClaimsContext.GetServerRelativeUrlAsync(_server.BaseUrl & "/sites/team/Docs", New CookieContainer()).Result)
+        End Using
+    End Sub
+
 End Class
