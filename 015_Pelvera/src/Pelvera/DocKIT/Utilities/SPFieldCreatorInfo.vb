@@ -86,48 +86,45 @@ Public Class SPFieldCreatorInfo
     ' attribute, is logged, and the function returns Nothing.
     Try
 
-      ' Variable names differ from the elements they hold: _displaynode is ID, _fieldRefNode is
-      ' STATIC_NAME, _listnode is TYPE, _modifiedNode is VERSION, _idNode is GROUP and
-      ' _deliveryurnode is DISPLAY_NAME.
-      Dim _deliveryurnode As [XElement] = Nothing
+      Dim _displayNameElement As [XElement] = Nothing
       Dim _displayNameTagNode As [XElement] = Nothing
-      Dim _fieldRefNode As [XElement] = Nothing
-      Dim _listnode As [XElement] = Nothing
-      Dim _modifiedNode As [XElement] = Nothing
-      Dim _displaynode As [XElement] = Nothing
-      Dim _idNode As [XElement] = Nothing
+      Dim _staticNameElement As [XElement] = Nothing
+      Dim _typeElement As [XElement] = Nothing
+      Dim _versionElement As [XElement] = Nothing
+      Dim _idElement As [XElement] = Nothing
+      Dim _groupElement As [XElement] = Nothing
       Dim _Fieldnode As XElement = Nothing
       Dim xmlNode As New XElement(Constants.FIELD)
       xmlNode.Add("")
       _displayNameTagNode = New XElement(Constants.ID)
       _displayNameTagNode.Add("")
-      _displaynode = _displayNameTagNode
+      _idElement = _displayNameTagNode
       Dim _Namenode As New XElement(Constants.[STATIC_NAME])
       _Namenode.Add("")
-      _fieldRefNode = _Namenode
+      _staticNameElement = _Namenode
       Dim _node As New XElement(Constants.[TYPE])
       _node.Add("")
-      _listnode = _node
+      _typeElement = _node
       Dim _itemsnode As New XElement(Constants.[VERSION])
       _itemsnode.Add("")
-      _modifiedNode = _itemsnode
+      _versionElement = _itemsnode
       Dim _assignmentnode As New XElement(Constants.GROUP)
       _assignmentnode.Add("")
-      _idNode = _assignmentnode
+      _groupElement = _assignmentnode
       Dim _configurationnode As New XElement(Constants.[DISPLAY_NAME])
       _configurationnode.Add("")
-      _deliveryurnode = _configurationnode
+      _displayNameElement = _configurationnode
 
       _Fieldnode = field
       ' The ID element copies the field's ID attribute and DISPLAY_NAME copies its NAME attribute.
       ' Both throw when the attribute is absent.
-      _displaynode.Value = _Fieldnode.Attribute(Constants.[ID]).Value
-      _deliveryurnode.Value = _Fieldnode.Attribute(Constants.NAME).Value
-      _modifiedNode.Value = Constants.FIELD_LIST_VERSION
+      _idElement.Value = _Fieldnode.Attribute(Constants.[ID]).Value
+      _displayNameElement.Value = _Fieldnode.Attribute(Constants.NAME).Value
+      _versionElement.Value = Constants.FIELD_LIST_VERSION
 
-      _listnode.Value = Constants.HIDDEN_FIELD_TYPE
-      _fieldRefNode.Value = If(CStr(_Fieldnode.Attribute(Constants.[STATIC_NAME])), _Fieldnode.Attribute(Constants.NAME).Value)
-      _idNode.Value = Constants.HIDDEN_FIELD_GROUP
+      _typeElement.Value = Constants.HIDDEN_FIELD_TYPE
+      _staticNameElement.Value = If(CStr(_Fieldnode.Attribute(Constants.[STATIC_NAME])), _Fieldnode.Attribute(Constants.NAME).Value)
+      _groupElement.Value = Constants.HIDDEN_FIELD_GROUP
 
       'remove the ReadOnly attribute from the schema
       If _Fieldnode.Attributes(Constants.[ReadOnly]) IsNot Nothing Then
@@ -136,13 +133,13 @@ Public Class SPFieldCreatorInfo
 
       ' Children are appended in this order: ID, the field, STATIC_NAME, TYPE, VERSION, GROUP,
       ' DISPLAY_NAME.
-      xmlNode.Add(_displaynode)
+      xmlNode.Add(_idElement)
       xmlNode.Add(_Fieldnode)
-      xmlNode.Add(_fieldRefNode)
-      xmlNode.Add(_listnode)
-      xmlNode.Add(_modifiedNode)
-      xmlNode.Add(_idNode)
-      xmlNode.Add(_deliveryurnode)
+      xmlNode.Add(_staticNameElement)
+      xmlNode.Add(_typeElement)
+      xmlNode.Add(_versionElement)
+      xmlNode.Add(_groupElement)
+      xmlNode.Add(_displayNameElement)
       Return xmlNode
     Catch ex As Exception
       LogService.ActiveLogWriter.WriteError(Guid.Empty, ErrorMessages.EXCEP_LOGGER_TAG, ErrorMessages.CREATE_FIELD_SCHEMA_FAILED, ex.Message)
