@@ -87,7 +87,6 @@ Public Class SPFieldCreatorInfo
     Try
 
       Dim _displayNameElement As [XElement] = Nothing
-      Dim _displayNameTagNode As [XElement] = Nothing
       Dim _staticNameElement As [XElement] = Nothing
       Dim _typeElement As [XElement] = Nothing
       Dim _versionElement As [XElement] = Nothing
@@ -96,24 +95,18 @@ Public Class SPFieldCreatorInfo
       Dim _Fieldnode As XElement = Nothing
       Dim xmlNode As New XElement(Constants.FIELD)
       xmlNode.Add("")
-      _displayNameTagNode = New XElement(Constants.ID)
-      _displayNameTagNode.Add("")
-      _idElement = _displayNameTagNode
-      Dim _Namenode As New XElement(Constants.[STATIC_NAME])
-      _Namenode.Add("")
-      _staticNameElement = _Namenode
-      Dim _node As New XElement(Constants.[TYPE])
-      _node.Add("")
-      _typeElement = _node
-      Dim _itemsnode As New XElement(Constants.[VERSION])
-      _itemsnode.Add("")
-      _versionElement = _itemsnode
-      Dim _assignmentnode As New XElement(Constants.GROUP)
-      _assignmentnode.Add("")
-      _groupElement = _assignmentnode
-      Dim _configurationnode As New XElement(Constants.[DISPLAY_NAME])
-      _configurationnode.Add("")
-      _displayNameElement = _configurationnode
+      _idElement = New XElement(Constants.ID)
+      _idElement.Add("")
+      _staticNameElement = New XElement(Constants.[STATIC_NAME])
+      _staticNameElement.Add("")
+      _typeElement = New XElement(Constants.[TYPE])
+      _typeElement.Add("")
+      _versionElement = New XElement(Constants.[VERSION])
+      _versionElement.Add("")
+      _groupElement = New XElement(Constants.GROUP)
+      _groupElement.Add("")
+      _displayNameElement = New XElement(Constants.[DISPLAY_NAME])
+      _displayNameElement.Add("")
 
       _Fieldnode = field
       ' The ID element copies the field's ID attribute and DISPLAY_NAME copies its NAME attribute.
