@@ -108,12 +108,14 @@ Partial Public Class ScheduleTaskSettings
 				End If
 			End If
 			If Me.IsRepeatTask Then
+				objSettings.Restart = New RestartOnFailure
 				If Not String.IsNullOrEmpty(Me.RepeatInterval) Then
 					objSettings.Restart.Interval = Me.RepeatInterval
 				End If
 				objSettings.Restart.Count = Me.RestartCount
 			End If
 			If Me.RunOnlyOnNetworkAvailable Then
+				objSettings.network = New NetworkDetails
 				objSettings.network.RunOnlyIfNetworkAvailable = Me.RunOnlyOnNetworkAvailable
 				If Not String.IsNullOrEmpty(Me.NetworkName) Then
 					objSettings.network.NetworkName = Me.NetworkName
