@@ -666,8 +666,8 @@ Module RegisteredTaskReader
                                     If reader1.LocalName = "Week" Then
                                         Dim strWeek As String
                                         strWeek = reader1.ReadElementContentAsString()
-                                        ' Only week numbers 1 to 4 get a name. Any other value,
-                                        ' such as "Last", is skipped without error.
+                                        ' Week numbers 1 to 4 and "Last" get a name. Any other
+                                        ' value is skipped without error.
                                         If (strWeek = "1") Then
                                             selectedWeekParts = selectedWeekParts & "First | "
                                         ElseIf (strWeek = "2") Then
@@ -676,6 +676,8 @@ Module RegisteredTaskReader
                                             selectedWeekParts = selectedWeekParts & "Third | "
                                         ElseIf (strWeek = "4") Then
                                             selectedWeekParts = selectedWeekParts & "Fourth | "
+                                        ElseIf (strWeek = "Last") Then
+                                            selectedWeekParts = selectedWeekParts & "Last | "
                                         End If
                                     End If
                                 End While
