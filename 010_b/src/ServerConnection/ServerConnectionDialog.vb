@@ -98,6 +98,7 @@ Public Class ServerConnectionDialog
         Else
             selectedProfile = ProfileList.Text
         End If
+        newProfileDialog.Dispose()
 
         RefreshProfileList()
 
