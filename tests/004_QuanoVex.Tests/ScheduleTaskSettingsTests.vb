@@ -80,12 +80,39 @@ Public Class ScheduleTaskSettingsTests
         Assert.False(settings.IsTaskExists("Import C"))
     End Sub
 
-    ' A task that was never registered is reported missing and loads with default values.
+    ' Start runs the task once, so each of its actions runs one time.
+    <Fact>
+    Public Sub StartRunsEachActionOnce()
+        Dim runs = Path.Combine(_folder, "runs.txt")
+        Dim settings = NewSettings("Import E", "/bin/sh", "-c ""echo run >> '" & runs & "'""", Weekly())
+        settings.Actions.Add(New ScheduleTaskAction With {.ActionType = ScheduleTaskActionType.ExecAction,
+            .ScheduleTaskRunnerAbsolutePath = "/bin/sh", .ScheduleTaskRunnerArguments = "-c ""echo run >> '" & runs & "'"""})
+        Assert.True(settings.SaveSettings(""))
+
+        settings.Start("Import E")
+        Dim waited = 0
+        While settings.LoadScheduleSettings("Import E").CurrentState = "Running" AndAlso waited < 100
+            Thread.Sleep(100) : waited += 1
+        End While
+        Assert.Equal(2, File.ReadAllLines(runs).Length)
+    End Sub
+
+    ' A task that was never registered is reported missing, loads with default values, cannot be
+    ' started, stopped or deleted, and exports nothing over an existing file.
     <Fact>
     Public Sub MissingTaskIsNotFound()
         Dim settings As New ScheduleTaskSettings()
         Assert.False(settings.IsTaskExists("nothing here"))
         Assert.Null(settings.LoadScheduleSettings("nothing here").ScheduleTaskName)
+        Assert.ThrowsAny(Of Exception)(Sub() settings.Start("nothing here"))
+        Assert.ThrowsAny(Of Exception)(Sub() settings.StopTask("nothing here"))
+        Assert.ThrowsAny(Of Exception)(Sub() settings.DeleteTask("nothing here"))
+
+        Dim export = Path.Combine(_folder, "export.xml")
+        File.WriteAllText(export, "kept")
+        settings.ScheduleTaskName = "nothing here"
+        settings.SaveTaskSettingsToXMLFile(export)
+        Assert.Equal("kept", File.ReadAllText(export))
     End Sub
 
     ' A registered task exported to XML imports into a new settings object.
@@ -94,6 +121,8 @@ Public Class ScheduleTaskSettingsTests
         Dim settings = NewSettings("Import D", "/bin/true", "-q", Weekly())
         settings.IsStopTaskLongExec = True
         settings.StopTaskLongExecTime = "2 Hours"
+        settings.RunOnlyOnNetworkAvailable = True
+        settings.TaskInstance = ScheduleTaskMultipleInstance.TaskInstanceParallel
         Assert.True(settings.SaveSettings(""))
         Dim file = Path.Combine(_folder, "export.xml")
         settings.SaveTaskSettingsToXMLFile(file)
@@ -102,6 +131,8 @@ Public Class ScheduleTaskSettingsTests
         imported.ImportTaskSettingsFromFile(file)
         Assert.Equal("Import D", imported.ScheduleTaskName)
         Assert.Equal("2 Hours", imported.StopTaskLongExecTime)
+        Assert.True(imported.RunOnlyOnNetworkAvailable)
+        Assert.Equal(ScheduleTaskMultipleInstance.TaskInstanceParallel, imported.TaskInstance)
         Assert.Equal(ScheduleTaskRunType.RunWeekly, Assert.Single(imported.Triggers).ScheduleRunType)
         Assert.Equal("Monday|Friday", imported.Triggers(0).SelectedWeekDays)
         Assert.Equal("-q", Assert.Single(imported.Actions).ScheduleTaskRunnerArguments)
