@@ -74,4 +74,19 @@ Public Class SharePointLoginDialogTests
         Assert.Equal(stored, ProfileManagerBase.GetNetworkCredential("CONTOSO\ann").Password)
     End Sub
 
+    ' OK with the current user's context and no stored profile keeps no profile with the mask as password.
+    <Fact>
+    Public Sub CurrentUserContextStoresNoMask()
+        ProfileManagerBase.ProfilesFilePath = Path.Combine(Path.GetTempPath(), "profiles-" & Guid.NewGuid().ToString("N") & ".xml")
+
+        Using dialog As New SharePointLogin.SharePointLoginDialog()
+            dialog.Show()
+            dialog.ProfileList.Text = "CONTOSO\bob"
+            dialog.UseCurrentUserContext = True
+            ClickOk(dialog)
+            Assert.Equal(DialogResult.OK, dialog.DialogResult)
+        End Using
+        Assert.False(ProfileManagerBase.IsProfileExists("CONTOSO\bob"))
+    End Sub
+
 End Class
