@@ -1090,6 +1090,7 @@ Namespace Pelvera.DocKIT.Utilities
                 Else
                     _containingFile.SetFileMetadata(listItemNode)
                 End If
+                Return System.Threading.Tasks.Task.FromResult(0)
             End Function
 
             Public Function OnEndCollect(ByVal state As ListItemCollectState) As Task Implements IListItemCollectRequest.OnEndCollect
