@@ -70,8 +70,15 @@ namespace Pelvera.Dockit
                 foreach (string definition in Directory.GetFiles(TaskManager.TasksFolderPath, "*" + Constants.DEFINITION_FILE_EXTENSION))
                 {
                     string taskName = Path.GetFileNameWithoutExtension(definition);
-                    if (scheduler.IsTaskExists(taskName))
-                        scheduler.DeleteTask(taskName);
+                    // A schedule that cannot be removed (access denied) leaves the rest of the cleanup to run.
+                    try
+                    {
+                        if (scheduler.IsTaskExists(taskName))
+                            scheduler.DeleteTask(taskName);
+                    }
+                    catch (Exception)
+                    {
+                    }
                 }
             }
             if (settings.CleanupStoredProfiles)
