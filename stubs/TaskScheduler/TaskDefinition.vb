@@ -109,7 +109,8 @@ Namespace TaskScheduler
                     Dim days = Enumerable.Range(0, 32).Where(Function(i) (t.DaysOfMonth And (1L << i)) <> 0).Select(Function(i) E("Day", If(i = 31, "Last", CStr(i + 1))))
                     x.Add(New XElement(Ns + "ScheduleByMonth", New XElement(Ns + "DaysOfMonth", days), New XElement(Ns + "Months", Names(t.MonthsOfYear, MonthNames))))
                 Case _TASK_TRIGGER_TYPE2.TASK_TRIGGER_MONTHLYDOW
-                    Dim weeks = Enumerable.Range(0, 4).Where(Function(i) (t.WeeksOfMonth And (1 << i)) <> 0).Select(Function(i) E("Week", CStr(i + 1)))
+                    Dim weeks = Enumerable.Range(0, 4).Where(Function(i) (t.WeeksOfMonth And (1 << i)) <> 0).Select(Function(i) E("Week", CStr(i + 1))).ToList()
+                    If t.RunOnLastWeekOfMonth Then weeks.Add(E("Week", "Last"))
                     x.Add(New XElement(Ns + "ScheduleByMonthDayOfWeek", New XElement(Ns + "Weeks", weeks), New XElement(Ns + "DaysOfWeek", Names(t.DaysOfWeek, DayNames)), New XElement(Ns + "Months", Names(t.MonthsOfYear, MonthNames))))
             End Select
             Return x
@@ -202,6 +203,7 @@ Namespace TaskScheduler
                 t.MonthsOfYear = Mask(monthDow.Element(Ns + "Months"), MonthNames)
                 t.DaysOfWeek = Mask(monthDow.Element(Ns + "DaysOfWeek"), DayNames)
                 t.WeeksOfMonth = monthDow.Element(Ns + "Weeks").Elements().Where(Function(w) w.Value <> "Last").Sum(Function(w) 1 << (CInt(w.Value) - 1))
+                t.RunOnLastWeekOfMonth = monthDow.Element(Ns + "Weeks").Elements().Any(Function(w) w.Value = "Last")
             End If
             Return t
         End Function
@@ -322,6 +324,7 @@ Namespace TaskScheduler
         Public Property WeeksInterval As Short
         Public Property DaysOfWeek As Short
         Public Property WeeksOfMonth As Short
+        Public Property RunOnLastWeekOfMonth As Boolean
         Public Property MonthsOfYear As Short
         Public Property DaysOfMonth As Long
         Public Property UserId As String
