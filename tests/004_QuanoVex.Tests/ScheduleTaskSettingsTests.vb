@@ -46,6 +46,8 @@ Public Class ScheduleTaskSettingsTests
             .EnableSchedule = True, .DaysInterval = 3, .StartDateTime = New Date(2030, 1, 1, 8, 0, 0)})
         settings.Triggers.Add(New ScheduleTrigger With {.ScheduleRunType = ScheduleTaskRunType.RunMonthlyDayOfWeek, .EnableSchedule = True,
             .SelectedMonths = "March|June", .SelectedWeekParts = "Second", .SelectedWeekDays = "Tuesday", .StartDateTime = New Date(2030, 1, 1, 8, 0, 0)})
+        settings.Triggers.Add(New ScheduleTrigger With {.ScheduleRunType = ScheduleTaskRunType.RunMonthlyDayOfWeek, .EnableSchedule = True,
+            .SelectedMonths = "May", .SelectedWeekParts = "First|Last", .SelectedWeekDays = "Friday", .StartDateTime = New Date(2030, 1, 1, 8, 0, 0)})
         Assert.True(settings.SaveSettings(""))
 
         Dim loaded = New ScheduleTaskSettings().LoadScheduleSettings("Import B")
@@ -55,6 +57,7 @@ Public Class ScheduleTaskSettingsTests
         Assert.Equal("March | June | ", monthly.SelectedMonths)
         Assert.Equal("Second | ", monthly.SelectedWeekParts)
         Assert.Equal("Tuesday | ", monthly.SelectedWeekDays)
+        Assert.Equal("First | Last | ", loaded.Triggers(2).SelectedWeekParts)
     End Sub
 
     ' Start runs the task's action as a process; Stop ends it; Delete removes the task.
