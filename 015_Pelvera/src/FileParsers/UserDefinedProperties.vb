@@ -163,7 +163,7 @@ Namespace FileParsers
                                 If [Enum].IsDefined(GetType(XmlDocumentType), LCase(IO.Path.GetExtension(mFilePath)).TrimStart("."c)) Then
                                         Return ReadXmlBasedDocument(mFilePath)
                                 Else
-                                        Return ParseFile()
+                                        Return If(ParseFile(), New Dictionary(Of String, Object))
                                 End If
                         End Get
                 End Property
