@@ -105,7 +105,8 @@ namespace Pelvera.Dockit.UIManagement.Dialogs
                 using (var searcher = new System.DirectoryServices.DirectorySearcher(users ? "(&(objectCategory=person)(objectClass=user))" : "(objectClass=group)"))
                 {
                     searcher.PropertiesToLoad.Add("sAMAccountName");
-                    foreach (System.DirectoryServices.SearchResult result in searcher.FindAll())
+                    using (var results = searcher.FindAll())
+                    foreach (System.DirectoryServices.SearchResult result in results)
                     {
                         if (result.Properties["sAMAccountName"].Count > 0)
                             accounts.Add(Environment.UserDomainName + "\\" + result.Properties["sAMAccountName"][0]);
