@@ -35,7 +35,7 @@ namespace DMSHome.Pages
             axs.Visibility = System.Windows.Visibility.Collapsed;
             xJtR7Z.Visibility = System.Windows.Visibility.Visible;
 
-            JobListItem selectedJob = ayr.SelectedItem as JobListItem;
+            JobListItem selectedJob = lvJobs.SelectedItem as JobListItem;
             // The free-package check runs before any dialog opens. When it fails the method
             // returns, so the job's settings are neither loaded nor changed.
             if (!EvalRestrictor.CanAllowFileImport)
@@ -377,7 +377,7 @@ namespace DMSHome.Pages
                 // A missing selection makes JobItemInformation null. The NullReferenceException
                 // that follows is caught below and written to the error log, not shown to the
                 // user.
-                JobListItem JobItemInformation = ayr.SelectedItem as JobListItem;
+                JobListItem JobItemInformation = lvJobs.SelectedItem as JobListItem;
                 global::TaskManager.Dialogs.CopyTaskDialog copyTaskDialog = new global::TaskManager.Dialogs.CopyTaskDialog(JobItemInformation.JobName, JobItemInformation.JobType);
                 if (copyTaskDialog.ShowDialog() == DialogResult.OK)
                 {
@@ -395,7 +395,7 @@ namespace DMSHome.Pages
         private void schedule_Click(object sender, RoutedEventArgs e)
         {
 
-            JobListItem selectedJob = ayr.SelectedItem as JobListItem;
+            JobListItem selectedJob = lvJobs.SelectedItem as JobListItem;
             // selectedJob is not null-checked here, and this lookup runs outside the try, so a
             // failure at this point is not caught.
             TaskListProperties selectedTask = GetTaskListProperties(selectedJob.JobName, selectedJob.JobType);
@@ -448,7 +448,7 @@ namespace DMSHome.Pages
             // would then throw.
             System.Windows.Controls.ListViewItem item = VisualTree.GetParent(e.OriginalSource, typeof(System.Windows.Controls.ListViewItem)) as System.Windows.Controls.ListViewItem;
             // The container item, not its content, is assigned to SelectedItem.
-            azb.SelectedItem = item;
+            lvJobInstances.SelectedItem = item;
             // Process.Start opens the activity log path with its associated program. A null or
             // missing path makes it throw.
             Process.Start((item.Content as JobInstanceListItem).ActivityLogPath);
@@ -457,7 +457,7 @@ namespace DMSHome.Pages
         private void Delete_Click(object sender, RoutedEventArgs e)
         {
             System.Windows.Controls.ListViewItem item = VisualTree.GetParent(e.OriginalSource, typeof(System.Windows.Controls.ListViewItem)) as System.Windows.Controls.ListViewItem;
-            azb.SelectedItem = item;
+            lvJobInstances.SelectedItem = item;
 
             JobInstanceListItem logListItem = item.Content as JobInstanceListItem;
             Pelvera.DMS.TaskManager manager = new Pelvera.DMS.TaskManager();
@@ -494,7 +494,7 @@ namespace DMSHome.Pages
                 // The title is built from two translated pieces around the job name. Without a
                 // selected job, the cast gives null, and the exception is swallowed by the empty
                 // catch.
-                rXikx.Text = DMSMigrator.Instance.T("rstJ") + (ayr.SelectedItem as JobListItem).JobName + DMSMigrator.Instance.T("rstL");
+                rXikx.Text = DMSMigrator.Instance.T("rstJ") + (lvJobs.SelectedItem as JobListItem).JobName + DMSMigrator.Instance.T("rstL");
                 rXikx.Tag = selectedJobs;
                 axq.Height = new GridLength(50);
 
@@ -522,30 +522,30 @@ namespace DMSHome.Pages
             try
             {
 
-                azb.View = this.Resources[DMSMigrator.Instance.T("lecc")] as ViewBase;
-                azb.ItemContainerStyle = this.Resources[DMSMigrator.Instance.T("rstG")] as Style;
+                lvJobInstances.View = this.Resources[DMSMigrator.Instance.T("lecc")] as ViewBase;
+                lvJobInstances.ItemContainerStyle = this.Resources[DMSMigrator.Instance.T("rstG")] as Style;
                 // Loaded can fire more than once, so GroupStyle is cleared before adding to avoid
                 // stacking duplicate group styles.
-                azb.ItemsPanel = ItemsPanelTemplate;
-                azb.GroupStyle.Clear();
-                azb.GroupStyle.Add(this.Resources[DMSMigrator.Instance.T("rstH")] as GroupStyle);
-                double controlsWidth = azb.ActualWidth;
+                lvJobInstances.ItemsPanel = ItemsPanelTemplate;
+                lvJobInstances.GroupStyle.Clear();
+                lvJobInstances.GroupStyle.Add(this.Resources[DMSMigrator.Instance.T("rstH")] as GroupStyle);
+                double controlsWidth = lvJobInstances.ActualWidth;
                 // ActualWidth is 0 before layout, and the resize is skipped then so no negative
                 // width is set.
                 if (controlsWidth > 0)
                 {
                     for (int i = 0; i <
 
-                       (((GridView)azb.View).Columns).Count; i++)
+                       (((GridView)lvJobInstances.View).Columns).Count; i++)
                     {
                         // Only columns from index 5 up to the one before the last are resized.
                         // They share the width left after 675 units are set aside for the others.
                         // For example, a width of 1175 gives (1175 - 675) / 5 = 100 per column.
-                        if (i > 4 && i != (((GridView)azb.View).Columns).Count - 1)
+                        if (i > 4 && i != (((GridView)lvJobInstances.View).Columns).Count - 1)
                         {
 
 
-                            ((GridView)azb.View).Columns[i].Width =
+                            ((GridView)lvJobInstances.View).Columns[i].Width =
 
                             (controlsWidth - 675) /
                               5;
@@ -568,22 +568,22 @@ namespace DMSHome.Pages
             try
             {
 
-                azb.View = this.Resources[DMSMigrator.Instance.T("lecc")] as ViewBase;
-                azb.ItemContainerStyle = this.Resources[DMSMigrator.Instance.T("rstG")] as Style;
-                azb.ItemsPanel = ItemsPanelTemplate;
-                azb.GroupStyle.Clear();
-                azb.GroupStyle.Add(this.Resources[DMSMigrator.Instance.T("rstH")] as GroupStyle);
-                double controlsWidth = azb.ActualWidth;
+                lvJobInstances.View = this.Resources[DMSMigrator.Instance.T("lecc")] as ViewBase;
+                lvJobInstances.ItemContainerStyle = this.Resources[DMSMigrator.Instance.T("rstG")] as Style;
+                lvJobInstances.ItemsPanel = ItemsPanelTemplate;
+                lvJobInstances.GroupStyle.Clear();
+                lvJobInstances.GroupStyle.Add(this.Resources[DMSMigrator.Instance.T("rstH")] as GroupStyle);
+                double controlsWidth = lvJobInstances.ActualWidth;
                 if (controlsWidth > 0)
                 {
                     for (int i = 0;
-                        i < (((GridView)azb.View).Columns).Count; i++)
+                        i < (((GridView)lvJobInstances.View).Columns).Count; i++)
                     {
                         // The same column rule applies here: indexes above 4, excluding the last
                         // column, each get (ActualWidth - 675) / 5.
-                        if (i > 4 && i != (((GridView)azb.View).Columns).Count - 1)
+                        if (i > 4 && i != (((GridView)lvJobInstances.View).Columns).Count - 1)
                         {
-                            ((GridView)azb.View).Columns[i].Width =
+                            ((GridView)lvJobInstances.View).Columns[i].Width =
 
                                 (controlsWidth - 675) / 5;
                         }

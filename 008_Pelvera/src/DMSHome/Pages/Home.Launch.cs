@@ -22,7 +22,7 @@ namespace DMSHome.Pages
         /// <summary>The migration state the wizard pages opened from this list read and replace.</summary>
         public MainViewModel MainViewModel { get; set; }
 
-        private ListView lstJobCollection => ayr;
+        private ListView lstJobCollection => lvJobs;
         private ComboBox Iqby1 => ayv;
 
         /// <summary>
@@ -40,7 +40,7 @@ namespace DMSHome.Pages
             JobListItem job = JobListItemCollection.FirstOrDefault(item => string.Equals(item.JobName, jobToSelect, StringComparison.InvariantCultureIgnoreCase));
             if (job == null)
                 return;
-            ayr.SelectedItem = job;
+            lvJobs.SelectedItem = job;
             if (isRunRequired)
                 DoAction(false, true, job);
         }

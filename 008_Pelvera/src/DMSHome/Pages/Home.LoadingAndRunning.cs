@@ -150,14 +150,14 @@ namespace DMSHome.Pages
         }));
         this.Dispatcher.Invoke(new Action(() =>
         {
-          // azb is null until the page's controls exist. Grouping is skipped in that case.
-          if (this.azb == null)
+          // lvJobInstances is null until the page's controls exist. Grouping is skipped in that case.
+          if (this.lvJobInstances == null)
             return;
           // Index 1 groups runs by job name. Index 0 groups them by start date. Both sort by job
           // name inside each group.
           if (this.ayv.SelectedIndex == 1)
           {
-            CollectionView collectionView = (CollectionView) CollectionViewSource.GetDefaultView((object) this.azb.ItemsSource);
+            CollectionView collectionView = (CollectionView) CollectionViewSource.GetDefaultView((object) this.lvJobInstances.ItemsSource);
             collectionView.GroupDescriptions.Clear();
             collectionView.GroupDescriptions.Add((GroupDescription) new PropertyGroupDescription(HiddenStrings.awx.mnp(), (IValueConverter) new RelativeJobNameConverter()));
             collectionView.SortDescriptions.Clear();
@@ -166,7 +166,7 @@ namespace DMSHome.Pages
           }
           if (this.ayv.SelectedIndex == 0)
           {
-            CollectionView collectionView = (CollectionView) CollectionViewSource.GetDefaultView((object) this.azb.ItemsSource);
+            CollectionView collectionView = (CollectionView) CollectionViewSource.GetDefaultView((object) this.lvJobInstances.ItemsSource);
             collectionView.GroupDescriptions.Clear();
             collectionView.GroupDescriptions.Add((GroupDescription) new PropertyGroupDescription(HiddenStrings.awx.mmj(), (IValueConverter) new RelativeDateValueConverter()));
             collectionView.SortDescriptions.Clear();
@@ -189,8 +189,8 @@ namespace DMSHome.Pages
         return;
       this._generating = false;
       // The original item panels are kept so the layout can be restored after a switch.
-      this.itemPanelTemplate = this.ayr.ItemsPanel;
-      this.ItemsPanelTemplate = this.azb.ItemsPanel;
+      this.itemPanelTemplate = this.lvJobs.ItemsPanel;
+      this.ItemsPanelTemplate = this.lvJobInstances.ItemsPanel;
       // Toggling each box on and then off fires both its Checked and Unchecked handlers, so both
       // views start from the unchecked state.
       this.ayz.IsChecked = new bool?(true);
@@ -204,8 +204,8 @@ namespace DMSHome.Pages
         this.Dispatcher.Invoke(new Action(() =>
         {
           // The first job is selected only when at least one job exists.
-          if (this.ayr != null && this.ayr.Items.Count > 0)
-            this.ayr.SelectedItem = this.ayr.Items[0];
+          if (this.lvJobs != null && this.lvJobs.Items.Count > 0)
+            this.lvJobs.SelectedItem = this.lvJobs.Items[0];
           this._generating = true;
         }));
       }));
@@ -228,7 +228,7 @@ namespace DMSHome.Pages
     {
       try
       {
-        JobListItem selectedItem = this.ayr.SelectedItem as JobListItem;
+        JobListItem selectedItem = this.lvJobs.SelectedItem as JobListItem;
         // Collapsing the row and putting axt back restores the default panel before any reload.
         this.axq.Height = new GridLength(0.0d);
         this.wSjHWZ.Children.Clear();
@@ -324,7 +324,7 @@ namespace DMSHome.Pages
         // With no explicit job, the job selected in the list is edited.
         JobListItem jobListItem = jlist;
         if (jobListItem == null)
-          jobListItem = this.ayr.SelectedItem as JobListItem;
+          jobListItem = this.lvJobs.SelectedItem as JobListItem;
         JobListItem jobListItem1 = jobListItem;
         string jobType1 = jobListItem1.JobType;
         this.dupmgr = (ITemplateManager) this;
@@ -400,7 +400,7 @@ namespace DMSHome.Pages
         bool flag1 = true;
         JobListItem jobListItem = FavoriteItem;
         if (jobListItem == null)
-          jobListItem = this.ayr.SelectedItem as JobListItem;
+          jobListItem = this.lvJobs.SelectedItem as JobListItem;
         JobListItem jobListItem1 = jobListItem;
         Pelvera.Dockit.Importing.Model.TaskSettings taskSettings = new Pelvera.Dockit.Importing.Model.TaskSettings(jobListItem1.JobName, jobListItem1.JobType);
         System.Windows.Forms.DialogResult dialogResult = System.Windows.Forms.DialogResult.None;
@@ -640,7 +640,7 @@ namespace DMSHome.Pages
         if (!this.IsTaskRunningInList())
         {
           this.ScanTaskFolders();
-          object selectedInstance = this.azb.SelectedItem;
+          object selectedInstance = this.lvJobInstances.SelectedItem;
           // The history loads on a background thread. The continuation updates the count and
           // visibility again once that load has ended, even if it failed.
           Task.Factory.StartNew((Action) (() => this.LoadJobInstances())).ContinueWith((Action<Task>) (T => this.Dispatcher.Invoke(new Action(() =>

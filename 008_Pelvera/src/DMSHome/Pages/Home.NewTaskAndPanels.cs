@@ -196,7 +196,7 @@ namespace DMSHome.Pages
       {
         // An explicit favourite item wins over the current list selection; with neither,
         // jobListItem is null and the exception lands in the catch below as an unknown error.
-        JobListItem jobListItem = FavoriteItem ?? this.ayr.SelectedItem as JobListItem;
+        JobListItem jobListItem = FavoriteItem ?? this.lvJobs.SelectedItem as JobListItem;
         string path1 = detail.ActivityLogPath;
         long count = 0;
         // Reads the activity file "XPlica.cds" under the instance's log path; a false result ends
@@ -242,7 +242,7 @@ namespace DMSHome.Pages
       // activity of the selected instance.
       if (this.axv.SelectedIndex == 0)
       {
-        JobListItem jobListItem = this.ayr.SelectedItem as JobListItem;
+        JobListItem jobListItem = this.lvJobs.SelectedItem as JobListItem;
         this.EditJob(jobListItem);
         return;
       }
@@ -251,7 +251,7 @@ namespace DMSHome.Pages
       this.axr.Visibility = Visibility.Collapsed;
       this.MIIXcZ.Visibility = Visibility.Collapsed;
       this.axq.Height = new GridLength(50.0);
-      JobInstanceListItem jobInstanceListItem = this.azb.SelectedItem as JobInstanceListItem;
+      JobInstanceListItem jobInstanceListItem = this.lvJobInstances.SelectedItem as JobInstanceListItem;
       this.ShowActivity(jobInstanceListItem, (List<JobInstanceListItem>)null);
     }
 
@@ -474,7 +474,7 @@ namespace DMSHome.Pages
       this.xJtR7Z.Visibility = Visibility.Collapsed;
       this.axr.Visibility = Visibility.Visible;
       this.MIIXcZ.Visibility = Visibility.Visible;
-      this.rXikx.Text = "Select Data to be migration" + (this.ayr.SelectedItem as JobListItem).JobName + "?";
+      this.rXikx.Text = "Select Data to be migration" + (this.lvJobs.SelectedItem as JobListItem).JobName + "?";
       // Storing the instance list in the Tag lets Back_MouseDown return to this same instances
       // page.
       this.rXikx.Tag = (object)this.selectedJobs;
@@ -512,14 +512,14 @@ namespace DMSHome.Pages
       {
         // Assumes the first StackPanel under the job list holds GroupItems that each contain an
         // Expander; any other child makes the cast throw.
-        foreach (object child in ((StackPanel)VisualTree.GetDescendantByType(this.ayr, typeof(StackPanel))).Children)
+        foreach (object child in ((StackPanel)VisualTree.GetDescendantByType(this.lvJobs, typeof(StackPanel))).Children)
           ((Expander)VisualTree.GetDescendantByType(child as GroupItem, typeof(Expander))).IsExpanded = false;
         ((button.Content as StackPanel).Children[0] as Image).Source = (ImageSource)(this.Resources["Expand"] as DrawingImage);
         button.Tag = (object)"Expand All";
       }
       else
       {
-        foreach (object child in ((StackPanel)VisualTree.GetDescendantByType(this.ayr, typeof(StackPanel))).Children)
+        foreach (object child in ((StackPanel)VisualTree.GetDescendantByType(this.lvJobs, typeof(StackPanel))).Children)
           ((Expander)VisualTree.GetDescendantByType(child as GroupItem, typeof(Expander))).IsExpanded = true;
         ((button.Content as StackPanel).Children[0] as Image).Source = (ImageSource)(this.Resources["Collapse All"] as DrawingImage);
         button.Tag = (object)"Collapse All";
@@ -528,11 +528,11 @@ namespace DMSHome.Pages
 
     private void CommandStackPanel_Loaded(object sender, RoutedEventArgs e)
     {
-      double actualWidth = this.azb.ActualWidth;
+      double actualWidth = this.lvJobInstances.ActualWidth;
       // Before layout the actual width is zero, so no resizing happens then.
       if (actualWidth <= 0.0)
         return;
-      GridView gridView = this.azb.View as GridView;
+      GridView gridView = this.lvJobInstances.View as GridView;
       for (int index = 0; index < gridView.Columns.Count; ++index)
       {
         // Only the columns after the fifth, except the last, are resized; they share what is left
@@ -587,7 +587,7 @@ namespace DMSHome.Pages
       this.axr.Visibility = Visibility.Visible;
       this.MIIXcZ.Visibility = Visibility.Visible;
       this.CcgTz.Text = "Job History";
-      this.rXikx.Text = "Select Data to be migration" + (this.ayr.SelectedItem as JobListItem).JobName + "?";
+      this.rXikx.Text = "Select Data to be migration" + (this.lvJobs.SelectedItem as JobListItem).JobName + "?";
       this.rXikx.Tag = (object)this.selectedJobs;
       this.axq.Height = new GridLength(50.0);
       this.wSjHWZ.Children.Clear();
@@ -615,7 +615,7 @@ namespace DMSHome.Pages
     {
       this.axs.Visibility = Visibility.Collapsed;
       this.xJtR7Z.Visibility = Visibility.Visible;
-      JobListItem selectedItem = this.ayr.SelectedItem as JobListItem;
+      JobListItem selectedItem = this.lvJobs.SelectedItem as JobListItem;
       // The evaluation file limit is checked before anything else, so a scheduled re-import never
       // runs past it.
       if (!Pelvera.Windows.Application.Usage.EvalRestrictor.CanAllowFileImport)

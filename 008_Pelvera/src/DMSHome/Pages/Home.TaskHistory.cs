@@ -160,7 +160,7 @@ namespace DMSHome.Pages
 			this.xJtR7Z.Visibility = Visibility.Collapsed;
 			this.axr.Visibility = Visibility.Visible;
 			// Throws if nothing is selected, because the cast result is used without a check.
-			this.rXikx.Text = LogMessages.General_Message_Runs + (this.ayr.SelectedItem as JobListItem).JobName + LogMessages.Dockit_Migrator_Home;
+			this.rXikx.Text = LogMessages.General_Message_Runs + (this.lvJobs.SelectedItem as JobListItem).JobName + LogMessages.Dockit_Migrator_Home;
 			this.rXikx.Tag = this.selectedJobs;
 			this.axq.Height = new GridLength(50.0);
 			// Earlier frames are cleared first, so only one run list is hosted at a time.
@@ -238,7 +238,7 @@ namespace DMSHome.Pages
 			{
 				// The selection is read here on the UI thread, because the background task must
 				// not read it from the control.
-				JobListItem item = this.ayr.SelectedItem as JobListItem;
+				JobListItem item = this.lvJobs.SelectedItem as JobListItem;
 				Task.Factory.StartNew(delegate()
 				{
 					this.ShowHistoryMoreInfo(item);
@@ -474,30 +474,30 @@ namespace DMSHome.Pages
 
 		private void lvTasks_SelectionChanged(object sender, SelectionChangedEventArgs e)
 		{
-			if (this.ayr.ItemsSource != null)
+			if (this.lvJobs.ItemsSource != null)
 			{
 				this.LoadHistoryMoreInfo();
 			}
 			// The jobListItem variable is null when nothing is selected. The checks below test the
 			// selection before they use it.
-			JobListItem jobListItem = this.ayr.SelectedItem as JobListItem;
-			if (this.ayr != null)
+			JobListItem jobListItem = this.lvJobs.SelectedItem as JobListItem;
+			if (this.lvJobs != null)
 			{
 				// All job buttons are enabled only while a job list exists and an item is
 				// selected.
-				this.fQY2p.IsEnabled = (this.JobListItemCollection != null && this.ayr.SelectedItem != null);
-				this.ayc.IsEnabled = (this.JobListItemCollection != null && this.ayr.SelectedItem != null);
-				this.ayb.IsEnabled = (this.JobListItemCollection != null && this.ayr.SelectedItem != null);
-				this.aya.IsEnabled = (this.JobListItemCollection != null && this.ayr.SelectedItem != null);
-				this.ayd.IsEnabled = (this.JobListItemCollection != null && this.ayr.SelectedItem != null);
-				this.ayf.IsEnabled = (this.JobListItemCollection != null && this.ayr.SelectedItem != null);
-				this.ya6IOZ.IsEnabled = (this.JobListItemCollection != null && this.ayr.SelectedItem != null);
-				this.U2Xy9.IsEnabled = (this.JobListItemCollection != null && this.ayr.SelectedItem != null);
-				this.ayg.IsEnabled = (this.JobListItemCollection != null && this.ayr.SelectedItem != null);
+				this.fQY2p.IsEnabled = (this.JobListItemCollection != null && this.lvJobs.SelectedItem != null);
+				this.ayc.IsEnabled = (this.JobListItemCollection != null && this.lvJobs.SelectedItem != null);
+				this.ayb.IsEnabled = (this.JobListItemCollection != null && this.lvJobs.SelectedItem != null);
+				this.aya.IsEnabled = (this.JobListItemCollection != null && this.lvJobs.SelectedItem != null);
+				this.ayd.IsEnabled = (this.JobListItemCollection != null && this.lvJobs.SelectedItem != null);
+				this.ayf.IsEnabled = (this.JobListItemCollection != null && this.lvJobs.SelectedItem != null);
+				this.ya6IOZ.IsEnabled = (this.JobListItemCollection != null && this.lvJobs.SelectedItem != null);
+				this.U2Xy9.IsEnabled = (this.JobListItemCollection != null && this.lvJobs.SelectedItem != null);
+				this.ayg.IsEnabled = (this.JobListItemCollection != null && this.lvJobs.SelectedItem != null);
 			}
 			// Download migration and package runs hide ayf and aye. Everything else, including no
 			// selection, shows them.
-			if (this.ayr != null && this.ayr.SelectedItem != null && (jobListItem.JobType.StartsWith(JobNames.Dockit_DownloadMigrationRun) || jobListItem.JobType.StartsWith(JobNames.Dockit_DownloadPackageRun)))
+			if (this.lvJobs != null && this.lvJobs.SelectedItem != null && (jobListItem.JobType.StartsWith(JobNames.Dockit_DownloadMigrationRun) || jobListItem.JobType.StartsWith(JobNames.Dockit_DownloadPackageRun)))
 			{
 				this.ayf.Visibility = Visibility.Collapsed;
 				this.aye.Visibility = Visibility.Collapsed;
@@ -539,7 +539,7 @@ namespace DMSHome.Pages
 		{
 			if (this.axv.SelectedIndex == 0)
 			{
-				JobListItem selectedItem = this.ayr.SelectedItem as JobListItem;
+				JobListItem selectedItem = this.lvJobs.SelectedItem as JobListItem;
 				// A second start is ignored while the previous start task is still running.
 				if (this._UpdateTask != null && this._UpdateTask.Status == TaskStatus.Running)
 				{
@@ -571,13 +571,13 @@ namespace DMSHome.Pages
 						this.ayu.Text = this.JobInstanceItemCollection.Count.ToString() + LogMessages.General_Name__Instance_s_Statistics_Section_Count;
 						this.aoq0lZ.Visibility = Visibility.Collapsed;
 						this.CLalPZ.Visibility = Visibility.Visible;
-						if (this.azb != null)
+						if (this.lvJobInstances != null)
 						{
 							// Index 1 groups runs by task name and index 0 groups them by date.
 							// Both sort by task name within the groups.
 							if (this.ayv.SelectedIndex == 1)
 							{
-								CollectionView collectionView = (CollectionView)CollectionViewSource.GetDefaultView(this.azb.ItemsSource);
+								CollectionView collectionView = (CollectionView)CollectionViewSource.GetDefaultView(this.lvJobInstances.ItemsSource);
 								collectionView.GroupDescriptions.Clear();
 								collectionView.GroupDescriptions.Add(new PropertyGroupDescription("TaskName", new RelativeJobNameConverter()));
 								collectionView.SortDescriptions.Clear();
@@ -586,7 +586,7 @@ namespace DMSHome.Pages
 							}
 							if (this.ayv.SelectedIndex == 0)
 							{
-								CollectionView collectionView2 = (CollectionView)CollectionViewSource.GetDefaultView(this.azb.ItemsSource);
+								CollectionView collectionView2 = (CollectionView)CollectionViewSource.GetDefaultView(this.lvJobInstances.ItemsSource);
 								collectionView2.GroupDescriptions.Clear();
 								collectionView2.GroupDescriptions.Add(new PropertyGroupDescription("JobDate", new RelativeDateValueConverter()));
 								collectionView2.SortDescriptions.Clear();
@@ -609,7 +609,7 @@ namespace DMSHome.Pages
 				JobListItem jobListItem = job;
 				if (jobListItem == null)
 				{
-					jobListItem = (this.ayr.SelectedItem as JobListItem);
+					jobListItem = (this.lvJobs.SelectedItem as JobListItem);
 				}
 				if (jobListItem.JobType.StartsWith(JobNames.Dockit_UploadImport) || jobListItem.JobType.StartsWith(JobNames.DockIt_UploadImportMigSync))
 				{
@@ -686,11 +686,11 @@ namespace DMSHome.Pages
 
 		private void cmbTaskView_SelectionChanged(object sender, SelectionChangedEventArgs e)
 		{
-			if (this.ayr != null)
+			if (this.lvJobs != null)
 			{
 				if ((sender as ComboBox).SelectedIndex == 0)
 				{
-					CollectionView collectionView = (CollectionView)CollectionViewSource.GetDefaultView(this.ayr.ItemsSource);
+					CollectionView collectionView = (CollectionView)CollectionViewSource.GetDefaultView(this.lvJobs.ItemsSource);
 					collectionView.GroupDescriptions.Clear();
 					collectionView.GroupDescriptions.Add(new PropertyGroupDescription("TaskName", new RelativeNameConverter()));
 					collectionView.SortDescriptions.Clear();
@@ -699,7 +699,7 @@ namespace DMSHome.Pages
 				}
 				if ((sender as ComboBox).SelectedIndex == 1)
 				{
-					CollectionView collectionView2 = (CollectionView)CollectionViewSource.GetDefaultView(this.ayr.ItemsSource);
+					CollectionView collectionView2 = (CollectionView)CollectionViewSource.GetDefaultView(this.lvJobs.ItemsSource);
 					collectionView2.GroupDescriptions.Clear();
 					collectionView2.GroupDescriptions.Add(new PropertyGroupDescription("RunDate", new RelativeDateValueConverter()));
 					collectionView2.SortDescriptions.Clear();
@@ -709,7 +709,7 @@ namespace DMSHome.Pages
 				}
 				if ((sender as ComboBox).SelectedIndex == 2)
 				{
-					CollectionView collectionView3 = (CollectionView)CollectionViewSource.GetDefaultView(this.ayr.ItemsSource);
+					CollectionView collectionView3 = (CollectionView)CollectionViewSource.GetDefaultView(this.lvJobs.ItemsSource);
 					collectionView3.GroupDescriptions.Clear();
 					collectionView3.GroupDescriptions.Add(new PropertyGroupDescription("JobType", new RelativeCategoryConverter()));
 					collectionView3.SortDescriptions.Clear();
@@ -718,7 +718,7 @@ namespace DMSHome.Pages
 				}
 				if ((sender as ComboBox).SelectedIndex == 3)
 				{
-					CollectionView collectionView4 = (CollectionView)CollectionViewSource.GetDefaultView(this.ayr.ItemsSource);
+					CollectionView collectionView4 = (CollectionView)CollectionViewSource.GetDefaultView(this.lvJobs.ItemsSource);
 					collectionView4.GroupDescriptions.Clear();
 					collectionView4.GroupDescriptions.Add(new PropertyGroupDescription("Status"));
 					collectionView4.SortDescriptions.Clear();
@@ -727,7 +727,7 @@ namespace DMSHome.Pages
 				}
 				if ((sender as ComboBox).SelectedIndex == 4)
 				{
-					CollectionView collectionView5 = (CollectionView)CollectionViewSource.GetDefaultView(this.ayr.ItemsSource);
+					CollectionView collectionView5 = (CollectionView)CollectionViewSource.GetDefaultView(this.lvJobs.ItemsSource);
 					collectionView5.GroupDescriptions.Clear();
 					collectionView5.GroupDescriptions.Add(new PropertyGroupDescription("IsInProcess"));
 					collectionView5.SortDescriptions.Clear();

@@ -28,13 +28,13 @@ namespace DMSHome.Pages
     {
         private void comboboxSortItems_Changed(object sender, SelectionChangedEventArgs e)
         {
-            if (azb != null)
+            if (lvJobInstances != null)
             {
                 // Combo index 1 groups and sorts runs by job name. Index 0 groups them by
                 // execution date and clears the sort, so the order of the source is kept.
                 if ((sender as ComboBox).SelectedIndex == 1)
                 {
-                    CollectionView itemSource = (CollectionView)CollectionViewSource.GetDefaultView(azb.ItemsSource);
+                    CollectionView itemSource = (CollectionView)CollectionViewSource.GetDefaultView(lvJobInstances.ItemsSource);
                     itemSource.GroupDescriptions.Clear();
                     itemSource.GroupDescriptions.Add(new
                         PropertyGroupDescription(constants.Name, new RelativeJobNameConverter()));
@@ -43,7 +43,7 @@ namespace DMSHome.Pages
                 }
                 else if ((sender as ComboBox).SelectedIndex == 0)
                 {
-                    CollectionView itemSource = (CollectionView)CollectionViewSource.GetDefaultView(azb.ItemsSource);
+                    CollectionView itemSource = (CollectionView)CollectionViewSource.GetDefaultView(lvJobInstances.ItemsSource);
                     itemSource.GroupDescriptions.Clear();
                     itemSource.GroupDescriptions.Add(new
                         PropertyGroupDescription(constants.ExecutedOn, new RelativeDateValueConverter()));
@@ -55,17 +55,17 @@ namespace DMSHome.Pages
         private void ClearSearchBoxText(object sender, TextChangedEventArgs e)
         {
             // Clearing the search box selects the first item. It does not reload the list.
-            if (iXxwfZ.Text == string.Empty && ayr.Items.Count > 0)
+            if (iXxwfZ.Text == string.Empty && lvJobs.Items.Count > 0)
             {
-                ayr.SelectedItem = ayr.Items[0];
+                lvJobs.SelectedItem = lvJobs.Items[0];
             }
         }
         
         private void ClearInstanceSearchBoxText(object sender, TextChangedEventArgs e)
         {
-            if (this.ayy.Text == string.Empty && this.azb.Items.Count > 0)
+            if (this.ayy.Text == string.Empty && this.lvJobInstances.Items.Count > 0)
             {
-                this.azb.SelectedItem = this.azb.Items[0];
+                this.lvJobInstances.SelectedItem = this.lvJobInstances.Items[0];
             }
         }
 
@@ -149,7 +149,7 @@ namespace DMSHome.Pages
                     // list bind to the new collection and build its containers first. The grouping
                     // cases depend on Iqby1.SelectedIndex: 0 name, 1 modified date, 2 category, 3
                     // favourite. Any other index keeps the current view.
-                    ayr.Items.Dispatcher.Invoke(new Action(delegate
+                    lvJobs.Items.Dispatcher.Invoke(new Action(delegate
                     {
                         // When nothing matches, a message is shown and the return leaves the
                         // grouping and highlighting undone. The list still shows the new empty
@@ -159,11 +159,11 @@ namespace DMSHome.Pages
                             MessageBox.Show(constants.NoMatchFound + iXxwfZ.Text, constants.Results, MessageBoxButton.OK, MessageBoxImage.Asterisk);
                             return;
                         }
-                        if (ayr != null)
+                        if (lvJobs != null)
                         {
                             if (Iqby1.SelectedIndex == 0)
                             {
-                                CollectionView itemSource = (CollectionView)CollectionViewSource.GetDefaultView(ayr.ItemsSource);
+                                CollectionView itemSource = (CollectionView)CollectionViewSource.GetDefaultView(lvJobs.ItemsSource);
                                 itemSource.GroupDescriptions.Clear();
                                 itemSource.GroupDescriptions.Add(new
                                     PropertyGroupDescription(constants.Name, new RelativeNameConverter()));
@@ -172,7 +172,7 @@ namespace DMSHome.Pages
                             }
                             else if (Iqby1.SelectedIndex == 1)
                             {
-                                CollectionView itemSource = (CollectionView)CollectionViewSource.GetDefaultView(ayr.ItemsSource);
+                                CollectionView itemSource = (CollectionView)CollectionViewSource.GetDefaultView(lvJobs.ItemsSource);
                                 itemSource.GroupDescriptions.Clear();
                                 itemSource.GroupDescriptions.Add(new
                                     PropertyGroupDescription(constants.Modified, new RelativeDateValueConverter()));
@@ -180,7 +180,7 @@ namespace DMSHome.Pages
                             }
                             else if (Iqby1.SelectedIndex == 2)
                             {
-                                CollectionView itemSource = (CollectionView)CollectionViewSource.GetDefaultView(ayr.ItemsSource);
+                                CollectionView itemSource = (CollectionView)CollectionViewSource.GetDefaultView(lvJobs.ItemsSource);
                                 itemSource.GroupDescriptions.Clear();
                                 itemSource.GroupDescriptions.Add(new PropertyGroupDescription(constants.Category, new RelativeCategoryConverter()));
                                 itemSource.SortDescriptions.Clear();
@@ -188,20 +188,20 @@ namespace DMSHome.Pages
                             }
                             else if (Iqby1.SelectedIndex == 3)
                             {
-                                CollectionView itemSource = (CollectionView)CollectionViewSource.GetDefaultView(ayr.ItemsSource);
+                                CollectionView itemSource = (CollectionView)CollectionViewSource.GetDefaultView(lvJobs.ItemsSource);
                                 itemSource.GroupDescriptions.Clear();
                                 itemSource.GroupDescriptions.Add(new PropertyGroupDescription(constants.Favorite));
                                 itemSource.SortDescriptions.Clear();
                                 itemSource.SortDescriptions.Add(new SortDescription(constants.Favorite, ListSortDirection.Ascending));
                             }
                         }
-                        FindListViewItem(ayr, iXxwfZ.Text.Trim());
+                        FindListViewItem(lvJobs, iXxwfZ.Text.Trim());
                     }), DispatcherPriority.Background);
                 }
                 else
                 {
                     // Pressing Return with an empty box goes to BtnRefresh, which calls
-                    // DeleteTask(null). That acts on the jobs selected in ayr.
+                    // DeleteTask(null). That acts on the jobs selected in lvJobs.
                     BtnRefresh(null, null);
                 }
             }
@@ -354,11 +354,11 @@ namespace DMSHome.Pages
                         ayu.Visibility = Visibility.Visible;
                         ayu.Text = JobInstanceItemCollection.Count.ToString() + constants.Instances;
 
-                        if (azb != null)
+                        if (lvJobInstances != null)
                         {
                             if (Iqby1.SelectedIndex == 0)
                             {
-                                CollectionView itemSource = (CollectionView)CollectionViewSource.GetDefaultView(this.azb.ItemsSource);
+                                CollectionView itemSource = (CollectionView)CollectionViewSource.GetDefaultView(this.lvJobInstances.ItemsSource);
                                 itemSource.GroupDescriptions.Clear();
                                 itemSource.GroupDescriptions.Add(new
                                     PropertyGroupDescription(constants.Name, new RelativeJobNameConverter()));
@@ -367,7 +367,7 @@ namespace DMSHome.Pages
                             }
                             else if (Iqby1.SelectedIndex == 1)
                             {
-                                CollectionView itemSource = (CollectionView)CollectionViewSource.GetDefaultView(this.azb.ItemsSource);
+                                CollectionView itemSource = (CollectionView)CollectionViewSource.GetDefaultView(this.lvJobInstances.ItemsSource);
                                 itemSource.GroupDescriptions.Clear();
                                 itemSource.GroupDescriptions.Add(new
                                     PropertyGroupDescription(constants.ExecutedOn, new RelativeDateValueConverter()));
@@ -377,7 +377,7 @@ namespace DMSHome.Pages
 
                         aoq0lZ.Visibility = Visibility.Collapsed;
 
-                        FindListViewItem(this.azb, ayy.Text.Trim());
+                        FindListViewItem(this.lvJobInstances, ayy.Text.Trim());
                     }), DispatcherPriority.Background);
                 }
                 else
@@ -549,33 +549,33 @@ namespace DMSHome.Pages
         
         private void ListViewWide_Onclick(object sender, RoutedEventArgs e)
         {
-            ayr.View = this.Resources[constants.SecondLVStyle] as ViewBase;
-            ayr.ItemContainerStyle = this.Resources[constants.SecondLiteItemTemplateStyle] as Style;
-            ayr.ItemsPanel = this.Resources[constants.ItemTemplate] as ItemsPanelTemplate;
-            ayr.GroupStyle.Clear();
-            ayr.GroupStyle.Add(this.Resources[constants.SecondGroupStyle] as GroupStyle);
+            lvJobs.View = this.Resources[constants.SecondLVStyle] as ViewBase;
+            lvJobs.ItemContainerStyle = this.Resources[constants.SecondLiteItemTemplateStyle] as Style;
+            lvJobs.ItemsPanel = this.Resources[constants.ItemTemplate] as ItemsPanelTemplate;
+            lvJobs.GroupStyle.Clear();
+            lvJobs.GroupStyle.Add(this.Resources[constants.SecondGroupStyle] as GroupStyle);
             ayo.Visibility = Visibility.Collapsed;
         }
 
         private void ListViewNarrow_Onclick(object sender, RoutedEventArgs e)
         {
             ayo.Visibility = Visibility.Visible;
-            ayr.View = this.Resources[constants.FirstLVStyle] as ViewBase;
-            ayr.ItemContainerStyle = this.Resources[constants.ItemContainerStyle] as Style;
+            lvJobs.View = this.Resources[constants.FirstLVStyle] as ViewBase;
+            lvJobs.ItemContainerStyle = this.Resources[constants.ItemContainerStyle] as Style;
             // itemPanelTemplate holds the panel template that the narrow layout goes back to. The wide layout
             // replaces it with a resource.
-            ayr.ItemsPanel = itemPanelTemplate;
-            ayr.GroupStyle.Clear();
-            ayr.GroupStyle.Add(this.Resources[constants.FirstLiteGroupStyle] as GroupStyle);
+            lvJobs.ItemsPanel = itemPanelTemplate;
+            lvJobs.GroupStyle.Clear();
+            lvJobs.GroupStyle.Add(this.Resources[constants.FirstLiteGroupStyle] as GroupStyle);
 
-            double lvTasksWidth = ayr.ActualWidth;
+            double lvTasksWidth = lvJobs.ActualWidth;
             if (lvTasksWidth > 0)
             {
-                for (int i = 0; i < (ayr.View as GridView).Columns.Count; i++)
+                for (int i = 0; i < (lvJobs.View as GridView).Columns.Count; i++)
                 {
                     if (i != 0)
                     {
-                        (ayr.View as GridView).Columns[i].Width = ((lvTasksWidth - 75) / 6);
+                        (lvJobs.View as GridView).Columns[i].Width = ((lvTasksWidth - 75) / 6);
                     }
                 }
             }
@@ -583,18 +583,18 @@ namespace DMSHome.Pages
 
         private void JobListView_SizeChanged(object sender, SizeChangedEventArgs e)
         {
-            double lvTasksWidth = ayr.ActualWidth;
-            ScrollViewer scrollViewer = GetTemplateChildByName(ayr);
+            double lvTasksWidth = lvJobs.ActualWidth;
+            ScrollViewer scrollViewer = GetTemplateChildByName(lvJobs);
             // The columns are sized again only while a vertical scrollbar can scroll.
             if (scrollViewer != null && scrollViewer.ScrollableHeight != 0)
             {
                 if (lvTasksWidth > 0)
                 {
-                    for (int i = 0; i < (ayr.View as GridView).Columns.Count; i++)
+                    for (int i = 0; i < (lvJobs.View as GridView).Columns.Count; i++)
                     {
                         if (i != 0)
                         {
-                            (ayr.View as GridView).Columns[i].Width = ((lvTasksWidth - 75) / 6);
+                            (lvJobs.View as GridView).Columns[i].Width = ((lvTasksWidth - 75) / 6);
                         }
 
                     }
@@ -623,10 +623,10 @@ namespace DMSHome.Pages
                         // The ItemsSource is reset to null and bound again, so the default view is
                         // rebuilt. The grouping is then applied again, by run date only, whatever
                         // sort the combo box holds.
-                        azb.ItemsSource = null;
-                        azb.ItemsSource = selectedJobs;
+                        lvJobInstances.ItemsSource = null;
+                        lvJobInstances.ItemsSource = selectedJobs;
 
-                        CollectionView itemSource = (CollectionView)CollectionViewSource.GetDefaultView(azb.ItemsSource);
+                        CollectionView itemSource = (CollectionView)CollectionViewSource.GetDefaultView(lvJobInstances.ItemsSource);
                         itemSource.GroupDescriptions.Clear();
                         itemSource.GroupDescriptions.Add(new
                             PropertyGroupDescription(constants.ExecutedOn, new RelativeDateValueConverter()));
@@ -670,7 +670,7 @@ namespace DMSHome.Pages
             {
                 if (item == null)
                 {
-                    foreach (JobListItem itemT in ayr.SelectedItems)
+                    foreach (JobListItem itemT in lvJobs.SelectedItems)
                     {
                         listItems.Add(itemT);
                     }
@@ -700,7 +700,7 @@ namespace DMSHome.Pages
                                 JobListItemCollection.Remove(itemT);
                                 if (JobListItemCollection.Count > 0)
                                 {
-                                    ayr.SelectedIndex = 0;
+                                    lvJobs.SelectedIndex = 0;
                                 }
                                 else
                                 {
@@ -756,7 +756,7 @@ namespace DMSHome.Pages
             brush4.Freeze();
             Ov3HH.Fill = brush4;
 
-            JobListItem item = ayr.SelectedItem as JobListItem;
+            JobListItem item = lvJobs.SelectedItem as JobListItem;
 
             // ExpandInfo reads SelectedItem without a null check, so it expects a job to be
             // selected.
@@ -793,7 +793,7 @@ namespace DMSHome.Pages
                 size = Math.Round(Convert.ToDouble(size), 3).ToString() + constants.B;
             }
 
-            JobListItem jobDetail = ayr.SelectedItem as JobListItem;
+            JobListItem jobDetail = lvJobs.SelectedItem as JobListItem;
             azc.Text = constants.Details + jobDetail.JobName;
             azd.Text = jobDetail.Description;
             aze.Text = jobDetail.Created;
@@ -814,7 +814,7 @@ namespace DMSHome.Pages
         
         private void Favourite_Click(object sender, RoutedEventArgs e)
         {
-            JobListItem ii = ayr.SelectedItem as JobListItem;
+            JobListItem ii = lvJobs.SelectedItem as JobListItem;
             // Favourite holds constants.Yes or constants.No. Grouping by favourite, at index 3,
             // uses this value.
             ii.Favorite = constants.Yes;
@@ -822,7 +822,7 @@ namespace DMSHome.Pages
 
         private void UnFavourite_Click(object sender, RoutedEventArgs e)
         {
-            JobListItem ii = ayr.SelectedItem as JobListItem;
+            JobListItem ii = lvJobs.SelectedItem as JobListItem;
             ii.Favorite = constants.No;
         }
 
