@@ -23,7 +23,7 @@ namespace DMSHome.Pages
         public MainViewModel MainViewModel { get; set; }
 
         private ListView lstJobCollection => lvJobs;
-        private ComboBox Iqby1 => ayv;
+        private ComboBox instanceSortComboBox => cboInstanceSortBy;
 
         /// <summary>
         /// Shows the job list again in the main window, reloads it, selects the named job and runs

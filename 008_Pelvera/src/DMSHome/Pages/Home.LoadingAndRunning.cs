@@ -45,9 +45,9 @@ namespace DMSHome.Pages
         // the count text.
         this.Dispatcher.Invoke(new Action(() =>
         {
-          this.aoq0lZ.Visibility = Visibility.Visible;
-          this.CLalPZ.Visibility = Visibility.Collapsed;
-          this.ayu.Visibility = Visibility.Collapsed;
+          this.progressBarInstanceCollection.Visibility = Visibility.Visible;
+          this.instanceListBorder.Visibility = Visibility.Collapsed;
+          this.txtInstanceCount.Visibility = Visibility.Collapsed;
         }), DispatcherPriority.Background);
         string taskHistoryFolderPath = TaskManager.TaskHistoryFolderPath;
         // Rows arrive ordered by the sort expression, so the list keeps that order as items are
@@ -143,10 +143,10 @@ namespace DMSHome.Pages
         // size.
         this.Dispatcher.Invoke(new Action(() =>
         {
-          this.ayu.Visibility = Visibility.Visible;
-          this.ayu.Text = this.JobInstanceItemCollection.Count.ToString() + HiddenStrings.awx.mno();
-          this.aoq0lZ.Visibility = Visibility.Collapsed;
-          this.CLalPZ.Visibility = Visibility.Visible;
+          this.txtInstanceCount.Visibility = Visibility.Visible;
+          this.txtInstanceCount.Text = this.JobInstanceItemCollection.Count.ToString() + HiddenStrings.awx.mno();
+          this.progressBarInstanceCollection.Visibility = Visibility.Collapsed;
+          this.instanceListBorder.Visibility = Visibility.Visible;
         }));
         this.Dispatcher.Invoke(new Action(() =>
         {
@@ -155,7 +155,7 @@ namespace DMSHome.Pages
             return;
           // Index 1 groups runs by job name. Index 0 groups them by start date. Both sort by job
           // name inside each group.
-          if (this.ayv.SelectedIndex == 1)
+          if (this.cboInstanceSortBy.SelectedIndex == 1)
           {
             CollectionView collectionView = (CollectionView) CollectionViewSource.GetDefaultView((object) this.lvJobInstances.ItemsSource);
             collectionView.GroupDescriptions.Clear();
@@ -164,7 +164,7 @@ namespace DMSHome.Pages
             collectionView.SortDescriptions.Add(new SortDescription(HiddenStrings.awx.mnp(), ListSortDirection.Ascending));
             return;
           }
-          if (this.ayv.SelectedIndex == 0)
+          if (this.cboInstanceSortBy.SelectedIndex == 0)
           {
             CollectionView collectionView = (CollectionView) CollectionViewSource.GetDefaultView((object) this.lvJobInstances.ItemsSource);
             collectionView.GroupDescriptions.Clear();
@@ -645,10 +645,10 @@ namespace DMSHome.Pages
           // visibility again once that load has ended, even if it failed.
           Task.Factory.StartNew((Action) (() => this.LoadJobInstances())).ContinueWith((Action<Task>) (T => this.Dispatcher.Invoke(new Action(() =>
           {
-            this.ayu.Visibility = Visibility.Visible;
-            this.ayu.Text = this.JobInstanceItemCollection.Count.ToString() + HiddenStrings.awx.mno();
-            this.aoq0lZ.Visibility = Visibility.Collapsed;
-            this.CLalPZ.Visibility = Visibility.Visible;
+            this.txtInstanceCount.Visibility = Visibility.Visible;
+            this.txtInstanceCount.Text = this.JobInstanceItemCollection.Count.ToString() + HiddenStrings.awx.mno();
+            this.progressBarInstanceCollection.Visibility = Visibility.Collapsed;
+            this.instanceListBorder.Visibility = Visibility.Visible;
           }))));
         }
         // The cleanup returns early when arrayList is empty.

@@ -567,15 +567,15 @@ namespace DMSHome.Pages
 				{
 					this.Dispatcher.Invoke(new Action(delegate
 					{
-						this.ayu.Visibility = Visibility.Visible;
-						this.ayu.Text = this.JobInstanceItemCollection.Count.ToString() + LogMessages.General_Name__Instance_s_Statistics_Section_Count;
-						this.aoq0lZ.Visibility = Visibility.Collapsed;
-						this.CLalPZ.Visibility = Visibility.Visible;
+						this.txtInstanceCount.Visibility = Visibility.Visible;
+						this.txtInstanceCount.Text = this.JobInstanceItemCollection.Count.ToString() + LogMessages.General_Name__Instance_s_Statistics_Section_Count;
+						this.progressBarInstanceCollection.Visibility = Visibility.Collapsed;
+						this.instanceListBorder.Visibility = Visibility.Visible;
 						if (this.lvJobInstances != null)
 						{
 							// Index 1 groups runs by task name and index 0 groups them by date.
 							// Both sort by task name within the groups.
-							if (this.ayv.SelectedIndex == 1)
+							if (this.cboInstanceSortBy.SelectedIndex == 1)
 							{
 								CollectionView collectionView = (CollectionView)CollectionViewSource.GetDefaultView(this.lvJobInstances.ItemsSource);
 								collectionView.GroupDescriptions.Clear();
@@ -584,7 +584,7 @@ namespace DMSHome.Pages
 								collectionView.SortDescriptions.Add(new SortDescription("TaskName", ListSortDirection.Ascending));
 								return;
 							}
-							if (this.ayv.SelectedIndex == 0)
+							if (this.cboInstanceSortBy.SelectedIndex == 0)
 							{
 								CollectionView collectionView2 = (CollectionView)CollectionViewSource.GetDefaultView(this.lvJobInstances.ItemsSource);
 								collectionView2.GroupDescriptions.Clear();

@@ -63,7 +63,7 @@ namespace DMSHome.Pages
         
         private void ClearInstanceSearchBoxText(object sender, TextChangedEventArgs e)
         {
-            if (this.ayy.Text == string.Empty && this.lvJobInstances.Items.Count > 0)
+            if (this.txtInstanceSearch.Text == string.Empty && this.lvJobInstances.Items.Count > 0)
             {
                 this.lvJobInstances.SelectedItem = this.lvJobInstances.Items[0];
             }
@@ -147,7 +147,7 @@ namespace DMSHome.Pages
 
                     // Grouping and highlighting are queued at Background priority. This lets the
                     // list bind to the new collection and build its containers first. The grouping
-                    // cases depend on Iqby1.SelectedIndex: 0 name, 1 modified date, 2 category, 3
+                    // cases depend on instanceSortComboBox.SelectedIndex: 0 name, 1 modified date, 2 category, 3
                     // favourite. Any other index keeps the current view.
                     lvJobs.Items.Dispatcher.Invoke(new Action(delegate
                     {
@@ -161,7 +161,7 @@ namespace DMSHome.Pages
                         }
                         if (lvJobs != null)
                         {
-                            if (Iqby1.SelectedIndex == 0)
+                            if (instanceSortComboBox.SelectedIndex == 0)
                             {
                                 CollectionView itemSource = (CollectionView)CollectionViewSource.GetDefaultView(lvJobs.ItemsSource);
                                 itemSource.GroupDescriptions.Clear();
@@ -170,7 +170,7 @@ namespace DMSHome.Pages
                                 itemSource.SortDescriptions.Clear();
                                 itemSource.SortDescriptions.Add(new SortDescription(constants.Name, ListSortDirection.Ascending));
                             }
-                            else if (Iqby1.SelectedIndex == 1)
+                            else if (instanceSortComboBox.SelectedIndex == 1)
                             {
                                 CollectionView itemSource = (CollectionView)CollectionViewSource.GetDefaultView(lvJobs.ItemsSource);
                                 itemSource.GroupDescriptions.Clear();
@@ -178,7 +178,7 @@ namespace DMSHome.Pages
                                     PropertyGroupDescription(constants.Modified, new RelativeDateValueConverter()));
                                 itemSource.SortDescriptions.Clear();
                             }
-                            else if (Iqby1.SelectedIndex == 2)
+                            else if (instanceSortComboBox.SelectedIndex == 2)
                             {
                                 CollectionView itemSource = (CollectionView)CollectionViewSource.GetDefaultView(lvJobs.ItemsSource);
                                 itemSource.GroupDescriptions.Clear();
@@ -186,7 +186,7 @@ namespace DMSHome.Pages
                                 itemSource.SortDescriptions.Clear();
                                 itemSource.SortDescriptions.Add(new SortDescription(constants.Category, ListSortDirection.Ascending));
                             }
-                            else if (Iqby1.SelectedIndex == 3)
+                            else if (instanceSortComboBox.SelectedIndex == 3)
                             {
                                 CollectionView itemSource = (CollectionView)CollectionViewSource.GetDefaultView(lvJobs.ItemsSource);
                                 itemSource.GroupDescriptions.Clear();
@@ -211,14 +211,14 @@ namespace DMSHome.Pages
         {
             if (e.Key == Key.Return)
             {
-                if (!string.IsNullOrEmpty(ayy.Text))
+                if (!string.IsNullOrEmpty(txtInstanceSearch.Text))
                 {
                     JobInstanceItemCollection = new ObservableCollection<JobInstanceListItem>();
 
                     this.Dispatcher.Invoke(new Action(delegate
                     {
-                        aoq0lZ.Visibility = Visibility.Visible;
-                        ayu.Visibility = Visibility.Collapsed;
+                        progressBarInstanceCollection.Visibility = Visibility.Visible;
+                        txtInstanceCount.Visibility = Visibility.Collapsed;
                     }), DispatcherPriority.Background);
 
                     string taskHistoryFolderPath = TaskManager.TaskHistoryFolderPath;
@@ -248,7 +248,7 @@ namespace DMSHome.Pages
                         string taskName = row[constants.TaskName].ToString();
                         string folderName = row[constants.InstanceFolderPath].ToString();
 
-                        if (taskName.ToLower().Contains(ayy.Text.ToLower()))
+                        if (taskName.ToLower().Contains(txtInstanceSearch.Text.ToLower()))
                         {
                             // The format without days is used when the run took under one day. For
                             // example, 1 day 2:03:04 uses the format with days and its four
@@ -351,12 +351,12 @@ namespace DMSHome.Pages
 
                     this.Dispatcher.Invoke(new Action(delegate
                     {
-                        ayu.Visibility = Visibility.Visible;
-                        ayu.Text = JobInstanceItemCollection.Count.ToString() + constants.Instances;
+                        txtInstanceCount.Visibility = Visibility.Visible;
+                        txtInstanceCount.Text = JobInstanceItemCollection.Count.ToString() + constants.Instances;
 
                         if (lvJobInstances != null)
                         {
-                            if (Iqby1.SelectedIndex == 0)
+                            if (instanceSortComboBox.SelectedIndex == 0)
                             {
                                 CollectionView itemSource = (CollectionView)CollectionViewSource.GetDefaultView(this.lvJobInstances.ItemsSource);
                                 itemSource.GroupDescriptions.Clear();
@@ -365,7 +365,7 @@ namespace DMSHome.Pages
                                 itemSource.SortDescriptions.Clear();
                                 itemSource.SortDescriptions.Add(new SortDescription(constants.Name, ListSortDirection.Ascending));
                             }
-                            else if (Iqby1.SelectedIndex == 1)
+                            else if (instanceSortComboBox.SelectedIndex == 1)
                             {
                                 CollectionView itemSource = (CollectionView)CollectionViewSource.GetDefaultView(this.lvJobInstances.ItemsSource);
                                 itemSource.GroupDescriptions.Clear();
@@ -375,9 +375,9 @@ namespace DMSHome.Pages
                             }
                         }
 
-                        aoq0lZ.Visibility = Visibility.Collapsed;
+                        progressBarInstanceCollection.Visibility = Visibility.Collapsed;
 
-                        FindListViewItem(this.lvJobInstances, ayy.Text.Trim());
+                        FindListViewItem(this.lvJobInstances, txtInstanceSearch.Text.Trim());
                     }), DispatcherPriority.Background);
                 }
                 else
