@@ -240,7 +240,7 @@ namespace DMSHome.Pages
     {
       // On the first tab, a double-click edits the selected job; on any other tab, it opens the
       // activity of the selected instance.
-      if (this.axv.SelectedIndex == 0)
+      if (this.tabJobsAndHistory.SelectedIndex == 0)
       {
         JobListItem jobListItem = this.lvJobs.SelectedItem as JobListItem;
         this.EditJob(jobListItem);
@@ -496,7 +496,7 @@ namespace DMSHome.Pages
     {
       // Job instances load only once, in the background, when the second tab is opened, the flag
       // firstInstance is set and the collection is still empty.
-      if (this.axv.SelectedIndex != 1 || !this.firstInstance || this.JobInstanceItemCollection.Count != 0)
+      if (this.tabJobsAndHistory.SelectedIndex != 1 || !this.firstInstance || this.JobInstanceItemCollection.Count != 0)
         return;
       // LoadJobInstances runs off the UI thread, so anything it touches in the UI has to be
       // marshalled back by that method.

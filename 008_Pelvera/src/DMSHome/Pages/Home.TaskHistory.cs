@@ -537,7 +537,7 @@ namespace DMSHome.Pages
 
 		private void OpenPage(object sender, RoutedEventArgs e)
 		{
-			if (this.axv.SelectedIndex == 0)
+			if (this.tabJobsAndHistory.SelectedIndex == 0)
 			{
 				JobListItem selectedItem = this.lvJobs.SelectedItem as JobListItem;
 				// A second start is ignored while the previous start task is still running.
@@ -551,7 +551,7 @@ namespace DMSHome.Pages
 				});
 				return;
 			}
-			else if (this.axv.SelectedIndex == 1)
+			else if (this.tabJobsAndHistory.SelectedIndex == 1)
 			{
 				if (this._UpdateAllList != null && this._UpdateAllList.Status == TaskStatus.Running)
 				{

@@ -55,7 +55,7 @@ namespace DMSHome.Pages
         private void ClearSearchBoxText(object sender, TextChangedEventArgs e)
         {
             // Clearing the search box selects the first item. It does not reload the list.
-            if (iXxwfZ.Text == string.Empty && lvJobs.Items.Count > 0)
+            if (txtJobSearch.Text == string.Empty && lvJobs.Items.Count > 0)
             {
                 lvJobs.SelectedItem = lvJobs.Items[0];
             }
@@ -77,7 +77,7 @@ namespace DMSHome.Pages
         {
             if (e.Key == Key.Return)
             {
-                if (!string.IsNullOrEmpty(iXxwfZ.Text))
+                if (!string.IsNullOrEmpty(txtJobSearch.Text))
                 {
                     // A new collection is built each time, not the old one cleared. This is the
                     // collection that gets the found jobs, so searches do not mix.
@@ -100,7 +100,7 @@ namespace DMSHome.Pages
                                 // The match is on the job folder name as a substring, without
                                 // case, against the untrimmed text. FindListViewItem highlights
                                 // with the trimmed text.
-                                if (directoryInfo.Name.ToLower().Contains(iXxwfZ.Text.ToLower()))
+                                if (directoryInfo.Name.ToLower().Contains(txtJobSearch.Text.ToLower()))
                                 {
                                     BrushConverter bc = new BrushConverter();
                                     Brush brush = (Brush)bc.ConvertFromString(constants.BorderLine1);
@@ -156,7 +156,7 @@ namespace DMSHome.Pages
                         // collection.
                         if (JobListItemCollection.Count == 0)
                         {
-                            MessageBox.Show(constants.NoMatchFound + iXxwfZ.Text, constants.Results, MessageBoxButton.OK, MessageBoxImage.Asterisk);
+                            MessageBox.Show(constants.NoMatchFound + txtJobSearch.Text, constants.Results, MessageBoxButton.OK, MessageBoxImage.Asterisk);
                             return;
                         }
                         if (lvJobs != null)
@@ -195,7 +195,7 @@ namespace DMSHome.Pages
                                 itemSource.SortDescriptions.Add(new SortDescription(constants.Favorite, ListSortDirection.Ascending));
                             }
                         }
-                        FindListViewItem(lvJobs, iXxwfZ.Text.Trim());
+                        FindListViewItem(lvJobs, txtJobSearch.Text.Trim());
                     }), DispatcherPriority.Background);
                 }
                 else
@@ -554,12 +554,12 @@ namespace DMSHome.Pages
             lvJobs.ItemsPanel = this.Resources[constants.ItemTemplate] as ItemsPanelTemplate;
             lvJobs.GroupStyle.Clear();
             lvJobs.GroupStyle.Add(this.Resources[constants.SecondGroupStyle] as GroupStyle);
-            ayo.Visibility = Visibility.Collapsed;
+            btnExpandCollapseAll.Visibility = Visibility.Collapsed;
         }
 
         private void ListViewNarrow_Onclick(object sender, RoutedEventArgs e)
         {
-            ayo.Visibility = Visibility.Visible;
+            btnExpandCollapseAll.Visibility = Visibility.Visible;
             lvJobs.View = this.Resources[constants.FirstLVStyle] as ViewBase;
             lvJobs.ItemContainerStyle = this.Resources[constants.ItemContainerStyle] as Style;
             // itemPanelTemplate holds the panel template that the narrow layout goes back to. The wide layout
