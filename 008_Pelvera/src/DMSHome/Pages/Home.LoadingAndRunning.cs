@@ -193,10 +193,10 @@ namespace DMSHome.Pages
       this.ItemsPanelTemplate = this.lvJobInstances.ItemsPanel;
       // Toggling each box on and then off fires both its Checked and Unchecked handlers, so both
       // views start from the unchecked state.
-      this.ayz.IsChecked = new bool?(true);
-      this.ayz.IsChecked = new bool?(false);
-      this.NwYRZ.IsChecked = new bool?(true);
-      this.NwYRZ.IsChecked = new bool?(false);
+      this.tglWideView.IsChecked = new bool?(true);
+      this.tglWideView.IsChecked = new bool?(false);
+      this.tglLogView.IsChecked = new bool?(true);
+      this.tglLogView.IsChecked = new bool?(false);
       // The job list loads off the UI thread. Selecting the first job must wait for the
       // continuation, because before that the list is still empty.
       Task.Factory.StartNew((Action) (() => this.LoadJobTaskInstanceCollection(string.Empty))).ContinueWith((Action<Task>) (T =>

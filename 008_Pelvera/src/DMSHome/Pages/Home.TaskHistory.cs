@@ -485,27 +485,27 @@ namespace DMSHome.Pages
 			{
 				// All job buttons are enabled only while a job list exists and an item is
 				// selected.
-				this.fQY2p.IsEnabled = (this.JobListItemCollection != null && this.lvJobs.SelectedItem != null);
-				this.ayc.IsEnabled = (this.JobListItemCollection != null && this.lvJobs.SelectedItem != null);
-				this.ayb.IsEnabled = (this.JobListItemCollection != null && this.lvJobs.SelectedItem != null);
-				this.aya.IsEnabled = (this.JobListItemCollection != null && this.lvJobs.SelectedItem != null);
-				this.ayd.IsEnabled = (this.JobListItemCollection != null && this.lvJobs.SelectedItem != null);
-				this.ayf.IsEnabled = (this.JobListItemCollection != null && this.lvJobs.SelectedItem != null);
-				this.ya6IOZ.IsEnabled = (this.JobListItemCollection != null && this.lvJobs.SelectedItem != null);
-				this.U2Xy9.IsEnabled = (this.JobListItemCollection != null && this.lvJobs.SelectedItem != null);
-				this.ayg.IsEnabled = (this.JobListItemCollection != null && this.lvJobs.SelectedItem != null);
+				this.btnActivity.IsEnabled = (this.JobListItemCollection != null && this.lvJobs.SelectedItem != null);
+				this.btnEdit.IsEnabled = (this.JobListItemCollection != null && this.lvJobs.SelectedItem != null);
+				this.btnRun.IsEnabled = (this.JobListItemCollection != null && this.lvJobs.SelectedItem != null);
+				this.btnSchedule.IsEnabled = (this.JobListItemCollection != null && this.lvJobs.SelectedItem != null);
+				this.btnDelete.IsEnabled = (this.JobListItemCollection != null && this.lvJobs.SelectedItem != null);
+				this.btnClone.IsEnabled = (this.JobListItemCollection != null && this.lvJobs.SelectedItem != null);
+				this.btnHistory.IsEnabled = (this.JobListItemCollection != null && this.lvJobs.SelectedItem != null);
+				this.btnDetails.IsEnabled = (this.JobListItemCollection != null && this.lvJobs.SelectedItem != null);
+				this.btnFavourite.IsEnabled = (this.JobListItemCollection != null && this.lvJobs.SelectedItem != null);
 			}
-			// Download migration and package runs hide ayf and aye. Everything else, including no
+			// Download migration and package runs hide btnClone and btnNewJob. Everything else, including no
 			// selection, shows them.
 			if (this.lvJobs != null && this.lvJobs.SelectedItem != null && (jobListItem.JobType.StartsWith(JobNames.Dockit_DownloadMigrationRun) || jobListItem.JobType.StartsWith(JobNames.Dockit_DownloadPackageRun)))
 			{
-				this.ayf.Visibility = Visibility.Collapsed;
-				this.aye.Visibility = Visibility.Collapsed;
+				this.btnClone.Visibility = Visibility.Collapsed;
+				this.btnNewJob.Visibility = Visibility.Collapsed;
 			}
 			else
 			{
-				this.ayf.Visibility = Visibility.Visible;
-				this.aye.Visibility = Visibility.Visible;
+				this.btnClone.Visibility = Visibility.Visible;
+				this.btnNewJob.Visibility = Visibility.Visible;
 			}
 			if (jobListItem != null)
 			{
@@ -513,17 +513,17 @@ namespace DMSHome.Pages
 				// collapses it.
 				if (jobListItem.JobType.StartsWith(JobNames.Dockit_UploadImport) || jobListItem.JobType.StartsWith(JobNames.Dockit_LiveUploadImport))
 				{
-					this.ayb.Visibility = Visibility.Visible;
-					this.DmTerZ.Visibility = Visibility.Visible;
-					this.aya.Visibility = Visibility.Visible;
-					this.axz.Visibility = Visibility.Visible;
+					this.btnRun.Visibility = Visibility.Visible;
+					this.btnReimport.Visibility = Visibility.Visible;
+					this.btnSchedule.Visibility = Visibility.Visible;
+					this.btnFiles.Visibility = Visibility.Visible;
 					return;
 				}
 			}
-			this.ayb.Visibility = Visibility.Collapsed;
-			this.DmTerZ.Visibility = Visibility.Collapsed;
-			this.aya.Visibility = Visibility.Collapsed;
-			this.axz.Visibility = Visibility.Collapsed;
+			this.btnRun.Visibility = Visibility.Collapsed;
+			this.btnReimport.Visibility = Visibility.Collapsed;
+			this.btnSchedule.Visibility = Visibility.Collapsed;
+			this.btnFiles.Visibility = Visibility.Collapsed;
 		}
 
 		private void btnDockIT_Click(object sender, RoutedEventArgs e)

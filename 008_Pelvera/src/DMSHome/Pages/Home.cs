@@ -651,15 +651,15 @@ namespace DMSHome.Pages
 
         private void SetButtonStatus()
         {
-            fQY2p.IsEnabled = JobListItemCollection != null && JobListItemCollection.Count > 0;
-            ayc.IsEnabled = JobListItemCollection != null && JobListItemCollection.Count > 0;
-            ayb.IsEnabled = JobListItemCollection != null && JobListItemCollection.Count > 0;
-            aya.IsEnabled = JobListItemCollection != null && JobListItemCollection.Count > 0;
-            ayd.IsEnabled = JobListItemCollection != null && JobListItemCollection.Count > 0;
-            ayf.IsEnabled = JobListItemCollection != null && JobListItemCollection.Count > 0;
-            ya6IOZ.IsEnabled = JobListItemCollection != null && JobListItemCollection.Count > 0;
-            U2Xy9.IsEnabled = JobListItemCollection != null && JobListItemCollection.Count > 0;
-            ayg.IsEnabled = JobListItemCollection != null && JobListItemCollection.Count > 0;
+            btnActivity.IsEnabled = JobListItemCollection != null && JobListItemCollection.Count > 0;
+            btnEdit.IsEnabled = JobListItemCollection != null && JobListItemCollection.Count > 0;
+            btnRun.IsEnabled = JobListItemCollection != null && JobListItemCollection.Count > 0;
+            btnSchedule.IsEnabled = JobListItemCollection != null && JobListItemCollection.Count > 0;
+            btnDelete.IsEnabled = JobListItemCollection != null && JobListItemCollection.Count > 0;
+            btnClone.IsEnabled = JobListItemCollection != null && JobListItemCollection.Count > 0;
+            btnHistory.IsEnabled = JobListItemCollection != null && JobListItemCollection.Count > 0;
+            btnDetails.IsEnabled = JobListItemCollection != null && JobListItemCollection.Count > 0;
+            btnFavourite.IsEnabled = JobListItemCollection != null && JobListItemCollection.Count > 0;
         }
 
         private void DeleteTask(JobListItem item = null)
