@@ -425,10 +425,10 @@ namespace DMSHome.Pages
         {
             axs.Visibility = System.Windows.Visibility.Collapsed;
             xJtR7Z.Visibility = System.Windows.Visibility.Collapsed;
-            axr.Visibility = System.Windows.Visibility.Collapsed;
+            pageHeader.Visibility = System.Windows.Visibility.Collapsed;
             MIIXcZ.Visibility = System.Windows.Visibility.Collapsed;
             // The header row is set to a fixed 50 units, the same height JobInstances_Click uses.
-            axq.Height = new GridLength(50);
+            headerRow.Height = new GridLength(50);
 
             // The list item is found by walking up from the element that was clicked, not from the
             // selection. This means the button acts on its own row even when another row is
@@ -487,16 +487,16 @@ namespace DMSHome.Pages
             {
                 axs.Visibility = System.Windows.Visibility.Collapsed;
                 xJtR7Z.Visibility = System.Windows.Visibility.Collapsed;
-                axr.Visibility = System.Windows.Visibility.Visible;
+                pageHeader.Visibility = System.Windows.Visibility.Visible;
                 MIIXcZ.Visibility = System.Windows.Visibility.Visible;
 
                 CcgTz.Text = DMSMigrator.Instance.T("gfmD");
                 // The title is built from two translated pieces around the job name. Without a
                 // selected job, the cast gives null, and the exception is swallowed by the empty
                 // catch.
-                rXikx.Text = DMSMigrator.Instance.T("rstJ") + (lvJobs.SelectedItem as JobListItem).JobName + DMSMigrator.Instance.T("rstL");
-                rXikx.Tag = selectedJobs;
-                axq.Height = new GridLength(50);
+                txtPageHeader.Text = DMSMigrator.Instance.T("rstJ") + (lvJobs.SelectedItem as JobListItem).JobName + DMSMigrator.Instance.T("rstL");
+                txtPageHeader.Tag = selectedJobs;
+                headerRow.Height = new GridLength(50);
 
                 // The old content is cleared first, so each click hosts exactly one instance page.
                 wSjHWZ.Children.Clear();

@@ -230,7 +230,7 @@ namespace DMSHome.Pages
       {
         JobListItem selectedItem = this.lvJobs.SelectedItem as JobListItem;
         // Collapsing the row and putting axt back restores the default panel before any reload.
-        this.axq.Height = new GridLength(0.0d);
+        this.headerRow.Height = new GridLength(0.0d);
         this.wSjHWZ.Children.Clear();
         this.wSjHWZ.Children.Add((UIElement) this.axt);
         // A cancelled wizard only restores the panel. The job list is not reloaded.
@@ -254,7 +254,7 @@ namespace DMSHome.Pages
     {
       try
       {
-        this.axq.Height = new GridLength(0.0d);
+        this.headerRow.Height = new GridLength(0.0d);
         this.wSjHWZ.Children.Clear();
         this.wSjHWZ.Children.Add((UIElement) this.axt);
       }
@@ -280,8 +280,8 @@ namespace DMSHome.Pages
         this.axs.Visibility = Visibility.Visible;
         this.xJtR7Z.Visibility = Visibility.Visible;
         this.F50mT.Text = HiddenStrings.awx.mut() + detail.StartTime.ToString() + HiddenStrings.awx.mdg();
-        // The run list is kept on rXikx so the run details can be reached again from there.
-        this.rXikx.Tag = (object) jobInstances;
+        // The run list is kept on txtPageHeader so the run details can be reached again from there.
+        this.txtPageHeader.Tag = (object) jobInstances;
         this.wSjHWZ.Children.Clear();
         Frame frame = new Frame();
         frame.NavigationUIVisibility = NavigationUIVisibility.Hidden;

@@ -53,8 +53,8 @@ namespace DMSHome.Pages
                 this.wSjHWZ.Children.Clear();
                 this.axs.Visibility = Visibility.Collapsed;
                 this.xJtR7Z.Visibility = Visibility.Collapsed;
-                this.axq.Height = new GridLength(0.0);
-                this.axr.Visibility = Visibility.Collapsed;
+                this.headerRow.Height = new GridLength(0.0);
+                this.pageHeader.Visibility = Visibility.Collapsed;
                 // The panel is cleared again right before axt is added, so axt is never added
                 // twice, since an element can have only one parent.
                 this.wSjHWZ.Children.Clear();
@@ -90,8 +90,8 @@ namespace DMSHome.Pages
                 this.wSjHWZ.Children.Clear();
                 this.axs.Visibility = Visibility.Collapsed;
                 this.xJtR7Z.Visibility = Visibility.Collapsed;
-                this.axq.Height = new GridLength(0.0);
-                this.axr.Visibility = Visibility.Collapsed;
+                this.headerRow.Height = new GridLength(0.0);
+                this.pageHeader.Visibility = Visibility.Collapsed;
                 this.wSjHWZ.Children.Clear();
                 this.wSjHWZ.Children.Add((UIElement)this.axt);
                 this.ShowActivity(xplicaWizardManager.TaskName, string.Empty, string.Empty);
@@ -125,8 +125,8 @@ namespace DMSHome.Pages
                 this.wSjHWZ.Children.Clear();
                 this.axs.Visibility = Visibility.Collapsed;
                 this.xJtR7Z.Visibility = Visibility.Collapsed;
-                this.axq.Height = new GridLength(0.0);
-                this.axr.Visibility = Visibility.Collapsed;
+                this.headerRow.Height = new GridLength(0.0);
+                this.pageHeader.Visibility = Visibility.Collapsed;
                 this.wSjHWZ.Children.Clear();
                 this.wSjHWZ.Children.Add((UIElement)this.axt);
                 this.ShowActivity(wizardManager.TaskName, string.Empty, string.Empty);
@@ -168,11 +168,11 @@ namespace DMSHome.Pages
     {
       this.axs.Visibility = Visibility.Collapsed;
       this.xJtR7Z.Visibility = Visibility.Collapsed;
-      this.axr.Visibility = Visibility.Visible;
+      this.pageHeader.Visibility = Visibility.Visible;
       // Clearing the Tag makes Back_MouseDown return to the strategy chooser.
-      this.rXikx.Tag = (object)null;
-      this.rXikx.Text = "Choose your migration strategy";
-      this.axq.Height = new GridLength(50.0);
+      this.txtPageHeader.Tag = (object)null;
+      this.txtPageHeader.Text = "Choose your migration strategy";
+      this.headerRow.Height = new GridLength(50.0);
       this.wSjHWZ.Children.Clear();
       Frame frame = new Frame();
       frame.NavigationUIVisibility = NavigationUIVisibility.Hidden;
@@ -218,7 +218,7 @@ namespace DMSHome.Pages
           string jobName = jobListItem.JobName;
           // The instance list is parked in the header's Tag so that Back_MouseDown can rebuild the
           // JobInstancesPage from it.
-          this.rXikx.Tag = (object)jobInstances;
+          this.txtPageHeader.Tag = (object)jobInstances;
           this.axs.Visibility = Visibility.Visible;
           this.xJtR7Z.Visibility = Visibility.Visible;
           this.F50mT.Text = "Are you sure you want to re-import " + detail.StartTime.ToString() + "?";
@@ -248,9 +248,9 @@ namespace DMSHome.Pages
       }
       this.axs.Visibility = Visibility.Collapsed;
       this.xJtR7Z.Visibility = Visibility.Collapsed;
-      this.axr.Visibility = Visibility.Collapsed;
+      this.pageHeader.Visibility = Visibility.Collapsed;
       this.MIIXcZ.Visibility = Visibility.Collapsed;
-      this.axq.Height = new GridLength(50.0);
+      this.headerRow.Height = new GridLength(50.0);
       JobInstanceListItem jobInstanceListItem = this.lvJobInstances.SelectedItem as JobInstanceListItem;
       this.ShowActivity(jobInstanceListItem, (List<JobInstanceListItem>)null);
     }
@@ -375,8 +375,8 @@ namespace DMSHome.Pages
 
     private void CloseDialog_MouseDown(object sender, MouseButtonEventArgs e)
     {
-      this.axq.Height = new GridLength(0.0);
-      this.axr.Visibility = Visibility.Collapsed;
+      this.headerRow.Height = new GridLength(0.0);
+      this.pageHeader.Visibility = Visibility.Collapsed;
       this.wSjHWZ.Children.Clear();
       this.wSjHWZ.Children.Add((UIElement)this.axt);
     }
@@ -413,8 +413,8 @@ namespace DMSHome.Pages
 
     private void ShowProcessingFiles_Click(object sender, RoutedEventArgs e)
     {
-      this.axq.Height = new GridLength(50.0);
-      this.axr.Visibility = Visibility.Visible;
+      this.headerRow.Height = new GridLength(50.0);
+      this.pageHeader.Visibility = Visibility.Visible;
       this.xJtR7Z.Visibility = Visibility.Collapsed;
       this.axs.Visibility = Visibility.Collapsed;
       this.wSjHWZ.Children.Clear();
@@ -431,21 +431,21 @@ namespace DMSHome.Pages
       // The header Tag records where the panel was opened from: null returns to the strategy
       // chooser, an instance list returns to the instances page, and a string returns to the
       // activity view.
-      if (this.rXikx.Tag == null)
+      if (this.txtPageHeader.Tag == null)
       {
         NewProcessContent newProcessContent = new NewProcessContent(this);
         frame.Content = (object)newProcessContent;
       }
-      else if (this.rXikx.Tag is List<JobInstanceListItem>)
+      else if (this.txtPageHeader.Tag is List<JobInstanceListItem>)
       {
-        List<JobInstanceListItem> instances = this.rXikx.Tag as List<JobInstanceListItem>;
+        List<JobInstanceListItem> instances = this.txtPageHeader.Tag as List<JobInstanceListItem>;
         JobInstancesPage jobInstancesPage = new JobInstancesPage((IActions)this, instances);
         frame.Content = (object)jobInstancesPage;
       }
-      else if (this.rXikx.Tag is string)
+      else if (this.txtPageHeader.Tag is string)
       {
-        this.axq.Height = new GridLength(0.0);
-        this.axr.Visibility = Visibility.Collapsed;
+        this.headerRow.Height = new GridLength(0.0);
+        this.pageHeader.Visibility = Visibility.Collapsed;
         this.wSjHWZ.Children.Clear();
         this.wSjHWZ.Children.Add((UIElement)this.axt);
       }
@@ -465,20 +465,20 @@ namespace DMSHome.Pages
     private void CloseSidePanel_Click(object sender, RoutedEventArgs e)
     {
       this.axu.Width = new GridLength(0.0);
-      this.azg.Visibility = Visibility.Collapsed;
+      this.btnBack.Visibility = Visibility.Collapsed;
     }
 
     private void MakeDataChanges(object sender, MouseButtonEventArgs e)
     {
       this.axs.Visibility = Visibility.Collapsed;
       this.xJtR7Z.Visibility = Visibility.Collapsed;
-      this.axr.Visibility = Visibility.Visible;
+      this.pageHeader.Visibility = Visibility.Visible;
       this.MIIXcZ.Visibility = Visibility.Visible;
-      this.rXikx.Text = "Select Data to be migration" + (this.lvJobs.SelectedItem as JobListItem).JobName + "?";
+      this.txtPageHeader.Text = "Select Data to be migration" + (this.lvJobs.SelectedItem as JobListItem).JobName + "?";
       // Storing the instance list in the Tag lets Back_MouseDown return to this same instances
       // page.
-      this.rXikx.Tag = (object)this.selectedJobs;
-      this.axq.Height = new GridLength(50.0);
+      this.txtPageHeader.Tag = (object)this.selectedJobs;
+      this.headerRow.Height = new GridLength(50.0);
       this.wSjHWZ.Children.Clear();
       Frame frame = new Frame();
       frame.NavigationUIVisibility = NavigationUIVisibility.Hidden;
@@ -584,12 +584,12 @@ namespace DMSHome.Pages
       }
       this.axs.Visibility = Visibility.Collapsed;
       this.xJtR7Z.Visibility = Visibility.Collapsed;
-      this.axr.Visibility = Visibility.Visible;
+      this.pageHeader.Visibility = Visibility.Visible;
       this.MIIXcZ.Visibility = Visibility.Visible;
       this.CcgTz.Text = "Job History";
-      this.rXikx.Text = "Select Data to be migration" + (this.lvJobs.SelectedItem as JobListItem).JobName + "?";
-      this.rXikx.Tag = (object)this.selectedJobs;
-      this.axq.Height = new GridLength(50.0);
+      this.txtPageHeader.Text = "Select Data to be migration" + (this.lvJobs.SelectedItem as JobListItem).JobName + "?";
+      this.txtPageHeader.Tag = (object)this.selectedJobs;
+      this.headerRow.Height = new GridLength(50.0);
       this.wSjHWZ.Children.Clear();
       Frame frame = new Frame();
       frame.NavigationUIVisibility = NavigationUIVisibility.Hidden;

@@ -33,9 +33,9 @@ namespace DMSHome.Pages
             Page page = jobType.StartsWith(Strings.SPMigrationText) ? (IsCMP ? (Page)CMPSummaryView[taskName] : SPSummaryView[taskName])
                 : jobType.StartsWith(Strings.UpdateText) ? (Page)UpdateSummaryView[taskName]
                 : SummaryView[taskName];
-            rXikx.Text = taskName + " " + startTime;
-            axq.Height = new GridLength(50.0);
-            axr.Visibility = Visibility.Visible;
+            txtPageHeader.Text = taskName + " " + startTime;
+            headerRow.Height = new GridLength(50.0);
+            pageHeader.Visibility = Visibility.Visible;
             wSjHWZ.Children.Clear();
             wSjHWZ.Children.Add(new Frame { Content = page, NavigationUIVisibility = System.Windows.Navigation.NavigationUIVisibility.Hidden });
         }

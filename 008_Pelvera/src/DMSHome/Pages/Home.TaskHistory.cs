@@ -158,11 +158,11 @@ namespace DMSHome.Pages
 		{
 			this.axs.Visibility = Visibility.Collapsed;
 			this.xJtR7Z.Visibility = Visibility.Collapsed;
-			this.axr.Visibility = Visibility.Visible;
+			this.pageHeader.Visibility = Visibility.Visible;
 			// Throws if nothing is selected, because the cast result is used without a check.
-			this.rXikx.Text = LogMessages.General_Message_Runs + (this.lvJobs.SelectedItem as JobListItem).JobName + LogMessages.Dockit_Migrator_Home;
-			this.rXikx.Tag = this.selectedJobs;
-			this.axq.Height = new GridLength(50.0);
+			this.txtPageHeader.Text = LogMessages.General_Message_Runs + (this.lvJobs.SelectedItem as JobListItem).JobName + LogMessages.Dockit_Migrator_Home;
+			this.txtPageHeader.Tag = this.selectedJobs;
+			this.headerRow.Height = new GridLength(50.0);
 			// Earlier frames are cleared first, so only one run list is hosted at a time.
 			this.wSjHWZ.Children.Clear();
 			Frame frame = new Frame();
