@@ -426,7 +426,7 @@ namespace DMSHome.Pages
             axs.Visibility = System.Windows.Visibility.Collapsed;
             xJtR7Z.Visibility = System.Windows.Visibility.Collapsed;
             pageHeader.Visibility = System.Windows.Visibility.Collapsed;
-            MIIXcZ.Visibility = System.Windows.Visibility.Collapsed;
+            infoPanel.Visibility = System.Windows.Visibility.Collapsed;
             // The header row is set to a fixed 50 units, the same height JobInstances_Click uses.
             headerRow.Height = new GridLength(50);
 
@@ -488,9 +488,9 @@ namespace DMSHome.Pages
                 axs.Visibility = System.Windows.Visibility.Collapsed;
                 xJtR7Z.Visibility = System.Windows.Visibility.Collapsed;
                 pageHeader.Visibility = System.Windows.Visibility.Visible;
-                MIIXcZ.Visibility = System.Windows.Visibility.Visible;
+                infoPanel.Visibility = System.Windows.Visibility.Visible;
 
-                CcgTz.Text = DMSMigrator.Instance.T("gfmD");
+                txtInfoTitle.Text = DMSMigrator.Instance.T("gfmD");
                 // The title is built from two translated pieces around the job name. Without a
                 // selected job, the cast gives null, and the exception is swallowed by the empty
                 // catch.
@@ -499,7 +499,7 @@ namespace DMSHome.Pages
                 headerRow.Height = new GridLength(50);
 
                 // The old content is cleared first, so each click hosts exactly one instance page.
-                wSjHWZ.Children.Clear();
+                workArea.Children.Clear();
 
                 Frame frHostDockitCompiler = new Frame();
                 // Navigation chrome is hidden because this Frame only hosts the page and is not
@@ -510,7 +510,7 @@ namespace DMSHome.Pages
                 JobInstancesPage jobInstances = new JobInstancesPage(this, selectedJobs);
                 frHostDockitCompiler.Navigate(jobInstances);
 
-                wSjHWZ.Children.Add(frHostDockitCompiler);
+                workArea.Children.Add(frHostDockitCompiler);
             }
             catch (Exception)
             { }

@@ -229,10 +229,10 @@ namespace DMSHome.Pages
       try
       {
         JobListItem selectedItem = this.lvJobs.SelectedItem as JobListItem;
-        // Collapsing the row and putting axt back restores the default panel before any reload.
+        // Collapsing the row and putting defaultPanel back restores the default panel before any reload.
         this.headerRow.Height = new GridLength(0.0d);
-        this.wSjHWZ.Children.Clear();
-        this.wSjHWZ.Children.Add((UIElement) this.axt);
+        this.workArea.Children.Clear();
+        this.workArea.Children.Add((UIElement) this.defaultPanel);
         // A cancelled wizard only restores the panel. The job list is not reloaded.
         if (isCancelled)
           return;
@@ -255,8 +255,8 @@ namespace DMSHome.Pages
       try
       {
         this.headerRow.Height = new GridLength(0.0d);
-        this.wSjHWZ.Children.Clear();
-        this.wSjHWZ.Children.Add((UIElement) this.axt);
+        this.workArea.Children.Clear();
+        this.workArea.Children.Add((UIElement) this.defaultPanel);
       }
       catch (Exception ex)
       {
@@ -272,17 +272,17 @@ namespace DMSHome.Pages
     {
       // The header text depends on whether a list of runs came with the detail.
       if (jobInstances == null)
-        this.CcgTz.Text = HiddenStrings.awx.mus();
+        this.txtInfoTitle.Text = HiddenStrings.awx.mus();
       else
-        this.CcgTz.Text = HiddenStrings.awx.mnu();
+        this.txtInfoTitle.Text = HiddenStrings.awx.mnu();
       try
       {
         this.axs.Visibility = Visibility.Visible;
         this.xJtR7Z.Visibility = Visibility.Visible;
-        this.F50mT.Text = HiddenStrings.awx.mut() + detail.StartTime.ToString() + HiddenStrings.awx.mdg();
+        this.txtInfoMessage.Text = HiddenStrings.awx.mut() + detail.StartTime.ToString() + HiddenStrings.awx.mdg();
         // The run list is kept on txtPageHeader so the run details can be reached again from there.
         this.txtPageHeader.Tag = (object) jobInstances;
-        this.wSjHWZ.Children.Clear();
+        this.workArea.Children.Clear();
         Frame frame = new Frame();
         frame.NavigationUIVisibility = NavigationUIVisibility.Hidden;
         frame.Margin = new Thickness(0.0d, 0.0d, 0.0d, 10.0d);
@@ -294,7 +294,7 @@ namespace DMSHome.Pages
         else
           page = new SPJobInstancePage(detail);
         frame.Navigate((object) page);
-        this.wSjHWZ.Children.Add((UIElement) frame);
+        this.workArea.Children.Add((UIElement) frame);
       }
       catch (Exception ex)
       {

@@ -50,15 +50,15 @@ namespace DMSHome.Pages
             {
               try
               {
-                this.wSjHWZ.Children.Clear();
+                this.workArea.Children.Clear();
                 this.axs.Visibility = Visibility.Collapsed;
                 this.xJtR7Z.Visibility = Visibility.Collapsed;
                 this.headerRow.Height = new GridLength(0.0);
                 this.pageHeader.Visibility = Visibility.Collapsed;
-                // The panel is cleared again right before axt is added, so axt is never added
+                // The panel is cleared again right before defaultPanel is added, so defaultPanel is never added
                 // twice, since an element can have only one parent.
-                this.wSjHWZ.Children.Clear();
-                this.wSjHWZ.Children.Add((UIElement)this.axt);
+                this.workArea.Children.Clear();
+                this.workArea.Children.Add((UIElement)this.defaultPanel);
                 this.ShowActivity(newDockITExportWizard.TaskName, string.Empty, string.Empty);
               }
               catch (Exception ex)
@@ -87,13 +87,13 @@ namespace DMSHome.Pages
             {
               try
               {
-                this.wSjHWZ.Children.Clear();
+                this.workArea.Children.Clear();
                 this.axs.Visibility = Visibility.Collapsed;
                 this.xJtR7Z.Visibility = Visibility.Collapsed;
                 this.headerRow.Height = new GridLength(0.0);
                 this.pageHeader.Visibility = Visibility.Collapsed;
-                this.wSjHWZ.Children.Clear();
-                this.wSjHWZ.Children.Add((UIElement)this.axt);
+                this.workArea.Children.Clear();
+                this.workArea.Children.Add((UIElement)this.defaultPanel);
                 this.ShowActivity(xplicaWizardManager.TaskName, string.Empty, string.Empty);
               }
               catch (Exception ex)
@@ -122,13 +122,13 @@ namespace DMSHome.Pages
             {
               try
               {
-                this.wSjHWZ.Children.Clear();
+                this.workArea.Children.Clear();
                 this.axs.Visibility = Visibility.Collapsed;
                 this.xJtR7Z.Visibility = Visibility.Collapsed;
                 this.headerRow.Height = new GridLength(0.0);
                 this.pageHeader.Visibility = Visibility.Collapsed;
-                this.wSjHWZ.Children.Clear();
-                this.wSjHWZ.Children.Add((UIElement)this.axt);
+                this.workArea.Children.Clear();
+                this.workArea.Children.Add((UIElement)this.defaultPanel);
                 this.ShowActivity(wizardManager.TaskName, string.Empty, string.Empty);
               }
               catch (Exception ex)
@@ -173,13 +173,13 @@ namespace DMSHome.Pages
       this.txtPageHeader.Tag = (object)null;
       this.txtPageHeader.Text = "Choose your migration strategy";
       this.headerRow.Height = new GridLength(50.0);
-      this.wSjHWZ.Children.Clear();
+      this.workArea.Children.Clear();
       Frame frame = new Frame();
       frame.NavigationUIVisibility = NavigationUIVisibility.Hidden;
       ((FrameworkElement)frame).Margin = new Thickness(0.0, 0.0, 0.0, 10.0);
       NewProcessContent newProcessContent = new NewProcessContent(this);
       frame.Content = (object)newProcessContent;
-      this.wSjHWZ.Children.Add((UIElement)frame);
+      this.workArea.Children.Add((UIElement)frame);
     }
     #endregion
 
@@ -221,7 +221,7 @@ namespace DMSHome.Pages
           this.txtPageHeader.Tag = (object)jobInstances;
           this.axs.Visibility = Visibility.Visible;
           this.xJtR7Z.Visibility = Visibility.Visible;
-          this.F50mT.Text = "Are you sure you want to re-import " + detail.StartTime.ToString() + "?";
+          this.txtInfoMessage.Text = "Are you sure you want to re-import " + detail.StartTime.ToString() + "?";
         }
       }
       catch (Exception ex)
@@ -249,7 +249,7 @@ namespace DMSHome.Pages
       this.axs.Visibility = Visibility.Collapsed;
       this.xJtR7Z.Visibility = Visibility.Collapsed;
       this.pageHeader.Visibility = Visibility.Collapsed;
-      this.MIIXcZ.Visibility = Visibility.Collapsed;
+      this.infoPanel.Visibility = Visibility.Collapsed;
       this.headerRow.Height = new GridLength(50.0);
       JobInstanceListItem jobInstanceListItem = this.lvJobInstances.SelectedItem as JobInstanceListItem;
       this.ShowActivity(jobInstanceListItem, (List<JobInstanceListItem>)null);
@@ -281,17 +281,17 @@ namespace DMSHome.Pages
 
     private void UpdateJobPropertiesVisibility()
     {
-      // The properties list and the empty-state element mB04 are shown in turn, so one of them is
+      // The properties list and the empty-state element txtEmptyList are shown in turn, so one of them is
       // always visible.
-      if (this.azf.Items.Count > 0)
+      if (this.lstJobProperties.Items.Count > 0)
       {
-        this.azf.Visibility = Visibility.Visible;
-        this.mRb04.Visibility = Visibility.Collapsed;
+        this.lstJobProperties.Visibility = Visibility.Visible;
+        this.txtEmptyList.Visibility = Visibility.Collapsed;
       }
       else
       {
-        this.azf.Visibility = Visibility.Collapsed;
-        this.mRb04.Visibility = Visibility.Visible;
+        this.lstJobProperties.Visibility = Visibility.Collapsed;
+        this.txtEmptyList.Visibility = Visibility.Visible;
       }
     }
 
@@ -322,15 +322,15 @@ namespace DMSHome.Pages
         this.Ov3HH.Fill = (Brush)Brushes.White;
         this.ayi.Background = brush2;
         this.ayl.Foreground = brush2;
-        if (this.azf.Items.Count > 0)
+        if (this.lstJobProperties.Items.Count > 0)
         {
-          this.azf.Visibility = Visibility.Visible;
-          this.mRb04.Visibility = Visibility.Collapsed;
+          this.lstJobProperties.Visibility = Visibility.Visible;
+          this.txtEmptyList.Visibility = Visibility.Collapsed;
         }
         else
         {
-          this.azf.Visibility = Visibility.Collapsed;
-          this.mRb04.Visibility = Visibility.Visible;
+          this.lstJobProperties.Visibility = Visibility.Collapsed;
+          this.txtEmptyList.Visibility = Visibility.Visible;
         }
       }
     }
@@ -377,8 +377,8 @@ namespace DMSHome.Pages
     {
       this.headerRow.Height = new GridLength(0.0);
       this.pageHeader.Visibility = Visibility.Collapsed;
-      this.wSjHWZ.Children.Clear();
-      this.wSjHWZ.Children.Add((UIElement)this.axt);
+      this.workArea.Children.Clear();
+      this.workArea.Children.Add((UIElement)this.defaultPanel);
     }
 
     private void Header_MouseDown(object sender, MouseButtonEventArgs e)
@@ -417,12 +417,12 @@ namespace DMSHome.Pages
       this.pageHeader.Visibility = Visibility.Visible;
       this.xJtR7Z.Visibility = Visibility.Collapsed;
       this.axs.Visibility = Visibility.Collapsed;
-      this.wSjHWZ.Children.Clear();
+      this.workArea.Children.Clear();
     }
 
     private void Back_MouseDown(object sender, MouseButtonEventArgs e)
     {
-      this.wSjHWZ.Children.Clear();
+      this.workArea.Children.Clear();
       this.axs.Visibility = Visibility.Collapsed;
       this.xJtR7Z.Visibility = Visibility.Collapsed;
       Frame frame = new Frame();
@@ -446,12 +446,12 @@ namespace DMSHome.Pages
       {
         this.headerRow.Height = new GridLength(0.0);
         this.pageHeader.Visibility = Visibility.Collapsed;
-        this.wSjHWZ.Children.Clear();
-        this.wSjHWZ.Children.Add((UIElement)this.axt);
+        this.workArea.Children.Clear();
+        this.workArea.Children.Add((UIElement)this.defaultPanel);
       }
       // The frame is added in every branch, including the string branch where it stays empty on
       // top of the activity view.
-      this.wSjHWZ.Children.Add((UIElement)frame);
+      this.workArea.Children.Add((UIElement)frame);
     }
 
     private void Expander_Loaded(object sender, RoutedEventArgs e)
@@ -473,19 +473,19 @@ namespace DMSHome.Pages
       this.axs.Visibility = Visibility.Collapsed;
       this.xJtR7Z.Visibility = Visibility.Collapsed;
       this.pageHeader.Visibility = Visibility.Visible;
-      this.MIIXcZ.Visibility = Visibility.Visible;
+      this.infoPanel.Visibility = Visibility.Visible;
       this.txtPageHeader.Text = "Select Data to be migration" + (this.lvJobs.SelectedItem as JobListItem).JobName + "?";
       // Storing the instance list in the Tag lets Back_MouseDown return to this same instances
       // page.
       this.txtPageHeader.Tag = (object)this.selectedJobs;
       this.headerRow.Height = new GridLength(50.0);
-      this.wSjHWZ.Children.Clear();
+      this.workArea.Children.Clear();
       Frame frame = new Frame();
       frame.NavigationUIVisibility = NavigationUIVisibility.Hidden;
       ((FrameworkElement)frame).Margin = new Thickness(0.0, 0.0, 0.0, 10.0);
       JobInstancesPage jobInstancesPage = new JobInstancesPage((IActions)this, this.selectedJobs);
       frame.Content = (object)jobInstancesPage;
-      this.wSjHWZ.Children.Add((UIElement)frame);
+      this.workArea.Children.Add((UIElement)frame);
     }
 
     private void jobNamesListbox_KeyDown(object sender, KeyEventArgs e)
@@ -585,18 +585,18 @@ namespace DMSHome.Pages
       this.axs.Visibility = Visibility.Collapsed;
       this.xJtR7Z.Visibility = Visibility.Collapsed;
       this.pageHeader.Visibility = Visibility.Visible;
-      this.MIIXcZ.Visibility = Visibility.Visible;
-      this.CcgTz.Text = "Job History";
+      this.infoPanel.Visibility = Visibility.Visible;
+      this.txtInfoTitle.Text = "Job History";
       this.txtPageHeader.Text = "Select Data to be migration" + (this.lvJobs.SelectedItem as JobListItem).JobName + "?";
       this.txtPageHeader.Tag = (object)this.selectedJobs;
       this.headerRow.Height = new GridLength(50.0);
-      this.wSjHWZ.Children.Clear();
+      this.workArea.Children.Clear();
       Frame frame = new Frame();
       frame.NavigationUIVisibility = NavigationUIVisibility.Hidden;
       ((FrameworkElement)frame).Margin = new Thickness(0.0, 0.0, 0.0, 10.0);
       JobInstancesPage Content = new JobInstancesPage((IActions)this, this.selectedJobs);
       frame.Navigate((object)Content);
-      this.wSjHWZ.Children.Add((UIElement)frame);
+      this.workArea.Children.Add((UIElement)frame);
     }
 
     private void ImageBorder_PreviewMouseDown_1(object sender, MouseButtonEventArgs e)

@@ -36,8 +36,8 @@ namespace DMSHome.Pages
             txtPageHeader.Text = taskName + " " + startTime;
             headerRow.Height = new GridLength(50.0);
             pageHeader.Visibility = Visibility.Visible;
-            wSjHWZ.Children.Clear();
-            wSjHWZ.Children.Add(new Frame { Content = page, NavigationUIVisibility = System.Windows.Navigation.NavigationUIVisibility.Hidden });
+            workArea.Children.Clear();
+            workArea.Children.Add(new Frame { Content = page, NavigationUIVisibility = System.Windows.Navigation.NavigationUIVisibility.Hidden });
         }
 
         /// <summary>A job's run has ended: its summary views are dropped.</summary>

@@ -164,13 +164,13 @@ namespace DMSHome.Pages
 			this.txtPageHeader.Tag = this.selectedJobs;
 			this.headerRow.Height = new GridLength(50.0);
 			// Earlier frames are cleared first, so only one run list is hosted at a time.
-			this.wSjHWZ.Children.Clear();
+			this.workArea.Children.Clear();
 			Frame frame = new Frame();
 			frame.NavigationUIVisibility = NavigationUIVisibility.Hidden;
 			frame.Margin = new Thickness(0.0, 0.0, 0.0, 10.0);
 			JobInstancesPage content = new JobInstancesPage(this, this.selectedJobs);
 			frame.Navigate(content);
-			this.wSjHWZ.Children.Add(frame);
+			this.workArea.Children.Add(frame);
 		}
 
 		private void leftToolBarHeader_MouseLeave(object sender, EventArgs e)
