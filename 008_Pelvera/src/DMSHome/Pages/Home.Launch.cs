@@ -89,7 +89,7 @@ namespace DMSHome.Pages
             if (item == null)
                 return;
             string totals = taskSize(item.JobName);
-            Dispatcher.Invoke(new Action(() => MOcl.Text = totals));
+            Dispatcher.Invoke(new Action(() => txtDetailsCount.Text = totals));
         }
 
         /// <summary>Ends the runner process of the job and takes the job off the running list.</summary>

@@ -267,16 +267,16 @@ namespace DMSHome.Pages
     private void FavouriteJobsListManageCtrl_ToggleButtonClick(object sender, RoutedEventArgs e)
     {
       BrushConverter brushConverter2 = new BrushConverter();
-      this.ayi.Background = (Brush)Brushes.Transparent;
+      this.detailsHeader.Background = (Brush)Brushes.Transparent;
       BrushConverter brushConverter1 = new BrushConverter();
       Brush brush1 = (Brush)brushConverter1.ConvertFrom((object)"#FF0358A7");
       brush1.Freeze();
       Brush brush2 = (Brush)brushConverter2.ConvertFrom((object)"#FF083475");
       brush2.Freeze();
-      this.Ov3HH.Fill = brush1;
-      this.ayl.Foreground = brush2;
-      this.axu.Width = new GridLength(0.0);
-      this.vxuib.Visibility = Visibility.Collapsed;
+      this.detailsHeaderMarker.Fill = brush1;
+      this.txtDetailsHeader.Foreground = brush2;
+      this.detailsColumn.Width = new GridLength(0.0);
+      this.jobPropertiesPanel.Visibility = Visibility.Collapsed;
     }
 
     private void UpdateJobPropertiesVisibility()
@@ -305,23 +305,23 @@ namespace DMSHome.Pages
       Brush brush3 = (Brush)brushConverter.ConvertFrom((object)"#FF083475");
       brush3.Freeze();
       // The button toggles the 450-wide properties panel; closing it restores the normal colours,
-      // and opening it applies the highlight colours and hides hgZt4Z.
-      if (this.vxuib.Visibility == Visibility.Visible)
+      // and opening it applies the highlight colours and hides jobDetailsPanel.
+      if (this.jobPropertiesPanel.Visibility == Visibility.Visible)
       {
-        this.axu.Width = new GridLength(0.0);
-        this.vxuib.Visibility = Visibility.Collapsed;
-        this.ayi.Background = (Brush)Brushes.Transparent;
-        this.Ov3HH.Fill = brush1;
-        this.ayl.Foreground = brush3;
+        this.detailsColumn.Width = new GridLength(0.0);
+        this.jobPropertiesPanel.Visibility = Visibility.Collapsed;
+        this.detailsHeader.Background = (Brush)Brushes.Transparent;
+        this.detailsHeaderMarker.Fill = brush1;
+        this.txtDetailsHeader.Foreground = brush3;
       }
       else
       {
-        this.axu.Width = new GridLength(450.0);
-        this.hgZt4Z.Visibility = Visibility.Collapsed;
-        this.vxuib.Visibility = Visibility.Visible;
-        this.Ov3HH.Fill = (Brush)Brushes.White;
-        this.ayi.Background = brush2;
-        this.ayl.Foreground = brush2;
+        this.detailsColumn.Width = new GridLength(450.0);
+        this.jobDetailsPanel.Visibility = Visibility.Collapsed;
+        this.jobPropertiesPanel.Visibility = Visibility.Visible;
+        this.detailsHeaderMarker.Fill = (Brush)Brushes.White;
+        this.detailsHeader.Background = brush2;
+        this.txtDetailsHeader.Foreground = brush2;
         if (this.lstJobProperties.Items.Count > 0)
         {
           this.lstJobProperties.Visibility = Visibility.Visible;
@@ -464,7 +464,7 @@ namespace DMSHome.Pages
 
     private void CloseSidePanel_Click(object sender, RoutedEventArgs e)
     {
-      this.axu.Width = new GridLength(0.0);
+      this.detailsColumn.Width = new GridLength(0.0);
       this.btnBack.Visibility = Visibility.Collapsed;
     }
 

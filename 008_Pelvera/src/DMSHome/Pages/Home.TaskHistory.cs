@@ -179,13 +179,13 @@ namespace DMSHome.Pages
 
 		private void stackPanel2_MouseLeave(object sender, EventArgs e)
 		{
-			// The panel collapses only when the pointer has not moved onto vxuib. Otherwise moving
+			// The panel collapses only when the pointer has not moved onto jobPropertiesPanel. Otherwise moving
 			// between the two panels would close it.
-			if (!this.vxuib.IsMouseOver)
+			if (!this.jobPropertiesPanel.IsMouseOver)
 			{
-				this.axu.Width = new GridLength(0.0);
-				this.hgZt4Z.Visibility = Visibility.Collapsed;
-				this.vxuib.Visibility = Visibility.Collapsed;
+				this.detailsColumn.Width = new GridLength(0.0);
+				this.jobDetailsPanel.Visibility = Visibility.Collapsed;
+				this.jobPropertiesPanel.Visibility = Visibility.Collapsed;
 			}
 		}
 

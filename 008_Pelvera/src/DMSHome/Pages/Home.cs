@@ -750,11 +750,11 @@ namespace DMSHome.Pages
 
         private void ExpandInfo(object sender, RoutedEventArgs e)
         {
-            ayi.Background = Brushes.Transparent;
+            detailsHeader.Background = Brushes.Transparent;
             BrushConverter bc = new BrushConverter();
             Brush brush4 = (Brush)bc.ConvertFrom(constants.BorderLine1);
             brush4.Freeze();
-            Ov3HH.Fill = brush4;
+            detailsHeaderMarker.Fill = brush4;
 
             JobListItem item = lvJobs.SelectedItem as JobListItem;
 
@@ -794,22 +794,22 @@ namespace DMSHome.Pages
             }
 
             JobListItem jobDetail = lvJobs.SelectedItem as JobListItem;
-            azc.Text = constants.Details + jobDetail.JobName;
-            azd.Text = jobDetail.Description;
-            aze.Text = jobDetail.Created;
-            JTgha.Text = jobDetail.Modified;
-            haTI4Z.Text = size;
-            MOcl.Text = count;
+            txtDetailsTitle.Text = constants.Details + jobDetail.JobName;
+            txtDetailsDescription.Text = jobDetail.Description;
+            txtDetailsCreated.Text = jobDetail.Created;
+            txtDetailsModified.Text = jobDetail.Modified;
+            txtDetailsSize.Text = size;
+            txtDetailsCount.Text = count;
 
             // The details column is opened to 450 only when it is collapsed. A width the user has
             // set is kept.
-            if (axu.ActualWidth == 0)
+            if (detailsColumn.ActualWidth == 0)
             {
-                axu.Width = new GridLength(450);
+                detailsColumn.Width = new GridLength(450);
             }
 
-            vxuib.Visibility = Visibility.Collapsed;
-            hgZt4Z.Visibility = Visibility.Visible;
+            jobPropertiesPanel.Visibility = Visibility.Collapsed;
+            jobDetailsPanel.Visibility = Visibility.Visible;
         }
         
         private void Favourite_Click(object sender, RoutedEventArgs e)
@@ -836,8 +836,8 @@ namespace DMSHome.Pages
         }
         private void CloseRightPanel(object sender, RoutedEventArgs e)
         {
-            axu.Width = new GridLength(0);
-            hgZt4Z.Visibility = Visibility.Collapsed;
+            detailsColumn.Width = new GridLength(0);
+            jobDetailsPanel.Visibility = Visibility.Collapsed;
         }
     }
 }
