@@ -49,7 +49,7 @@ namespace DMSHome.Pages
         /// The scheduled next run of the job as date and time, then the size of its folder in KB,
         /// joined by Text.FileSeparator.
         /// </summary>
-        private string XMLSchemaValidationHelper(string jobName)
+        private string GetNextRunAndSize(string jobName)
         {
             string date = "N/A", time = string.Empty;
             QuanoVex.ScheduleTaskSettings schedule = new QuanoVex.ScheduleTaskSettings();

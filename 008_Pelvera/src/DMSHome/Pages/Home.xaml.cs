@@ -348,7 +348,7 @@ namespace DMSHome.Pages
                             description = taskSettings.Description;
                             category = taskSettings.CategoryName;
                         }
-                        string substringValue = XMLSchemaValidationHelper(directoryInfo.Name);
+                        string substringValue = GetNextRunAndSize(directoryInfo.Name);
                         // The helper's result is read as three parts split by Text.FileSeparator.
                         // The text before the first separator and the text between the first and
                         // last separator become arguments 0 and 1 of Text.DateTimeFormat, and the
@@ -629,7 +629,7 @@ namespace DMSHome.Pages
                             }
 
 
-                            string substringValue = XMLSchemaValidationHelper(folder.Name);
+                            string substringValue = GetNextRunAndSize(folder.Name);
                             // Same three-part split as in LoadJobCollection. The parts before and
                             // between the separators format the next run, and the part after the
                             // last separator is the size. With fewer than two separators this
