@@ -327,7 +327,7 @@ namespace DMSHome.Pages
           jobListItem = this.lvJobs.SelectedItem as JobListItem;
         JobListItem jobListItem1 = jobListItem;
         string jobType1 = jobListItem1.JobType;
-        this.dupmgr = (ITemplateManager) this;
+        this.templateManager = (ITemplateManager) this;
         // The job type decides which of the three wizard families edits the job. Types matching
         // none of them fall through and return without doing anything.
         if (jobListItem1.JobType.StartsWith(HiddenStrings.awx.mog()) || jobListItem1.JobType.StartsWith(HiddenStrings.awx.moh()))
@@ -341,7 +341,7 @@ namespace DMSHome.Pages
           taskWizardManager.TaskName = jobListItem1.JobName;
           taskWizardManager.TaskType = jobListItem1.JobType;
           taskWizardManager.ISNewTask = false;
-          taskWizardManager.TemplateMgr = this.dupmgr;
+          taskWizardManager.TemplateMgr = this.templateManager;
           taskWizardManager.ApplicationPath = Pelvera.XPlica.TaskManagerBase.CommonUserDataPath;
           // If the wizard does not end with OK, the method returns without refreshing anything.
           if (taskWizardManager.ShowWizard() != System.Windows.Forms.DialogResult.OK)
@@ -362,7 +362,7 @@ namespace DMSHome.Pages
           ((Pelvera.DMS.TaskBase) taskSettings2).Save(false);
           wizard.TaskName = jobListItem1.JobName;
           wizard.TaskType = jobListItem1.JobType;
-          wizard.TemplateMgr = this.dupmgr;
+          wizard.TemplateMgr = this.templateManager;
           wizard.ApplicationPath = TaskManager.CommonUserDataPath;
           if (wizard.ShowWizard() != System.Windows.Forms.DialogResult.OK)
             return;
@@ -378,7 +378,7 @@ namespace DMSHome.Pages
           wizardManager.IsNewTask = false;
           wizardManager.TaskName = jobListItem1.JobName;
           wizardManager.TaskType = jobListItem1.JobType;
-          wizardManager.TemplateMgr = this.dupmgr;
+          wizardManager.TemplateMgr = this.templateManager;
           wizardManager.ApplicationPath = Pelvera.Dockit.AllList.TaskManagerBase.CommonUserDataPath;
           if (wizardManager.ShowWizard() != System.Windows.Forms.DialogResult.OK)
             return;

@@ -34,7 +34,7 @@ namespace DMSHome.Pages
         Regex regEx;
         ItemsPanelTemplate itemPanelTemplate;
         ItemsPanelTemplate ItemsPanelTemplate;
-        ITemplateManager dupmgr;
+        ITemplateManager templateManager;
         private System.Threading.Tasks.Task _UpdateTask;
         private System.Threading.Tasks.Task _UpdateAllList;
 
