@@ -262,8 +262,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
             }
             catch (SoapException se)
             {
-                LogService.ActiveLogWriter.WriteError(Guid.Empty, ata.jbl(), ata.mie(), name, se.Message, se.Detail.InnerText);
-                throw new RemotingException(se.Detail.InnerText);
+                LogService.ActiveLogWriter.WriteError(Guid.Empty, ata.jbl(), ata.mie(), name, se.Message, se.Detail?.InnerText ?? se.Message);
+                throw new RemotingException(se.Detail?.InnerText ?? se.Message);
             }
             finally
             {
