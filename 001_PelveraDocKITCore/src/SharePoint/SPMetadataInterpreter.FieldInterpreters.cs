@@ -23,7 +23,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
         {
             protected bool TryGetRelativeLanguageChoice(string raw, out string parsed)
             {
-                // The match ignores case, but parsed takes the entry from L0JJSZ, so the stored
+                // The match ignores case, but parsed takes the entry from choices, so the stored
                 // value uses that entry's casing, not the user's. Returns false when nothing
                 // matches.
                 parsed = choices.FirstOrDefault(p => p.Equals(raw, StringComparison.InvariantCultureIgnoreCase));

@@ -18,7 +18,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
     {
         /// <summary>
         /// Reads the subsites of siteUrl from a web service response and queues each one on _subSites,
-        /// then recurses into it through SK5hnZ. A subsite is pushed before its own children are
+        /// then recurses into it through itself. A subsite is pushed before its own children are
         /// visited, so children sit above their parent on the stack.
         /// </summary>
         private async Task LoadSubSitesAsync(SPOnlineClaimsContext context, string siteUrl)
