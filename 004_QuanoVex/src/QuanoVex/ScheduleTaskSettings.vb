@@ -263,26 +263,26 @@ Public Class ScheduleTaskSettings
     End Property
     Public Property StopTaskLongExecTime() As String
         Get
-            Return CType(strStopTaskLongExecTime, String)
+            Return strStopTaskLongExecTime
         End Get
         Set(ByVal value As String)
-            strStopTaskLongExecTime = CType(value, String)
+            strStopTaskLongExecTime = value
         End Set
     End Property
     Public Property UserName() As String
         Get
-            Return CType(strUserName, String)
+            Return strUserName
         End Get
         Set(ByVal value As String)
-            strUserName = CType(value, String)
+            strUserName = value
         End Set
     End Property
     Public Property ScheduleTaskName() As String
         Get
-            Return CType(mstrScheduleTaskName, String)
+            Return mstrScheduleTaskName
         End Get
         Set(ByVal value As String)
-            mstrScheduleTaskName = CType(value, String)
+            mstrScheduleTaskName = value
         End Set
     End Property
     ''' <summary>
@@ -290,18 +290,18 @@ Public Class ScheduleTaskSettings
     ''' </summary>
     Public Property ScheduleTaskDescription() As String
         Get
-            Return CType(strScheduleTaskDescription, String)
+            Return strScheduleTaskDescription
         End Get
         Set(ByVal value As String)
-            strScheduleTaskDescription = CType(value, String)
+            strScheduleTaskDescription = value
         End Set
     End Property
     Public Property RepeatInterval() As String
         Get
-            Return CType(strRepeatInterval, String)
+            Return strRepeatInterval
         End Get
         Set(ByVal value As String)
-            strRepeatInterval = CType(value, String)
+            strRepeatInterval = value
         End Set
     End Property
     ''' <summary>
@@ -309,26 +309,26 @@ Public Class ScheduleTaskSettings
     ''' </summary>
     Public Property NextRunTime() As String
         Get
-            Return CType(strNextRunTime, String)
+            Return strNextRunTime
         End Get
         Set(ByVal value As String)
-            strNextRunTime = CType(value, String)
+            strNextRunTime = value
         End Set
     End Property
     Public Property IdleWaitTimeOut() As String
         Get
-            Return CType(strIdleWaitTimeOut, String)
+            Return strIdleWaitTimeOut
         End Get
         Set(ByVal value As String)
-            strIdleWaitTimeOut = CType(value, String)
+            strIdleWaitTimeOut = value
         End Set
     End Property
     Public Property NetworkName() As String
         Get
-            Return CType(strNetworkName, String)
+            Return strNetworkName
         End Get
         Set(ByVal value As String)
-            strNetworkName = CType(value, String)
+            strNetworkName = value
         End Set
     End Property
 
@@ -338,26 +338,26 @@ Public Class ScheduleTaskSettings
     ''' <value>The date when the task is last run.</value>
     Public Property LastRunTime() As String
         Get
-            Return CType(strLastRunTime, String)
+            Return strLastRunTime
         End Get
         Set(ByVal value As String)
-            strLastRunTime = CType(value, String)
+            strLastRunTime = value
         End Set
     End Property
     Public Property IdleInterval() As String
         Get
-            Return CType(strIdleInterval, String)
+            Return strIdleInterval
         End Get
         Set(ByVal value As String)
-            strIdleInterval = CType(value, String)
+            strIdleInterval = value
         End Set
     End Property
     Public Property DeleteTaskExpiredDuration() As String
         Get
-            Return CType(strDeleteTaskExpiredDuration, String)
+            Return strDeleteTaskExpiredDuration
         End Get
         Set(ByVal value As String)
-            strDeleteTaskExpiredDuration = CType(value, String)
+            strDeleteTaskExpiredDuration = value
         End Set
     End Property
     ''' <summary>
@@ -376,7 +376,7 @@ Public Class ScheduleTaskSettings
     End Property
     Public ReadOnly Property CurrentState() As String
         Get
-            Return CType(strCurrentState, String)
+            Return strCurrentState
         End Get
     End Property
     Public Property TaskInstance() As ScheduleTaskMultipleInstance
@@ -413,91 +413,91 @@ Public Class ScheduleTaskSettings
     End Property
     Public Property WakeToRun() As Boolean
         Get
-            Return CType(_blnWakeToRun, Boolean)
+            Return _blnWakeToRun
         End Get
         Set(ByVal value As Boolean)
-            _blnWakeToRun = CType(value, Boolean)
+            _blnWakeToRun = value
         End Set
     End Property
 
     Public Property StopIfGoingOnBatteries() As Boolean
         Get
-            Return CType(_blnStopIfGoingOnBatteries, Boolean)
+            Return _blnStopIfGoingOnBatteries
         End Get
         Set(ByVal value As Boolean)
-            _blnStopIfGoingOnBatteries = CType(value, Boolean)
+            _blnStopIfGoingOnBatteries = value
         End Set
     End Property
     Public Property StopOnIdleEnd() As Boolean
         Get
-            Return CType(_blnStopOnIdleEnd, Boolean)
+            Return _blnStopOnIdleEnd
         End Get
         Set(ByVal value As Boolean)
-            _blnStopOnIdleEnd = CType(value, Boolean)
+            _blnStopOnIdleEnd = value
         End Set
     End Property
     Public Property RunOnlyOnNetworkAvailable() As Boolean
         Get
-            Return CType(_blnRunOnlyOnNetworkAvailable, Boolean)
+            Return _blnRunOnlyOnNetworkAvailable
         End Get
         Set(ByVal value As Boolean)
-            _blnRunOnlyOnNetworkAvailable = CType(value, Boolean)
+            _blnRunOnlyOnNetworkAvailable = value
         End Set
     End Property
     Public Property RunHighestPrivileges() As Boolean
         Get
-            Return CType(_blnRunHighestPrivileges, Boolean)
+            Return _blnRunHighestPrivileges
         End Get
         Set(ByVal value As Boolean)
-            _blnRunHighestPrivileges = CType(value, Boolean)
+            _blnRunHighestPrivileges = value
         End Set
     End Property
     Public Property IsStopTaskLongExec() As Boolean
         Get
-            Return CType(_blnIsStopTaskLongExec, Boolean)
+            Return _blnIsStopTaskLongExec
         End Get
         Set(ByVal value As Boolean)
-            _blnIsStopTaskLongExec = CType(value, Boolean)
+            _blnIsStopTaskLongExec = value
         End Set
     End Property
     Public Property IsDeleteTaskAfterExpires() As Boolean
         Get
-            Return CType(_blnIsDeleteTaskAfterExpires, Boolean)
+            Return _blnIsDeleteTaskAfterExpires
         End Get
         Set(ByVal value As Boolean)
-            _blnIsDeleteTaskAfterExpires = CType(value, Boolean)
+            _blnIsDeleteTaskAfterExpires = value
         End Set
     End Property
     Public Property IsRepeatTask() As Boolean
         Get
-            Return CType(_blnIsRepeatTask, Boolean)
+            Return _blnIsRepeatTask
         End Get
         Set(ByVal value As Boolean)
-            _blnIsRepeatTask = CType(value, Boolean)
+            _blnIsRepeatTask = value
         End Set
     End Property
     Public Property IsStartTaskAfterMissed() As Boolean
         Get
-            Return CType(_blnIsStartTaskAfterMissed, Boolean)
+            Return _blnIsStartTaskAfterMissed
         End Get
         Set(ByVal value As Boolean)
-            _blnIsStartTaskAfterMissed = CType(value, Boolean)
+            _blnIsStartTaskAfterMissed = value
         End Set
     End Property
     Public Property IdleRestart() As Boolean
         Get
-            Return CType(_blnIdleRestart, Boolean)
+            Return _blnIdleRestart
         End Get
         Set(ByVal value As Boolean)
-            _blnIdleRestart = CType(value, Boolean)
+            _blnIdleRestart = value
         End Set
     End Property
     Public Property IsRunOnIdleOnly() As Boolean
         Get
-            Return CType(_blnIsRunOnIdleOnly, Boolean)
+            Return _blnIsRunOnIdleOnly
         End Get
         Set(ByVal value As Boolean)
-            _blnIsRunOnIdleOnly = CType(value, Boolean)
+            _blnIsRunOnIdleOnly = value
         End Set
     End Property
     ''' <summary>
@@ -506,66 +506,66 @@ Public Class ScheduleTaskSettings
     ''' </summary>
     Public Property DisallowStartIfOnBatteries() As Boolean
         Get
-            Return CType(_blnAllowStartIfonBatteries, Boolean)
+            Return _blnAllowStartIfonBatteries
         End Get
         Set(ByVal value As Boolean)
-            _blnAllowStartIfonBatteries = CType(value, Boolean)
+            _blnAllowStartIfonBatteries = value
         End Set
     End Property
     Public Property AllowDemandOnStart() As Boolean
         Get
-            Return CType(_blnAllowDemandOnStart, Boolean)
+            Return _blnAllowDemandOnStart
         End Get
         Set(ByVal value As Boolean)
-            _blnAllowDemandOnStart = CType(value, Boolean)
+            _blnAllowDemandOnStart = value
         End Set
     End Property
     Public Property Password() As String
         Get
-            Return CType(mstrPassword, String)
+            Return mstrPassword
         End Get
         Set(ByVal value As String)
-            mstrPassword = CType(value, String)
+            mstrPassword = value
         End Set
     End Property
     Public Property Author() As String
         Get
-            Return CType(mstrAuthor, String)
+            Return mstrAuthor
         End Get
         Set(ByVal value As String)
-            mstrAuthor = CType(value, String)
+            mstrAuthor = value
         End Set
     End Property
     Public Property StartDateTime() As String
         Get
-            Return CType(mstrStartDateTime, String)
+            Return mstrStartDateTime
         End Get
         Set(ByVal value As String)
-            mstrStartDateTime = CType(value, String)
+            mstrStartDateTime = value
         End Set
     End Property
     Public Property EndDateTime() As String
         Get
-            Return CType(mstrEndDateTime, String)
+            Return mstrEndDateTime
         End Get
         Set(ByVal value As String)
-            mstrEndDateTime = CType(value, String)
+            mstrEndDateTime = value
         End Set
     End Property
     Public Property EnableSchedule() As Boolean
         Get
-            Return CType(mblnEnableSchedule, Boolean)
+            Return mblnEnableSchedule
         End Get
         Set(ByVal value As Boolean)
-            mblnEnableSchedule = CType(value, Boolean)
+            mblnEnableSchedule = value
         End Set
     End Property
     Public Property RunOnlyWhenUserIsLoggedOn() As Boolean
         Get
-            Return CType(blnRunOnlyWhereUserIsLoggedOn, Boolean)
+            Return blnRunOnlyWhereUserIsLoggedOn
         End Get
         Set(ByVal value As Boolean)
-            blnRunOnlyWhereUserIsLoggedOn = CType(value, Boolean)
+            blnRunOnlyWhereUserIsLoggedOn = value
         End Set
     End Property
     Public Property Triggers() As List(Of ScheduleTrigger)
@@ -578,26 +578,26 @@ Public Class ScheduleTaskSettings
     End Property
     Public Property DoNotStorePassword() As Boolean
         Get
-            Return CType(blnDoNotStorePassword, Boolean)
+            Return blnDoNotStorePassword
         End Get
         Set(ByVal value As Boolean)
-            blnDoNotStorePassword = CType(value, Boolean)
+            blnDoNotStorePassword = value
         End Set
     End Property
     Public Property HiddenTask() As Boolean
         Get
-            Return CType(mblnHiddenTask, Boolean)
+            Return mblnHiddenTask
         End Get
         Set(ByVal value As Boolean)
-            mblnHiddenTask = CType(value, Boolean)
+            mblnHiddenTask = value
         End Set
     End Property
     Public Property StopTaskIfStillRunning() As Boolean
         Get
-            Return CType(blnStopTaskIfStillRunning, Boolean)
+            Return blnStopTaskIfStillRunning
         End Get
         Set(ByVal value As Boolean)
-            blnStopTaskIfStillRunning = CType(value, Boolean)
+            blnStopTaskIfStillRunning = value
         End Set
     End Property
 #End Region
@@ -749,19 +749,19 @@ Public Class ScheduleTaskSettings
             ' RunLevel and RunOnlyIfIdle are written only when True; otherwise the empty
             ' definition's default stays.
             If Me.RunHighestPrivileges Then objtaskDefinition.Principal.RunLevel = TaskScheduler._TASK_RUNLEVEL.TASK_RUNLEVEL_HIGHEST
-            objtaskDefinition.RegistrationInfo.Description = CType(Me.ScheduleTaskDescription, String)
-            objtaskDefinition.RegistrationInfo.Author = CType(Me.Author, String)
-            objtaskDefinition.Settings.Enabled = CType(Me.EnableSchedule, Boolean)
+            objtaskDefinition.RegistrationInfo.Description = Me.ScheduleTaskDescription
+            objtaskDefinition.RegistrationInfo.Author = Me.Author
+            objtaskDefinition.Settings.Enabled = Me.EnableSchedule
             objtaskDefinition.Settings.Hidden = Me.HiddenTask
-            If Me.IsRunOnIdleOnly Then objtaskDefinition.Settings.RunOnlyIfIdle = CType(Me.IsRunOnIdleOnly, Boolean)
+            If Me.IsRunOnIdleOnly Then objtaskDefinition.Settings.RunOnlyIfIdle = Me.IsRunOnIdleOnly
 
             ' Idle settings are written only when IdleInterval is non-empty. A Nothing
             ' IdleWaitTimeOut then becomes "" through GetDurationFormat.
             If Not String.IsNullOrEmpty(Me.IdleInterval) Then
                 Dim objIdleSetting As TaskScheduler.IIdleSettings = objtaskDefinition.Settings.IdleSettings
                 objIdleSetting.IdleDuration = CType(Me.GetDurationFormat(Me.IdleInterval), String)
-                objIdleSetting.StopOnIdleEnd = CType(Me.StopOnIdleEnd, Boolean)
-                objIdleSetting.RestartOnIdle = CType(Me.IdleRestart, Boolean)
+                objIdleSetting.StopOnIdleEnd = Me.StopOnIdleEnd
+                objIdleSetting.RestartOnIdle = Me.IdleRestart
                 objIdleSetting.WaitTimeout = CType(Me.GetDurationFormat(Me.IdleWaitTimeOut), String)
             End If
             If Me.AllowDemandOnStart Then
@@ -772,7 +772,7 @@ Public Class ScheduleTaskSettings
             If Me.IsDeleteTaskAfterExpires Then objtaskDefinition.Settings.DeleteExpiredTaskAfter = Me.GetDurationFormat(Me.DeleteTaskExpiredDuration)
             If Me.IsRepeatTask Then
                 If Not String.IsNullOrEmpty(Me.RepeatInterval) Then objtaskDefinition.Settings.RestartInterval = CType(Me.GetDurationFormat(Me.RepeatInterval), String)
-                objtaskDefinition.Settings.RestartCount = CType(Me.RestartCount, Integer)
+                objtaskDefinition.Settings.RestartCount = Me.RestartCount
             End If
             If Me.IsStopTaskLongExec Then
                 If Not String.IsNullOrEmpty(Me.StopTaskLongExecTime) Then
@@ -780,8 +780,8 @@ Public Class ScheduleTaskSettings
                 End If
             End If
             If Me.RunOnlyOnNetworkAvailable Then
-                objtaskDefinition.Settings.RunOnlyIfNetworkAvailable = CType(Me.RunOnlyOnNetworkAvailable, Boolean)
-                If Not String.IsNullOrEmpty(Me.NetworkName) Then objtaskDefinition.Settings.NetworkSettings.Name = CType(Me.NetworkName, String)
+                objtaskDefinition.Settings.RunOnlyIfNetworkAvailable = Me.RunOnlyOnNetworkAvailable
+                If Not String.IsNullOrEmpty(Me.NetworkName) Then objtaskDefinition.Settings.NetworkSettings.Name = Me.NetworkName
             End If
             objtaskDefinition.Settings.StartWhenAvailable = Me.IsStartTaskAfterMissed
             ' Compatibility is fixed at V2_1 whatever triggers and actions are configured.
@@ -940,14 +940,14 @@ Public Class ScheduleTaskSettings
                 Dim strConversionFormat As String = ""
                 strDelayCount = objScheduleTrigger.DelayStartCount
                 strConversionFormat = GetDurationFormat(strDelayCount)
-                If Not String.IsNullOrEmpty(strConversionFormat) Then objTrigger.RandomDelay = CType(strConversionFormat, String)
+                If Not String.IsNullOrEmpty(strConversionFormat) Then objTrigger.RandomDelay = strConversionFormat
             End If
             If objScheduleTrigger.IsStopLongerRun Then
                 Dim strStopTaskLongerExecTime As String = ""
                 Dim strFmtTaskLongerExecTime As String = ""
                 strStopTaskLongerExecTime = objScheduleTrigger.StopTaskTimeLimit
                 strFmtTaskLongerExecTime = GetDurationFormat(strStopTaskLongerExecTime)
-                If Not String.IsNullOrEmpty(strFmtTaskLongerExecTime) Then objTrigger.ExecutionTimeLimit = CType(strFmtTaskLongerExecTime, String)
+                If Not String.IsNullOrEmpty(strFmtTaskLongerExecTime) Then objTrigger.ExecutionTimeLimit = strFmtTaskLongerExecTime
             End If
             If objScheduleTrigger.IsRepeated Then
                 Dim objTaskRepetition As TaskScheduler.IRepetitionPattern
@@ -967,13 +967,13 @@ Public Class ScheduleTaskSettings
                 ' lasts.
                 strRepeatCount = objScheduleTrigger.RepeatCount
                 strTaskScheduleFmt = GetDurationFormat(strRepeatCount)
-                If Not String.IsNullOrEmpty(strTaskScheduleFmt) Then objTaskRepetition.Interval = CType(strTaskScheduleFmt, String)
+                If Not String.IsNullOrEmpty(strTaskScheduleFmt) Then objTaskRepetition.Interval = strTaskScheduleFmt
 
                 Dim strRepeatDuration As String = ""
                 Dim strTaskDurationFmt As String = ""
                 strRepeatDuration = objScheduleTrigger.RepeatDuration
                 strTaskDurationFmt = GetDurationFormat(strRepeatDuration)
-                If Not String.IsNullOrEmpty(strTaskDurationFmt) Then objTaskRepetition.Duration = CType(strTaskDurationFmt, String)
+                If Not String.IsNullOrEmpty(strTaskDurationFmt) Then objTaskRepetition.Duration = strTaskDurationFmt
             End If
         Catch ex As Exception
         End Try
