@@ -759,10 +759,10 @@ Public Class ScheduleTaskSettings
             ' IdleWaitTimeOut then becomes "" through GetDurationFormat.
             If Not String.IsNullOrEmpty(Me.IdleInterval) Then
                 Dim objIdleSetting As TaskScheduler.IIdleSettings = objtaskDefinition.Settings.IdleSettings
-                objIdleSetting.IdleDuration = CType(Me.GetDurationFormat(Me.IdleInterval), String)
+                objIdleSetting.IdleDuration = Me.GetDurationFormat(Me.IdleInterval)
                 objIdleSetting.StopOnIdleEnd = Me.StopOnIdleEnd
                 objIdleSetting.RestartOnIdle = Me.IdleRestart
-                objIdleSetting.WaitTimeout = CType(Me.GetDurationFormat(Me.IdleWaitTimeOut), String)
+                objIdleSetting.WaitTimeout = Me.GetDurationFormat(Me.IdleWaitTimeOut)
             End If
             If Me.AllowDemandOnStart Then
                 objtaskDefinition.Settings.AllowDemandStart = True  'Allow task to be run on demand
@@ -771,12 +771,12 @@ Public Class ScheduleTaskSettings
             End If
             If Me.IsDeleteTaskAfterExpires Then objtaskDefinition.Settings.DeleteExpiredTaskAfter = Me.GetDurationFormat(Me.DeleteTaskExpiredDuration)
             If Me.IsRepeatTask Then
-                If Not String.IsNullOrEmpty(Me.RepeatInterval) Then objtaskDefinition.Settings.RestartInterval = CType(Me.GetDurationFormat(Me.RepeatInterval), String)
+                If Not String.IsNullOrEmpty(Me.RepeatInterval) Then objtaskDefinition.Settings.RestartInterval = Me.GetDurationFormat(Me.RepeatInterval)
                 objtaskDefinition.Settings.RestartCount = Me.RestartCount
             End If
             If Me.IsStopTaskLongExec Then
                 If Not String.IsNullOrEmpty(Me.StopTaskLongExecTime) Then
-                    objtaskDefinition.Settings.ExecutionTimeLimit = CType(Me.GetDurationFormat(Me.StopTaskLongExecTime), String)
+                    objtaskDefinition.Settings.ExecutionTimeLimit = Me.GetDurationFormat(Me.StopTaskLongExecTime)
                 End If
             End If
             If Me.RunOnlyOnNetworkAvailable Then
@@ -817,61 +817,61 @@ Public Class ScheduleTaskSettings
                     ' then ends it.
                     Dim objCreateTrigger As Object = objTriggerCollection.Create(CType(MapTriggerType(trigger.ScheduleRunType), TaskScheduler._TASK_TRIGGER_TYPE2))
                     If trigger.ScheduleRunType = ScheduleTaskRunType.RunMonthlyDayOfWeek Then
-                        objCreateTrigger.Enabled = CType(trigger.EnableSchedule, Boolean)
+                        objCreateTrigger.Enabled = trigger.EnableSchedule
                         ' Start boundaries use DateTimeFormatExpectedByCOM, which writes no zone
                         ' offset.
-                        objCreateTrigger.StartBoundary = CType(trigger.StartDateTime.ToString(DateTimeFormatExpectedByCOM), String)
-                        objCreateTrigger.MonthsOfYear = CType(Me.CalculateSelectedMonths(trigger.SelectedMonths), Integer)
-                        objCreateTrigger.WeeksOfMonth = CType(Me.CalculateSelectedWeekPart(trigger.SelectedWeekParts), Integer)
+                        objCreateTrigger.StartBoundary = trigger.StartDateTime.ToString(DateTimeFormatExpectedByCOM)
+                        objCreateTrigger.MonthsOfYear = Me.CalculateSelectedMonths(trigger.SelectedMonths)
+                        objCreateTrigger.WeeksOfMonth = Me.CalculateSelectedWeekPart(trigger.SelectedWeekParts)
                         If Not IsNothing(trigger.SelectedWeekParts) AndAlso trigger.SelectedWeekParts.ToLower.Contains("last") Then objCreateTrigger.RunOnLastWeekOfMonth = True
-                        objCreateTrigger.DaysOfWeek = CType(Me.CalculateSelectedWeek(trigger.SelectedWeekDays), Integer)
+                        objCreateTrigger.DaysOfWeek = Me.CalculateSelectedWeek(trigger.SelectedWeekDays)
                         Me.ConfigureAdvancedTriggerSettings(objCreateTrigger, trigger)
                     ElseIf trigger.ScheduleRunType = ScheduleTaskRunType.RunAtStartup Then
-                        objCreateTrigger.StartBoundary = CType(trigger.StartDateTime.ToString(DateTimeFormatExpectedByCOM), String)
+                        objCreateTrigger.StartBoundary = trigger.StartDateTime.ToString(DateTimeFormatExpectedByCOM)
                         Me.ConfigureAdvancedTriggerSettings(objCreateTrigger, trigger)
-                        objCreateTrigger.Enabled = CType(trigger.EnableSchedule, Boolean)
+                        objCreateTrigger.Enabled = trigger.EnableSchedule
                     ElseIf trigger.ScheduleRunType = ScheduleTaskRunType.RunAtLogon Then
-                        objCreateTrigger.StartBoundary = CType(trigger.StartDateTime.ToString(DateTimeFormatExpectedByCOM), String)
+                        objCreateTrigger.StartBoundary = trigger.StartDateTime.ToString(DateTimeFormatExpectedByCOM)
                         Me.ConfigureAdvancedTriggerSettings(objCreateTrigger, trigger)
-                        objCreateTrigger.Enabled = CType(trigger.EnableSchedule, Boolean)
+                        objCreateTrigger.Enabled = trigger.EnableSchedule
                     ElseIf trigger.ScheduleRunType = ScheduleTaskRunType.RunDaily Then
-                        objCreateTrigger.Enabled = CType(trigger.EnableSchedule, Boolean)
-                        objCreateTrigger.StartBoundary = CType(trigger.StartDateTime.ToString(DateTimeFormatExpectedByCOM), String)
+                        objCreateTrigger.Enabled = trigger.EnableSchedule
+                        objCreateTrigger.StartBoundary = trigger.StartDateTime.ToString(DateTimeFormatExpectedByCOM)
                         objCreateTrigger.DaysInterval = trigger.DaysInterval
                         Me.ConfigureAdvancedTriggerSettings(objCreateTrigger, trigger)
                     ElseIf trigger.ScheduleRunType = ScheduleTaskRunType.RunMonthly Then
-                        objCreateTrigger.Enabled = CType(trigger.EnableSchedule, Boolean)
-                        objCreateTrigger.StartBoundary = CType(trigger.StartDateTime.ToString(DateTimeFormatExpectedByCOM), String)
+                        objCreateTrigger.Enabled = trigger.EnableSchedule
+                        objCreateTrigger.StartBoundary = trigger.StartDateTime.ToString(DateTimeFormatExpectedByCOM)
                         objCreateTrigger.MonthsOfYear = Me.CalculateSelectedMonths(trigger.SelectedMonths)
                         objCreateTrigger.DaysOfMonth = Me.GetDayOfMonths(trigger.DaysOfMonth.ToString)
                         Me.ConfigureAdvancedTriggerSettings(objCreateTrigger, trigger)
                     ElseIf trigger.ScheduleRunType = ScheduleTaskRunType.RunOnce Then
-                        objCreateTrigger.Enabled = CType(trigger.EnableSchedule, Boolean)
-                        objCreateTrigger.StartBoundary = CType(trigger.StartDateTime.ToString(DateTimeFormatExpectedByCOM), String)
+                        objCreateTrigger.Enabled = trigger.EnableSchedule
+                        objCreateTrigger.StartBoundary = trigger.StartDateTime.ToString(DateTimeFormatExpectedByCOM)
                         Me.ConfigureAdvancedTriggerSettings(objCreateTrigger, trigger)
                     ElseIf trigger.ScheduleRunType = ScheduleTaskRunType.RunWeekly Then
-                        objCreateTrigger.Enabled = CType(trigger.EnableSchedule, Boolean)
-                        objCreateTrigger.StartBoundary = CType(trigger.StartDateTime.ToString(DateTimeFormatExpectedByCOM), String)
+                        objCreateTrigger.Enabled = trigger.EnableSchedule
+                        objCreateTrigger.StartBoundary = trigger.StartDateTime.ToString(DateTimeFormatExpectedByCOM)
                         objCreateTrigger.WeeksInterval = trigger.WeeksInterval
-                        objCreateTrigger.DaysOfWeek = CType(Me.CalculateSelectedWeek(trigger.SelectedWeekDays), Integer)
+                        objCreateTrigger.DaysOfWeek = Me.CalculateSelectedWeek(trigger.SelectedWeekDays)
                         Me.ConfigureAdvancedTriggerSettings(objCreateTrigger, trigger)
                     ElseIf trigger.ScheduleRunType = ScheduleTaskRunType.RunOnIdle Then
-                        objCreateTrigger.Enabled = CType(trigger.EnableSchedule, Boolean)
-                        objCreateTrigger.StartBoundary = CType(trigger.StartDateTime.ToString(DateTimeFormatExpectedByCOM), String)
+                        objCreateTrigger.Enabled = trigger.EnableSchedule
+                        objCreateTrigger.StartBoundary = trigger.StartDateTime.ToString(DateTimeFormatExpectedByCOM)
                         Me.ConfigureAdvancedTriggerSettings(objCreateTrigger, trigger)
                     ElseIf trigger.ScheduleRunType = ScheduleTaskRunType.RunOnCreationORModification Then
-                        objCreateTrigger.Enabled = CType(trigger.EnableSchedule, Boolean)
-                        objCreateTrigger.StartBoundary = CType(trigger.StartDateTime.ToString(DateTimeFormatExpectedByCOM), String)
+                        objCreateTrigger.Enabled = trigger.EnableSchedule
+                        objCreateTrigger.StartBoundary = trigger.StartDateTime.ToString(DateTimeFormatExpectedByCOM)
                         Me.ConfigureAdvancedTriggerSettings(objCreateTrigger, trigger)
                     ElseIf trigger.ScheduleRunType = ScheduleTaskRunType.RunOnSessionChangeState Then
-                        objCreateTrigger.Enabled = CType(trigger.EnableSchedule, Boolean)
-                        objCreateTrigger.StartBoundary = CType(trigger.StartDateTime.ToString(DateTimeFormatExpectedByCOM), String)
+                        objCreateTrigger.Enabled = trigger.EnableSchedule
+                        objCreateTrigger.StartBoundary = trigger.StartDateTime.ToString(DateTimeFormatExpectedByCOM)
                         If trigger.IsSpecificUser Then objCreateTrigger.UserId = trigger.UserId
                         objCreateTrigger.StateChange = trigger.SessionStateChange
                         Me.ConfigureAdvancedTriggerSettings(objCreateTrigger, trigger)
                     End If
                     ' EndBoundary applies to every trigger type, but only when DoesExpires is set.
-                    If trigger.DoesExpires Then objCreateTrigger.EndBoundary = CType(trigger.EndDateTime.ToString(DateTimeFormatExpectedByCOM), String)
+                    If trigger.DoesExpires Then objCreateTrigger.EndBoundary = trigger.EndDateTime.ToString(DateTimeFormatExpectedByCOM)
                 Next
             End With
         Catch ex As Exception
@@ -896,20 +896,20 @@ Public Class ScheduleTaskSettings
                 If Actions.ActionType = ScheduleTaskActionType.ExecAction Then
                     objTaskAction = objActionCollection.Create(TaskScheduler._TASK_ACTION_TYPE.TASK_ACTION_EXEC)
                     objExecAction = CType(objTaskAction, TaskScheduler.IExecAction)
-                    objExecAction.Path = CType(Actions.ScheduleTaskRunnerAbsolutePath, String)
-                    objExecAction.Arguments = CType(Actions.ScheduleTaskRunnerArguments, String)
+                    objExecAction.Path = Actions.ScheduleTaskRunnerAbsolutePath
+                    objExecAction.Arguments = Actions.ScheduleTaskRunnerArguments
                 ElseIf Actions.ActionType = ScheduleTaskActionType.EmailAction Then
                     objTaskAction = objActionCollection.Create(TaskScheduler._TASK_ACTION_TYPE.TASK_ACTION_SEND_EMAIL)
                     objEmailAction = CType(objTaskAction, TaskScheduler.IEmailAction)
                     objEmailAction.Server = Actions.SMTPServer
-                    objEmailAction.To = CType(Actions.MailTo, String)
-                    objEmailAction.From = CType(Actions.MailFrom, String)
+                    objEmailAction.To = Actions.MailTo
+                    objEmailAction.From = Actions.MailFrom
                     ' Body and Subject are set whenever they are not Nothing, even when empty. Cc
                     ' and Bcc are set only when non-empty.
-                    If Not IsNothing(Actions.MailBody) Then objEmailAction.Body = CType(Actions.MailBody, String)
-                    If Not IsNothing(Actions.MailSubject) Then objEmailAction.Subject = CType(Actions.MailSubject, String)
-                    If Not IsNothing(Actions.MailBCC) And Not String.IsNullOrEmpty(Actions.MailBCC) Then objEmailAction.Bcc = CType(Actions.MailBCC, String)
-                    If Not IsNothing(Actions.MailCC) And Not String.IsNullOrEmpty(Actions.MailCC) Then objEmailAction.Cc = CType(Actions.MailCC, String)
+                    If Not IsNothing(Actions.MailBody) Then objEmailAction.Body = Actions.MailBody
+                    If Not IsNothing(Actions.MailSubject) Then objEmailAction.Subject = Actions.MailSubject
+                    If Not IsNothing(Actions.MailBCC) And Not String.IsNullOrEmpty(Actions.MailBCC) Then objEmailAction.Bcc = Actions.MailBCC
+                    If Not IsNothing(Actions.MailCC) And Not String.IsNullOrEmpty(Actions.MailCC) Then objEmailAction.Cc = Actions.MailCC
                     If Not IsNothing(Actions.MailAttachment) Then
                         ' Attachments are set only for a non-empty list, copied into the array the
                         ' COM property takes.
@@ -918,8 +918,8 @@ Public Class ScheduleTaskSettings
                 ElseIf Actions.ActionType = ScheduleTaskActionType.MessageAction Then
                     objTaskAction = objActionCollection.Create(TaskScheduler._TASK_ACTION_TYPE.TASK_ACTION_SHOW_MESSAGE)
                     objMessageAction = CType(objTaskAction, TaskScheduler.IShowMessageAction)
-                    objMessageAction.MessageBody = CType(Actions.MessageBody, String)
-                    objMessageAction.Title = CType(Actions.MessageTitle, String)
+                    objMessageAction.MessageBody = Actions.MessageBody
+                    objMessageAction.Title = Actions.MessageTitle
                 End If
             Next
         Catch ex As Exception
@@ -955,9 +955,9 @@ Public Class ScheduleTaskSettings
                 ' Either the task-wide flag or the trigger's own StopTaskIfStillRunning turns
                 ' StopAtDurationEnd on.
                 If Me.StopTaskIfStillRunning Or objScheduleTrigger.StopTaskIfStillRunning Then
-                    objTaskRepetition.StopAtDurationEnd = CType(True, Boolean)
+                    objTaskRepetition.StopAtDurationEnd = True
                 Else
-                    objTaskRepetition.StopAtDurationEnd = CType(False, Boolean)
+                    objTaskRepetition.StopAtDurationEnd = False
                 End If
 
                 Dim strRepeatCount As String = ""
@@ -1002,17 +1002,17 @@ Public Class ScheduleTaskSettings
                 ' the trailing "s" of "Minutes" inside the result.
                 strtempVariable = strFormat.Replace("Minutes", "")
                 strtempVariable = strtempVariable.Replace("Minute", "")
-                strReturnValue = CType("PT" & strtempVariable.Trim(" "c) & "M", String)
+                strReturnValue = "PT" & strtempVariable.Trim(" "c) & "M"
             ElseIf strFormat.Contains("Hours") Or strFormat.Contains("Hour") Then
                 strtempVariable = strFormat.Replace("Hours", "")
                 strtempVariable = strtempVariable.Replace("Hour", "")
-                strReturnValue = CType("PT" & strtempVariable.Trim(" "c) & "H", String)
+                strReturnValue = "PT" & strtempVariable.Trim(" "c) & "H"
             ElseIf strFormat.Contains("Days") Or strFormat.Contains("Day") Then
                 strtempVariable = strFormat.Replace("Days", "")
                 strtempVariable = strtempVariable.Replace("Day", "")
                 ' Days sit before the "T" separator in an XSD duration, so this branch uses "P"
                 ' where hours and minutes use "PT".
-                strReturnValue = CType("P" & strtempVariable.Trim(" "c) & "D", String)
+                strReturnValue = "P" & strtempVariable.Trim(" "c) & "D"
             End If
         Catch ex As Exception
         End Try
