@@ -269,39 +269,39 @@ Namespace SoapServices
                     Dim templates As XmlNodeList = sp2013Webs.GetListTemplates().ChildNodes
                     Dim pattern As String = String.Empty
                     Dim Template As XmlNode
-                    Dim internalName As String = String.Empty
-                    Dim [Type] As String = String.Empty
+                    Dim templateType As String = String.Empty
+                    Dim displayName As String = String.Empty
+                    Dim templateName As String = String.Empty
+                    Dim featureId As String = String.Empty
                     Dim baseType As String = String.Empty
-                    Dim contentType As String = String.Empty
-                    Dim typeName As String = String.Empty
 
                     For Each Template In templates
-                        internalName = String.Empty
-                        [Type] = String.Empty
+                        templateType = String.Empty
+                        displayName = String.Empty
+                        templateName = String.Empty
+                        featureId = String.Empty
                         baseType = String.Empty
-                        contentType = String.Empty
-                        typeName = String.Empty
-                        If Template.Attributes(Resources.OnQuickLaunchAttribute) IsNot Nothing Then
-                            internalName = Template.Attributes(Resources.OnQuickLaunchAttribute).Value
+                        If Template.Attributes(Resources.TypeAttribute) IsNot Nothing Then
+                            templateType = Template.Attributes(Resources.TypeAttribute).Value
+                        End If
+
+                        If Template.Attributes(Resources.DisplayNameAttribute) IsNot Nothing Then
+                            displayName = Template.Attributes(Resources.DisplayNameAttribute).Value
                         End If
 
                         If Template.Attributes(Resources.NameAttribute) IsNot Nothing Then
-                            [Type] = Template.Attributes(Resources.NameAttribute).Value
+                            templateName = Template.Attributes(Resources.NameAttribute).Value
                         End If
-
-                        If Template.Attributes(Resources.TypeAttribute) IsNot Nothing Then
-                            baseType = Template.Attributes(Resources.TypeAttribute).Value
+                        If Template.Attributes(Resources.BaseTypeAttribute) IsNot Nothing Then
+                            baseType = Template.Attributes(Resources.BaseTypeAttribute).Value
                         End If
-                        If Template.Attributes(Resources.SecurityBitsAttribute) IsNot Nothing Then
-                            typeName = Template.Attributes(Resources.SecurityBitsAttribute).Value
-                        End If
-                        If Template.Attributes(Resources.DisplayNameAttribute) IsNot Nothing Then
-                            contentType = Template.Attributes(Resources.DisplayNameAttribute).Value
+                        If Template.Attributes(Resources.FeatureIdAttribute) IsNot Nothing Then
+                            featureId = Template.Attributes(Resources.FeatureIdAttribute).Value
                         End If
 
                         ' CInt throws on an empty or non-numeric value. The Catch then logs and
                         ' returns Nothing for the whole list, not the templates read so far.
-                        templatesResult.Add(New RequestManagement.ListTemplate(CInt(internalName), [Type], baseType, typeName, contentType))
+                        templatesResult.Add(New RequestManagement.ListTemplate(CInt(templateType), displayName, templateName, baseType, featureId))
                     Next
                     Return templatesResult
                 Catch ex As Exception
