@@ -892,6 +892,21 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
             End If
         End Sub
 
+        ''' <summary>
+        ''' Closes a request stream that a failed post left open; a failing close is logged under
+        ''' the post's message id.
+        ''' </summary>
+        Private Shared Sub CloseRequestStream(ByRef requestStream As Stream, messageId As String)
+            If requestStream IsNot Nothing Then
+                Try
+                    requestStream.Close()
+                Catch ex As Exception
+                    LogService.ActiveLogWriter.WriteError(Guid.Empty, UtilitiesLogClass, messageId, ex.Message)
+                End Try
+                requestStream = Nothing
+            End If
+        End Sub
+
         Private Function XmlHtml(siteUrl As String, doclistMethod As String, requestText As String) As HttpWebResponse
             Dim requestUri As New StringBuilder()
             Dim postBytes As Byte()
@@ -946,14 +961,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                 xmlResponse = ex.Message
 
             Finally
-                If requestStream IsNot Nothing Then
-                    Try
-                        requestStream.Close()
-                    Catch ex As Exception
-                        LogService.ActiveLogWriter.WriteError(Guid.Empty, UtilitiesLogClass, RpcRequestManager_XmlHtml1, ex.Message)
-                    End Try
-                    requestStream = Nothing
-                End If
+                CloseRequestStream(requestStream, RpcRequestManager_XmlHtml1)
                 htmlRequest = Nothing
             End Try
             ' Returned open for the caller to read and close. It is Nothing on failure, with the
@@ -1125,14 +1133,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                 serverRegResponse = False
             Finally
 
-                If requestStream IsNot Nothing Then
-                    Try
-                        requestStream.Close()
-                    Catch ex As Exception
-                        LogService.ActiveLogWriter.WriteError(Guid.Empty, UtilitiesLogClass, RpcRequestManager_XmlHtml1, ex.Message)
-                    End Try
-                    requestStream = Nothing
-                End If
+                CloseRequestStream(requestStream, RpcRequestManager_XmlHtml1)
                 If reader IsNot Nothing Then
                     reader.Close()
                     reader.Dispose()
@@ -1253,14 +1254,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                     LogService.ActiveLogWriter.WriteError(Guid.Empty, UtilitiesLogClass, RpcRequestManager_XmlHtml3, ex.Message)
                 Finally
 
-                    If requestStream IsNot Nothing Then
-                        Try
-                            requestStream.Close()
-                        Catch ex As Exception
-                            LogService.ActiveLogWriter.WriteError(Guid.Empty, UtilitiesLogClass, RpcRequestManager_XmlHtml3, ex.Message)
-                        End Try
-                        requestStream = Nothing
-                    End If
+                    CloseRequestStream(requestStream, RpcRequestManager_XmlHtml3)
                     If reader IsNot Nothing Then
                         reader.Close()
                         reader.Dispose()
@@ -1379,14 +1373,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
 
             Finally
 
-                If requestStream IsNot Nothing Then
-                    Try
-                        requestStream.Close()
-                    Catch ex As Exception
-                        LogService.ActiveLogWriter.WriteError(Guid.Empty, UtilitiesLogClass, RpcRequestManager_XmlHtml2, ex.Message)
-                    End Try
-                    requestStream = Nothing
-                End If
+                CloseRequestStream(requestStream, RpcRequestManager_XmlHtml2)
                 If reader IsNot Nothing Then
                     reader.Close()
                     reader.Dispose()
