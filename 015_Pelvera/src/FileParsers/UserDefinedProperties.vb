@@ -145,7 +145,7 @@ Namespace FileParsers
                                 If [Enum].IsDefined(GetType(XmlDocumentType), LCase(IO.Path.GetExtension(mFilePath)).TrimStart("."c)) Then
                                         Return ReadXmlBasedDocument(mFilePath).Count
                                 Else
-                                        Return If(GetItem, New Dictionary(Of String, Object)).Count
+                                        Return GetItem.Count
                                 End If
                         End Get
                 End Property
