@@ -1288,7 +1288,7 @@ Partial Public Class SPField
                     Return returnValue
 
                 Catch ex As System.Web.Services.Protocols.SoapException
-                    returnValue = If(ex.Detail Is Nothing, ex.Message, ex.Detail.InnerText) & ErrorMessageKeys.ERR_FETCHING_LOOKUPITEMCOLLECTION_1 & DisplayName & ErrorMessageKeys.ERR_REQ_LOOKUP_PROPERTIES_NULL_GET2 & id & ErrorMessageKeys.ERR_REQ_LOOKUP_PROPERTIES_NULL_GET3
+                    returnValue = FaultText(ex) & ErrorMessageKeys.ERR_FETCHING_LOOKUPITEMCOLLECTION_1 & DisplayName & ErrorMessageKeys.ERR_REQ_LOOKUP_PROPERTIES_NULL_GET2 & id & ErrorMessageKeys.ERR_REQ_LOOKUP_PROPERTIES_NULL_GET3
                     LogService.ActiveLogWriter.WriteError(Guid.Empty, ClassName, MethodName, New String() {returnValue, id, LookupListGuid})
                     Return returnValue
                 Catch ex1 As Exception
@@ -1334,7 +1334,7 @@ Partial Public Class SPField
                 Return returnValue
 
             Catch ex As System.Web.Services.Protocols.SoapException
-                returnValue = If(ex.Detail Is Nothing, ex.Message, ex.Detail.InnerText) & ErrorMessageKeys.ERR_FETCHING_LOOKUPITEMCOLLECTION_1 & DisplayName & ErrorMessageKeys.ERR_REQ_LOOKUP_PROPERTIES_NULL_GET2 & id & ErrorMessageKeys.ERR_REQ_LOOKUP_PROPERTIES_NULL_GET3
+                returnValue = FaultText(ex) & ErrorMessageKeys.ERR_FETCHING_LOOKUPITEMCOLLECTION_1 & DisplayName & ErrorMessageKeys.ERR_REQ_LOOKUP_PROPERTIES_NULL_GET2 & id & ErrorMessageKeys.ERR_REQ_LOOKUP_PROPERTIES_NULL_GET3
                 LogService.ActiveLogWriter.WriteError(Guid.Empty, ClassName, MethodName, New String() {returnValue, id, LookupListGuid})
                 Return returnValue
             Catch ex1 As Exception
@@ -1455,7 +1455,7 @@ Partial Public Class SPField
             Return (returnValue)
 
         Catch ex As System.Web.Services.Protocols.SoapException
-            returnValue = If(ex.Detail Is Nothing, ex.Message, ex.Detail.InnerText) & ErrorMessageKeys.ERR_FETCHING_LOOKUPITEMCOLLECTION_1 & DisplayName & ErrorMessageKeys.ERR_REQ_LOOKUP_PROPERTIES_NULL_GET2 & columnValue & ErrorMessageKeys.ERR_REQ_LOOKUP_PROPERTIES_NULL_GET3
+            returnValue = FaultText(ex) & ErrorMessageKeys.ERR_FETCHING_LOOKUPITEMCOLLECTION_1 & DisplayName & ErrorMessageKeys.ERR_REQ_LOOKUP_PROPERTIES_NULL_GET2 & columnValue & ErrorMessageKeys.ERR_REQ_LOOKUP_PROPERTIES_NULL_GET3
             LogService.ActiveLogWriter.WriteError(Guid.Empty, ClassName, MethodName, New String() {returnValue})
             Return (returnValue)
         Catch ex1 As Exception
@@ -1626,7 +1626,7 @@ Partial Public Class SPField
 
 
         Catch ex As System.Web.Services.Protocols.SoapException
-            strEx = If(ex.Detail Is Nothing, ex.Message, ex.Detail.InnerText) & ErrorMessageKeys.ERR_FETCHING_LOOKUPITEMCOLLECTION_1 & DisplayName & ErrorMessageKeys.ERR_REQ_LOOKUP_PROPERTIES_NULL_GET2 & viewStr & ErrorMessageKeys.ERR_REQ_LOOKUP_PROPERTIES_NULL_GET3
+            strEx = FaultText(ex) & ErrorMessageKeys.ERR_FETCHING_LOOKUPITEMCOLLECTION_1 & DisplayName & ErrorMessageKeys.ERR_REQ_LOOKUP_PROPERTIES_NULL_GET2 & viewStr & ErrorMessageKeys.ERR_REQ_LOOKUP_PROPERTIES_NULL_GET3
             LogService.ActiveLogWriter.WriteError(Guid.Empty, ClassName, MethodName, New String() {strEx})
             Dim xmlEle As XmlElement = DirectCast(ex.Detail.LastChild, XmlElement)
             If (xmlEle IsNot Nothing) Then

@@ -1130,7 +1130,7 @@ Namespace Pelvera.DocKIT.Utilities
                 Integer.TryParse(folderDoc.DocumentElement(StringFormat.DataElement).Attributes(StringFormat.ItemCountAttribute).Value, itemsCount)
             Catch ex As System.Web.Services.Protocols.SoapException
                 itemsCount = 0
-                returnError = If(ex.Detail Is Nothing, ex.Message, ex.Detail.InnerText) & StringFormat.FolderErrorSeparator & Me.FolderUrl & StringFormat.FolderErrorSuffix
+                returnError = FaultText(ex) & StringFormat.FolderErrorSeparator & Me.FolderUrl & StringFormat.FolderErrorSuffix
                 LogService.ActiveLogWriter.WriteError(Guid.Empty, Constants.ComponentID, Constants.FolderItemsError, returnError)
             Catch ex As Exception
                 itemsCount = 0

@@ -301,7 +301,7 @@ Namespace Pelvera.DocKIT.Utilities
                         errorMessage = ConstantString.AnErrorOccurredWhileGettingRoleAssignmentForGroup & loginName & ConstantString.GettingRoleAssignmentForSubsite
                         ' A SoapException carries the server's message in Detail, so that text is
                         ' logged instead of Message.
-                        LogService.ActiveLogWriter.WriteError(Guid.Empty, ConstantString.UserTextStart, ConstantString.ErrorCollectingRoleAssignment, errorMessage, If(ex.Detail Is Nothing, ex.Message, ex.Detail.InnerText))
+                        LogService.ActiveLogWriter.WriteError(Guid.Empty, ConstantString.UserTextStart, ConstantString.ErrorCollectingRoleAssignment, errorMessage, FaultText(ex))
                     Catch ex As Exception
                         errorMessage = ConstantString.AnErrorOccurredWhileGettingRoleAssignmentForGroup & loginName & ConstantString.GettingRoleAssignmentForSubsite
                         LogService.ActiveLogWriter.WriteError(Guid.Empty, ConstantString.UserTextStart, ConstantString.ErrorCollectingRoleAssignment, errorMessage, ex.Message)

@@ -1052,7 +1052,7 @@ Namespace Pelvera.DocKIT.Utilities
                     principals = Nothing
                 Catch ex As System.Web.Services.Protocols.SoapException
                     intID = -1
-                    LogService.ActiveLogWriter.WriteError(Guid.Empty, CommonLog.EnsureUserLog, CommonLog.EventEnsureUser, loginName, If(ex.Detail Is Nothing, ex.Message, ex.Detail.InnerText))
+                    LogService.ActiveLogWriter.WriteError(Guid.Empty, CommonLog.EnsureUserLog, CommonLog.EventEnsureUser, loginName, FaultText(ex))
                 Catch ex As Exception
                     intID = -1
                     LogService.ActiveLogWriter.WriteError(Guid.Empty, CommonLog.EnsureUserLog, CommonLog.EventEnsureUser, loginName, ex.Message)

@@ -20,7 +20,7 @@ Namespace Pelvera.DocKIT.Utilities
             Try
                 workflowManager.StartWorkflow(item.AbsoluteUrl, templateId, workflowParameters)
             Catch sex As SoapException
-                LogService.ActiveLogWriter.WriteError(Guid.Empty, [Enum].EventSource.SPWorkflowManager, [Enum].EventMessage.WorkflowItemInitiationException, item.AbsoluteUrl, If(sex.Detail Is Nothing, sex.Message, sex.Detail.InnerText))
+                LogService.ActiveLogWriter.WriteError(Guid.Empty, [Enum].EventSource.SPWorkflowManager, [Enum].EventMessage.WorkflowItemInitiationException, item.AbsoluteUrl, FaultText(sex))
             Catch ex As Exception
                 LogService.ActiveLogWriter.WriteError(Guid.Empty, [Enum].EventSource.SPWorkflowManager, [Enum].EventMessage.WorkflowStartException, ex.Message)
             End Try

@@ -272,7 +272,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                             Catch ex As SoapException
                                 ' A SOAP failure falls back to the default field list below.
                                 Me._viewFieldsNode = Nothing
-                                LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.ecl, f.hx.Ф, f.hx.emt, If(ex.Detail Is Nothing, ex.Message, ex.Detail.InnerText))
+                                LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.ecl, f.hx.Ф, f.hx.emt, FaultText(ex))
                             Finally
                                 If Me._viewsService IsNot Nothing Then
                                     Me._viewsService.Dispose()
@@ -603,7 +603,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                     Catch ex As SoapException
                         ' A SOAP failure while reading the list is logged, followed by a 10 s
                         ' pause. The steps below still run.
-                        LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.emy, f.hx.Ф, f.hx.eng, If(ex.Detail Is Nothing, ex.Message, ex.Detail.InnerText))
+                        LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.emy, f.hx.Ф, f.hx.eng, FaultText(ex))
                         System.Threading.Thread.Sleep(10000)
                     End Try
 
@@ -1439,7 +1439,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                     roleNode = userGroupService.GetRolesAndPermissionsForSite
                 End If
             Catch ex As SoapException
-                LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.cpu, If(ex.Detail Is Nothing, ex.Message, ex.Detail.InnerText))
+                LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.cpu, FaultText(ex))
             Finally
                 If userGroupService IsNot Nothing Then
                     userGroupService.Dispose()
@@ -1463,7 +1463,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                 Me._requestManager.AssociateCredentialConfiguration(permissionService, webUrl)
                 permissionNode = permissionService.GetPermissionCollection(objectName, f.hx.cps)
             Catch ex As SoapException
-                LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.cpt, If(ex.Detail Is Nothing, ex.Message, ex.Detail.InnerText))
+                LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.cpt, FaultText(ex))
             Finally
                 If permissionService IsNot Nothing Then
                     permissionService.Dispose()
@@ -1518,7 +1518,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                         userNode = CType(userGroupService.GetUserCollectionFromGroup(request.Name), XmlElement)
                 End Select
             Catch ex As SoapException
-                LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.cpn, f.hx.cpo, request.Name, CStr(request.Type), If(ex.Detail Is Nothing, ex.Message, ex.Detail.InnerText))
+                LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.cpn, f.hx.cpo, request.Name, CStr(request.Type), FaultText(ex))
             Finally
                 If userGroupService IsNot Nothing Then
                     userGroupService.Dispose()
@@ -1605,10 +1605,10 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                 Me._requestManager.AssociateCredentialConfiguration(webService, webUrl)
                 webNode = webService.GetWeb(f.hx.cpl)
             Catch ex As SoapException
-                LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.cpm, If(ex.Detail Is Nothing, ex.Message, ex.Detail.InnerText))
+                LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.cpm, FaultText(ex))
                 ' SOAP faults reach the caller as an ApplicationException carrying the fault
                 ' detail text.
-                Throw New ApplicationException(If(ex.Detail Is Nothing, ex.Message, ex.Detail.InnerText))
+                Throw New ApplicationException(FaultText(ex))
             Catch ex As Exception
                 ' Other failures are only logged. webNode then stays Nothing and is still passed
                 ' to SPWeb.
@@ -1646,7 +1646,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                 Me._requestManager.AssociateCredentialConfiguration(viewsService, webUrl)
                 viewNode = CType(viewsService.GetView(listID.ToString, viewId.ToString), XmlElement)
             Catch ex As SoapException
-                LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.cpk, ex.Message, If(ex.Detail Is Nothing, ex.Message, ex.Detail.InnerText), webUrl)
+                LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.cpk, ex.Message, FaultText(ex), webUrl)
             Catch ex As Exception
                 LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.cpk, ex.Message, webUrl)
             Finally
@@ -1676,7 +1676,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                 Me._requestManager.AssociateCredentialConfiguration(webService, webUrl)
                 columnNode = CType(webService.GetColumns, XmlElement)
             Catch ex As SoapException
-                LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.cpj, ex.Message, If(ex.Detail Is Nothing, ex.Message, ex.Detail.InnerText), webUrl)
+                LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.cpj, ex.Message, FaultText(ex), webUrl)
             Catch ex As Exception
                 LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.cpj, ex.Message, webUrl)
             Finally
@@ -1726,7 +1726,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                 Me._requestManager.AssociateCredentialConfiguration(listService, webUrl)
                 fieldNode = CType(listService.GetVersionCollection(listGuid.ToString, CStr(itemId), fieldName), XmlElement)
             Catch ex As SoapException
-                LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.Ө, ex.Message, If(ex.Detail Is Nothing, ex.Message, ex.Detail.InnerText), webUrl, CStr(itemId), fieldName)
+                LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.Ө, ex.Message, FaultText(ex), webUrl, CStr(itemId), fieldName)
             Catch ex As Exception
                 LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.ө, ex.Message, webUrl, CStr(itemId), fieldName)
             Finally
@@ -1768,7 +1768,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                 Try
                     listNode = CType(listService.GetList(listGuid.ToString), XmlElement)
                 Catch ex As SoapException
-                    LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.Ү, ex.Message, If(ex.Detail Is Nothing, ex.Message, ex.Detail.InnerText), listName, listGuid.ToString, f.hx.җ)
+                    LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.Ү, ex.Message, FaultText(ex), listName, listGuid.ToString, f.hx.җ)
                     If retry Then
                         System.Threading.Thread.Sleep(10000)
                         LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.Ү, f.hx.ү)
@@ -1853,7 +1853,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                 End If
 
             Catch ex As SoapException
-                LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.Ү, ex.Message, If(ex.Detail Is Nothing, ex.Message, ex.Detail.InnerText), webUrl, listGuid.ToString)
+                LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.Ү, ex.Message, FaultText(ex), webUrl, listGuid.ToString)
                 If retry Then
                     System.Threading.Thread.Sleep(10000)
                 End If
@@ -1911,7 +1911,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                 listService.UpdateList(listGuid, Nothing, addFields, Nothing, Nothing, Nothing)
 
             Catch ex As SoapException
-                LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.ң, ex.Message, If(ex.Detail Is Nothing, ex.Message, ex.Detail.InnerText), webUrl, listGuid, Nothing)
+                LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.ң, ex.Message, FaultText(ex), webUrl, listGuid, Nothing)
             Finally
                 If listService IsNot Nothing Then
                     listService.Dispose()
@@ -2102,7 +2102,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                     listUrl = Me._listNode.Attributes.Item(f.hx.ѕ).Value
                 End If
             Catch ex As SoapException
-                LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.Җ, ex.Message, If(ex.Detail Is Nothing, ex.Message, ex.Detail.InnerText), listGuid.ToString, f.hx.җ)
+                LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.Җ, ex.Message, FaultText(ex), listGuid.ToString, f.hx.җ)
             Catch ex As Exception
                 LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.Җ, ex.Message, listGuid.ToString, f.hx.Қ)
                 If ex.InnerException IsNot Nothing Then
@@ -2142,7 +2142,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                     End Try
                 Next
             Catch ex As SoapException
-                LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.њ, ex.Message, If(ex.Detail Is Nothing, ex.Message, ex.Detail.InnerText))
+                LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.њ, ex.Message, FaultText(ex))
             Catch ex As Exception
                 LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.њ, ex.Message)
                 Throw New Exception(f.hx.ќ, ex)
@@ -2199,7 +2199,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                 End If
 
             Catch ex As SoapException
-                LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.Ғ, ex.Message, If(ex.Detail Is Nothing, ex.Message, ex.Detail.InnerText), request.Url)
+                LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.Ғ, ex.Message, FaultText(ex), request.Url)
             Catch ex As Exception
                 LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.Ғ, ex.Message, request.Url)
             Finally
@@ -2413,7 +2413,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                 End If
 
             Catch ex As SoapException
-                LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.њ, ex.Message, If(ex.Detail Is Nothing, ex.Message, ex.Detail.InnerText))
+                LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.њ, ex.Message, FaultText(ex))
             Catch ex As Exception
                 LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.њ, ex.Message)
                 ' Non-SOAP failures of the collection read are rethrown wrapped. Failures on
@@ -2446,7 +2446,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                 versionsNode = CType(versionService.GetVersions(request.RelativeUrl), XmlElement)
 
             Catch ex As SoapException
-                LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.н, ex.Message, If(ex.Detail Is Nothing, ex.Message, ex.Detail.InnerText), request.Url, request.RelativeUrl, request.ServerRelativeUrl, CStr(request.ItemID))
+                LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.н, ex.Message, FaultText(ex), request.Url, request.RelativeUrl, request.ServerRelativeUrl, CStr(request.ItemID))
             Catch ex As Exception
                 LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.н, ex.Message, request.Url, request.RelativeUrl, request.ServerRelativeUrl, CStr(request.ItemID))
             Finally
@@ -2901,7 +2901,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                     isActivated = True
                 End If
             Catch ex As SoapException
-                LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.Ч, If(ex.Detail Is Nothing, ex.Message, ex.Detail.InnerText))
+                LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.Ч, FaultText(ex))
             Catch ex As Exception
                 LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.Ц, ex.Message)
             End Try
