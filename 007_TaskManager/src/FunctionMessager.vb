@@ -471,7 +471,7 @@ Public Class FunctionMessager
                     _syntax = My.Resources.FunctionMessager_SUBSTITUTESyntax
                     _secondParameter = My.Resources.FunctionMessager_SUBSTITUTESecondParameter
                     _thirdParameter = My.Resources.FunctionMessager_SUBSTITUTEThirdParameter
-                    _fourthParameter = My.Resources.FunctionMessager_SUBSTITUTEThirdParameter
+                    _fourthParameter = My.Resources.FunctionMessager_SUBSTITUTEFourthParameter
                     _description = My.Resources.FunctionMessager_SUBSTITUTEDescription
                     _example = My.Resources.FunctionMessager_SUBSTITUTEExample
                     _result = My.Resources.FunctionMessager_SUBSTITUTEResult

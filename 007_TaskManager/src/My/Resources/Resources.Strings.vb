@@ -396,6 +396,7 @@ Namespace My.Resources
         Friend ReadOnly Property FunctionMessager_SUBSTITUTESyntax As String = "Function messager SUBSTITUTE syntax"
         Friend ReadOnly Property FunctionMessager_SUBSTITUTESecondParameter As String = "Function messager SUBSTITUTE second parameter"
         Friend ReadOnly Property FunctionMessager_SUBSTITUTEThirdParameter As String = "Function messager SUBSTITUTE third parameter"
+        Friend ReadOnly Property FunctionMessager_SUBSTITUTEFourthParameter As String = "Function messager SUBSTITUTE fourth parameter"
         Friend ReadOnly Property FunctionMessager_SUBSTITUTEDescription As String = "Function messager SUBSTITUTE description"
         Friend ReadOnly Property FunctionMessager_SUBSTITUTEExample As String = "Function messager SUBSTITUTE example"
         Friend ReadOnly Property FunctionMessager_SUBSTITUTEResult As String = "Function messager SUBSTITUTE result"
