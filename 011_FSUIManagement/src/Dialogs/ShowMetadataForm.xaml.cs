@@ -42,11 +42,12 @@ namespace FSUIManagement.Dialogs
         #endregion
 
         #region "Constructor"
-        public ShowMetadataForm(TaskSettings tasksettings, bool isMetadataFile)
+        public ShowMetadataForm(TaskSettings tasksettings, bool isMetadataFile, NavigationPages navigationPage)
         {
             InitializeComponent();
             _tasksettings = tasksettings;
             _isMetadataFile = isMetadataFile;
+            _navigationPage = navigationPage;
         }
         #endregion
 
