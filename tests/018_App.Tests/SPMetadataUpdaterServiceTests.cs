@@ -146,22 +146,19 @@ namespace Pelvera.Dockit.Services15.Tests
             Assert.True(web.Lists["Notes"].EnableVersioning);
         }
 
+        // Site collections are made with the farm account's rights, so a call without a valid
+        // updater header is refused and makes no site.
         [Fact]
-        public void CreateSiteCollection_MakesASiteThatGetSiteCollectionDescribes()
+        public void CreateSiteCollection_WithoutAValidUpdaterHeaderMakesNoSite()
         {
             String webApplicationUrl = this.standIn.Server.BaseUrl;
             OpenWeb(webApplicationUrl);
+            var forged = new SPMetadataUpdaterService { UpdaterHeader = new SPMetadataUpdaterHeader { ServiceTicket = Guid.NewGuid().ToString(), RequestToken = "token", RequestParity = "parity" } };
 
-            String error = new SPMetadataUpdaterService().CreateSiteCollection(webApplicationUrl, "/sites/hr", "HR", "People", 1033, "STS#0", "CONTOSO\\ann", "Ann", "ann@contoso.test");
+            foreach (var service in new[] { new SPMetadataUpdaterService(), forged })
+                Assert.NotEqual(String.Empty, service.CreateSiteCollection(webApplicationUrl, "/sites/hr", "HR", "People", 1033, "STS#0", "CONTOSO\\ann", "Ann", "ann@contoso.test"));
             OpenWeb(webApplicationUrl + "/sites/hr");
-            var site = new SPMetadataUpdaterService().GetSiteCollection();
-
-            Assert.Equal(String.Empty, error);
-            Assert.Equal("/sites/hr", site.SiteCollectionURL);
-            Assert.Equal("HR", site.Title);
-            Assert.Equal("STS", site.WebTemplate);
-            Assert.Equal("i:0#.w|CONTOSO\\ann", site.OwnerLoginName);
-            Assert.NotEqual(String.Empty, new SPMetadataUpdaterService().CreateSiteCollection(webApplicationUrl, "/sites/hr", "HR", "People", 1033, "STS#0", "CONTOSO\\ann", "Ann", "ann@contoso.test"));
+            Assert.NotEqual("/sites/hr", new SPMetadataUpdaterService().GetSiteCollection().SiteCollectionURL);
         }
 
         // A solution name that leaves the server's temporary folder is refused before anything is

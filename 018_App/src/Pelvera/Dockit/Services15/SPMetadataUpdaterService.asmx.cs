@@ -2604,7 +2604,8 @@ namespace Pelvera.Dockit.Services15
                         }
                     });
                 }
-                SPSecurity.RunWithElevatedPrivileges(runCode);
+                if (this.VerifyUpdaterHeader((int)SPMetadataUpdateType.UpdateNone, 1, 31))
+                    SPSecurity.RunWithElevatedPrivileges(runCode);
             }
             catch (Exception createObjectException)
             {
