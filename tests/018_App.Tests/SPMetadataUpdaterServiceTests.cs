@@ -146,10 +146,10 @@ namespace Pelvera.Dockit.Services15.Tests
             Assert.True(web.Lists["Notes"].EnableVersioning);
         }
 
-        // Site collections are made with the farm account's rights, so a call without a valid
-        // updater header is refused and makes no site.
+        // Site collections and the upload limit are changed with the farm account's rights, so a
+        // call without a valid header is refused and makes no site.
         [Fact]
-        public void CreateSiteCollection_WithoutAValidUpdaterHeaderMakesNoSite()
+        public void ElevatedChangesWithoutAValidHeaderAreRefused()
         {
             String webApplicationUrl = this.standIn.Server.BaseUrl;
             OpenWeb(webApplicationUrl);
@@ -159,6 +159,7 @@ namespace Pelvera.Dockit.Services15.Tests
                 Assert.NotEqual(String.Empty, service.CreateSiteCollection(webApplicationUrl, "/sites/hr", "HR", "People", 1033, "STS#0", "CONTOSO\\ann", "Ann", "ann@contoso.test"));
             OpenWeb(webApplicationUrl + "/sites/hr");
             Assert.NotEqual("/sites/hr", new SPMetadataUpdaterService().GetSiteCollection().SiteCollectionURL);
+            Assert.ThrowsAny<Exception>(() => forged.SetMaximumUploadSize(10));
         }
 
         // A solution name that leaves the server's temporary folder is refused before anything is

@@ -3201,15 +3201,16 @@ namespace Pelvera.Dockit.Services15
             try
             {
                 SPSite currSite = SPContext.Current.Site;
-                SPSecurity.RunWithElevatedPrivileges(delegate()
-                {
-                    using (SPSite site = new SPSite(currSite.Url))
+                if (this.VerifyFetcherHeader())
+                    SPSecurity.RunWithElevatedPrivileges(delegate()
                     {
-                        SPWebApplication webApp = site.WebApplication;
-                        webApp.MaximumFileSize = value;
-                        webApp.Update();
-                    }
-                });
+                        using (SPSite site = new SPSite(currSite.Url))
+                        {
+                            SPWebApplication webApp = site.WebApplication;
+                            webApp.MaximumFileSize = value;
+                            webApp.Update();
+                        }
+                    });
                 return true;
             }
             catch (Exception muploadExp)
