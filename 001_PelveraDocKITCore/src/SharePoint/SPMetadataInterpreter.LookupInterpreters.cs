@@ -119,9 +119,9 @@ namespace Pelvera.DocKIT.Core.SharePoint
 									else {
 										SPListInformation listInformation;
 										// The target site is queried by title. The call returns an
-										// object even when the query fails, so ListId may still be
-										// null here.
-										if ((listInformation = await this.GetTargetListInformationAsync (base.Interpreter.listCache.ParentWeb.Url, sourceList.Title)) != null) {
+										// object even when the query fails or finds no list, so the
+										// entry is rewritten only when a list ID came back.
+										if (!string.IsNullOrEmpty ((listInformation = await this.GetTargetListInformationAsync (base.Interpreter.listCache.ParentWeb.Url, sourceList.Title)).ListId)) {
 											list2 [1] = listInformation.ListId.DoubleQuoted ();
 											List<string> list3 = values [1].Split (new char[]
 											{
