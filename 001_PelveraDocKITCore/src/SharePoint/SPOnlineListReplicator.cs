@@ -619,10 +619,11 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     if (!await AssociateLookupMapping(list.Id, field.InternalName, leafListId, leafRefInfo.SchemaXmlExtended.LookupFieldStaticName))
                         return false;
                     await AssociateLookupManagedProperty(list, leafRefInfo);
+                    return true;
                 }
             }
 
-            // This method returns false on every path, including after a successful mapping.
+            // No association was made: the target lookup field is missing or already names its list.
             return false;
         }
 
