@@ -330,8 +330,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
                         required = Field.Required,
                         title = DisplayName,
                         indexed = Field.Indexed,
-                        allowUnlimitedValues = allowMultipleValues,
-                        allowMulitpleValues = false,
+                        allowUnlimitedValues = false,
+                        allowMultipleValues = allowMultipleValues,
                         showField = Field.LookupShowField,
                         list = Field.LookupListID,
                         relationship = lookupFieldType
