@@ -106,7 +106,8 @@ namespace Pelvera.DocKIT.Core.Tests
 
         /// <summary>
         /// A site column that refers to another list (a lookup) is kept for the lists' lookups and
-        /// not created on the target web; a column of a plain kind is created there.
+        /// not created on the target web; a column of a plain kind is created there. The kept
+        /// target web is audited with its own address.
         /// </summary>
         [Fact]
         public async Task ALookupSiteColumnIsKeptForTheListsAndNotCreatedOnTheWeb()
@@ -123,6 +124,7 @@ namespace Pelvera.DocKIT.Core.Tests
                 project.SiteElement.Permission = false;
                 var replicator = await ReplicateSourceWebAsync(server, project);
                 Assert.Equal(new[] { "Customer" }, replicator.LookupSiteFields.Select(f => f.InternalName));
+                Assert.Contains(File.ReadLines(Path.Combine(project.TimestampLogsFolder, "ReplicationAudit.csv")), l => l.Contains("\"" + server.BaseUrl + "/sites/t\",\"Create\"") && l.Contains("Web already exists"));
 
                 using (var ctx = new ClientContext(server.BaseUrl + "/sites/t"))
                 {

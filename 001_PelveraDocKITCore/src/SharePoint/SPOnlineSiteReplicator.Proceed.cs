@@ -297,14 +297,12 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     _result.StatusMessage = ReplicationState.Complete;
                     _result.Result = true;
 
-                    // TargetUrl here uses _targetWebUrl before it is set to targetWeb.Url a few
-                    // lines below, so it holds whatever value that field had before.
                     await _storageClient._replicatorAudit.RegisterAsync(new CMPackageCloudStorageClient.AuditInformation
                         {
                             WebId = targetWeb.ID,
                             ListId = Guid.Empty,
                             SourceUrl = web.Url,
-                            TargetUrl = _targetWebUrl,
+                            TargetUrl = targetWeb.Url,
                             Action = SPObjectActionStrings.Create,
                             Object = web.Title,
                             Status = SPObjectStatusStrings.Verified,
