@@ -34,12 +34,12 @@ namespace Pelvera.DocKIT.Core.Tests
                 workbook.Workbook = new Workbook();
                 var strings = workbook.AddNewPart<SharedStringTablePart>();
                 strings.SharedStringTable = new SharedStringTable(
-                    new[] { "File Path", "File Name", "Title", @"C:\Share\a.docx", "a.docx", "Report A" }
+                    new[] { "File Path", "File Name", "Title", @"C:\Share\a.docx", "a.docx", "Report A", "Pages" }
                         .Select(s => new SharedStringItem(new Text(s))));
                 var sheetPart = workbook.AddNewPart<WorksheetPart>();
                 sheetPart.Worksheet = new Worksheet(new SheetData(
-                    new Row(Text("A1", 0), Text("B1", 1), Text("C1", 2)) { RowIndex = 1 },
-                    new Row(Text("A2", 3), Text("B2", 4), Text("C2", 5)) { RowIndex = 2 }));
+                    new Row(Text("A1", 0), Text("B1", 1), Text("C1", 2), Text("D1", 6)) { RowIndex = 1 },
+                    new Row(Text("A2", 3), Text("B2", 4), Text("C2", 5), new Cell { CellReference = "D2", CellValue = new CellValue("100") }) { RowIndex = 2 }));
                 workbook.Workbook.AppendChild(new Sheets(new Sheet { Id = workbook.GetIdOfPart(sheetPart), SheetId = 1, Name = "Metadata" }));
             }
             return path;
@@ -53,6 +53,8 @@ namespace Pelvera.DocKIT.Core.Tests
             var row = file.GetMetadataRow(@"C:\Share\a.docx");
             Assert.NotNull(row);
             Assert.Equal("Report A", row["Title"]);
+            // A plain number cell keeps its value.
+            Assert.Equal("100", row["Pages"]);
         }
 
         [Fact]

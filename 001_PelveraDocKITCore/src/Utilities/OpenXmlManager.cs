@@ -537,9 +537,10 @@ namespace Pelvera.DocKIT.Core.Utilities
                     {
                         try
                         {
-                            // Removes trailing zeros first, then any trailing decimal separator of
-                            // the current culture, then any trailing commas.
-                            cellValue = val.ToString("G29").TrimEnd("0".ToCharArray());
+                            // The general format drops a fraction's trailing zeros itself; any
+                            // trailing decimal separator of the current culture, then any
+                            // trailing commas, are removed.
+                            cellValue = val.ToString("G29");
                             string dc = Thread.CurrentThread.CurrentCulture.NumberFormat.NumberDecimalSeparator;
                             cellValue = cellValue.TrimEnd(dc.ToCharArray());
                             cellValue = cellValue.TrimEnd(",".ToCharArray());
