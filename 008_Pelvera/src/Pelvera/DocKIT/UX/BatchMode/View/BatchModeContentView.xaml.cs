@@ -211,10 +211,15 @@ namespace Pelvera.DocKIT.UX.BatchMode.View
                 }
 
                 // When no site context exists yet, the user is asked to connect once, and the
-                // lookup is then repeated. If the connection fails, nothing happens.
+                // lookup is then repeated; with no explorer view yet, the project's target site is
+                // connected directly. If the connection fails, nothing happens.
                 var onlineContext = SPOnelineContext();
 
-                if (onlineContext == null)
+                if (onlineContext == null && _mainpage._mainViewModel.ExplorerView == null)
+                {
+                    onlineContext = await ExplorerConnection.ConnectTargetAsync(_mainpage._mainViewModel._settings);
+                }
+                else if (onlineContext == null)
                 {
                     bool isContextAvailable = await _mainpage._mainViewModel.ExplorerView.ConnectWithEditModeAsync();
 
