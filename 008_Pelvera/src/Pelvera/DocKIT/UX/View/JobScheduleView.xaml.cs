@@ -662,18 +662,18 @@ namespace Pelvera.DocKIT.UX.View
                 else if (chkScheduled.IsChecked == true)
                 {
                     string temp = string.Empty;
-                    // An existing task with the same job name is deleted before the new settings
-                    // are built, so saving replaces the old schedule instead of adding a
-                    // duplicate.
                     var isTaskExists = await IsTaskAvaialable(_dcScheduleJobName);
-                    if (isTaskExists)
-                    {
-                        _taskSettings.DeleteTask(_dcScheduleJobName);
-                    }
-                    // If the settings are rejected, nothing else is saved, a "not submitted"
-                    // message is shown, and the view stays open.
+                    // If the settings are rejected, nothing else is saved, the existing task stays,
+                    // a "not submitted" message is shown, and the view stays open.
                     if (SaveTempScheduleSettings(ref temp))
                     {
+                        // An existing task with the same job name is deleted once the new settings
+                        // are accepted, so saving replaces the old schedule instead of adding a
+                        // duplicate.
+                        if (isTaskExists)
+                        {
+                            _taskSettings.DeleteTask(_dcScheduleJobName);
+                        }
                         string xmlContext = string.Empty;
                         // The task is registered with the scheduler first. The project, mappings
                         // and renaming rules are then saved, and the schedule details file is
