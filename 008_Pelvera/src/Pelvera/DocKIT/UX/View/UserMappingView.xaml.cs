@@ -809,9 +809,7 @@ namespace Pelvera.DocKIT.UX.View
                 if (setExplorerView != null)
                 {
                     // If the explorer already shows a SharePoint explorer, the lists are reloaded.
-                    // Otherwise a connection is opened in edit mode. When the explorer is null,
-                    // the else branch dereferences null, and the empty catch swallows the
-                    // exception.
+                    // Otherwise a connection is opened in edit mode.
                     if ((setExplorerView.PathBorder.Children[0]) is SharePointExplorer)
                     {
                         Page_Loaded();
@@ -821,9 +819,11 @@ namespace Pelvera.DocKIT.UX.View
                         await setExplorerView.ConnectWithEditMode(true);
                     }
                 }
-                else
+                else if (this.DataContext is UserMappingViewModel viewModel)
                 {
-                    await setExplorerView.ConnectWithEditMode(true);
+                    // With no explorer view yet, the project's target site is connected directly,
+                    // and its users are looked up in it.
+                    viewModel._context = await ExplorerConnection.ConnectTargetAsync(mainPage._mainViewModel._settings) ?? viewModel._context;
                 }
             }
             catch(Exception ex)
