@@ -53,6 +53,19 @@ namespace DockitMigrator.Tests
             Assert.True(viewModel.YesToCreateOption);
         }
 
+        // A job with no site option still shows its folder option.
+        [Fact]
+        public void AJobWithoutASiteOptionStillShowsItsFolderOption()
+        {
+            var project = new ProjectSettings { Name = "NoSite", SiteMigrationOption = null };
+            project.ListMigrationOption.MigrationOption = ListMigrationOption.AllFolders;
+
+            var viewModel = new BatchFileSettingsViewModel(project);
+            viewModel.Load();
+
+            Assert.True(viewModel.YesToCreateOption);
+        }
+
         // The folders the batch file settings pick and the item versions the list settings
         // pick are saved with the job and read back; a folder choice sets none of the site flags.
         [Fact]

@@ -193,7 +193,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                         this.MergeList = true;
                     }
 
-                    else if (jobSettings.SiteMigrationOption.MigrationOption == SiteOption.DeleteAndCreate)
+                    else if (jobSettings.SiteMigrationOption?.MigrationOption == SiteOption.DeleteAndCreate)
                     {
                         this.ReplaceSite = true;
                     }
