@@ -268,11 +268,6 @@ namespace Pelvera.DocKIT.UX.ViewModel
                     }
                     else if (TypeOfMigration == MigrationType.OneDrive && TypeOfUser == MigrationUserType.MultipleUsers)
                     {
-
-                        // isConnected is set before the dialog is shown, so the finally block
-                        // never restores the UI for the multiple-user OneDrive path, even when
-                        // LoadOneDriveUsersContext returns false.
-                        isConnected = true;
                         _settings.MigrationJobType = JobType.OneDrive;
                         _settings.MigrationJobUserType = JobUserType.Multiple;
 
