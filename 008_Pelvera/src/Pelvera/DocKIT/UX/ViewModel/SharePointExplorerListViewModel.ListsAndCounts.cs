@@ -201,13 +201,10 @@ namespace Pelvera.DocKIT.UX.ViewModel
                         // sub-sites, each with 1 sub-site, reports 4 webs.
                         Interlocked.Increment(ref spwebInformation._webCount);
 
-                        // Counts the sub-web's lists here, and the recursive call below counts
-                        // them again at the start of its own walk.
-                        spwebInformation = await this.GetListandItemCountFromSharePoint(webUrl, context, token, spwebInformation);
-
-                        // Recurses into each sub-web, so the counts cover the whole tree below
-                        // siteUrl; the same SPWebInformation instance is threaded through and
-                        // returned, so all levels add into one set of totals.
+                        // Recurses into each sub-web, which counts the sub-web's own lists at the
+                        // start of its walk, so the counts cover the whole tree below siteUrl; the
+                        // same SPWebInformation instance is threaded through and returned, so all
+                        // levels add into one set of totals.
                         spwebInformation = await this.GetWebCountTraverseAsync(webUrl, context, token, spwebInformation);
                     }
                 }
