@@ -677,8 +677,14 @@ namespace Pelvera.DocKIT.UX.View
                         string xmlContext = string.Empty;
                         // The task is registered with the scheduler first. The project, mappings
                         // and renaming rules are then saved, and the schedule details file is
-                        // written into the project folder.
-                        _taskSettings.SaveSettings(ref xmlContext);
+                        // written into the project folder. A task the scheduler refuses (a wrong
+                        // password, say) saves nothing else and is shown as not submitted.
+                        if (!_taskSettings.SaveSettings(ref xmlContext))
+                        {
+                            mainWindow._mainViewModel.PopMessage = ControlText._schedule_not_submitted;
+                            mainWindow._mainViewModel.DisplayPopupMessage();
+                            return;
+                        }
                         var scheduleSettingsPath = System.IO.Path.Combine(mainWindow._mainViewModel._settings.ProjectFolder, ProjectSettings.SCHEDULE_DETAIL_FILE_NAME);
                         await mainWindow._mainViewModel.SaveProject();
                         await mainWindow._mainViewModel.SaveMappedColumnsAsync();
