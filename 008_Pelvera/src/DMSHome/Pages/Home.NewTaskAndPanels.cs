@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
-using System.Linq;
 using System.Threading.Tasks;
 using System.Windows;
 using System.Windows.Controls;
@@ -648,14 +647,11 @@ namespace DMSHome.Pages
           if (selectedItem == null || !selectedItem.JobType.StartsWith("ReImport_") && !selectedItem.JobType.StartsWith("ReImport_"))
             return;
           // The activity file is read from the folder of the job's latest run in the task history.
-          System.Data.DataRow lastRun = new Pelvera.DMS.TaskManager().TaskHistoryTable.Rows.Cast<System.Data.DataRow>()
-            .Where(row => row[constants.TaskName].ToString() == selectedItem.JobName)
-            .OrderByDescending(row => row[constants.ExecutedOn] as DateTime?).FirstOrDefault();
-          string path1 = lastRun == null ? "" : System.IO.Path.Combine(Pelvera.DMS.TaskManager.TaskHistoryFolderPath, lastRun[constants.InstanceFolderPath].ToString());
+          string path1 = ViewActivityPage.LatestRunFolder(selectedItem.JobName);
           long count = 0;
           // When the job has no run or no activity file is present, it is treated the same as a job
           // with no errors.
-          if (lastRun != null && System.IO.File.Exists(System.IO.Path.Combine(path1, "XPlica.cds")))
+          if (path1.Length > 0 && System.IO.File.Exists(System.IO.Path.Combine(path1, "XPlica.cds")))
           {
             if (!Pelvera.DMS.TaskManager.IsActivityErrorsAndUnProcessedItems(System.IO.Path.Combine(path1, "XPlica.cds"), out count))
               return;

@@ -119,20 +119,25 @@ namespace DMSHome.Pages
             get { return ""; }
         }
 
-        /// <summary>
-        /// The folder of the task's latest run in the task history, as the job list names a run's
-        /// folder; empty while the task has no run.
-        /// </summary>
         string ITaskHistory.ActivityLogPath
         {
             get
             {
-                DataRow run = new Pelvera.DMS.TaskManager().TaskHistoryTable.Rows.Cast<DataRow>()
-                    .Where(row => row[constants.TaskName].ToString() == taskname)
-                    .OrderByDescending(row => row[constants.ExecutedOn] as System.DateTime?)
-                    .FirstOrDefault();
-                return run == null ? "" : Path.Combine(Pelvera.DMS.TaskManager.TaskHistoryFolderPath, run[constants.InstanceFolderPath].ToString());
+                return LatestRunFolder(taskname);
             }
+        }
+
+        /// <summary>
+        /// The folder of a task's latest run in the task history, as the job list names a run's
+        /// folder; empty while the task has no run.
+        /// </summary>
+        internal static string LatestRunFolder(string taskName)
+        {
+            DataRow run = new Pelvera.DMS.TaskManager().TaskHistoryTable.Rows.Cast<DataRow>()
+                .Where(row => row[constants.TaskName].ToString() == taskName)
+                .OrderByDescending(row => row[constants.ExecutedOn] as System.DateTime?)
+                .FirstOrDefault();
+            return run == null ? "" : Path.Combine(Pelvera.DMS.TaskManager.TaskHistoryFolderPath, run[constants.InstanceFolderPath].ToString());
         }
 
         bool ITaskHistory.Unread
