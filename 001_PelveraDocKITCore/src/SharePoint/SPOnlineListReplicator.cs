@@ -584,6 +584,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                     if (leafListId == Guid.Empty)
                     {
                         leafListId = await GetTargetListIdWithFieldInfoByPath(targetPath);
+                        leafList = new SPTargetListInfo { Id = leafListId, StaticName = leafRefInfo.SchemaXmlExtended.LookupListStaticName, Url = new Uri(targetPath).AbsolutePath };
                         TargetFieldInfo[] fields = await GetTargetFieldsByListId(leafListId);
                         List<ISPFieldInfo> fieldInfos = new List<ISPFieldInfo>();
                         foreach (TargetFieldInfo fieldInfo in fields)
@@ -592,8 +593,6 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             var fieldName = fieldInfo2.Attributes.AllKeys.Any(m => m == "FieldAlias") ? fieldInfo2.Attributes["FieldAlias"] : fieldInfo2.SchemaXmlExtended.LookupFieldStaticName;
                             if (fieldName != null && fieldName == dependentFieldName)
                             {
-                                // leafList may be null on this path, in which case reading
-                                // leafList.Id throws.
                                 if (fieldInfo.SchemaXmlExtended.LookupListID != leafList.Id.ToString())
                                 {
                                     fieldInfo.SchemaXmlExtended.LookupListID = leafList.Id.ToString();
@@ -606,7 +605,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                                     // The stored lookup JSON keeps its shape; only the list URL is
                                     // replaced, and only when one is present.
                                     if (lookupJSON.ListInformation.Url != null)
-                                        lookupJSON.ListInformation.Url = SPOnlineClaimsContext.CurrentContext.RetrieveTargetListInfo(targetPath, leafList.StaticName).Url;
+                                        lookupJSON.ListInformation.Url = leafList.Url;
                                     fieldInfo.AllProperties[Resources.LookupListDataJSON] = JsonConvert.SerializeObject(lookupJSON);
                                 }
                                 fieldInfos.Add(fieldInfo2);
