@@ -168,27 +168,15 @@ namespace FSUIManagement.Wizard.Pages
         }
 
         /// <summary>
-        /// Each option is assigned repeatedly, so only the last assignment of each property takes
-        /// effect.
+        /// The file and folder options are saved as picked. The remaining options are assigned
+        /// repeatedly, so only the last assignment of each property takes effect.
         /// </summary>
         public void SaveSettings()
         {
             try
             {
-                //File Options
-                _taskSettings.FileOptions.Option = FileOptions.ExistingFileSettingsOptions.AppendText;
-                _taskSettings.FileOptions.AppendText = FileAppendTextBox.Text;
-                _taskSettings.FileOptions.Option = FileOptions.ExistingFileSettingsOptions.IgnoreAdd;
-                _taskSettings.FileOptions.UserCheckedOutAction = FileOptions.CheckedOutUserOptions.OverwriteExisting;
-                _taskSettings.FileOptions.UserCheckedOutAction = FileOptions.CheckedOutUserOptions.PublishWithoutVersioning;
-                _taskSettings.FileOptions.UserCheckedOutAction = FileOptions.CheckedOutUserOptions.CreateDraftVersion;
-                _taskSettings.FileOptions.UserCheckedOutAction = FileOptions.CheckedOutUserOptions.CreateDraftVersion;
-
-                //Folder Options
-                _taskSettings.FolderOptions.Option = FolderOptions.ExistingFolderSettingsOption.AddNewVersion;
-                _taskSettings.FolderOptions.Option = FolderOptions.ExistingFolderSettingsOption.DeleteAndAddNew;
-                _taskSettings.FolderOptions.Option = FolderOptions.ExistingFolderSettingsOption.AppendText;
-                _taskSettings.FolderOptions.AppendText = FolderAppendTextBox.Text;
+                // The file and folder options are saved as picked on this page.
+                Save();
 
                 _taskSettings.FileOptions.DoNotImportWithErrors = false;
                 _taskSettings.FileOptions.DoNotImportWithErrors = true;
