@@ -684,16 +684,22 @@ namespace FSUIManagement.Wizard.Pages
         }
 
         /// <summary>
-        /// The categories dialog is shown in the right pane. The list is reloaded afterwards so it
-        /// reflects stored categories, and the dialog's selected category, when there is one, is then chosen.
+        /// The categories dialog is shown in the right pane, which does not wait for it. When the
+        /// pane is closed the list is reloaded so it reflects stored categories, and the category
+        /// selected in the dialog, else the one chosen before, is then chosen.
         /// </summary>
         private void btnCatogory_Click(object sender, RoutedEventArgs e)
         {
             CategoriesList dialog = new CategoriesList();
+            dialog.IsVisibleChanged += (s, args) =>
+            {
+                if (dialog.IsVisible) return;
+                string chosen = (cbColor.SelectedItem as ColorInfo)?.Name;
+                DeserializeCategory();
+                SetCategoryColor((dialog.CategoriesGrid.SelectedItem as Dialogs.ColorInfo)?.Name ?? chosen);
+            };
             _navigationPages.DialogBorder.Visibility = Visibility.Visible;
             _navigationPages.grdBatchViewRightPane.Content = dialog;
-            DeserializeCategory();
-            SetCategoryColor(dialog.SelectedCategory?.Name);
         }
         #endregion
 
