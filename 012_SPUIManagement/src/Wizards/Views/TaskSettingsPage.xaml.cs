@@ -512,16 +512,22 @@ namespace SPUIManagement.Wizards.Views
 
 
         /// <summary>
-        /// The category dialog is shown in the right pane. The list is then reloaded so newly added
-        /// categories appear, and the dialog's selected category, if any, is chosen in the box.
+        /// The category dialog is shown in the right pane, which does not wait for it. When the pane
+        /// is closed the list is reloaded so newly added categories appear, and the category selected
+        /// in the dialog, else the one chosen before, is chosen in the box.
         /// </summary>
         private void btnCatogory_Click(object sender, System.Windows.RoutedEventArgs e)
         {
             var categoryListPage = new CategoriesListPage();
+            categoryListPage.IsVisibleChanged += (s, args) =>
+            {
+                if (categoryListPage.IsVisible) return;
+                string chosen = (cbColor.SelectedItem as ColorInfo)?.Name;
+                DeserializeCategory();
+                SetCategoryColor((categoryListPage.CategoriesGrid.SelectedItem as FSUIManagement.Dialogs.ColorInfo)?.Name ?? chosen);
+            };
             _movingPage.DialogBorder.Visibility = System.Windows.Visibility.Visible;
             _movingPage.grdBatchViewRightPane.Content = categoryListPage;
-            DeserializeCategory();
-            SetCategoryColor(categoryListPage.SelectedCategory?.Name);
         }
 
         /// <summary>
