@@ -294,11 +294,11 @@ namespace Pelvera.DMS
                     _fileExtension = _fi.Extension;
 
                     _extKey = Registry.ClassesRoot.OpenSubKey(_fileExtension);
-                    // The default value of the extension key holds the ProgID, and that ProgID is
-                    // then looked up to find the associated program.
+                    // The default value of the extension key holds the ProgID, and that ProgID's
+                    // open command is then looked up to find the associated program.
                     _fileType = _extKey.GetValue("").ToString();
 
-                    _progKey = Registry.ClassesRoot.OpenSubKey(_fileType);
+                    _progKey = Registry.ClassesRoot.OpenSubKey(_fileType + @"\shell\open\command");
                     _actualFilePath = _progKey.GetValue("").ToString();
 
                     ErrorLogWriter.ActiveErrorLogWriter.WriteToLog(Resources.ClassName, "File Associated for", _actualFilePath);

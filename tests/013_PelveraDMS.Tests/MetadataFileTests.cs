@@ -3,6 +3,7 @@ using System.Linq;
 using DocumentFormat.OpenXml;
 using DocumentFormat.OpenXml.Packaging;
 using DocumentFormat.OpenXml.Spreadsheet;
+using Microsoft.Win32;
 using Xunit;
 
 namespace Pelvera.DMS.Tests
@@ -63,6 +64,30 @@ namespace Pelvera.DMS.Tests
         {
             FileInfoFetcher.MetadataFile = Path.Combine(Folder, "none.csv");
             Assert.Throws<System.Exception>(() => FileInfoFetcher.ReadMetadataFileAsPage(0, 2));
+        }
+
+        // A file whose type opens in a text editor counts as a registered document: the program is
+        // read from the type's open command, not from its description.
+        [Fact]
+        public void FileOpenedByATextEditorIsARegisteredDocument()
+        {
+            Directory.CreateDirectory(Folder);
+            string file = Path.Combine(Folder, "notes.pvnotes");
+            File.WriteAllText(file, "notes");
+            var log = Pelvera.Windows.Application.Logging.ErrorLog.CreateErrorLogWriter();
+            using (var key = Registry.ClassesRoot.CreateSubKey(".pvnotes")) key.SetValue("", "PelveraTests.Notes");
+            using (var key = Registry.ClassesRoot.CreateSubKey("PelveraTests.Notes")) key.SetValue("", "Notes document");
+            using (var key = Registry.ClassesRoot.CreateSubKey(@"PelveraTests.Notes\shell\open\command")) key.SetValue("", "\"C:\\Windows\\NOTEPAD.EXE\" \"%1\"");
+            try
+            {
+                Assert.True(FileInfoFetcher.EnsureRegisteredOfficeDocument(file));
+            }
+            finally
+            {
+                Registry.ClassesRoot.DeleteSubKeyTree(".pvnotes");
+                Registry.ClassesRoot.DeleteSubKeyTree("PelveraTests.Notes");
+                Pelvera.Windows.Application.Logging.ErrorLog.CloseErrorLogWriter(log);
+            }
         }
     }
 }
