@@ -160,9 +160,8 @@ namespace SPUIManagement.Wizards.Views
             return isValid;
         }
         /// <summary>
-        /// Returns true once a view model with at least one row is found, before vm.SaveAsTemplate
-        /// runs; any exception is swallowed, so a failure inside the save still leaves the result
-        /// as it was set.
+        /// Returns true only when a view model with at least one row is found and its
+        /// SaveAsTemplate returns without throwing; any exception yields false.
         /// </summary>
         public bool SaveAsTemplate(string templateName)
         {
@@ -172,8 +171,8 @@ namespace SPUIManagement.Wizards.Views
                 PermissionMappingViewModel vm = permissionMapping.DataContext as PermissionMappingViewModel;
                 if (vm != null && vm.PermissionItems.Count > 0)
                 {
-                    isSucceeded = true;
                     vm.SaveAsTemplate(templateName);
+                    isSucceeded = true;
                 }
             }
             catch (Exception)
