@@ -215,6 +215,17 @@ namespace SPUIManagement.Wizards.Views
                 }
                 else
                     optDisplayName.IsChecked = true;
+
+                // The list creation template, like the domain one: an empty or unknown name
+                // selects index 0.
+                index = listCreationCombo.Items.IndexOf(_taskSettings.Lookup.ListCreationOptionTemplateName);
+                if (index == -1)
+                    index = 0;
+                else
+                {
+                    YesToSiteAndListOption.IsChecked = true;
+                    SiteAndListOption.IsEnabled = true;
+                }
                 listCreationCombo.SelectedIndex = index;
 
                 // The same pattern as domain: empty or unknown names select index 0.
