@@ -83,7 +83,7 @@ namespace SPUIManagement.Dialogs
         {
             get
             {
-                return chkSiteFeatures.IsChecked.Value;
+                return QLL.IsChecked.Value;
 
             }
         }
