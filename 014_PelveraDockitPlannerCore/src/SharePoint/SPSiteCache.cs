@@ -19,6 +19,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
     public partial class SPSiteCache
     {
         private const string LogSource = nameof(SPSiteCache);
+        private const string SiteDataService = "{0}/_vti_bin/SiteData.asmx";
         private readonly Pelvera.DocKIT.Core.Utilities.AsyncLazy<List<SPFieldCache>> _siteFieldInitializer;
         public List<SPFieldCache> _siteFieldCache;
         private readonly SPClaimsContext _context;
@@ -67,7 +68,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         public async Task MountAsync()
         {           
             // SP2010 and later read site properties from the query document. Older servers go
-            // through the SiteData service, and this branch does not call LoadProperties.
+            // through the SiteData service, whose reply gives the site's address only.
             if ((int)_context.Version >= (int)Pelvera.DocKIT.Utilities.SPVersionFamily.SharePoint2010)
             {               
                 // The trailing slash is trimmed so the formatted URL does not hold a double slash.
@@ -80,7 +81,13 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                 //In case of Sp2007                 
                 using (var siteData = new SiteData((ISoapWebRequestConfigurator)_context))
                 {
-                    siteData.GetSiteAsync();
+                    siteData.Url = string.Format(SiteDataService, _context.Web.Url);
+                    _sSiteMetadata siteMetadata = null;
+                    _sWebWithTime[] webs = null;
+                    string users = null, groups = null;
+                    string[] groupNames = null;
+                    await Task.Run(() => siteData.GetSite(ref siteMetadata, ref webs, ref users, ref groups, ref groupNames)).ConfigureAwait(false);
+                    Url = siteMetadata.URL;
                 }
             }            
         }
