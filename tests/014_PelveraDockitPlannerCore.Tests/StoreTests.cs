@@ -1,11 +1,15 @@
 using System;
 using System.Collections.Generic;
+using System.Data.Common;
+using System.Data.SQLite;
 using System.IO;
 using System.Linq;
 using System.Threading;
 using System.Threading.Tasks;
 using Pelvera.DocKIT.Core.Logging;
 using Pelvera.Dockit.Planner.Core.SharePoint;
+using Pelvera.Dockit.Planner.Core.Utilities;
+using ISQLiteEntityReadable = Pelvera.DocKIT.Core.Utilities.ISQLiteEntityReadable;
 using Xunit;
 
 namespace Pelvera.Dockit.Planner.Core.Tests
@@ -37,6 +41,39 @@ namespace Pelvera.Dockit.Planner.Core.Tests
             Assert.Equal("http://target/sites/a", history.target);
             Assert.Equal("2", history.TotalLists);
             handler.CloseSQLiteConnection();
+        }
+
+        // A write that the store refuses is undone alone: the other writes of its batch are kept, and the caller
+        // that waits on it hears of the failure.
+        [Fact]
+        public async Task AWriteTheStoreRefusesLosesNoOtherWriteOfItsBatchAndIsReportedToItsCaller()
+        {
+            var registry = new SQLiteRegistryService(Path.Combine(_folder, "store.sqlite"), CancellationToken.None);
+            Assert.True(await registry.CreateOrOpenRegistryStoreAsync());
+            var create = new SQLiteCommand("create table Runs (Name text not null)");
+            await registry.ExecuteNonQueryAsync(create);
+            await registry.CommitAsync(create);
+
+            var saved = new SQLiteCommand("insert into Runs (Name) values (@name)");
+            saved.Parameters.AddWithValue("@name", "Task 1");
+            var refused = new SQLiteCommand("insert into Runs (Name) values (@name)");
+            refused.Parameters.AddWithValue("@name", null);
+            await registry.ExecuteNonQueryAsync(saved);
+            await registry.ExecuteNonQueryAsync(refused);
+            await Assert.ThrowsAnyAsync<Exception>(() => registry.CommitAsync(refused));
+
+            var names = new List<string>();
+            using (var read = new SQLiteCommand("select Name from Runs"))
+                await registry.ExecuteReaderAsync<Run>(read, run => names.Add(run.Name));
+            Assert.Equal(new[] { "Task 1" }, names);
+            await registry.CloseAsync();
+            registry.CloseStore();
+        }
+
+        private class Run : ISQLiteEntityReadable
+        {
+            public string Name;
+            public void ReadEntity(DbDataReader reader) => Name = reader.GetString(0);
         }
     }
 }

@@ -70,6 +70,7 @@ namespace Pelvera.Dockit.Planner.Core.Utilities
         {
             bool releaseTask = false;
             TaskCompletionSource<SQLiteCommand> tcs = null;
+            Exception failure = null;
             try
             {
                 // reduce the number of commands in commit queue
@@ -108,7 +109,17 @@ namespace Pelvera.Dockit.Planner.Core.Utilities
                                     releaseTask = true;
                                 }
 
-                                await ExecuteNonQueryAsync(transaction, command);
+                                // A refused command is undone alone and the rest of the batch is
+                                // still committed; its own waiter hears of the failure below.
+                                try
+                                {
+                                    await ExecuteNonQueryAsync(transaction, command);
+                                }
+                                catch (Exception exception)
+                                {
+                                    LogService.ActiveLogWriter.WriteError(this._correlationId, ResourceKeys.SQLiteRegistryService, ResourceKeys.CommitAsync, exception.Message);
+                                    if (command == hotSpotCommand) failure = exception;
+                                }
 
                                 LogService.Trace(() => { LogService.ActiveLogWriter.WriteLine(this._correlationId, ResourceKeys.SQLiteRegistryService, ResourceKeys.CommitAsync, releaseTask ? string.Format("(CommitAsync) : Executed Hot Spot Query - {0}", command.CommandText) : command.CommandText); });
                             }
@@ -128,15 +139,16 @@ namespace Pelvera.Dockit.Planner.Core.Utilities
             }
             catch (Exception exception)
             {
+                failure = exception;
                 LogService.ActiveLogWriter.WriteError(this._correlationId, ResourceKeys.SQLiteRegistryService, ResourceKeys.CommitAsync, exception.Message);
             }
             finally
             {
                 // This runs in finally, so the oldest waiter is released even when the batch
-                // failed.
+                // failed; it then sees the failure instead of a save.
                 if (releaseTask && this._allTriggers.TryDequeue(out tcs) && tcs != null)
                 {
-                    tcs.TrySetResult(null);
+                    if (failure != null) tcs.TrySetException(failure); else tcs.TrySetResult(null);
                 }
 
                 // release the cancel signal if required
@@ -376,8 +388,9 @@ namespace Pelvera.Dockit.Planner.Core.Utilities
         /// <param name="command">The command.</param>
         internal Task CommitAsync(SQLiteCommand command)
         {
-            // Returns a task that completes when the batch holding the command has been committed.
-            // With a null command, it completes after the next batch.
+            // Returns a task that completes when the batch holding the command has been committed,
+            // and fails when the command was refused. With a null command, it completes after the
+            // next batch.
             TaskCompletionSource<SQLiteCommand> tcs = null;
 
             // IMPORTANT: If no commands have been enqueued so far, do not proceed.
