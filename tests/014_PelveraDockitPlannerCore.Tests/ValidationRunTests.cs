@@ -5,6 +5,7 @@ using System.Linq;
 using System.Net;
 using System.Threading;
 using System.Threading.Tasks;
+using System.Threading.Tasks.Dataflow;
 using System.Data.SQLite;
 using System.Xml.XPath;
 using Pelvera.DocKIT.Core.Logging;
@@ -95,6 +96,21 @@ namespace Pelvera.Dockit.Planner.Core.Tests
                 Assert.Equal(new[] { "Docs" }, Read(connection, "select ListTitle from SPListTable"));
                 Assert.Equal(new[] { "a.docx", "b.docx" }, Read(connection, "select SourceAddress from SPEntityTable").Select(Path.GetFileName).OrderBy(n => n));
             }
+        }
+
+        // Lists queued for the inventory reach the consumer the run sets, and the wait for the end returns.
+        [Fact]
+        public async Task QueuedListsReachTheInventoryConsumerAndTheirEndIsReached()
+        {
+            var handler = new SharePointSourceHandler(_folder, _folder);
+            SPListCache list = await MountListAsync(await MountWebAsync("/sites/old"));
+            var inventoried = new List<string>();
+            handler.actionBlock = new ActionBlock<SPListCache>(l => inventoried.Add(l.Title));
+            await handler.CommenceEntityPropagationAsync(list);
+            Task end = handler.CompleteEntityPropagationAsync();
+            Assert.Same(end, await Task.WhenAny(end, Task.Delay(5000)));
+            Assert.Equal(new[] { "Docs" }, inventoried);
+            handler.CloseSQLiteConnection();
         }
 
         [Fact]

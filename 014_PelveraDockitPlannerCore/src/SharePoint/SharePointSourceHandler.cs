@@ -646,8 +646,8 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         }
 
         /// <summary>
-        /// Queues a list for the dataflow pipeline. Items wait in bufferBlock until something
-        /// consumes them.
+        /// Queues a list for the dataflow pipeline. Items wait in bufferBlock until
+        /// CompleteEntityPropagationAsync hands them to actionBlock.
         /// </summary>
         public Task CommenceEntityPropagationAsync(SPListCache list)
         {
@@ -656,11 +656,12 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         }
 
         /// <summary>
-        /// Completion waits on actionBlock as well, so actionBlock must be assigned before this is
-        /// called.
+        /// Links bufferBlock to actionBlock, so the queued lists drain into it and completion
+        /// passes on; actionBlock must be assigned before this is called.
         /// </summary>
         public Task CompleteEntityPropagationAsync()
         {
+            bufferBlock.LinkTo(actionBlock, new DataflowLinkOptions { PropagateCompletion = true });
             bufferBlock.Complete();
             return Task.WhenAll(bufferBlock.Completion, actionBlock.Completion);
         }
