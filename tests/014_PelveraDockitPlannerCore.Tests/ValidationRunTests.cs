@@ -156,7 +156,22 @@ namespace Pelvera.Dockit.Planner.Core.Tests
             handler.CloseSQLiteConnection();
         }
 
-        // The checks store their findings through calls they do not await: the store is read beside them.
+        // A view column's finding is in the report by the time the check returns.
+        [Fact]
+        public async Task AViewColumnOfAnotherTypeIsInTheReportWhenTheCheckReturns()
+        {
+            var handler = new SharePointSourceHandler(_folder, _folder);
+            SPWebCache source = await MountWebAsync("/sites/old");
+            SPWebCache target = await MountWebAsync("/sites/new");
+            Task check = new SharePointViewValidation(handler).ValidateListView(await MountListAsync(source, "Regions"), target.Context, target);
+            // Read as the check ends, before anything else runs.
+            int found = await check.ContinueWith(t => handler.StatisticsReporter.PreValidationResults.Count, TaskContinuationOptions.ExecuteSynchronously);
+
+            Assert.Equal(1, found);
+            handler.CloseSQLiteConnection();
+        }
+
+        // The findings are read from the store through a connection of the test's own, beside the handler's.
         private async Task<List<string>> ReadFindingsAsync(string category)
         {
             var found = new List<string>();

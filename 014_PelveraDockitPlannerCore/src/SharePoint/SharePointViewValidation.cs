@@ -80,11 +80,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                                         // reported.
                                         if (targetField != null && !string.Equals(spField.FieldType, targetField.FieldType, StringComparison.InvariantCultureIgnoreCase)&& spField.DisplayName !=Core.Utilities.Constants.DisplayName)
                                         {
-                                            // This is async void and is not awaited, so failures
-                                            // may be recorded after ValidateListView has
-                                            // returned. Exceptions thrown inside it are not
-                                            // caught by the try above.
-                                            ShareViewValidationStatus(list, targetWeb, spField, targetField);
+                                            await ShareViewValidationStatus(list, targetWeb, spField, targetField);
                                         }
                                     }
                                 }
@@ -110,7 +106,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
         /// because several validations can run at the same time. ListTitle is left empty in the
         /// report item but is filled in the audit record.
         /// </summary>
-        public async void ShareViewValidationStatus(SPListCache list, SPWebCache targetWeb, Pelvera.DocKIT.Core.SharePoint.SPFieldCache sourceField, Pelvera.DocKIT.Core.SharePoint.SPFieldCache targetField)
+        public async Task ShareViewValidationStatus(SPListCache list, SPWebCache targetWeb, Pelvera.DocKIT.Core.SharePoint.SPFieldCache sourceField, Pelvera.DocKIT.Core.SharePoint.SPFieldCache targetField)
         {
             // MountAsync is awaited both before and after RegisterAsync, so the audit store is
             // mounted around each write.
