@@ -627,6 +627,11 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                     Dim href As String = collectRequest.Url & f.hx.eni & collectRequest.RelativeUrl & f.hx.eni & Me._relativeUrl & f.hx.eni & Me._queryNode.OuterXml
                     LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.emy, f.hx.Ф, href)
                     System.Threading.Thread.Sleep(10000)
+                    ' No request was sent, so no completion will release Collect: the
+                    ' collection ends here with EndByError.
+                    Me._isCollecting = False
+                    Me._collectRequest.OnEndCollect(ListItemCollectState.EndByError)
+                    Me._collectResultAutoResetEvent.Set()
                 End Try
 
             End Sub
