@@ -24,8 +24,8 @@ Public Class TaskManager
     ''' <remarks></remarks>
     Public Function CopyTask(ByVal sourceTaskName As String, ByVal destinationTaskName As String, ByVal userName As String, ByVal password As String) As Boolean Implements ITaskManager.CopyTask
 
-        ' Always returns True. A missing source task copies nothing, and any failure is only
-        ' written to the error log, so the result does not tell success from failure.
+        ' Returns False when the source task does not exist or the copy fails; a failure is
+        ' written to the error log.
         Dim taskSettingsObject As TaskSettings
         Try
             If Pelvera.DMS.TaskManager.IsTaskExists(sourceTaskName) Then
@@ -102,10 +102,13 @@ Public Class TaskManager
                         theFileInfo = Nothing
                     Next
                 End If
+            Else
+                Return False
             End If
         Catch ex As Exception
             ' The password is not included in the logged arguments.
             ErrorLog.ActiveErrorLogWriter.WriteToLog(ComponentName, "CopyTask(""{0}"",""{1}"",""{2}"",ex.Message:{3})", sourceTaskName, destinationTaskName, userName, ex.Message)
+            Return False
         Finally
             ' Only the import settings object's data sets are disposed here; the AllList and
             ' exporting objects created above are not. taskSettingsObject stays Nothing when the

@@ -25,6 +25,17 @@ Public Class CopyTaskDialogTests
         Assert.True(File.Exists(Path.Combine(Pelvera.DMS.TaskManager.TasksFolderPath, "Shares B", "report.csv")))
     End Sub
 
+    ' A source task that is no longer there is not reported as copied.
+    <Fact>
+    Public Sub CopyOfAMissingTaskIsNotShownAsDone()
+        Using dialog As New Global.TaskManager.Dialogs.CopyTaskDialog("Shares A", "Dockit.Import")
+            Field(Of TextBox)(dialog, "txtDestinationName").Text = "Shares B"
+            Click(dialog, "cmdOK_Click")
+            Assert.NotEqual(DialogResult.OK, dialog.DialogResult)
+        End Using
+        Assert.False(Pelvera.DMS.TaskManager.IsTaskExists("Shares B"))
+    End Sub
+
     ' The copy of a scheduled task is scheduled to run the copy, not its source.
     <Fact>
     Public Sub CopyOfAScheduledTaskRunsTheCopy()

@@ -115,16 +115,17 @@ Public Class CopyTaskDialog
 
                 ' A Nothing task type, which the single-argument constructor leaves, always takes
                 ' the Dockit path.
+                Dim copied As Boolean
                 If _taskType IsNot Nothing AndAlso _taskType.StartsWith(My.Resources.Common.XPlica) Then
                     Dim ITaskManager As Pelvera.XPlica.ITaskManager = New Pelvera.XPlica.UIManagement.TaskManager
-                    ITaskManager.CopyTask(Me.SourceName, Me.DestinationName, Me.UserName, Me.Password)
+                    copied = ITaskManager.CopyTask(Me.SourceName, Me.DestinationName, Me.UserName, Me.Password)
                 Else
                     Dim ITaskManager As Pelvera.DMS.ITaskManager = New Global.TaskManager.TaskManager
-                    ITaskManager.CopyTask(Me.SourceName, Me.DestinationName, Me.UserName, Me.Password)
+                    copied = ITaskManager.CopyTask(Me.SourceName, Me.DestinationName, Me.UserName, Me.Password)
                 End If
 
-                ' DialogResult is set to OK only when CopyTask finished.
-                Me.DialogResult = System.Windows.Forms.DialogResult.OK
+                ' DialogResult is set to OK only when CopyTask reports the task copied.
+                Me.DialogResult = If(copied, System.Windows.Forms.DialogResult.OK, System.Windows.Forms.DialogResult.Cancel)
 
             Catch ex As Exception
                 Pelvera.Windows.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(My.Resources.Labels.TaskDialog, My.Resources.Dialogs.CopiedTaskFailed, Me.SourceName, ex.Message)
