@@ -50,6 +50,21 @@ Public Class FileParserTests
         Assert.Equal("Illustrator", SpecialProperties(file)("Creation Software"))
     End Sub
 
+    ' A Photoshop file's packet gives its height, width and resolutions from their own tags.
+    <Fact>
+    Public Sub PhotoshopPacketGivesSizeAndResolution()
+        Dim file = WriteFile("photo.psd", "8BPS" & vbLf &
+            "<x:xmpmeta xmlns:x=""adobe:ns:meta/""><rdf:RDF xmlns:rdf=""http://www.w3.org/1999/02/22-rdf-syntax-ns#"">" &
+            "<rdf:Description rdf:about="""" xmlns:exif=""http://ns.adobe.com/exif/1.0/"" xmlns:tiff=""http://ns.adobe.com/tiff/1.0/"">" &
+            "<exif:DateTimeOriginal>2024-03-05T07:08:09</exif:DateTimeOriginal><exif:ExifImageLength>480</exif:ExifImageLength>" &
+            "<exif:ExifImageWidth>640</exif:ExifImageWidth><tiff:XResolution>300/1</tiff:XResolution><tiff:YResolution>72/1</tiff:YResolution>" &
+            "</rdf:Description></rdf:RDF></x:xmpmeta>" & vbLf)
+        Dim properties = SpecialProperties(file)
+        Assert.Equal("480", properties("Height"))
+        Assert.Equal("640", properties("Width"))
+        Assert.Equal(72.0, properties("Vertical Resolution"))
+    End Sub
+
     ' A file with no custom property set counts none.
     <Fact>
     Public Sub FileWithoutCustomPropertiesCountsNone()

@@ -174,11 +174,11 @@ Friend Class XmpMetadata
                             ' whole, for example "#text".
                             Dim subNode As String = parentNode(i).ChildNodes.Item(j).Name.Substring(parentNode(i).ChildNodes.Item(j).Name.IndexOf(":"c) + 1).TrimStart(" "c)
                             Select Case subNode
-                                Case "DateTimeOriginal"
-                                    m_Height = parentNode(i).ChildNodes.Item(j).InnerText
                                 Case "ExifImageLength"
-                                    m_Width = parentNode(i).ChildNodes.Item(j).InnerText
+                                    m_Height = parentNode(i).ChildNodes.Item(j).InnerText
                                 Case "ExifImageWidth"
+                                    m_Width = parentNode(i).ChildNodes.Item(j).InnerText
+                                Case "YResolution"
                                     m_VerticalResolution = parentNode(i).ChildNodes.Item(j).InnerText
                                 Case "XResolution"
                                     m_HorizontalResolution = parentNode(i).ChildNodes.Item(j).InnerText
