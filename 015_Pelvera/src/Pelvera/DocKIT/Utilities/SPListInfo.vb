@@ -398,7 +398,12 @@ Namespace Pelvera.DocKIT.Utilities
                     ' Only versions above 2010 are queried. Earlier families return False without
                     ' a server call. Each read of this property makes a new round trip.
                     If (Me.ParentWeb.Context.VersionFamily > SPVersionFamily.SharePoint2010) Then
-                        flag = Me.DoesRatingsEnabled(Me.Id, Me._RatingType)
+                        ' The stored option is read back into the voting experience by name; an
+                        ' option that names none, such as the empty one of a list without
+                        ' ratings, gives None.
+                        Dim ratingOption As String = Me._RatingType.ToString()
+                        flag = Me.DoesRatingsEnabled(Me.Id, ratingOption)
+                        [Enum].TryParse(ratingOption, Me._RatingType)
                     Else
                         flag = False
                     End If
