@@ -282,8 +282,8 @@ Namespace Pelvera.DocKIT.Utilities
             Get
                 ' Or evaluates both sides. While the state is NotVerified, every read discards the
                 ' table and loads a new one; only a load that sets Verified, such as
-                ' LoadItemProperties with client data, ends this. The Error state does not trigger
-                ' a reload.
+                ' LoadItemProperties with client data or an XML row, ends this. The Error state
+                ' does not trigger a reload.
                 If _properties Is Nothing Or _verifystate = RemoteObjectStatus.NotVerified Then
                     _properties = New Hashtable
                     If ParentWeb.Version.Family >= 2 Then
@@ -1408,8 +1408,10 @@ Namespace Pelvera.DocKIT.Utilities
 
             ' This must stay before the loop. In the XmlElement constructor, _properties is
             ' Nothing until the Properties read inside VerifyStatus creates it, and the loop
-            ' indexes _properties directly.
+            ' indexes _properties directly. The row is the folder's data, so a state still
+            ' NotVerified becomes Verified and the Properties reads below keep this table.
             VerifyStatus()
+            If _verifystate = RemoteObjectStatus.NotVerified Then _verifystate = RemoteObjectStatus.Verified
             For Each field As SPField In ContainingList.Fields
                 Dim attribName As String = HttpUtility.HtmlDecode(Constants.RowAttributePrefix & field.InternalName)
                 Dim attribNameRPC As String = RpcText.GetRpcInternalName(field.InternalName)
@@ -1434,9 +1436,8 @@ Namespace Pelvera.DocKIT.Utilities
                                 Dim fieldname As String
                                 fieldname = field.InternalName
                                 _statusProperty.Item(fieldname) = columnValue
-                                ' Properties, unlike _properties, goes through the getter, which
-                                ' builds a new table whenever the state is NotVerified. During
-                                ' this loop the two names need not refer to the same table.
+                                ' Properties goes through the getter; the state is no longer
+                                ' NotVerified here, so it returns the same table as _properties.
                                 If Properties IsNot Nothing Then
                                     Dim interalName = RpcText.GetRpcInternalName(field.InternalName)
                                     If Properties.ContainsKey(interalName) Then
