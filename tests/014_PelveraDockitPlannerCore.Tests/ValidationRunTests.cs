@@ -5,6 +5,7 @@ using System.Linq;
 using System.Net;
 using System.Threading;
 using System.Threading.Tasks;
+using System.Threading.Tasks.Dataflow;
 using System.Data.SQLite;
 using System.Xml.XPath;
 using Pelvera.DocKIT.Core.Logging;
@@ -97,6 +98,21 @@ namespace Pelvera.Dockit.Planner.Core.Tests
             }
         }
 
+        // Lists queued for the inventory reach the consumer the run sets, and the wait for the end returns.
+        [Fact]
+        public async Task QueuedListsReachTheInventoryConsumerAndTheirEndIsReached()
+        {
+            var handler = new SharePointSourceHandler(_folder, _folder);
+            SPListCache list = await MountListAsync(await MountWebAsync("/sites/old"));
+            var inventoried = new List<string>();
+            handler.actionBlock = new ActionBlock<SPListCache>(l => inventoried.Add(l.Title));
+            await handler.CommenceEntityPropagationAsync(list);
+            Task end = handler.CompleteEntityPropagationAsync();
+            Assert.Same(end, await Task.WhenAny(end, Task.Delay(5000)));
+            Assert.Equal(new[] { "Docs" }, inventoried);
+            handler.CloseSQLiteConnection();
+        }
+
         [Fact]
         public async Task SourcePrincipalsTheTargetLacksAreReportedForTheSiteAndItsUniqueList()
         {
@@ -140,7 +156,22 @@ namespace Pelvera.Dockit.Planner.Core.Tests
             handler.CloseSQLiteConnection();
         }
 
-        // The checks store their findings through calls they do not await: the store is read beside them.
+        // A view column's finding is in the report by the time the check returns.
+        [Fact]
+        public async Task AViewColumnOfAnotherTypeIsInTheReportWhenTheCheckReturns()
+        {
+            var handler = new SharePointSourceHandler(_folder, _folder);
+            SPWebCache source = await MountWebAsync("/sites/old");
+            SPWebCache target = await MountWebAsync("/sites/new");
+            Task check = new SharePointViewValidation(handler).ValidateListView(await MountListAsync(source, "Regions"), target.Context, target);
+            // Read as the check ends, before anything else runs.
+            int found = await check.ContinueWith(t => handler.StatisticsReporter.PreValidationResults.Count, TaskContinuationOptions.ExecuteSynchronously);
+
+            Assert.Equal(1, found);
+            handler.CloseSQLiteConnection();
+        }
+
+        // The findings are read from the store through a connection of the test's own, beside the handler's.
         private async Task<List<string>> ReadFindingsAsync(string category)
         {
             var found = new List<string>();
