@@ -263,10 +263,10 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             if (targetRoleCache != null)
                             {
                                 string requestContent = Newtonsoft.Json.JsonConvert.SerializeObject(new { __metadata = new { type = string.Format("{0}{1}", SPWebExtension.SPONLINE_SP_XML_PREFIX, "SP.RoleDefinitionBinding") }, RoleDefinitionId = targetRoleCache.Id });
-                                // The group id fills both the sitegroups segment and principalid.
+                                // The group id is the principalid of the web's new role assignment.
                                 // Role definition ids come from the target context's cached roles,
                                 // so a role that is missing there never produces a request.
-                                string webRequestUrl = string.Format("{0}/_api/web/sitegroups({1})/roleassignments/addroleassignment(principalid={1},roledefid={2})", targetPath, id, targetRoleCache.Id);
+                                string webRequestUrl = string.Format("{0}/_api/web/roleassignments/addroleassignment(principalid={1},roledefid={2})", targetPath, id, targetRoleCache.Id);
                                 using (HttpResponseMessage responseMessage = await RestApiHelper.CreateContentRequestAsync(requestContent, webRequestUrl).ConfigureAwait(false))
                                 {
                                     _storageClient.TargetContext.CacheFormDigestIfAvailable(responseMessage);
