@@ -324,7 +324,9 @@ namespace SharePointStandIn
                         d["Group"] = f.Group; d["FieldTypeKind"] = f.Kind(); d["TypeAsString"] = f.TypeAsString; d["TypeDisplayName"] = f.TypeAsString; d["SchemaXml"] = f.Schema();
                         d["SchemaXmlWithResourceTokens"] = f.Schema(); d["Hidden"] = f.Hidden; d["ReadOnlyField"] = f.ReadOnlyField; d["Required"] = f.Required; d["Sealed"] = f.Sealed;
                         d["FromBaseType"] = f.FromBaseType; d["CanBeDeleted"] = !f.FromBaseType && !f.Sealed; d["EnforceUniqueValues"] = f.EnforceUniqueValues; d["Indexed"] = f.Indexed;
-                        d["DefaultValue"] = f.DefaultValue; d["Scope"] = n.List?.RootFolderUrl ?? n.Web.ServerRelativeUrl; break;
+                        d["DefaultValue"] = f.DefaultValue; d["Scope"] = n.List?.RootFolderUrl ?? n.Web.ServerRelativeUrl;
+                        if (f.TypeAsString == "Choice" || f.TypeAsString == "MultiChoice") d["Choices"] = System.Xml.Linq.XElement.Parse(f.Schema()).Descendants("CHOICE").Select(c => (object)c.Value).ToList();
+                        break;
                     }
                 case "fields": d["SchemaXml"] = "<Fields>" + string.Concat(n.ItemsFn().Select(x => ((FieldData)x.Data).Schema())) + "</Fields>"; break;
                 case "view":

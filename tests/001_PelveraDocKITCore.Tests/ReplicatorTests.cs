@@ -213,6 +213,38 @@ namespace Pelvera.DocKIT.Core.Tests
         }
 
         /// <summary>
+        /// A choice value that a list's choice column lacks is added to the column's choices,
+        /// after the choices it has.
+        /// </summary>
+        [Fact]
+        public async Task AMissingChoiceIsAddedToTheListsChoiceColumn()
+        {
+            using (var server = StandInServer.StartOnFreePort(Path.Combine(Product.HistoriesFolderPath, "farm-choices")))
+            {
+                server.Seed("{\"Sites\":[{\"RootWeb\":{\"Title\":\"Target\",\"ServerRelativeUrl\":\"/sites/t\",\"Lists\":[{\"Title\":\"Tasks\",\"Fields\":["
+                    + "{\"InternalName\":\"Status\",\"Title\":\"Status\",\"TypeAsString\":\"Choice\",\"SchemaXml\":\"<Field Type='Choice' Name='Status' StaticName='Status' DisplayName='Status'><CHOICES><CHOICE>Open</CHOICE></CHOICES></Field>\"}]}]}}]}");
+                var cookies = new CookieContainer();
+                cookies.Add(new Uri(server.BaseUrl), new Cookie("StandInUser", "ann"));
+                using (var context = await SPOnlineClaimsContext.CreateContextAsync(server.BaseUrl + "/sites/t", cookies))
+                using (var ctx = new ClientContext(server.BaseUrl + "/sites/t"))
+                {
+                    var tasks = ctx.Web.Lists.GetByTitle("Tasks");
+                    ctx.Load(tasks, l => l.Id);
+                    ctx.ExecuteQuery();
+                    var list = new SPListCache(context, await context.GetWebAsync(server.BaseUrl + "/sites/t"), tasks.Id);
+                    await list.MountAsync();
+                    list.GetFieldByInternalName("Status").TryAddUnresolvedChoiceLiteral("Closed");
+                    await list.UpdateChoiceFieldsAsync();
+
+                    var status = tasks.Fields.GetByInternalNameOrTitle("Status");
+                    ctx.Load(status, f => f.SchemaXml);
+                    ctx.ExecuteQuery();
+                    Assert.Contains("<CHOICES><CHOICE>Open</CHOICE><CHOICE>Closed</CHOICE></CHOICES>", status.SchemaXml);
+                }
+            }
+        }
+
+        /// <summary>
         /// A permission level's mask becomes the permission kinds whose bits it holds (kind n is
         /// bit n-1, up to the top kind at bit 62), as the site and list permission steps copy them.
         /// </summary>

@@ -780,9 +780,6 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 }), Encoding.UTF8, "application/json");
 
                 content.Headers.Add("X-RequestDigest", formDigest);
-                // IF-MATCH * together with the POST applies the update regardless of the field's
-                // current version.
-                content.Headers.Add("IF-MATCH", "*");
                 // Setting ContentType again replaces the header built by StringContent, and the
                 // charset parameter is then added to the new value.
                 content.Headers.ContentType = new MediaTypeHeaderValue("application/json");
@@ -792,7 +789,12 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 // "/sites/a/_api/web/lists(guid'…')/fields('…')"; trimming the slash avoids "//".
                 var updatedUrl = String.Format("{0}/_api/web/lists(guid'{1}')/fields('{2}')", _parentWeb.ServerRelativeUrl.TrimEnd('/'), this._id, field.ID);
 
-                using (var response = await _spOnlineClaimsContext.PostAsync(updatedUrl, content))
+                // MERGE with IF-MATCH * on the POST applies the update regardless of the field's
+                // current version.
+                var request = new HttpRequestMessage(HttpMethod.Post, updatedUrl) { Content = content };
+                request.Headers.Add("X-HTTP-Method", "MERGE");
+                request.Headers.Add("IF-MATCH", "*");
+                using (var response = await _spOnlineClaimsContext.SendAsync(request))
                 {
                     // Success is logged only when tracing is on. A failure logs the reason and the
                     // full choice list that was sent.
