@@ -106,6 +106,39 @@ namespace Pelvera.DocKIT.Core.Tests
         }
 
         /// <summary>
+        /// A web whose target address no site answers is not replicated, and the replicator's
+        /// result says that it failed.
+        /// </summary>
+        [Fact]
+        public async Task AWebWhoseTargetCannotBeReadIsReportedFailed()
+        {
+            using (var server = StandInServer.StartOnFreePort(Path.Combine(Product.HistoriesFolderPath, "farm-notarget")))
+            {
+                server.Seed("{\"Sites\":[{\"RootWeb\":{\"Title\":\"Source\",\"ServerRelativeUrl\":\"/sites/s\"}},{\"RootWeb\":{\"Title\":\"Target\",\"ServerRelativeUrl\":\"/sites/t\"}}]}");
+                var project = new ProjectSettings { Name = "NoTarget" };
+                Product.Project = project;
+                var cookies = new CookieContainer();
+                cookies.Add(new Uri(server.BaseUrl), new Cookie("StandInUser", "ann"));
+                try
+                {
+                    using (var source = await SPClaimsContext.CreateContextAsync(server.BaseUrl + "/sites/s", new NetworkCredential("admin", "secret", "standin")))
+                    using (var target = await SPOnlineClaimsContext.CreateContextAsync(server.BaseUrl + "/sites/t", cookies))
+                    using (var client = new CMPackageCloudStorageClient(target, source, project) { ProgressReporter = new CloudStorageClientTests.SynchronousProgress<CMPackageCloudUploadProgressReport>(r => { }), StatisticsReporter = new CloudStorageClientTests.SynchronousProgress<CMPackageCloudUploadStatisticsReport>(r => { }) })
+                    {
+                        var web = await source.GetWebAsync(server.BaseUrl + "/sites/s");
+                        var result = await new SPOnlineSiteReplicator(client).ReplicateWebToWebApps(web, server.BaseUrl + "/nowhere", new CMPackageCloudImportEntity { SourcePath = web.Url, TargetPath = server.BaseUrl + "/nowhere" });
+                        Assert.False(result.Result);
+                        Assert.Equal(ReplicationState.Failed, result.StatusMessage);
+                    }
+                }
+                finally
+                {
+                    Product.Project = null;
+                }
+            }
+        }
+
+        /// <summary>
         /// A site column that refers to another list (a lookup) is kept for the lists' lookups and
         /// not created on the target web; a column of a plain kind is created there. The kept
         /// target web is audited with its own address.

@@ -214,8 +214,8 @@ namespace Pelvera.DocKIT.Core.SharePoint
                             _targetWebUrl = _parentNode.SelectSingleNode(SPObjectMetadata.URL, SPOnlineClaimsContext.DefaultNamespaces).GetNodeValueOrEmpty();
 
                             // This throws if the ID node is missing or empty. The catch below then
-                            // marks the report Faulted, even though the site may already exist and
-                            // _result.Result is already true.
+                            // marks the report Faulted and the result failed, even though the site
+                            // may already exist.
                             Guid _siteID = new Guid(_newWebEntityValue);
 
                             _progressReport.UniqueID = _siteID;
@@ -327,11 +327,13 @@ namespace Pelvera.DocKIT.Core.SharePoint
             }
             catch (Exception _exception)
             {
-                // Any exception only marks the report Faulted. The returned result keeps whatever
-                // state it had reached, which may have Result still false and no status set.
+                // Any exception marks the report Faulted and the returned result failed.
                 LogService.ActiveLogWriter.WriteError(_storageClient.CorrelationID, LogInformationTypeStrings.SiteReplication, LogInformationActionStrings.Failed, _exception.Message);
                 _progressReport.UploadState = CMPackageCloudUploadState.Faulted;
                 _exceptionInfo += _exception.Message;
+                _result.Remarks = _exception.Message;
+                _result.StatusMessage = ReplicationState.Failed;
+                _result.Result = false;
             }
             finally
             {
