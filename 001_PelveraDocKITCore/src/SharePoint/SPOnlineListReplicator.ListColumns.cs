@@ -152,9 +152,10 @@ namespace Pelvera.DocKIT.Core.SharePoint
             }
             catch (Exception ex)
             {
-                // Errors are only logged, not rethrown, so callers cannot tell a failed run from a
-                // successful one except through the reported state, which stays at its last value.
+                // Errors are logged, not rethrown, so callers tell a failed run from a successful
+                // one through the reported state, which is set to Faulted here.
                 LogService.ActiveLogWriter.WriteError(Guid.Empty, ata.hki(), ata.lnb(), ex.Message);
+                cloudProgressInfo.UploadState = CMPackageCloudUploadState.Faulted;
             }
             finally
             {
