@@ -134,7 +134,7 @@ namespace Pelvera.DocKIT.Core.SharePoint
                 // The AddAlert XML is built by string concatenation, and the value in each
                 // attribute is run through DoubleQuoted. The whole block is then URL encoded as
                 // the NewValue field.
-                string request2 = "<AddAlert ListID='" + result["ListID"].ToString().DoubleQuoted() + "' ItemID='" + result["ItemID"].ToString().DoubleQuoted() + "' WebID='" + result["ListID"].ToString().DoubleQuoted() + "' AssignedTo='" + result["UserID"].ToString().DoubleQuoted() + "'>" +
+                string request2 = "<AddAlert ListID='" + result["ListID"].ToString().DoubleQuoted() + "' ItemID='" + result["ItemID"].ToString().DoubleQuoted() + "' WebID='" + this.Web.ID.ToString().DoubleQuoted() + "' AssignedTo='" + result["UserID"].ToString().DoubleQuoted() + "'>" +
                         "<SetVar Name='ListID'>" + result["ListID"].ToString().DoubleQuoted() + "</SetVar>" +
                         "<SetVar Name='AlertTime'>AnyTime</SetVar>" +
                         "<SetVar Name='ImmediateFrequency'>False</SetVar></AddAlert>";
