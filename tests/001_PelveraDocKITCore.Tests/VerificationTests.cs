@@ -25,7 +25,8 @@ namespace Pelvera.DocKIT.Core.Tests
         /// <summary>
         /// A run's own records, read from the run's folder as the history screen reads them,
         /// are checked against the site: a file and a folder removed from the site since the run
-        /// go to the list file, the items below the missing folder do not. The run's end
+        /// go to the list file, as does a missing file whose name begins with the folder's; the
+        /// items below the missing folder do not. The run's end
         /// makes its activity report.
         /// </summary>
         [Fact]
@@ -42,6 +43,7 @@ namespace Pelvera.DocKIT.Core.Tests
                 Directory.CreateDirectory(Path.Combine(share, "Reports"));
                 File.WriteAllText(Path.Combine(share, "readme.txt"), "hello");
                 File.WriteAllText(Path.Combine(share, "Reports", "q1.csv"), "a,b");
+                File.WriteAllText(Path.Combine(share, "Reports.txt"), "notes");
                 File.WriteAllLines(project.BatchFile, new[] { "SourcePath,TargetPath", share + "," + server.BaseUrl + "/sites/t/Docs" });
 
                 var cookies = new CookieContainer();
@@ -55,10 +57,11 @@ namespace Pelvera.DocKIT.Core.Tests
                         Assert.Equal(ExecutionResult.Completed, await client.CompleteExecutionAsync());
                     }
 
-                    Assert.Equal(3, File.ReadAllLines(Path.Combine(project.TimestampLogsFolder, "DockitActivity.csv")).Length);
+                    Assert.Equal(4, File.ReadAllLines(Path.Combine(project.TimestampLogsFolder, "DockitActivity.csv")).Length);
                     using (var ctx = new ClientContext(server.BaseUrl + "/sites/t"))
                     {
                         ctx.Web.GetFileByServerRelativeUrl("/sites/t/Docs/share/readme.txt").DeleteObject();
+                        ctx.Web.GetFileByServerRelativeUrl("/sites/t/Docs/share/Reports.txt").DeleteObject();
                         ctx.Web.GetFolderByServerRelativeUrl("/sites/t/Docs/share/Reports").DeleteObject();
                         ctx.ExecuteQuery();
                     }
@@ -72,7 +75,7 @@ namespace Pelvera.DocKIT.Core.Tests
                 }
 
                 var listed = File.ReadAllLines(Directory.GetFiles(project.TimestampFolder, "*.list")[0]);
-                Assert.Equal(new[] { "Source,Target", "\"" + Path.Combine(share, "Reports") + "\"," + server.BaseUrl + "/sites/t/Docs/share/Reports", "\"" + Path.Combine(share, "readme.txt") + "\"," + server.BaseUrl + "/sites/t/Docs/share" }, listed);
+                Assert.Equal(new[] { "Source,Target", "\"" + Path.Combine(share, "Reports") + "\"," + server.BaseUrl + "/sites/t/Docs/share/Reports", "\"" + Path.Combine(share, "Reports.txt") + "\"," + server.BaseUrl + "/sites/t/Docs/share", "\"" + Path.Combine(share, "readme.txt") + "\"," + server.BaseUrl + "/sites/t/Docs/share" }, listed);
             }
         }
     }

@@ -161,9 +161,9 @@ namespace Pelvera.DocKIT.Core.Azure
             {
                 // Skip any record whose target URL lies beneath the folder last found missing and
                 // not created; each child would fail the same way, so only the folder itself goes
-                // to the list file. The prefix match ignores case, so a sibling whose name merely
-                // starts with the same text is skipped too.
-                if (!(!string.IsNullOrWhiteSpace(_previousTargetFolderUrl) && entity.TargetItemUrl.StartsWith(_previousTargetFolderUrl, StringComparison.InvariantCultureIgnoreCase)))
+                // to the list file. The prefix match ignores case and ends at a separator, so a
+                // sibling whose name merely starts with the same text is still checked.
+                if (!(!string.IsNullOrWhiteSpace(_previousTargetFolderUrl) && entity.TargetItemUrl.StartsWith(_previousTargetFolderUrl + "/", StringComparison.InvariantCultureIgnoreCase)))
                 {
                     var isDirectory = entity.ItemType == Strings.FolderText;
                     bool available;
