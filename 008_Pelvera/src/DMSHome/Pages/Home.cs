@@ -200,9 +200,8 @@ namespace DMSHome.Pages
                 }
                 else
                 {
-                    // Pressing Return with an empty box goes to BtnRefresh, which calls
-                    // DeleteTask(null). That acts on the jobs selected in lvJobs.
-                    BtnRefresh(null, null);
+                    // Pressing Return with an empty box reloads the whole job list.
+                    LoadJobTaskInstanceCollection(string.Empty);
                 }
             }
         }
