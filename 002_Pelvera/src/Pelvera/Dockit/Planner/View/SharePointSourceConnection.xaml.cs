@@ -375,6 +375,8 @@ namespace Pelvera.Dockit.Planner.View
                 {
                     return true;
                 }
+
+                return false;
             }
             else
             {
