@@ -717,9 +717,9 @@ namespace DockitMigrator.View.Planner
 
             _btnStart.Visibility = Visibility.Visible;
 
-            // The report is closed and the stopwatch stopped before Results is enabled. After that
-            // the ticker no longer changes the elapsed time shown.
-            FileReport.Close();
+            // The report, if it could be opened, is closed and the stopwatch stopped before Results
+            // is enabled. After that the ticker no longer changes the elapsed time shown.
+            FileReport?.Close();
             _watchInventory.Stop();
 
             // Results stays disabled until this point, so the connection step is only reached
