@@ -825,13 +825,12 @@ namespace Pelvera.DocKIT.UX.View
                 MainPage mainWindow = (Application.Current.MainWindow as MainWindow).mainFrame.Content as MainPage;
                 JobScheduleView view = new JobScheduleView();
 
-                // The DataContext is assigned only when the view model is first created. On later
-                // visits the view inherits whatever DataContext reaches it from this page.
+                // The view model is created on the first visit and kept for later ones.
                 if (mainWindow._mainViewModel.ScheduleViewModel == null)
                 {
                     mainWindow._mainViewModel.ScheduleViewModel = new JobScheduleViewModel();
-                    view.DataContext = mainWindow._mainViewModel.ScheduleViewModel;
                 }
+                view.DataContext = mainWindow._mainViewModel.ScheduleViewModel;
                 ScheduleTaskSettings _scheduleTask = new ScheduleTaskSettings();
                 view.IsEnabled = true;
                 // The radio starts checked only when the job is flagged as scheduled, a task with
