@@ -209,13 +209,6 @@ namespace SPUIManagement.Dialogs
         /// <param name="e"></param>
         private void OK_Button_Click(object sender, EventArgs e)
         {
-            // The saved rules are cleared first, so the rules written below replace the earlier
-            // set instead of adding to it.
-            _taskSettings.WebMetadataRules.Clear();
-            // Both flags are set before validation runs, so they stay true even if a warning stops
-            // the save.
-            _taskSettings.WebRuleSettings.ApplyMigrationCondition = true;
-            _taskSettings.WebRuleSettings.MigrateIfRuleSatisfied = true;
             // b stays true until the first failed check. Each later check tests it, so the user
             // sees only one warning per click.
             bool b = true;
@@ -249,6 +242,12 @@ namespace SPUIManagement.Dialogs
                 }
                 if (b)
                 {
+                    // The saved rules are cleared only once validation passes, so the rules written
+                    // below replace the earlier set and a warning leaves the set and both flags as
+                    // they were.
+                    _taskSettings.WebMetadataRules.Clear();
+                    _taskSettings.WebRuleSettings.ApplyMigrationCondition = true;
+                    _taskSettings.WebRuleSettings.MigrateIfRuleSatisfied = true;
                     int j = 0;
                     foreach (SiteFilterInfo sfi in controlList)
                     {
