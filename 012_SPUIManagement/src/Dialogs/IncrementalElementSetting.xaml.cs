@@ -91,7 +91,7 @@ namespace SPUIManagement.Dialogs
         {
             get
             {
-                return chkSiteFeatures.IsChecked.Value;
+                return chkListRootDocuments.IsChecked.Value;
             }
         }
         public bool ListViews
