@@ -70,6 +70,46 @@ namespace Pelvera.Dockit.Planner.Core.Tests
             registry.CloseStore();
         }
 
+        // A caller that waits on its write while another caller's commit is already saving the batch that holds it
+        // is released only once that batch is saved.
+        [Fact]
+        public async Task AWriteWaitedOnWhileItsBatchIsSavingIsWaitedOnUntilSaved()
+        {
+            string store = Path.Combine(_folder, "store.sqlite");
+            var registry = new SQLiteRegistryService(store, CancellationToken.None);
+            Assert.True(await registry.CreateOrOpenRegistryStoreAsync());
+            var create = new SQLiteCommand("create table Runs (Name text not null)");
+            await registry.ExecuteNonQueryAsync(create);
+            await registry.CommitAsync(create);
+
+            Task other, mine;
+            var first = new SQLiteCommand("insert into Runs (Name) values ('Task 1')");
+            var second = new SQLiteCommand("insert into Runs (Name) values ('Task 2')");
+            using (var holder = new SQLiteConnection("Data Source=" + store))
+            {
+                holder.Open();
+                using (holder.BeginTransaction())
+                {
+                    using (var write = new SQLiteCommand("insert into Runs (Name) values ('held')", holder)) write.ExecuteNonQuery();
+                    await registry.ExecuteNonQueryAsync(first);
+                    await registry.ExecuteNonQueryAsync(second);
+                    other = registry.CommitAsync(second);
+                    await Task.Delay(300);
+                    mine = registry.CommitAsync(first);
+                    await Task.Delay(300);
+                    Assert.False(mine.IsCompleted);
+                }
+            }
+            await Task.WhenAll(other, mine);
+
+            var names = new List<string>();
+            using (var read = new SQLiteCommand("select Name from Runs"))
+                await registry.ExecuteReaderAsync<Run>(read, run => names.Add(run.Name));
+            Assert.Equal(new[] { "Task 1", "Task 2" }, names);
+            await registry.CloseAsync();
+            registry.CloseStore();
+        }
+
         private class Run : ISQLiteEntityReadable
         {
             public string Name;

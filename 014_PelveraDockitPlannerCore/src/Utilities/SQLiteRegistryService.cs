@@ -36,7 +36,7 @@ namespace Pelvera.Dockit.Planner.Core.Utilities
         private readonly ActionBlock<SQLiteCommand[]> _commitAction;
 
         /// <summary>
-        /// Counts commands sent but not yet taken by a commit. CommitAsync(command) and
+        /// Counts commands sent but not yet committed. CommitAsync(command) and
         /// ReleaseAllTriggersIfRequired treat zero or less as nothing pending.
         /// </summary>
         private long _commandCount;
@@ -73,12 +73,6 @@ namespace Pelvera.Dockit.Planner.Core.Utilities
             Exception failure = null;
             try
             {
-                // reduce the number of commands in commit queue
-                if (Interlocked.Add(ref _commandCount, -commands.Length) < 0)
-                {
-                    LogService.ActiveLogWriter.WriteWarning(this._correlationId, ResourceKeys.SQLiteRegistryService, ResourceKeys.CommitAsync, "(CommitAsync) : Command count is less than zero.");
-                }
-
                 SQLiteCommand hotSpotCommand = null;
                 // Only the oldest waiter is examined. Its AsyncState is the command it waits on,
                 // or null if it waits on no particular command.
@@ -144,6 +138,12 @@ namespace Pelvera.Dockit.Planner.Core.Utilities
             }
             finally
             {
+                // reduce the number of commands in commit queue once they are committed
+                if (Interlocked.Add(ref _commandCount, -commands.Length) < 0)
+                {
+                    LogService.ActiveLogWriter.WriteWarning(this._correlationId, ResourceKeys.SQLiteRegistryService, ResourceKeys.CommitAsync, "(CommitAsync) : Command count is less than zero.");
+                }
+
                 // This runs in finally, so the oldest waiter is released even when the batch
                 // failed; it then sees the failure instead of a save.
                 if (releaseTask && this._allTriggers.TryDequeue(out tcs) && tcs != null)
