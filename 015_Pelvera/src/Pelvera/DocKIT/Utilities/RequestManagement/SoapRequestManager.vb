@@ -663,6 +663,11 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
 
                 Catch wEx As WebException
                     Me._hasNextPage = False
+                    ' Nothing was sent, so no completion will release Collect or ResumeCollect:
+                    ' the collection ends here with EndByError.
+                    Me._isCollecting = False
+                    Me._collectRequest.OnEndCollect(ListItemCollectState.EndByError)
+                    Me._collectResultAutoResetEvent.Set()
                     LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.cvh, f.hx.ebs, wEx.Message)
                     LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.cvh, f.hx.ebs, wEx.Status.ToString)
                     LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.cvh, f.hx.ebs, f.hx.ebt & Me._totalItemCount & f.hx.ebu)
@@ -670,6 +675,9 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                     LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.ecl, f.hx.emj, CStr(Me._batchIndex), Me._viewFieldsNode.InnerXml)
                 Catch ex As Exception
                     Me._hasNextPage = False
+                    Me._isCollecting = False
+                    Me._collectRequest.OnEndCollect(ListItemCollectState.EndByError)
+                    Me._collectResultAutoResetEvent.Set()
                     LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.cvh, f.hx.Ф, ex.Message)
                     LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.cvh, f.hx.Ф, f.hx.ebt & Me._totalItemCount & f.hx.ebu)
                     LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.cvh, f.hx.Ф, f.hx.ebt & Me._queryOptions.InnerXml & f.hx.β)
