@@ -107,6 +107,15 @@ Public Class SharePointReadTests
         End Using
     End Sub
 
+    ' A web that cannot be reached gives no web, in both web models.
+    <Fact>
+    Public Sub AnUnreachableWebGivesNoWeb()
+        Using context = Connect()
+            Assert.Null(context.Web.GetRemoteWeb("http://127.0.0.1:1/sites/none"))
+            Assert.Null(New RequestManagement.HttpRequestManager(context).Soap.GetRemoteWeb("http://127.0.0.1:1/sites/none"))
+        End Using
+    End Sub
+
     ' With the federated sign-in: the site's cookies open the context, and its REST reads use them.
     <Fact>
     Public Sub CookiesFromTheSignInOpenTheContext()

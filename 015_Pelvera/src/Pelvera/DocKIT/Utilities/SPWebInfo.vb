@@ -150,6 +150,8 @@ Namespace Pelvera.DocKIT.Utilities
                 End If
             End Try
 
+            ' A failed call leaves valWeb Nothing, and no web is returned.
+            If valWeb Is Nothing Then Return Nothing
             Return New SPWebInfo(_context, valWeb)
         End Function
 

@@ -1623,8 +1623,8 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                 ' detail text.
                 Throw New ApplicationException(FaultText(ex))
             Catch ex As Exception
-                ' Other failures are only logged. webNode then stays Nothing and is still passed
-                ' to SPWeb.
+                ' Other failures are only logged. webNode then stays Nothing and no web is
+                ' returned.
                 LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.cpm, ex.Message)
             Finally
                 If webService IsNot Nothing Then
@@ -1633,6 +1633,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                 End If
             End Try
 
+            If webNode Is Nothing Then Return Nothing
             ' Without a supplied version, GetWebVersion is asked for one, and it returns Nothing if that
             ' lookup fails.
             If version IsNot Nothing Then
