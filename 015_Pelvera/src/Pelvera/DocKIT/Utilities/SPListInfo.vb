@@ -574,7 +574,7 @@ Namespace Pelvera.DocKIT.Utilities
                         ' This writes the key that DoesRatingsEnabled reads back, and the stored
                         ' value ends up as ratingOption. It is written only after both views have
                         ' been updated.
-                        list.RootFolder.Properties.FieldValues.Add(hx.ehw, hx.ehk)
+                        list.RootFolder.Properties.FieldValues(hx.ehw) = hx.ehk
                         list.RootFolder.Properties(hx.ehw) = ratingOption
                         list.RootFolder.Update()
                         clientContext.ExecuteQuery()
