@@ -87,14 +87,6 @@ namespace Pelvera.DocKIT.Core.Utilities
 
             try
             {
-                // The counter is raised once per queued command and lowered here by a whole batch,
-                // so a negative result means more commands ran than were counted; that is logged
-                // as a warning and execution carries on.
-                if (Interlocked.Add(ref this.pendingBlocks, -1 * commands.Length) < 0L)
-                {
-                    Core.Logging.LogService.ActiveLogWriter.WriteWarning(this.uniqueId, Resources.View.GetString("ApplicationName"), Resources.View.GetString("ItemHydrateCount"), new string[] { Resources.View.GetString("InvalidBlocksScenarioEncountered") });
-                }
-
                 SQLiteCommand releaseCommand = null;
                 TaskCompletionSource<SQLiteCommand> tcs;
                 // Only the oldest waiter is looked at per batch. Its async state holds the read
@@ -156,6 +148,15 @@ namespace Pelvera.DocKIT.Core.Utilities
             }
             finally
             {
+                // The counter is raised once per queued command and lowered here by a whole batch
+                // once it has run, so a caller of CommitAsync waits while its batch is saving; a
+                // negative result means more commands ran than were counted; that is logged as a
+                // warning and execution carries on.
+                if (Interlocked.Add(ref this.pendingBlocks, -1 * commands.Length) < 0L)
+                {
+                    Core.Logging.LogService.ActiveLogWriter.WriteWarning(this.uniqueId, Resources.View.GetString("ApplicationName"), Resources.View.GetString("ItemHydrateCount"), new string[] { Resources.View.GetString("InvalidBlocksScenarioEncountered") });
+                }
+
                 // Waiters are released in the finally block so a failed batch still wakes the
                 // oldest caller; at most one waiter is released per batch here.
                 if (releaseTask)
