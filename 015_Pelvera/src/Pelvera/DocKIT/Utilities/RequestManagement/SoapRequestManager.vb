@@ -663,6 +663,11 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
 
                 Catch wEx As WebException
                     Me._hasNextPage = False
+                    ' Nothing was sent, so no completion will release Collect or ResumeCollect:
+                    ' the collection ends here with EndByError.
+                    Me._isCollecting = False
+                    Me._collectRequest.OnEndCollect(ListItemCollectState.EndByError)
+                    Me._collectResultAutoResetEvent.Set()
                     LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.cvh, f.hx.ebs, wEx.Message)
                     LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.cvh, f.hx.ebs, wEx.Status.ToString)
                     LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.cvh, f.hx.ebs, f.hx.ebt & Me._totalItemCount & f.hx.ebu)
@@ -670,6 +675,9 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                     LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.ecl, f.hx.emj, CStr(Me._batchIndex), Me._viewFieldsNode.InnerXml)
                 Catch ex As Exception
                     Me._hasNextPage = False
+                    Me._isCollecting = False
+                    Me._collectRequest.OnEndCollect(ListItemCollectState.EndByError)
+                    Me._collectResultAutoResetEvent.Set()
                     LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.cvh, f.hx.Ф, ex.Message)
                     LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.cvh, f.hx.Ф, f.hx.ebt & Me._totalItemCount & f.hx.ebu)
                     LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.cvh, f.hx.Ф, f.hx.ebt & Me._queryOptions.InnerXml & f.hx.β)
@@ -1615,8 +1623,8 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                 ' detail text.
                 Throw New ApplicationException(FaultText(ex))
             Catch ex As Exception
-                ' Other failures are only logged. webNode then stays Nothing and is still passed
-                ' to SPWeb.
+                ' Other failures are only logged. webNode then stays Nothing and no web is
+                ' returned.
                 LogService.ActiveLogWriter.WriteError(Guid.Empty, f.hx.У, f.hx.cpm, ex.Message)
             Finally
                 If webService IsNot Nothing Then
@@ -1625,6 +1633,7 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                 End If
             End Try
 
+            If webNode Is Nothing Then Return Nothing
             ' Without a supplied version, GetWebVersion is asked for one, and it returns Nothing if that
             ' lookup fails.
             If version IsNot Nothing Then
