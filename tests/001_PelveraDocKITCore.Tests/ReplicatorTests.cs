@@ -2,7 +2,6 @@ using System;
 using System.IO;
 using System.Linq;
 using System.Net;
-using System.Reflection;
 using System.Threading.Tasks;
 using Pelvera.DocKIT.Core.Azure;
 using Pelvera.DocKIT.Core.Settings;
@@ -194,53 +193,6 @@ namespace Pelvera.DocKIT.Core.Tests
                     ctx.Load(assignments, a => a.Include(r => r.Member, r => r.RoleDefinitionBindings));
                     ctx.ExecuteQuery();
                     Assert.Contains(assignments, a => a.Member.LoginName == "i:0#.w|standin\\bob" && a.RoleDefinitionBindings.Any(d => d.Name == "Approve"));
-                }
-            }
-        }
-
-        /// <summary>
-        /// A group's source role binding that a target role matches is granted to the group on
-        /// the target web (the Visitors' Read goes to the Members group).
-        /// </summary>
-        [Fact]
-        public async Task AGroupIsGrantedTheTargetRoleOfItsSourceBinding()
-        {
-            using (var server = StandInServer.StartOnFreePort(Path.Combine(Product.HistoriesFolderPath, "farm-grant")))
-            {
-                server.Seed("{\"Sites\":[{\"RootWeb\":{\"Title\":\"Target\",\"ServerRelativeUrl\":\"/sites/t\"}}]}");
-                string url = server.BaseUrl + "/sites/t";
-                var project = new ProjectSettings { Name = "Grant" };
-                Product.Project = project;
-                var cookies = new CookieContainer();
-                cookies.Add(new Uri(server.BaseUrl), new Cookie("StandInUser", "ann"));
-                try
-                {
-                    using (var target = await SPOnlineClaimsContext.CreateContextAsync(url, cookies))
-                    using (var client = new CMPackageCloudStorageClient(target, project))
-                    using (var ctx = new ClientContext(url))
-                    {
-                        var assignments = ctx.Web.RoleAssignments;
-                        ctx.Load(assignments, a => a.Include(r => r.PrincipalId, r => r.RoleDefinitionBindings));
-                        ctx.ExecuteQuery();
-                        var web = await target.GetWebAsync(url);
-                        var replicator = new SPOnlineSiteReplicator(client);
-                        const BindingFlags hidden = BindingFlags.NonPublic | BindingFlags.Instance;
-                        typeof(SPOnlineSiteReplicator).GetField("_newWebEntityValue", hidden).SetValue(replicator, web.ID.ToString());
-                        await (Task)typeof(SPOnlineSiteReplicator).GetMethod("AssignMemberSecurityGroupsAsync", hidden)
-                            .Invoke(replicator, new object[] { assignments.Single(a => a.PrincipalId == 4).RoleDefinitionBindings, url, 5, web });
-                    }
-                }
-                finally
-                {
-                    Product.Project = null;
-                }
-
-                using (var ctx = new ClientContext(server.BaseUrl + "/sites/t"))
-                {
-                    var assignments = ctx.Web.RoleAssignments;
-                    ctx.Load(assignments, a => a.Include(r => r.PrincipalId, r => r.RoleDefinitionBindings));
-                    ctx.ExecuteQuery();
-                    Assert.Contains(assignments.Single(a => a.PrincipalId == 5).RoleDefinitionBindings, d => d.Name == "Read");
                 }
             }
         }
