@@ -58,6 +58,31 @@ namespace Pelvera.DMS.Tests
             Assert.Equal(new[] { "c.doc", "d.doc" }, FileInfoFetcher.ExtractedMetadataTable().Rows.Cast<System.Data.DataRow>().Select(r => (string)r["Path"]));
         }
 
+        // An empty row, which the sheet file leaves out, does not end the page: the rows after it
+        // are read too.
+        [Fact]
+        public void XlsxRowsAfterAnEmptyRowAreRead()
+        {
+            Directory.CreateDirectory(Folder);
+            string file = Path.Combine(Folder, "gap.xlsx");
+            var cells = new[] { "Path", "a.doc", "c.doc", "d.doc" };
+            using (var document = SpreadsheetDocument.Create(file, SpreadsheetDocumentType.Workbook))
+            {
+                var workbook = document.AddWorkbookPart();
+                workbook.Workbook = new Workbook();
+                workbook.AddNewPart<SharedStringTablePart>().SharedStringTable = new SharedStringTable(cells.Select(c => new SharedStringItem(new Text(c))));
+                var sheet = workbook.AddNewPart<WorksheetPart>();
+                sheet.Worksheet = new Worksheet(new SheetData(new[] { 1, 2, 4, 5 }.Select((r, i) => new Row(
+                    new Cell { CellReference = "A" + r, DataType = CellValues.SharedString, CellValue = new CellValue(i.ToString()) }) { RowIndex = (uint)r })));
+                workbook.Workbook.AppendChild(new Sheets(new Sheet { Id = workbook.GetIdOfPart(sheet), SheetId = 1, Name = "Metadata" }));
+            }
+            FileInfoFetcher.MetadataFile = file;
+            FileInfoFetcher.MetaddataSheetName = "Metadata";
+
+            FileInfoFetcher.ReadMetadataFileAsPage(0, 1000);
+            Assert.Equal(new[] { "a.doc", "c.doc", "d.doc" }, FileInfoFetcher.ExtractedMetadataTable().Rows.Cast<System.Data.DataRow>().Select(r => (string)r["Path"]));
+        }
+
         // A metadata file that is not there is reported.
         [Fact]
         public void MissingFileIsReported()

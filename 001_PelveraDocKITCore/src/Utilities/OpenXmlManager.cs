@@ -181,9 +181,10 @@ namespace Pelvera.DocKIT.Core.Utilities
                                         int cellIndex = 1;
                                         var cells = row.Descendants<Cell>();
                                         // A data row is loaded only when its sheet row number
-                                        // equals the next expected one. Rows before startIndex are
-                                        // passed over this way.
-                                        if (row.RowIndex.Value == currentRowIndex)
+                                        // lies between the next expected one and endIndex. Rows
+                                        // before startIndex are passed over this way, and an empty
+                                        // row, which the file leaves out, is stepped over.
+                                        if (row.RowIndex.Value >= currentRowIndex && row.RowIndex.Value <= endIndex)
                                         {
                                             var rowItems = new object[columnsCount];
 
@@ -222,7 +223,7 @@ namespace Pelvera.DocKIT.Core.Utilities
                                             // Added state until AcceptChanges runs in the finally
                                             // block.
                                             tableData.LoadDataRow(rowItems, false);
-                                            currentRowIndex++;
+                                            currentRowIndex = (int)row.RowIndex.Value + 1;
                                         }
                                     }
                                 }
