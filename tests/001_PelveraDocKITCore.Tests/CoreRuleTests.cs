@@ -188,5 +188,33 @@ namespace Pelvera.DocKIT.Core.Tests
                 Assert.True(range.Success && int.Parse(range.Groups[1].Value) >= 5);
             }
         }
+
+        // Under a culture with a decimal comma, a fractional value is still written as a number
+        // that spreadsheet readers take, on the first sheet and on an added one.
+        [Fact]
+        public void AFractionalValueIsExportedAsANumberUnderADecimalCommaCulture()
+        {
+            string file = Path.Combine(folders.Root, "Sizes.xlsx");
+            Directory.CreateDirectory(folders.Root);
+            var items = new[] { new { Source = @"C:\Share\a.docx", Destination = "Shared Documents/a.docx", Remarks = "2,5" } };
+            var exporter = new Utilities.XlsxExporter { excelFileName = file };
+            var culture = System.Threading.Thread.CurrentThread.CurrentCulture;
+            System.Threading.Thread.CurrentThread.CurrentCulture = new System.Globalization.CultureInfo("de-DE");
+            try
+            {
+                exporter.CreateExcelDocument("Names", items, "Names SharePoint refuses", null, null, null, default(System.Threading.CancellationToken), null);
+                Assert.True(exporter.UpdateExcelDifferentSheet("Folders", items, 2, "Folders that are missing", default(System.Threading.CancellationToken), null));
+            }
+            finally
+            {
+                System.Threading.Thread.CurrentThread.CurrentCulture = culture;
+            }
+
+            using (var document = SpreadsheetDocument.Open(file, false))
+            {
+                foreach (var sheet in document.WorkbookPart.WorksheetParts)
+                    Assert.Equal("2.5", sheet.Worksheet.Descendants<Cell>().Single(c => c.CellReference.Value == "C5").CellValue.Text);
+            }
+        }
     }
 }

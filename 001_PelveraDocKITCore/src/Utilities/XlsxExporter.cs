@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
+using System.Globalization;
 using System.Linq;
 using System.Threading;
 using System.Xml;
@@ -149,7 +150,7 @@ namespace Pelvera.DocKIT.Core.Utilities
                                 WriteCell(GetColumnAddress(0) + i2, text, ref writer,2);
                                 if (double.TryParse(text2, out num))
                                 {
-                                    text2 = num.ToString();
+                                    text2 = num.ToString(CultureInfo.InvariantCulture);
                                     WriteNumber(GetColumnAddress(1) + i2, text2, ref writer, 0);
                                 }
                                 else
@@ -276,7 +277,7 @@ namespace Pelvera.DocKIT.Core.Utilities
                                         // style 0.
                                         if (double.TryParse(text, out num) || long.TryParse(text, out num2))
                                         {
-                                            text = num.ToString();
+                                            text = num.ToString(CultureInfo.InvariantCulture);
                                             WriteNumber(columnLetters[i3] + i2, text, ref writer, 0);
                                         }
                                         else
@@ -312,7 +313,7 @@ namespace Pelvera.DocKIT.Core.Utilities
                                     WriteCell(GetColumnAddress(0) + i2, text, ref writer, 11);
                                     if (double.TryParse(text3, out num))
                                     {
-                                        text3 = num.ToString();
+                                        text3 = num.ToString(CultureInfo.InvariantCulture);
                                         WriteNumber(GetColumnAddress(1) + i2, text3, ref writer, 7);
                                     }
                                     else
@@ -325,7 +326,7 @@ namespace Pelvera.DocKIT.Core.Utilities
                                     WriteCell(GetColumnAddress(0) + i2, text, ref writer, 8);                                   
                                     if (double.TryParse(text3, out num))
                                     {
-                                        text3 = num.ToString();
+                                        text3 = num.ToString(CultureInfo.InvariantCulture);
                                         WriteNumber(GetColumnAddress(1) + i2, text3, ref writer, 12);
                                     }
                                     else
@@ -495,7 +496,7 @@ namespace Pelvera.DocKIT.Core.Utilities
                                     num2 = 0;
                                     if (double.TryParse(text, out num2) || long.TryParse(text, out num3))
                                     {
-                                        text = num2.ToString();
+                                        text = num2.ToString(CultureInfo.InvariantCulture);
                                         text = XmlConvert.DecodeName(text);
                                         WriteNumber(columnLetters[k] + num, text, ref writer, 0);
                                     }
