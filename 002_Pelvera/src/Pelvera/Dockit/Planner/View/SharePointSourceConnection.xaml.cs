@@ -508,6 +508,7 @@ namespace Pelvera.Dockit.Planner.View
                 {
                     this.txtErrorMsg.Visibility = Visibility.Visible;
                     this.txtErrorMsg.Text = Constants.ConnectionURLStringEmptyMessage;
+                    return false;
                 }
                 else if (this.SPConnectionOptions.SelectedIndex != 0)
                 {
