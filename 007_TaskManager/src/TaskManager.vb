@@ -399,6 +399,9 @@ Public Class TaskManager
             If Directory.Exists(Pelvera.DMS.TaskManager.TasksFolderPath) Then
                 For Each taskDirectory As String In Directory.GetDirectories(Pelvera.DMS.TaskManager.TasksFolderPath)
                     taskName = Path.GetFileName(taskDirectory)
+                    ' Reset for each task so the type of the previous task is not passed into the
+                    ' next load.
+                    taskType = String.Empty
                     Try
                         taskBaseEtc = New Pelvera.Dockit.Importing.Model.TaskSettings(taskName, taskType)
                         taskType = taskBaseEtc.TaskType

@@ -17,4 +17,18 @@ Public Class TaskUsageTests
         Assert.True(manager.IsNamingRuleBeginUsed("rule a"))
         Assert.False(manager.IsNamingRuleBeginUsed("Rule B"))
     End Sub
+
+    ' Each listed task keeps the type saved with it, and a task folder that holds no saved task
+    ' is not listed under the type of the task read before it.
+    <Fact>
+    Public Sub TaskListGivesEachTaskItsOwnType()
+        Call New ImportTask("Shares A", "Import").Save(False)
+        Call New ImportTask("Labels B", "Metadata").Save(False)
+        Directory.CreateDirectory(Path.Combine(Pelvera.DMS.TaskManager.TasksFolderPath, "Unsaved C"))
+
+        Dim listed = New Global.TaskManager.TaskManager().TaskList()
+        Assert.Equal(2, listed.Count)
+        Assert.Equal("Import", listed("Shares A"))
+        Assert.Equal("Metadata", listed("Labels B"))
+    End Sub
 End Class
