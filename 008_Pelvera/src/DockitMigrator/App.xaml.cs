@@ -86,7 +86,6 @@ namespace DockitMigrator
                     catch (Exception ex)
                     {
                         ErrorLog.ActiveErrorLogWriter.WriteToLog("WebRequest.DefaultWebProxy.Credentials could not be set - ", "ExceptionHandling", ex.Message);
-                        System.Net.WebRequest.DefaultWebProxy.Credentials = System.Net.CredentialCache.DefaultNetworkCredentials;
                     }
                 }                
             }
