@@ -420,12 +420,10 @@ namespace DMSHome.Pages
                     TextBlock myTextBlock = searchObject as TextBlock;
                     if (searchObject is TextBlock && !string.IsNullOrEmpty(myTextBlock.Text))
                     {
-                        // The search text goes inside a character class built from the bracket
-                        // constants. So each single character of the search, with no case, is a
-                        // match, not the whole word. Regex characters in the search that mean
-                        // something inside a class, such as "]", "\" or "^", change the pattern or
-                        // make the constructor throw. The catch below logs that.
-                        regEx = new Regex(constants.OpenSquareBracket + searchedText + constants.CloseSquareBracket, RegexOptions.IgnoreCase);
+                        // The escaped search text goes inside the one capture group built from the
+                        // bracket constants. So the whole term, with no case, is a match, and
+                        // characters such as "(", "." or "\" in the search match themselves.
+                        regEx = new Regex(constants.OpenSquareBracket + Regex.Escape(searchedText) + constants.CloseSquareBracket, RegexOptions.IgnoreCase);
                         myTextBlock = searchObject as TextBlock;
 
                         // Empty search text rebuilds the text as one plain inline. This clears any
@@ -438,10 +436,9 @@ namespace DMSHome.Pages
                         }
                         else
                         {
-                            // Split puts only the characters that match between the pieces when
-                            // the pattern has capture groups. If it has none, the matched
-                            // characters are dropped from the rebuilt text. Each piece is then
-                            // tested again, so only pieces holding a matching character get the
+                            // Split puts each match between the pieces, as the pattern has a
+                            // capture group, so the rebuilt text keeps every character. Each piece
+                            // is then tested again, so only the pieces holding the term get the
                             // yellow background.
                             string[] searchWords = regEx.Split(myTextBlock.Text);
                             myTextBlock.Inlines.Clear();
