@@ -488,9 +488,6 @@ namespace DockitMigrator.View.Planner
                 // walk goes depth first through the web tree.
                 foreach (DMS sWeb in sourceDMS.Webs)
                 {
-                    GetListItemValues(sourceDMS);
-                    GetAlertValues(sourceDMS);
-
                     foreach (List src in sWeb.Lists)
                     {
                         HandleList(src);
