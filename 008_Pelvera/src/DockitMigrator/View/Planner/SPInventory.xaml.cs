@@ -482,17 +482,14 @@ namespace DockitMigrator.View.Planner
                 foreach (List sList in sourceDMS.Lists)
                 {
                     HandleList(sList);
+                    sList.Dispose();
                 }
 
-                // Each sub web is recursed into after its own lists have been handled here, so the
-                // walk goes depth first through the web tree.
+                // Each sub web is recursed into after this web's lists have been handled here; the
+                // call counts the sub web's own items, alerts and lists, so the walk goes depth
+                // first through the web tree and counts each web once.
                 foreach (DMS sWeb in sourceDMS.Webs)
                 {
-                    foreach (List src in sWeb.Lists)
-                    {
-                        HandleList(src);
-                        src.Dispose();
-                    }
                     GetListValues(sWeb);
                 }
                 UpdateValues();
