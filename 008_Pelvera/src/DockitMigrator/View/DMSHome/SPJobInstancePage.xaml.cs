@@ -1409,23 +1409,24 @@ using SPUIManagement.Wizards.Views;
                     }
 
                     // Outcome classification: a negative ActionResult is an error. A non-negative
-                    // result whose Status does not begin with "Uploaded" counts as completed. A
-                    // non-negative result whose Status begins with "Uploaded" counts as ignored.
+                    // result whose Status begins with "Uploaded" or "AlreadyExits" counts as
+                    // completed, as the complete filter shows it; any other counts as ignored.
                     // The prefix test ignores case.
                     if (intStatus < 0)
                     {
                         _errorCount++;
                     }
-                    else if (intStatus >= 0 && !currentItem.Status.StartsWith(SPActivityLogStatus.Uploaded.ToString(), StringComparison.InvariantCultureIgnoreCase))
+                    else if (intStatus >= 0 && !currentItem.Status.StartsWith(SPActivityLogStatus.Uploaded.ToString(), StringComparison.InvariantCultureIgnoreCase)
+                        && !currentItem.Status.StartsWith(SPActivityLogStatus.AlreadyExits.ToString(), StringComparison.InvariantCultureIgnoreCase))
                     {
-                        _completedCount++;
+                        _ignoredCount++;
                     }
                     else if (intStatus >= 0)
                     {
                         if (currentItem.Status.StartsWith(SPActivityLogStatus.Uploaded.ToString(), StringComparison.InvariantCultureIgnoreCase)
                             || currentItem.Status.StartsWith(SPActivityLogStatus.AlreadyExits.ToString(), StringComparison.InvariantCultureIgnoreCase))
                         {
-                            _ignoredCount++;
+                            _completedCount++;
                         }
                     }
 
@@ -1543,16 +1544,17 @@ using SPUIManagement.Wizards.Views;
                     {
                         _errorCount++;
                     }
-                    else if (intStatus >= 0 && !currentItem.Status.StartsWith(SPActivityLogStatus.Uploaded.ToString(), StringComparison.InvariantCultureIgnoreCase))
+                    else if (intStatus >= 0 && !currentItem.Status.StartsWith(SPActivityLogStatus.Uploaded.ToString(), StringComparison.InvariantCultureIgnoreCase)
+                        && !currentItem.Status.StartsWith(SPActivityLogStatus.AlreadyExits.ToString(), StringComparison.InvariantCultureIgnoreCase))
                     {
-                        _completedCount++;
+                        _ignoredCount++;
                     }
                     else if (intStatus >= 0)
                     {
                         if (currentItem.Status.StartsWith(SPActivityLogStatus.Uploaded.ToString(), StringComparison.InvariantCultureIgnoreCase)
                             || currentItem.Status.StartsWith(SPActivityLogStatus.AlreadyExits.ToString(), StringComparison.InvariantCultureIgnoreCase))
                         {
-                            _ignoredCount++;
+                            _completedCount++;
                         }
                     }
 
