@@ -696,7 +696,7 @@ namespace DockitMigrator.View.Planner
 
         public ICredentials Credential { get { return _credentials; } set { _credentials = value; } }
 
-        private async void GetCredentialsInfo(Pelvera.SharePoint.Remoting.RequestManagement.SPAuthenticationMode authenticationMode, string userName, string url)
+        private async Task GetCredentialsInfo(Pelvera.SharePoint.Remoting.RequestManagement.SPAuthenticationMode authenticationMode, string userName, string url)
         {
             try
             {
@@ -1263,7 +1263,7 @@ namespace DockitMigrator.View.Planner
 
                 if (!IsBatchTask)
                 {
-                    GetCredentialsInfo((Pelvera.SharePoint.Remoting.RequestManagement.SPAuthenticationMode)_taskSettings.Site.Authentication, _taskSettings.Site.DomainUserName, destinationUrl);
+                    await GetCredentialsInfo((Pelvera.SharePoint.Remoting.RequestManagement.SPAuthenticationMode)_taskSettings.Site.Authentication, _taskSettings.Site.DomainUserName, destinationUrl);
                 }
                 else
                 {
