@@ -174,7 +174,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                     {
                         foreach (var item in ColumnMapping.MetadataColumns)
                         {
-                            if (ColumnMapping.SharePointColumn == item.SharePointColumn)
+                            if ((fileColumnMapping as FilterConditionModel).SharePointColumn == item.SharePointColumn)
                             {
                                 await Application.Current.Dispatcher.BeginInvoke(new Action(() =>
                                 {
