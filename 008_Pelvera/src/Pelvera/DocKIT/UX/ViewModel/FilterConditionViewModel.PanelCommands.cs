@@ -197,7 +197,7 @@ namespace Pelvera.DocKIT.UX.ViewModel
                         int i = 0;
                         foreach (var item in ColumnMapping.FilePropertyColumns)
                         {
-                            if (ColumnMapping.SharePointColumn == item.SharePointColumn)
+                            if ((fileColumnMapping as FilterConditionModel).SharePointColumn == item.SharePointColumn)
                             {
                                 await Application.Current.Dispatcher.BeginInvoke(new Action(() =>
                                 {
