@@ -501,7 +501,7 @@ namespace Pelvera.DocKIT.UX.View
                 jobHistoryInstance jobhistory = null;
                 if (_jobCategory != JobCategory.Other)
                 {
-                    jobhistory = historyVieModel.JobHistoryInstances.Where(a => string.Equals(a.JobIndex.Trim(), jobName.Trim())).FirstOrDefault();
+                    jobhistory = historyVieModel.JobHistoryInstances.Where(a => string.Equals(a.JobIndex?.Trim(), jobName.Trim())).FirstOrDefault();
                 }
                 else
                 {
