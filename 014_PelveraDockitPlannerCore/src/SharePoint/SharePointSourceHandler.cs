@@ -754,7 +754,7 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                     if (list.BaseType == SPListBase.List || list.BaseType == SPListBase.DocumentLibrary)
                     {
                         SQLiteCommand lastIssuedCommand = null;
-                        var traversor = new SharePointTraversor(list, true, list.ServerRelativeUrl, (SPListItemInfo item, string relativeUrl) =>
+                        var traversor = new SharePointTraversor(list, true, list.ServerRelativeUrl, async (SPListItemInfo item, string relativeUrl) =>
                         {
                             // Update the counter.
                             if (item.IsFolder)
@@ -795,11 +795,11 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
 
                             Interlocked.Increment(ref _batchCount);
 
-                            _registry.ExecuteNonQueryAsync(command);
+                            await _registry.ExecuteNonQueryAsync(command);
 
                             lastIssuedCommand = command;
 
-                            return Task.Delay(1);
+                            await Task.Delay(1);
                         });
                         // Traversal runs under the caller's token, not the handler's own source.
                         await traversor.TraverseAsync(list, false, cancelToken);
