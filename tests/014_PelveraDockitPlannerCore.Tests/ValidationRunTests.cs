@@ -26,9 +26,9 @@ namespace Pelvera.Dockit.Planner.Core.Tests
             + "\"Items\":[{\"Values\":{\"FileLeafRef\":\"a.docx\"}},{\"Values\":{\"FileLeafRef\":\"b.docx\"}}]}," + Regions("Text") + "]}},"
             + "{\"Groups\":[{\"Id\":5,\"Title\":\"Team\"}],\"RootWeb\":{\"Title\":\"New team\",\"ServerRelativeUrl\":\"/sites/new\",\"Lists\":[" + Regions("Choice") + "]}}]}";
 
-        // A list whose view shows a Region column of the given type.
+        // A list whose view shows a Region column of the given type, shown to its readers as Area.
         private static string Regions(string type) => "{\"Title\":\"Regions\",\"Fields\":[{\"InternalName\":\"Title\",\"Title\":\"Title\"},"
-            + "{\"InternalName\":\"Region\",\"Title\":\"Region\",\"TypeAsString\":\"" + type + "\"}],\"Views\":[{\"Title\":\"By region\",\"ViewFields\":[\"Title\",\"Region\"]}]}";
+            + "{\"InternalName\":\"Region\",\"Title\":\"Area\",\"TypeAsString\":\"" + type + "\"}],\"Views\":[{\"Title\":\"By region\",\"ViewFields\":[\"Title\",\"Region\"]}]}";
 
         private readonly string _folder = Path.Combine(Path.GetTempPath(), "planner-run-" + Guid.NewGuid().ToString("N"));
         private readonly StandInServer _server;
@@ -152,7 +152,7 @@ namespace Pelvera.Dockit.Planner.Core.Tests
             // The run hands the check the context connected last, the target's.
             await new SharePointViewValidation(handler).ValidateListView(await MountListAsync(source, "Regions"), target.Context, target);
 
-            Assert.Equal(new[] { "Regions: Region" }, await ReadFindingsAsync("Views"));
+            Assert.Equal(new[] { "Regions: Area" }, await ReadFindingsAsync("Views"));
             handler.CloseSQLiteConnection();
         }
 

@@ -62,17 +62,13 @@ namespace Pelvera.Dockit.Planner.Core.SharePoint
                                     if (spField != null)
                                     {
                                         Pelvera.DocKIT.Core.SharePoint.SPFieldCache targetField = null;
-                                        // The target lookup compares the target InternalName
-                                        // with the source DisplayName, not the source
-                                        // InternalName. A field whose internal and display
-                                        // names differ is matched by display name.
-                                        if (targetList != null) targetField = targetList.CachedFields.Where(i => string.Equals(i.InternalName, spField.DisplayName, StringComparison.InvariantCultureIgnoreCase)).FirstOrDefault();
+                                        if (targetList != null) targetField = targetList.CachedFields.Where(i => string.Equals(i.InternalName, spField.InternalName, StringComparison.InvariantCultureIgnoreCase)).FirstOrDefault();
                                         // Falls back to the site-level fields when the list
                                         // itself does not define the field.
                                         if (targetField == null)
                                         {
                                             var webfields=await targetWeb.WebCacheFields;
-                                            targetField = webfields.Where(i => string.Equals(i.InternalName, spField.DisplayName, StringComparison.InvariantCultureIgnoreCase)).FirstOrDefault();
+                                            targetField = webfields.Where(i => string.Equals(i.InternalName, spField.InternalName, StringComparison.InvariantCultureIgnoreCase)).FirstOrDefault();
                                         }                                            
                                         // Fields whose display name equals the
                                         // Constants.DisplayName value are skipped. A field
