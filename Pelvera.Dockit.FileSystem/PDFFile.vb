@@ -69,7 +69,7 @@ Namespace Pelvera.Dockit.FileSystem
             If catalog.TryGet(NameToken.PageLayout, name) Then [Enum].TryParse(name.Data, Me.PageLayout)
             If catalog.TryGet(NameToken.PageMode, name) Then [Enum].TryParse(name.Data, Me.PageMode)
             For Each page As Content.Page In pdf.GetPages()
-                Me.Pages.Add(New PDFPage(page))
+                Me.Pages.Add(New PDFPage(page, pdf))
             Next
         End Sub
 
@@ -106,20 +106,49 @@ Namespace Pelvera.Dockit.FileSystem
         Public Property ModificationDate As Date?
     End Class
 
-    ''' <summary>One page: its size, orientation and the font of its first letter.</summary>
+    ''' <summary>One page: its size, orientation and the font of its first letter, with that font's type (Type1, TrueType, Type0, Type3…).</summary>
     Public Class PDFPage
-        Friend Sub New(page As Content.Page)
+        Friend Sub New(page As Content.Page, pdf As PdfDocument)
             Size = New PageSize(page.Width, page.Height)
             Orientation = If(page.Width > page.Height, OrientationTypes.Landscape, OrientationTypes.Portrait)
             Dim letter As Content.Letter = page.Letters.FirstOrDefault()
             FontName = If(letter Is Nothing, String.Empty, letter.FontName)
             BaseFont = New PageFont(FontName)
+            FontType = FontTypeOf(page, pdf, FontName)
         End Sub
 
         Public ReadOnly Property Size As PageSize
         Public ReadOnly Property Orientation As OrientationTypes
         Public ReadOnly Property FontName As String
         Public ReadOnly Property BaseFont As PageFont
+        Public ReadOnly Property FontType As String
+
+        ''' <summary>The Subtype of the font resource whose BaseFont is fontName; the resources are the page's own or else those of the nearest page tree node above it.</summary>
+        Private Shared Function FontTypeOf(page As Content.Page, pdf As PdfDocument, fontName As String) As String
+            Dim node As DictionaryToken = page.Dictionary
+            Dim resources As DictionaryToken = Nothing
+            Dim token As IToken = Nothing
+            Do While node IsNot Nothing AndAlso resources Is Nothing
+                If node.TryGet(NameToken.Resources, token) Then resources = Resolve(Of DictionaryToken)(pdf, token)
+                node = If(node.TryGet(NameToken.Parent, token), Resolve(Of DictionaryToken)(pdf, token), Nothing)
+            Loop
+            Dim fonts As DictionaryToken = If(resources IsNot Nothing AndAlso resources.TryGet(NameToken.Font, token), Resolve(Of DictionaryToken)(pdf, token), Nothing)
+            If fonts Is Nothing Then Return String.Empty
+            For Each value As IToken In fonts.Data.Values
+                Dim font As DictionaryToken = Resolve(Of DictionaryToken)(pdf, value)
+                Dim name As NameToken = Nothing
+                If font IsNot Nothing AndAlso font.TryGet(NameToken.BaseFont, name) AndAlso name.Data = fontName Then
+                    Return If(font.TryGet(NameToken.Subtype, name), name.Data, String.Empty)
+                End If
+            Next
+            Return String.Empty
+        End Function
+
+        Private Shared Function Resolve(Of T As {Class, IToken})(pdf As PdfDocument, token As IToken) As T
+            Dim reference As IndirectReferenceToken = TryCast(token, IndirectReferenceToken)
+            If reference IsNot Nothing Then token = pdf.Structure.GetObject(reference.Data).Data
+            Return TryCast(token, T)
+        End Function
     End Class
 
     ''' <summary>Width and height of a page in points.</summary>

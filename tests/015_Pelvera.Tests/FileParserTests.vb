@@ -65,6 +65,19 @@ Public Class FileParserTests
         Assert.Equal(72.0, properties("Vertical Resolution"))
     End Sub
 
+    ' A PDF whose page takes its font from the page tree gives that font's type, not its name.
+    <Fact>
+    Public Sub PdfGivesTheTypeOfItsFont()
+        Dim file = WriteFile("letter.pdf", "%PDF-1.4" & vbLf &
+            "1 0 obj << /Type /Catalog /Pages 2 0 R >> endobj" & vbLf &
+            "2 0 obj << /Type /Pages /Kids [3 0 R] /Count 1 /Resources << /Font << /F1 5 0 R >> >> >> endobj" & vbLf &
+            "3 0 obj << /Type /Page /Parent 2 0 R /MediaBox [0 0 612 792] /Contents 4 0 R >> endobj" & vbLf &
+            "4 0 obj << /Length 35 >>" & vbLf & "stream" & vbLf & "BT /F1 12 Tf 72 720 Td (Hello) Tj ET" & vbLf & "endstream" & vbLf & "endobj" & vbLf &
+            "5 0 obj << /Type /Font /Subtype /Type1 /BaseFont /Helvetica >> endobj" & vbLf &
+            "trailer << /Size 6 /Root 1 0 R >>" & vbLf & "%%EOF" & vbLf)
+        Assert.Equal("Type1", SpecialProperties(file)("Font Types"))
+    End Sub
+
     ' A file with no custom property set counts none.
     <Fact>
     Public Sub FileWithoutCustomPropertiesCountsNone()

@@ -327,7 +327,7 @@ Namespace FileParsers
         End Property
 
         ''' <summary>
-        ''' Retrieves the font of each page in the document
+        ''' Retrieves the font type of each page in the document
         ''' </summary>
         Public ReadOnly Property FontTypes() As String
             Get
@@ -379,7 +379,7 @@ Namespace FileParsers
             Try
                 Dim lst As New List(Of String)
                 For Each e As PDFPage In pdfDocument.Pages
-                    lst.Add(e.FontName)
+                    lst.Add(e.FontType)
                 Next
                 Return lst
             Catch ex As Exception
