@@ -78,6 +78,24 @@ Public Class FileParserTests
         Assert.Equal("Type1", SpecialProperties(file)("Font Types"))
     End Sub
 
+    ' A Photoshop file whose binary header holds a line feed (a height of 10) before its packet:
+    ' the packet is still read.
+    <Fact>
+    Public Sub PhotoshopPacketAfterABinaryHeaderGivesItsSize()
+        Dim header As Byte() = {&H38, &H42, &H50, &H53, 0, 1, 0, 0, 0, 0, 0, 0, 0, 3, 0, 0, 0, 10, 0, 0, 0, 16, 0, 8, 0, 3, 0, 0, 0, 0,
+            0, 0, 1, &H20, &H38, &H42, &H49, &H4D, 4, &H24, 0, 0, 0, 0, 1, &H14}
+        Dim packet As Byte() = Encoding.ASCII.GetBytes("<?xpacket begin="""" id=""W5M0MpCehiHzreSzNTczkc9d""?>" & vbLf &
+            "<x:xmpmeta xmlns:x=""adobe:ns:meta/""><rdf:RDF xmlns:rdf=""http://www.w3.org/1999/02/22-rdf-syntax-ns#"">" &
+            "<rdf:Description rdf:about="""" xmlns:exif=""http://ns.adobe.com/exif/1.0/"">" &
+            "<exif:ExifImageLength>10</exif:ExifImageLength><exif:ExifImageWidth>16</exif:ExifImageWidth>" &
+            "</rdf:Description></rdf:RDF></x:xmpmeta>" & vbLf & "<?xpacket end=""w""?>")
+        Dim file As String = Path.Combine(_folder, "small.psd")
+        IO.File.WriteAllBytes(file, header.Concat(packet).ToArray())
+        Dim properties = SpecialProperties(file)
+        Assert.Equal("10", properties("Height"))
+        Assert.Equal("16", properties("Width"))
+    End Sub
+
     ' A file with no custom property set counts none.
     <Fact>
     Public Sub FileWithoutCustomPropertiesCountsNone()

@@ -163,7 +163,9 @@ Friend Class XmpMetadata
                 s = Split(str, "</x:xmpmeta>")
 
                 Dim xmldoc As New Xml.XmlDocument
-                Dim sb As String = s(0) & "</x:xmpmeta>"
+                ' The packet is cut from its first "<x:" element on, so the header bytes before it
+                ' are not parsed.
+                Dim sb As String = s(0).Substring(s(0).IndexOf("<x:")) & "</x:xmpmeta>"
                 xmldoc.LoadXml(sb)
                 Dim parentNode As XmlNodeList = xmldoc.GetElementsByTagName("rdf:Description")
 
