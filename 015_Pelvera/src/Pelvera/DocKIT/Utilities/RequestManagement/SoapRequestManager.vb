@@ -648,10 +648,14 @@ Namespace Pelvera.DocKIT.Utilities.RequestManagement
                 Try
                     Me._viewFieldsNode.InnerXml = Me.ViewFieldBatches.Item(Me._batchIndex)
 
-                    ' When a cancel is already requested, the pending call is cancelled instead of
-                    ' sending a new one.
+                    ' When a cancel is already requested, no new call is sent. No call is pending
+                    ' here either, so no completion will come: the collection ends with
+                    ' EndByCancel and Collect or ResumeCollect is released.
                     If _requestManager.CancelRequested Then
                         CancelCollect()
+                        Me._isCollecting = False
+                        Me._collectRequest.OnEndCollect(ListItemCollectState.EndByCancel)
+                        Me._collectResultAutoResetEvent.Set()
                     ElseIf _collectRequest.ViewGuid.Equals(Guid.Empty) Then
                         ' Each request returns at most 50 rows. User state is Nothing, which is
                         ' the value CancelCollect passes to CancelAsync, so that call can be
