@@ -31,7 +31,7 @@ Friend Interface IPropertySetStorage
     Function Delete(<[In]()> ByRef rfmtid As Guid) As Integer
 
     <PreserveSig()>
-    Function [Enum](<Out(), MarshalAs(UnmanagedType.Interface)> ppenum As IEnumStatPropertyStorage) As Integer
+    Function [Enum](<Out(), MarshalAs(UnmanagedType.Interface)> ByRef ppenum As OleStorage.ComDefs.IEnumNtfsPropsOleStorage) As Integer
 
 End Interface
 
