@@ -65,6 +65,37 @@ Public Class FileParserTests
         Assert.Equal(72.0, properties("Vertical Resolution"))
     End Sub
 
+    ' A PDF whose page takes its font from the page tree gives that font's type, not its name.
+    <Fact>
+    Public Sub PdfGivesTheTypeOfItsFont()
+        Dim file = WriteFile("letter.pdf", "%PDF-1.4" & vbLf &
+            "1 0 obj << /Type /Catalog /Pages 2 0 R >> endobj" & vbLf &
+            "2 0 obj << /Type /Pages /Kids [3 0 R] /Count 1 /Resources << /Font << /F1 5 0 R >> >> >> endobj" & vbLf &
+            "3 0 obj << /Type /Page /Parent 2 0 R /MediaBox [0 0 612 792] /Contents 4 0 R >> endobj" & vbLf &
+            "4 0 obj << /Length 35 >>" & vbLf & "stream" & vbLf & "BT /F1 12 Tf 72 720 Td (Hello) Tj ET" & vbLf & "endstream" & vbLf & "endobj" & vbLf &
+            "5 0 obj << /Type /Font /Subtype /Type1 /BaseFont /Helvetica >> endobj" & vbLf &
+            "trailer << /Size 6 /Root 1 0 R >>" & vbLf & "%%EOF" & vbLf)
+        Assert.Equal("Type1", SpecialProperties(file)("Font Types"))
+    End Sub
+
+    ' A Photoshop file whose binary header holds a line feed (a height of 10) before its packet:
+    ' the packet is still read.
+    <Fact>
+    Public Sub PhotoshopPacketAfterABinaryHeaderGivesItsSize()
+        Dim header As Byte() = {&H38, &H42, &H50, &H53, 0, 1, 0, 0, 0, 0, 0, 0, 0, 3, 0, 0, 0, 10, 0, 0, 0, 16, 0, 8, 0, 3, 0, 0, 0, 0,
+            0, 0, 1, &H20, &H38, &H42, &H49, &H4D, 4, &H24, 0, 0, 0, 0, 1, &H14}
+        Dim packet As Byte() = Encoding.ASCII.GetBytes("<?xpacket begin="""" id=""W5M0MpCehiHzreSzNTczkc9d""?>" & vbLf &
+            "<x:xmpmeta xmlns:x=""adobe:ns:meta/""><rdf:RDF xmlns:rdf=""http://www.w3.org/1999/02/22-rdf-syntax-ns#"">" &
+            "<rdf:Description rdf:about="""" xmlns:exif=""http://ns.adobe.com/exif/1.0/"">" &
+            "<exif:ExifImageLength>10</exif:ExifImageLength><exif:ExifImageWidth>16</exif:ExifImageWidth>" &
+            "</rdf:Description></rdf:RDF></x:xmpmeta>" & vbLf & "<?xpacket end=""w""?>")
+        Dim file As String = Path.Combine(_folder, "small.psd")
+        IO.File.WriteAllBytes(file, header.Concat(packet).ToArray())
+        Dim properties = SpecialProperties(file)
+        Assert.Equal("10", properties("Height"))
+        Assert.Equal("16", properties("Width"))
+    End Sub
+
     ' A file with no custom property set counts none.
     <Fact>
     Public Sub FileWithoutCustomPropertiesCountsNone()
