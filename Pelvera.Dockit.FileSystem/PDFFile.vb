@@ -1,4 +1,5 @@
 Imports UglyToad.PdfPig
+Imports UglyToad.PdfPig.Parser.Parts
 Imports UglyToad.PdfPig.Tokens
 
 Namespace Pelvera.Dockit.FileSystem
@@ -125,29 +126,22 @@ Namespace Pelvera.Dockit.FileSystem
 
         ''' <summary>The Subtype of the font resource whose BaseFont is fontName; the resources are the page's own or else those of the nearest page tree node above it.</summary>
         Private Shared Function FontTypeOf(page As Content.Page, pdf As PdfDocument, fontName As String) As String
+            Dim scanner = pdf.Structure.TokenScanner
             Dim node As DictionaryToken = page.Dictionary
             Dim resources As DictionaryToken = Nothing
-            Dim token As IToken = Nothing
-            Do While node IsNot Nothing AndAlso resources Is Nothing
-                If node.TryGet(NameToken.Resources, token) Then resources = Resolve(Of DictionaryToken)(pdf, token)
-                node = If(node.TryGet(NameToken.Parent, token), Resolve(Of DictionaryToken)(pdf, token), Nothing)
+            Do While node IsNot Nothing AndAlso Not node.TryGet(NameToken.Resources, scanner, resources)
+                If Not node.TryGet(NameToken.Parent, scanner, node) Then node = Nothing
             Loop
-            Dim fonts As DictionaryToken = If(resources IsNot Nothing AndAlso resources.TryGet(NameToken.Font, token), Resolve(Of DictionaryToken)(pdf, token), Nothing)
-            If fonts Is Nothing Then Return String.Empty
+            Dim fonts As DictionaryToken = Nothing
+            If resources Is Nothing OrElse Not resources.TryGet(NameToken.Font, scanner, fonts) Then Return String.Empty
             For Each value As IToken In fonts.Data.Values
-                Dim font As DictionaryToken = Resolve(Of DictionaryToken)(pdf, value)
+                Dim font As DictionaryToken = Nothing
                 Dim name As NameToken = Nothing
-                If font IsNot Nothing AndAlso font.TryGet(NameToken.BaseFont, name) AndAlso name.Data = fontName Then
+                If DirectObjectFinder.TryGet(value, scanner, font) AndAlso font.TryGet(NameToken.BaseFont, name) AndAlso name.Data = fontName Then
                     Return If(font.TryGet(NameToken.Subtype, name), name.Data, String.Empty)
                 End If
             Next
             Return String.Empty
-        End Function
-
-        Private Shared Function Resolve(Of T As {Class, IToken})(pdf As PdfDocument, token As IToken) As T
-            Dim reference As IndirectReferenceToken = TryCast(token, IndirectReferenceToken)
-            If reference IsNot Nothing Then token = pdf.Structure.GetObject(reference.Data).Data
-            Return TryCast(token, T)
         End Function
     End Class
 
